@@ -85,9 +85,9 @@ Partial Module BasInsatu
                                 ' Half a pen width down keeps the stroke's top edge at sngTOP. For
                                 ' example, a 0.4 mm pen is drawn at top+0.2 and covers top to
                                 ' top+0.4.
-                                grpwrk.DrawLine(goPen, sngLEFT, sngTOP + sngPenWidth * 0.5, sngLEFT + sngWIDTH, sngTOP + sngPenWidth * 0.5)
+                                grpwrk.DrawLine(goPen, sngLEFT, sngTOP + sngPenWidth * 0.5F, sngLEFT + sngWIDTH, sngTOP + sngPenWidth * 0.5F)
                             Case 3 '縦
-                                grpwrk.DrawLine(goPen, sngLEFT + sngPenWidth * 0.5, sngTOP, sngLEFT + sngPenWidth * 0.5, sngTOP + sngHEIGHT)
+                                grpwrk.DrawLine(goPen, sngLEFT + sngPenWidth * 0.5F, sngTOP, sngLEFT + sngPenWidth * 0.5F, sngTOP + sngHEIGHT)
 
                             Case Else
                                 If bytGraphicSlope = 1 Then
@@ -106,7 +106,7 @@ Partial Module BasInsatu
                         ' shrinking by a full pen keeps the outer stroke edge on the box. For
                         ' example, width 50 with a 1 mm pen: the path runs x+0.5 to x+49.5 and the
                         ' stroke spans x to x+50.
-                        grpwrk.DrawRectangle(goPen, sngLEFT + sngPenWidth * 0.5, sngTOP + sngPenWidth * 0.5, sngWIDTH - sngPenWidth, sngHEIGHT - sngPenWidth)
+                        grpwrk.DrawRectangle(goPen, sngLEFT + sngPenWidth * 0.5F, sngTOP + sngPenWidth * 0.5F, sngWIDTH - sngPenWidth, sngHEIGHT - sngPenWidth)
 
                         '塗りつぶし有の場合
                         If CByte(layoutRow(PD_IMAGEDATA_GRAPHICFILL)) = 1 Then
@@ -117,7 +117,7 @@ Partial Module BasInsatu
 
                     Case 2  '楕円
 
-                        grpwrk.DrawEllipse(goPen, sngLEFT + sngPenWidth * 0.5, sngTOP + sngPenWidth * 0.5, sngWIDTH - sngPenWidth, sngHEIGHT - sngPenWidth)
+                        grpwrk.DrawEllipse(goPen, sngLEFT + sngPenWidth * 0.5F, sngTOP + sngPenWidth * 0.5F, sngWIDTH - sngPenWidth, sngHEIGHT - sngPenWidth)
 
                         '塗りつぶし有の場合
                         If CByte(layoutRow(PD_IMAGEDATA_GRAPHICFILL)) = 1 Then

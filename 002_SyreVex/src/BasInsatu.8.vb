@@ -27,24 +27,6 @@ Partial Module BasInsatu
         Dim cy As Integer
     End Structure
 
-    ''' <summary>
-    ''' Layout must follow the native FORM_INFO_1 field order (Flags, pName, Size, ImageableArea),
-    ''' so members must not be reordered or inserted.
-    ''' </summary>
-    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)>
-    Structure FORM_INFO_1
-        ' publicにメンバー変数を定義
-        <MarshalAs(UnmanagedType.I4)>
-        Public Flags As Integer
-        ''' <summary>
-        ''' pName is marshalled as an ANSI string whatever CharSet is chosen, so the matching native
-        ''' call must be the ANSI form.
-        ''' </summary>
-        <MarshalAs(UnmanagedType.LPStr)>
-        Public pName As String
-        Public Size As SIZEL
-        Public ImageableArea As RECTL
-    End Structure
     Structure SMoveSize
         Dim SngWidth As Single
         Dim SngHeight As Single
@@ -242,6 +224,7 @@ Partial Module BasInsatu
                 BasConst.PD_IMAGEDATAwCtlTop = tblList.Columns.IndexOf("CtlTop")
                 BasConst.PD_IMAGEDATAwCtlLeft = tblList.Columns.IndexOf("CtlLeft")
                 BasConst.PD_IMAGEDATAwCtlHeight = tblList.Columns.IndexOf("CtlHeight")
+                BasConst.PD_IMAGEDATAwCtlWidth = tblList.Columns.IndexOf("CtlWidth")
                 BasConst.PD_IMAGEDATAwFieldDigit = tblList.Columns.IndexOf("FieldDigit")
 
                 ' Only the field list and the indices outlive this table; the rows themselves are

@@ -294,10 +294,16 @@ Partial Module BasInsatu
         Dim pDoc As New PrintDocument
         pDoc.PrinterSettings.PrinterName = sPrnNam
         '選択したプリンターを開く
-        If OpenPrinter(sPrnNam, hPrinter, IntPtr.Zero) = False Then
-            '開けなかった場合はエラー I:172
+        Try
+            If OpenPrinter(sPrnNam, hPrinter, IntPtr.Zero) = False Then
+                '開けなかった場合はエラー I:172
+                Return False
+            End If
+        Catch ex As DllNotFoundException
+            ' No winspool on this host (Mono): the printer cannot be opened, so callers take their
+            ' non-DEVMODE branch (paper and tray by name).
             Return False
-        End If
+        End Try
 
         Dim dm_out As IntPtr = IntPtr.Zero
         'dm_outの必要バイト数を取得
@@ -417,8 +423,8 @@ Partial Module BasInsatu
         ''' <summary>
         ''' Field order must match what AddForm reads from the marshalled block.
         ''' </summary>
-        Public Size As SIZE               ' 用紙サイズ（マイクロン単位）
-        Public ImageableArea As RECT      ' 印刷可能範囲（マイクロン単位）
+        Public Size As SIZEL              ' 用紙サイズ（マイクロン単位）
+        Public ImageableArea As RECTL     ' 印刷可能範囲（マイクロン単位）
         ' -- 指定なし
         Public pKeyword As Integer          ' 未サポート (IntPtr.Zero)
         Public StringType As Integer        ' 未サポート (STRTYPE_ENCODED == 0)
@@ -426,20 +432,6 @@ Partial Module BasInsatu
         Public dwResourceID As Integer      ' 未サポート (0)
         Public pDisplayName As Integer      ' 未サポート (IntPtr.Zero)
         Public wLangID As Short             ' 未サポート (0)
-    End Structure
-
-    <StructLayout(LayoutKind.Sequential)> _
-    Private Structure SIZE
-        Public cx As Integer          ' x
-        Public cy As Integer          ' y
-    End Structure
-
-    <StructLayout(LayoutKind.Sequential)> _
-    Private Structure RECT
-        Public left As Integer
-        Public top As Integer
-        Public right As Integer
-        Public bottom As Integer
     End Structure
 
 #End Region

@@ -1,20 +1,6 @@
 Partial Public Class Drprogres
     Inherits System.Windows.Forms.Form
 
-    Private IPst,
-            IAdr1,
-            IAdr2,
-            IAdr3,
-            IAdrB,
-            IHnm1,
-            IHnm2,
-            IHnm3,
-            IHnm4,
-            IKnm1,
-            IKnm2,
-            IBar,
-            IDNO,
-            ICnt As Integer
 
 #Region "ImportExcel処理"
 #Region "汎用"

@@ -5,8 +5,6 @@ Imports System.Text.Encoding
 Partial Public Class DrPrintMenu
     Inherits System.Windows.Forms.Form
 
-    Public Property CS_Syori As String      'All or Single
-    Public Property CS_TOTALPAGE As Integer
 
     'ページを前または次に送る
     '(Next=True、Prev=False)

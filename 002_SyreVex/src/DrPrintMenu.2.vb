@@ -49,9 +49,15 @@ Partial Public Class DrPrintMenu
             Dim PPrt As PrintDocument = New PrintDocument
             PPrt.PrinterSettings.PrinterName = SPrnNam
 
-            If Not OpenPrinter(SPrnNam, NHandle, IntPtr.Zero) Then
-                Return False
-            End If
+            Try
+                If Not OpenPrinter(SPrnNam, NHandle, IntPtr.Zero) Then
+                    Return False
+                End If
+            Catch ex As DllNotFoundException
+                ' No winspool on this host (Mono): no driver DEVMODE to measure the blob against.
+                ' It is let through; LoadPrinterSetting's Catch then applies the named settings.
+                Return True
+            End Try
             SPropetyName = SPrnNam
             ' With no output buffer and mode 0, DocumentProperties returns the byte size the
             ' printer's DEVMODE needs, and a negative value on failure. A buffer longer than this

@@ -609,7 +609,7 @@ Partial Public Class DrPrintMenu
                                         If PD_SYSTEM_SETTING.sPrintTimesField <> "" Then
                                             intPNo = intPNo + 2
                                             For I = CS_IndexStart To CS_IndexEnd                                        '＞（印刷した）現ワークテーブル全行
-                                                If "" = PD_DATATABLE_WORK.Rows(I)(PD_SYSTEM_SETTING.sPrintTimesField).ToString Then
+                                                If "" = PD_DATATABLE_RESERVE.Rows(I)(PD_SYSTEM_SETTING.sPrintTimesField).ToString Then
                                                     PD_DATATABLE_RESERVE.Rows(I)(PD_SYSTEM_SETTING.sPrintTimesField) = 1
                                                 Else
                                                     PD_DATATABLE_RESERVE.Rows(I)(PD_SYSTEM_SETTING.sPrintTimesField) = CDbl(PD_DATATABLE_RESERVE.Rows(I)(PD_SYSTEM_SETTING.sPrintTimesField)) + 1
@@ -640,7 +640,7 @@ Partial Public Class DrPrintMenu
                                                 Next
                                             Case 3
                                                 For I = CS_IndexStart To CS_IndexEnd
-                                                    PD_SQLWORK = "Update DMData Set " & PD_SYSTEM_SETTING.sPrintDateField & " = #" & PD_DATATABLE_RESERVE.Rows(I)(PD_SYSTEM_SETTING.sPrintDateField).ToString & "#, " & PD_SYSTEM_SETTING.sPrintTimesField & " = " & PD_DATATABLE_RESERVE.Rows(I)(PD_SYSTEM_SETTING.sPrintTimesField).ToString & " Where D_No = " & PD_DATATABLE_WORK.Rows(I)("D_No").ToString
+                                                    PD_SQLWORK = "Update DMData Set " & PD_SYSTEM_SETTING.sPrintDateField & " = #" & PD_DATATABLE_RESERVE.Rows(I)(PD_SYSTEM_SETTING.sPrintDateField).ToString & "#, " & PD_SYSTEM_SETTING.sPrintTimesField & " = " & PD_DATATABLE_RESERVE.Rows(I)(PD_SYSTEM_SETTING.sPrintTimesField).ToString & " Where D_No = " & PD_DATATABLE_RESERVE.Rows(I)("D_No").ToString
                                                     PD_command_DATA.CommandText = PD_SQLWORK
                                                     PD_command_DATA.ExecuteNonQuery()
                                                 Next

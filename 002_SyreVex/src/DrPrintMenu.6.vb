@@ -291,7 +291,7 @@ Partial Public Class DrPrintMenu
 
                             Case 1   '1.モニター
                             Case 2   '2.ファイル
-                                SBitmap = New Bitmap(SPaperSizeWidth / PD_PIXELSMM_X, SPaperSizeHeight / PD_PIXELSMM_X)
+                                SBitmap = New Bitmap(CInt(SPaperSizeWidth / PD_PIXELSMM_X), CInt(SPaperSizeHeight / PD_PIXELSMM_X))
                                 SFileCheck = True
                                 Dim GraphF As Graphics = Graphics.FromImage(SBitmap)
                                 If SListCheck = True Then
@@ -364,8 +364,9 @@ Partial Public Class DrPrintMenu
             Catch ex As Exception
                 ' The question is asked once per PFormNo, and repeat failures on the same form
                 ' fall straight through to the name matching. Yes calls RetPrinter and leaves
-                ' before resolution and paper size are set.
-                If SMessagePropety = SPrinterTable.Rows(0)("PFormNo") Then
+                ' before resolution and paper size are set. Where SetHdevmode is not implemented
+                ' (Mono) no DEVMODE is ever applied, so the named settings are used unasked.
+                If SMessagePropety = SPrinterTable.Rows(0)("PFormNo") OrElse TypeOf ex Is NotImplementedException Then
                 Else
                     SMessagePropety = SPrinterTable.Rows(0)("PFormNo")
                     If MsgBoxResult.Yes = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("PropetySize"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing) Then
@@ -377,12 +378,15 @@ Partial Public Class DrPrintMenu
                 Dim strPrinterInfo As String
 
                 Dim pp As Printing.PaperSize
-                ' Paper size and source are matched by their stored names. With no match, the
-                ' driver default stays.
+                ' Paper size and source are matched by their stored names and set on the
+                ' document's own page settings. A paper name the printer does not list gets the
+                ' stored size in millimetres (PaperWidht/PaperHeight); no source match keeps the
+                ' driver default.
                 strPrinterInfo = SPrinterTable.Rows(0)("papername").ToString
+                prnDoc.DefaultPageSettings.PaperSize = New Printing.PaperSize(strPrinterInfo, CInt(SPrinterTable.Rows(0)("PaperWidht") / 0.254F), CInt(SPrinterTable.Rows(0)("PaperHeight") / 0.254F))
                 For Each pp In prnDoc.PrinterSettings.PaperSizes
                     If pp.PaperName = strPrinterInfo Then
-                        prnDoc.PrinterSettings.DefaultPageSettings.PaperSize = pp
+                        prnDoc.DefaultPageSettings.PaperSize = pp
                         Exit For
                     End If
                 Next
@@ -391,10 +395,11 @@ Partial Public Class DrPrintMenu
                 Dim pps As Printing.PaperSource
                 For Each pps In prnDoc.PrinterSettings.PaperSources
                     If pps.SourceName = strPrinterInfo Then
-                        prnDoc.PrinterSettings.DefaultPageSettings.PaperSource = pps
+                        prnDoc.DefaultPageSettings.PaperSource = pps
                         Exit For
                     End If
                 Next
+                prnDoc.DefaultPageSettings.Landscape = (SPrinterTable.Rows(0)("Landscape").ToString = "1")
                 With prnDoc.DefaultPageSettings
                     pgSetX = .HardMarginX + .PrintableArea.X + .PrintableArea.Width
                     pgSetY = .HardMarginY + .PrintableArea.Y + .PrintableArea.Height

@@ -24,18 +24,7 @@ Partial Public Class DrPrintMenuSimp
     Public WithEvents labelFormName As System.Windows.Forms.Label
     Public WithEvents labelLayout As System.Windows.Forms.Label
 
-    Public Property customSyori As String
-    Public Property customOwnerForm As Form
-    Public Property customOwnerName As String
-    Public Property customLayoutName As String
-    Public Property customPrintPage As Integer
-    Public Property customSearch As Boolean
-    Public Property customIndexStart As Integer
-    Public Property customIndexEnd As Integer
     Public Property customIndexPrint As Integer()
-    Public Property customNinusiNo As Integer
-    Public Property customNinusiCD As String
-    Public Property CS_TOTALPAGE As Integer
 
     ''' <summary>
     ''' Checks that a printer settings buffer is no larger than the size DocumentProperties reports
@@ -54,10 +43,16 @@ Partial Public Class DrPrintMenuSimp
             Dim pd As New Printing.PrintDocument
             Dim hPrinter As IntPtr = IntPtr.Zero
             pd.PrinterSettings.PrinterName = sPrnNam
-            If OpenPrinter(sPrnNam, hPrinter, IntPtr.Zero) = False Then
-                Return False
+            Try
+                If OpenPrinter(sPrnNam, hPrinter, IntPtr.Zero) = False Then
+                    Return False
 
-            End If
+                End If
+            Catch ex As DllNotFoundException
+                ' No winspool on this host (Mono): taken as a printer that cannot be opened, so
+                ' S_LOADPRINTERSETTING applies the named paper, tray and orientation.
+                Return False
+            End Try
 
             ' The name is cached before the size is measured, so whatever DocumentProperties
             ' returns becomes the cached size for this printer.

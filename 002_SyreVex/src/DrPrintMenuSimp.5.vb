@@ -85,8 +85,9 @@ Partial Public Class DrPrintMenuSimp
 
                     Dim transName As String = S_PRINTERTABLE.Rows.Item(0).Item("papername").ToString
 
-                    ' If no paper name matches, the current paper size stays. The paper source
-                    ' loop below behaves the same way.
+                    ' If no paper name matches, the stored size in millimetres (PaperWidht/
+                    ' PaperHeight) is used. If no source name matches, the current source stays.
+                    S_PRINTDOC.DefaultPageSettings.PaperSize = New PaperSize(transName, CInt(S_PRINTERTABLE.Rows.Item(0).Item("PaperWidht") / 0.254F), CInt(S_PRINTERTABLE.Rows.Item(0).Item("PaperHeight") / 0.254F))
                     For Each setPaperItem As PaperSize In S_PRINTDOC.PrinterSettings.PaperSizes
                         If setPaperItem.PaperName = transName Then
                             S_PRINTDOC.DefaultPageSettings.PaperSize = setPaperItem
@@ -101,6 +102,7 @@ Partial Public Class DrPrintMenuSimp
                             Exit For
                         End If
                     Next
+                    S_PRINTDOC.DefaultPageSettings.Landscape = S_LANDSCAPE
 
                     'プリンタ設定からサイズにかんする情報をゲットしてある
                     With S_PRINTDOC.DefaultPageSettings
@@ -123,7 +125,10 @@ Partial Public Class DrPrintMenuSimp
                                         .RawKind = 257
                                     }
                             Else
-                                If .PaperSize.Kind = PaperKind.Custom Then
+                                ' A printer that reports no printable area (CUPS under Mono lists
+                                ' its sizes as Custom with an empty area) keeps the size chosen
+                                ' above instead of a 0 x 0 paper.
+                                If .PaperSize.Kind = PaperKind.Custom AndAlso 0 < .PrintableArea.Width Then
                                     .PaperSize =
                                          New PaperSize(.PaperSize.PaperName, CInt(dblpaperXOrg), CInt(dblpaperYOrg)) With {
                                             .RawKind = 258

@@ -7,7 +7,6 @@ Partial Public Class Drprogres
     Private Sub Sretworknoset()
         Try
             Dim sSQL As String = ""
-            With BasConst
                 Dim dtData As New DataTable
                 ' DRData is cleared only when the table exists, and DRDataLines is cleared only
                 ' alongside it and only when line checking is on.
@@ -91,7 +90,6 @@ Partial Public Class Drprogres
                 If PD_connection_DATA.State = System.Data.ConnectionState.Open Then
                     PD_connection_DATA.Close()
                 End If
-            End With
         Catch ex As Exception
             Me.CustomSet = 1
         End Try
@@ -116,10 +114,9 @@ Partial Public Class Drprogres
                                              ByVal n1 As Integer, ByVal n2 As Integer, ByVal sExclude As String, ByVal sSection As String,
                                    ByVal stritemname As String, ByVal iOrderNo As Integer, ByVal NumOfKuwake As String) As Integer
         Try
-            With BasConst
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("MailData"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 ' The check comes after the statement has already run, so a cancelled step is
                 ' neither reported nor counted, and the returned value stops there.
                 If ct.IsCancellationRequested Then
@@ -128,130 +125,130 @@ Partial Public Class Drprogres
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("MailTotal"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("MailDataSort"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("MailTotalSort"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert1"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
                 ' Only DataInsert1 has _MAILNO_, and the item name is wrapped in brackets so it is
                 ' read as a column name.
-                .PD_SQLWORK = Replace(.PD_SQLWORK, "_MAILNO_", "[" & stritemname & "]")
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                BasConst.PD_SQLWORK = Replace(BasConst.PD_SQLWORK, "_MAILNO_", "[" & stritemname & "]")
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert2"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert2.5"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert3"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert4"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert5"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert6"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert7"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert8"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
                 progress.Report(n1)
                 n1 = n1 + 1
 
-                .PD_SQLWORK = PF_GETXMLSELECTNODES(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                BasConst.PD_SQLWORK = PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX("DataInsert9"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
-                PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                 If ct.IsCancellationRequested Then
                     Exit Try
                 End If
@@ -259,25 +256,25 @@ Partial Public Class Drprogres
                 n1 = n1 + 1
 
                 Dim lNodeList As XmlNodeList
-                lNodeList = PF_GETXMLSELECTNODELIST(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                lNodeList = PF_GETXMLSELECTNODELIST(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                  "DrSection", "Source" & PF_XMLSTRING_INDEX(sSection), "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                 ' S_STEPS counts only the section steps, not the 14 fixed ones or the sort steps.
                 S_STEPS = lNodeList.Count
                 For i As Integer = 0 To lNodeList.Count - 1
-                    .PD_SQLWORK = lNodeList(i).InnerText _
+                    BasConst.PD_SQLWORK = lNodeList(i).InnerText _
                                                                          .Replace("_NumOfKuwake_", NumOfKuwake)
 
-                    If .PD_SQLWORK.Contains("_MAILMDB_") Then
+                    If BasConst.PD_SQLWORK.Contains("_MAILMDB_") Then
                         ' The path is the work folder text followed directly by "_MailFile.mdb",
                         ' with no separator added.
-                        .PD_SQLWORK = Replace(.PD_SQLWORK, "_MAILMDB_", "[" & .PD_SYSTEM_SETTING.sWorkFolder & "_MailFile.mdb]").Replace("_NumOfKuwake_", NumOfKuwake)
+                        BasConst.PD_SQLWORK = Replace(BasConst.PD_SQLWORK, "_MAILMDB_", "[" & BasConst.PD_SYSTEM_SETTING.sWorkFolder & "_MailFile.mdb]").Replace("_NumOfKuwake_", NumOfKuwake)
                     End If
-                    If .PD_SQLWORK.Contains("_EXCLUDE_") Then
+                    If BasConst.PD_SQLWORK.Contains("_EXCLUDE_") Then
                         ' _EXCLUDE_ is filled only in the section steps, not in the fixed or sort
                         ' steps.
-                        .PD_SQLWORK = Replace(.PD_SQLWORK, "_EXCLUDE_", " " & sExclude)
+                        BasConst.PD_SQLWORK = Replace(BasConst.PD_SQLWORK, "_EXCLUDE_", " " & sExclude)
                     End If
-                    PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                    PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                     If ct.IsCancellationRequested Then
                         Exit Try
                     End If
@@ -287,42 +284,41 @@ Partial Public Class Drprogres
                 ' Order numbers 5 and any value not listed fall back to SortNumber.
                 Select Case iOrderNo
                     Case 1
-                        lNodeList = PF_GETXMLSELECTNODELIST(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                        lNodeList = PF_GETXMLSELECTNODELIST(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                          "DrSection", "Source" & PF_XMLSTRING_INDEX("SortYMTPages"), "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                     Case 2
-                        lNodeList = PF_GETXMLSELECTNODELIST(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                        lNodeList = PF_GETXMLSELECTNODELIST(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                          "DrSection", "Source" & PF_XMLSTRING_INDEX("SortYMTNumber"), "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                     Case 3
-                        lNodeList = PF_GETXMLSELECTNODELIST(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                        lNodeList = PF_GETXMLSELECTNODELIST(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                          "DrSection", "Source" & PF_XMLSTRING_INDEX("SortPages"), "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                     Case 4
-                        lNodeList = PF_GETXMLSELECTNODELIST(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                        lNodeList = PF_GETXMLSELECTNODELIST(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                          "DrSection", "Source" & PF_XMLSTRING_INDEX("SortBunrui"), "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                     Case 6
-                        lNodeList = PF_GETXMLSELECTNODELIST(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                        lNodeList = PF_GETXMLSELECTNODELIST(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                          "DrSection", "Source" & PF_XMLSTRING_INDEX("SortKesoNumber"), "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                     Case 7
-                        lNodeList = PF_GETXMLSELECTNODELIST(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                        lNodeList = PF_GETXMLSELECTNODELIST(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                          "DrSection", "Source" & PF_XMLSTRING_INDEX("SortZipSiwakeNumber"), "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                     Case Else
-                        lNodeList = PF_GETXMLSELECTNODELIST(.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
+                        lNodeList = PF_GETXMLSELECTNODELIST(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", _
                                                                          "DrSection", "Source" & PF_XMLSTRING_INDEX("SortNumber"), "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                 End Select
                 For i As Integer = 0 To lNodeList.Count - 1
-                    .PD_SQLWORK = lNodeList(i).InnerText
-                    If .PD_SQLWORK.Contains("_MAILMDB_") Then
+                    BasConst.PD_SQLWORK = lNodeList(i).InnerText
+                    If BasConst.PD_SQLWORK.Contains("_MAILMDB_") Then
                         ' In the sort steps _NumOfKuwake_ is filled only in text that also
                         ' contains _MAILMDB_.
-                        .PD_SQLWORK = Replace(.PD_SQLWORK, "_MAILMDB_", "[" & .PD_SYSTEM_SETTING.sWorkFolder & "_MailFile.mdb]").Replace("_NumOfKuwake_", NumOfKuwake)
+                        BasConst.PD_SQLWORK = Replace(BasConst.PD_SQLWORK, "_MAILMDB_", "[" & BasConst.PD_SYSTEM_SETTING.sWorkFolder & "_MailFile.mdb]").Replace("_NumOfKuwake_", NumOfKuwake)
                     End If
-                    PF_EXECUTENONQUERY(.PD_SQLWORK, giGR, True)
+                    PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giGR, True)
                     If ct.IsCancellationRequested Then
                         Exit Try
                     End If
                     progress.Report(n1)
                     n1 = n1 + 1
                 Next
-            End With
         Catch ex As Exception
             ' Any failure stops the remaining steps, and the value reached so far is still
             ' returned.

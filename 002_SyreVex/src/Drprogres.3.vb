@@ -4,9 +4,6 @@ Imports System.Globalization
 Partial Public Class Drprogres
     Inherits System.Windows.Forms.Form
 
-    Public Property CustomSyori As String
-    Public Property CustomDatatable As DataTable
-    Public Property CustomMDBNAME As String
 
     Private Function Sdropexceldowork(ByVal progress As IProgress(Of Integer), ByVal ct As System.Threading.CancellationToken, ByVal n1 As Integer, ByVal sDataExcel As DataTable, ByRef sDatatable As DataTable) As Integer
 

@@ -51,7 +51,7 @@ Partial Class FRCard
                     If TypeOf Component Is CS_MaxByteTextBox Then
                         Dim aTextBox As CS_MaxByteTextBox = CType(Component, CS_MaxByteTextBox)
                         '項目に該当するＮｏを取得
-                        DataNo = PD_CARD_CONTROL.Item(CInt(aTextBox.Tag)).sDATANO
+                        DataNo = PD_CARD_CONTROL(CInt(aTextBox.Tag)).sDATANO
                         Select Case DataNo
                             Case 0
                                 sDATANAME = "D_No"
@@ -79,7 +79,7 @@ Partial Class FRCard
                     ElseIf TypeOf Component Is System.Windows.Forms.ComboBox Then
                         '項目に該当するＮｏを取得
                         Dim aComboBox As System.Windows.Forms.ComboBox = CType(Component, System.Windows.Forms.ComboBox)
-                        DataNo = PD_CARD_CONTROL.Item(CInt(aComboBox.Tag)).sDATANO
+                        DataNo = PD_CARD_CONTROL(CInt(aComboBox.Tag)).sDATANO
                         Select Case DataNo
                             Case 0
                                 sDATANAME = "D_No"

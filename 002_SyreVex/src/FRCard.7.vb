@@ -711,7 +711,7 @@ Partial Friend Class FRCard
                 Me.BackColor = System.Drawing.Color.FromArgb(Integer.Parse(PF_GETXMLSTRING(PD_SYSTEM_SETTING.sSettingXML, "System_Setting", "MenuColor", "NewData")))
                 PS_SETSTATUS(0, "マスタ登録時のＤＡＮｏ: " & PD_DATATABLE_SYSTEM.Rows(0).Item("DATANO_COUNT").ToString)
             Else
-                Me.BackColor = System.Windows.Forms.SystemColors.Control
+                Me.BackColor = System.Drawing.SystemColors.Control
                 PS_SETSTATUS(0, "")
             End If
 

@@ -8,7 +8,6 @@ Partial Public Class FRSelectBox
 
     '##### 変数 #############################################
 
-    Public Property CsDropSyori As Integer   '1:自動入力 2:自動入力後 3:選択後(処理) 4:ドロップ後(処理)
 
 
     '選択開始

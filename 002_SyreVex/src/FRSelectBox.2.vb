@@ -9,9 +9,6 @@ Partial Public Class FRSelectBox
 
     Public WithEvents ToolTip1 As System.Windows.Forms.ToolTip
 
-    Public Property CsDropSyori As Integer
-    Public Property CsDropFile As String
-    Public Property CsDropSheet As String
 
     ' Enterキー押下でTabキーと同じ動作をする
     <System.Security.Permissions.UIPermission(System.Security.Permissions.SecurityAction.Demand, Window:=System.Security.Permissions.UIPermissionWindow.AllWindows)>

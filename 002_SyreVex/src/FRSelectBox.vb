@@ -2,7 +2,7 @@
 Partial Public Class FRSelectBox
     Inherits System.Windows.Forms.Form
 
-    Public Property CsDropSyori As Integer = 0
+    Public Property CsDropSyori As Integer = 0   '1:自動入力 2:自動入力後 3:選択後(処理) 4:ドロップ後(処理)
     Public Property CsDropFile As String = Nothing
     Public Property CsDropSheet As String = Nothing
 

@@ -560,8 +560,9 @@ Partial Public Class FSFormat
 
                     ' For the user-defined paper size (256), the size is rebuilt from the
                     ' printable area offset plus its far edge. It is given 256 again so it still
-                    ' matches this check.
-                    If .PaperSize.RawKind = 256 Then
+                    ' matches this check. A printer that reports no printable area (CUPS under
+                    ' Mono) keeps the size as set.
+                    If .PaperSize.RawKind = 256 AndAlso 0 < .PrintableArea.Width Then
                         'プリット範囲　幅 [User]
                         PGW = .PrintableArea.X + .PrintableArea.Right
                         PGH = .PrintableArea.Y + .PrintableArea.Bottom

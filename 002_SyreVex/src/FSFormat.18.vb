@@ -301,15 +301,19 @@ Partial Public Class FSFormat
             If Nothing <> pdt.Rows(0).Item("DriverData").ToString Then
 
                 ' Any failure here is ignored; tmpPtr may already be allocated and is still
-                ' returned.
+                ' returned. A failed SetHdevmode (not implemented on Mono) still lets the stored
+                ' paper and orientation below be applied.
                 Try
                     Dim v_DriverData As Byte() = pdt.Rows(0).Item("DriverData")
                     tmpPtr = Marshal.AllocHGlobal(v_DriverData.Length)
                     Marshal.Copy(v_DriverData, 0, tmpPtr, v_DriverData.Length)
                     S_PRINTDOC.PrinterSettings.SetHdevmode(tmpPtr)
-
+                Catch ex As Exception
+                End Try
+                Try
 
                     With S_PRINTDOC.DefaultPageSettings
+                        .Landscape = (pdt.Rows(0).Item("Landscape").ToString = "1")
                         ' For raw kind 256 the size is rebuilt from hard margin plus printable
                         ' area, in hundredths of an inch; 10 + 10 + 807 gives a width of 827.
                         If .PaperSize.RawKind = 256 Then

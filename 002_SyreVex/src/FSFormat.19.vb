@@ -108,7 +108,7 @@ Partial Public Class FSFormat
 		With S_MAINPICTUREBOX
 			Dim OldImage As Image = .BackgroundImage
 			' The image reaches 50 mm past the printable extent in each direction.
-			.BackgroundImage = New Bitmap(((PUL_X + 50) / BasConst.PD_PIXELSMM_X) * S_RATE, ((PUL_Y + 50) / BasConst.PD_PIXELSMM_X) * S_RATE)
+			.BackgroundImage = New Bitmap(CInt(((PUL_X + 50) / BasConst.PD_PIXELSMM_X) * S_RATE), CInt(((PUL_Y + 50) / BasConst.PD_PIXELSMM_X) * S_RATE))
 			' The new image is assigned before the old one is disposed, so the control never holds
 			' a disposed bitmap.
 			If Not OldImage Is Nothing Then OldImage.Dispose()

@@ -238,13 +238,13 @@ Partial Public Class FSFormat
                     straight = DirectCast(row(PD_IMAGEDATA_GRAPHICLINE), Single) * S_RATE
                     ' The pen is centred on the outline, so the fill is inset by half the line
                     ' width on each side, e.g. a width-2 line shrinks the fill by 2.
-                    grpwrk.FillRectangle(sb, sX + straight * 0.5, sY + straight * 0.5, sWidth - straight, sHeight - straight)
+                    grpwrk.FillRectangle(sb, sX + straight * 0.5F, sY + straight * 0.5F, sWidth - straight, sHeight - straight)
                 End If
             Case 2   '丸
                 grpwrk.DrawEllipse(pen1, sX, sY, sWidth, sHeight)
                 If 1 = DirectCast(row("ImgGraphicFill"), Byte) Then
                     straight = DirectCast(row(PD_IMAGEDATA_GRAPHICLINE), Single) * S_RATE
-                    grpwrk.FillEllipse(sb, sX + straight * 0.5, sY + straight * 0.5, sWidth - straight, sHeight - straight)
+                    grpwrk.FillEllipse(sb, sX + straight * 0.5F, sY + straight * 0.5F, sWidth - straight, sHeight - straight)
                 End If
         End Select
 

@@ -145,9 +145,9 @@ Module basMask
                     strDis = "予約データ確認中"
                 End If
                 PS_SETSTATUS(0, strDis)
-                lITime = Timer
+                lITime = DateAndTime.Timer
                 ' Busy-waits on Timer (seconds since midnight) without processing window messages.
-                Do Until lITime + 0.3 <= Timer
+                Do Until lITime + 0.3 <= DateAndTime.Timer
                 Loop
             Else
                 Exit Do
@@ -238,8 +238,8 @@ Module basMask
                 End If
 
                 PS_SETSTATUS(0, strDis)
-                lITime = Timer
-                Do Until lITime + 0.3 <= Timer
+                lITime = DateAndTime.Timer
+                Do Until lITime + 0.3 <= DateAndTime.Timer
                 Loop
             Else
                 Exit Do

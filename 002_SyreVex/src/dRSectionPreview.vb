@@ -2079,8 +2079,12 @@ Public Class dRSectionPreview
                         S_DATATABLE_ROWS = S_PAGECOUNT - 1
                         S_COPIES = 1
                         ' Driver settings for the slip formats are written to WarifuPrinter before
-                        ' printing.
-                        S_DRIVERSAVE()
+                        ' printing. Where GetHdevmode and kernel32 are missing (Mono) nothing can be
+                        ' captured, and the print goes on with the settings shown.
+                        Try
+                            S_DRIVERSAVE()
+                        Catch ex As DllNotFoundException
+                        End Try
                     Case "radioA4"
                         If Me.SortStandard.Checked Then
                             S_DATATABLE_ROWS = (S_PAGECOUNT - 1) * 10
@@ -2089,7 +2093,10 @@ Public Class dRSectionPreview
                             S_DATATABLE_ROWS = S_PAGECOUNT - 1
                             S_COPIES = 1
                         End If
-                        S_DRIVERSAVE()
+                        Try
+                            S_DRIVERSAVE()
+                        Catch ex As DllNotFoundException
+                        End Try
                     Case "PostageList"
 
                     Case Else

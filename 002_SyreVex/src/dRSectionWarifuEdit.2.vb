@@ -420,16 +420,16 @@ Partial Public Class dRSectionWarifuEdit
                                                 Select Case strSPACE
                                                     Case "11"
                                                         'No46
-                                                        TempPrnStrings = StrDup((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5, " "c) & strCharLeft & tempStr & strCharRight & StrDup((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5, " "c)
+                                                        TempPrnStrings = StrDup(CInt((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5), " "c) & strCharLeft & tempStr & strCharRight & StrDup(CInt((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5), " "c)
                                                     Case "10"
                                                         'No46
-                                                        TempPrnStrings = StrDup((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5, " "c) & strCharLeft & tempStr & StrDup((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5, " "c) & strCharRight
+                                                        TempPrnStrings = StrDup(CInt((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5), " "c) & strCharLeft & tempStr & StrDup(CInt((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5), " "c) & strCharRight
                                                     Case "01"
                                                         'No46
-                                                        TempPrnStrings = strCharLeft & StrDup((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5, " "c) & tempStr & strCharRight & StrDup((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5, " "c)
+                                                        TempPrnStrings = strCharLeft & StrDup(CInt((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5), " "c) & tempStr & strCharRight & StrDup(CInt((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5), " "c)
                                                     Case "00"
                                                         'No46
-                                                        TempPrnStrings = strCharLeft & StrDup((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5, " "c) & tempStr & StrDup((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5, " "c) & strCharRight
+                                                        TempPrnStrings = strCharLeft & StrDup(CInt((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5), " "c) & tempStr & StrDup(CInt((.sLENG - BasConst.P_SJis.GetByteCount(tempStr)) * 0.5), " "c) & strCharRight
                                                 End Select
                                             Else
                                                 TempPrnStrings = strCharLeft & tempStr & strCharRight

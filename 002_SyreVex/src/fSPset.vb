@@ -99,19 +99,24 @@ Friend Class fSPset
 
         pPrintDoc.PrinterSettings.PrinterName = sPrnNam
 
-        If OpenPrinter(sPrnNam, hPrinter, System.IntPtr.Zero) Then
+        Try
+            If OpenPrinter(sPrnNam, hPrinter, System.IntPtr.Zero) Then
 
-            Dim pDevModeSize As Integer = DocumentProperties(Me.Handle, hPrinter, sPrnNam, System.IntPtr.Zero, System.IntPtr.Zero, 0)
+                Dim pDevModeSize As Integer = DocumentProperties(Me.Handle, hPrinter, sPrnNam, System.IntPtr.Zero, System.IntPtr.Zero, 0)
 
-            ClosePrinter(hPrinter)
+                ClosePrinter(hPrinter)
 
-            If bPropety.Length > pDevModeSize Then Return False
+                If bPropety.Length > pDevModeSize Then Return False
 
 
-        Else
-            Return False
+            Else
+                Return False
 
-        End If
+            End If
+        Catch ex As DllNotFoundException
+            ' No winspool on this host (Mono): no driver DEVMODE to measure the blob against, so it
+            ' is let through; printing applies the row's named paper, tray and orientation.
+        End Try
 
         Return True
 

@@ -122,8 +122,8 @@ Module basFile
         Dim sVerNo As String
         Dim i As Integer
         'ここから現在のバージョンのチェックを始める
-        PD_SQLSTRING_WORK = "select VERSION_INFO From SSSetting"                  'SQL文作成
-        sVerNo = PF_EXECUTESCALAR(PD_SQLSTRING_WORK, 0, True)                                    'SQL文実行
+        PD_SQLWORK = "select VERSION_INFO From SSSetting"                  'SQL文作成
+        sVerNo = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)                                    'SQL文実行
         ' An empty result counts as version 0, which is below every threshold, so every step runs
         ' from ComOut1.
         If sVerNo = "" Then                                                                         'もしゼロならば
@@ -180,11 +180,11 @@ Module basFile
 ComOut1:
         ' Each step opens the connection again because a GoTo can enter at any label without
         ' passing through the earlier steps.
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         ' Only PPImg is checked. If it already has the column, the other image tables are not
         ' scanned either.
         If PF_TABLE_FIELDCHECK("PPImg", "ImgTransparent", 0, Nothing) = False Then          '背面色透過チェック
-            sGetTable = PD_OLE_CONNECTION_DATA.GetSchema("Tables")                              'テーブル一覧の格納
+            sGetTable = PD_connection_DATA.GetSchema("Tables")                              'テーブル一覧の格納
             For i = 0 To sGetTable.Rows.Count - 1                                               'テーブル数分ループ
                 ' Only the first 5 characters are compared, so every table whose name starts with
                 ' PPImg or PLImg gets the column.
@@ -192,11 +192,11 @@ ComOut1:
                     Case "PPImg", "PLImg"                                                           '項目追加を行う
                         If PF_TABLE_FIELDCHECK(sGetTable.Rows(i).Item("TABLE_NAME").ToString, _
                                                 "ImgTransparent", 0, Nothing) = False Then      '該当のテーブルに項目がなければ
-                            PD_SQLSTRING_WORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
+                            PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                             " Add Column ImgTransparent Bit Default 0"                          '追加プログラム
                             Try
-                                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                             Catch ux As Exception
                             End Try
                         End If
@@ -207,78 +207,78 @@ ComOut1:
         End If
         '印刷字送り調整対応　2014/02/26
         If PF_TABLE_FIELDCHECK("UserCondition", "OrderBy", 0, Nothing) = False Then
-            PD_SQLSTRING_WORK = "ALTER TABLE UserCondition ADD COLUMN OrderBy Nvarchar(255) Null"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE UserCondition ADD COLUMN OrderBy Nvarchar(255) Null"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         End If
         'ver1.0.0082までの変更点
         If PF_TABLE_FIELDCHECK("PLTable", "NextPrintNo", 0, Nothing) = False Then          'PLtable次ページ項目の追加
-            PD_SQLSTRING_WORK = "ALTER TABLE PLTable ADD COLUMN NextPrintNo INTEGER DEFAULT 0"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-            PD_SQLSTRING_WORK = "ALTER TABLE PLTable ADD COLUMN NextPrintCheck Bit DEFAULT 0"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-            PD_SQLSTRING_WORK = "ALTER TABLE PLTable ADD COLUMN UpdateName NVARCHAR(50) NULL"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE PLTable ADD COLUMN NextPrintNo INTEGER DEFAULT 0"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE PLTable ADD COLUMN NextPrintCheck Bit DEFAULT 0"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE PLTable ADD COLUMN UpdateName NVARCHAR(50) NULL"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
             ' The old hNextCk and hNextNo values must be copied into the new columns before the
             ' drops below. If the order is changed, those values are lost.
-            PD_SQLSTRING_WORK = "UPDATE PLTable SET PLTable.NextPrintCheck = [hNextCk], PLTable.NextPrintNo = [hNextNo];"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-            PD_SQLSTRING_WORK = "ALTER TABLE PLTable Drop COLUMN hNextCk"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-            PD_SQLSTRING_WORK = "ALTER TABLE PLTable Drop COLUMN hNextNo"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-            PD_SQLSTRING_WORK = "ALTER TABLE PLTable Drop COLUMN hRecNam"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "UPDATE PLTable SET PLTable.NextPrintCheck = [hNextCk], PLTable.NextPrintNo = [hNextNo];"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE PLTable Drop COLUMN hNextCk"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE PLTable Drop COLUMN hNextNo"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE PLTable Drop COLUMN hRecNam"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         End If
         ' These group defaults are reset every time ComOut1 runs, without any check.
-        PD_SQLSTRING_WORK = "ALTER TABLE PLTable Alter Group1Item Set DEFAULT -1"
-        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-        PD_SQLSTRING_WORK = "ALTER TABLE PLTable Alter Group2Item Set DEFAULT -1"
-        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-        PD_SQLSTRING_WORK = "ALTER TABLE PLTable Alter Group3Item Set DEFAULT -1"
-        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-        PD_SQLSTRING_WORK = "ALTER TABLE PLTable Alter Group4Item Set DEFAULT -1"
-        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-        PD_SQLSTRING_WORK = "ALTER TABLE PLTable Alter Group5Item Set DEFAULT -1"
-        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+        PD_SQLWORK = "ALTER TABLE PLTable Alter Group1Item Set DEFAULT -1"
+        PD_command_DATA.CommandText = PD_SQLWORK
+        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_SQLWORK = "ALTER TABLE PLTable Alter Group2Item Set DEFAULT -1"
+        PD_command_DATA.CommandText = PD_SQLWORK
+        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_SQLWORK = "ALTER TABLE PLTable Alter Group3Item Set DEFAULT -1"
+        PD_command_DATA.CommandText = PD_SQLWORK
+        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_SQLWORK = "ALTER TABLE PLTable Alter Group4Item Set DEFAULT -1"
+        PD_command_DATA.CommandText = PD_SQLWORK
+        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_SQLWORK = "ALTER TABLE PLTable Alter Group5Item Set DEFAULT -1"
+        PD_command_DATA.CommandText = PD_SQLWORK
+        PD_command_DATA.ExecuteNonQueryAsync()
         'ver1.0.0088までの変更点
         If PF_TABLE_FIELDCHECK("SWInOut", "InOutBlankLine", 0, Nothing) = False Then         '空行の削除項目の追加
-            PD_SQLSTRING_WORK = "ALTER TABLE SWInOut ADD COLUMN InOutBlankLine BIT DEFAULT 0"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE SWInOut ADD COLUMN InOutBlankLine BIT DEFAULT 0"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         End If
         'ver1.0.094以降の変更点
         If PF_TABLE_FIELDCHECK("SSSetting", "AutoNo", 0, Nothing) = False Then                   'オートナンバーの追加（２つ手順あり）
             ' The identity column must exist before the next statement can make it the primary
             ' key.
-            PD_SQLSTRING_WORK = "ALTER TABLE SSSetting ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
-            PD_SQLSTRING_WORK = "ALTER TABLE SSSetting ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE SSSetting ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "ALTER TABLE SSSetting ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         End If
         'バージョン1.0.1.8以降の変更点
         If PF_TABLE_FIELDCHECK("PPPrinter", "DriverData", 0, Nothing) = False Then          'インストールされているプリンタードライバー自動取得機能の追加
-            PD_SQLSTRING_WORK = "Alter Table PPPrinter Add Column DriverData LONGBINARY Null"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_SQLWORK = "Alter Table PPPrinter Add Column DriverData LONGBINARY Null"
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
             Try
-                PD_SQLSTRING_WORK = "Alter Table PLPrinter Add Column DriverData LONGBINARY Null"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_SQLWORK = "Alter Table PLPrinter Add Column DriverData LONGBINARY Null"
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
                 'すでに登録されていたらエラーになるだけなので、キャッチする
             End Try
@@ -297,8 +297,8 @@ ComOut1:
             '共通処理　帳票やラベルの設定項目にある、プリンター設定の更新処理
             sTableName = "PPPrinter"
             sFileType = "Form"
-            PD_SQLSTRING_WORK = "SELECT * FROM " & sTableName
-            dataAdapter = New OleDb.OleDbDataAdapter(PD_SQLSTRING_WORK, PD_OLE_CONNECTION_DATA)            'テーブルからデータをセットアップする
+            PD_SQLWORK = "SELECT * FROM " & sTableName
+            dataAdapter = New OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)            'テーブルからデータをセットアップする
             ' The builder creates the UPDATE command that dataAdapter.Update needs. This needs a
             ' primary key or unique column in the SELECT.
             Dim sysBuilder As New OleDb.OleDbCommandBuilder(dataAdapter)                                    'データfa更新用に設定する
@@ -336,8 +336,8 @@ ComOut1:
             dataAdapter.Update(sGetTable)
             sTableName = "PLPrinter"
             sFileType = "List"
-            PD_SQLSTRING_WORK = "SELECT * FROM " & sTableName
-            dataAdapter = New OleDb.OleDbDataAdapter(PD_SQLSTRING_WORK, PD_OLE_CONNECTION_DATA)            'テーブルからデータをセットアップする
+            PD_SQLWORK = "SELECT * FROM " & sTableName
+            dataAdapter = New OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)            'テーブルからデータをセットアップする
             ' A new builder is needed because the adapter was replaced. The old builder only
             ' serves the old adapter.
             sysBuilder = New OleDb.OleDbCommandBuilder(dataAdapter)                                    'データfa更新用に設定する
@@ -371,15 +371,15 @@ ComOut1:
             dataAdapter.Dispose()
         End If
         If PF_TABLE_FIELDCHECK("PPImg", "ImgLock", 0, Nothing) = False Then          'ロックカラムフィールドチェック
-            sGetTable = PD_OLE_CONNECTION_DATA.GetSchema("Tables")                              'テーブル一覧の格納
+            sGetTable = PD_connection_DATA.GetSchema("Tables")                              'テーブル一覧の格納
             For i = 0 To sGetTable.Rows.Count - 1                                               'テーブル数分ループ
                 Select Case Left(sGetTable.Rows(i).Item("TABLE_NAME").ToString, 5)                  '文字列が5文字のチェック
                     Case "PPImg", "PLImg"                                                           '項目追加を行う
-                        PD_SQLSTRING_WORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
+                        PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                         " Add Column ImgLock Bit Default 0"                                 '追加プログラム
                         Try
-                            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                            PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                            PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                         Catch ux As Exception
                         End Try
                 End Select
@@ -388,7 +388,7 @@ ComOut1:
             sGetTable = Nothing
         End If
         If PF_TABLEEXISTS("SMCARDFORM", 0, Nothing, True) Then
-            dataAdapter = New OleDb.OleDbDataAdapter("Select * From SMCARDFORM", PD_OLE_CONNECTION_DATA)
+            dataAdapter = New OleDb.OleDbDataAdapter("Select * From SMCARDFORM", PD_connection_DATA)
             sTableData = New DataTable
             dataAdapter.Fill(sTableData)
             ' Int32 means CtlType is already an Access Integer (Long), so the column is not
@@ -402,9 +402,9 @@ ComOut1:
             dataAdapter.Dispose()
             If Not mDataChk Then                     '該当のテーブルに項目がなければ
                 Try
-                    PD_SQLSTRING_WORK = "Alter Table SMCARDFORM Alter Column CtlType Integer Default 0"
-                    PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                    PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                    PD_SQLWORK = "Alter Table SMCARDFORM Alter Column CtlType Integer Default 0"
+                    PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                    PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                 Catch ex As Exception
                 End Try
             End If
@@ -412,15 +412,15 @@ ComOut1:
         ' One Try covers both tables, so an exception for DYData skips the DYDataLines check.
         Try
             If PF_TABLE_FIELDCHECK("DYData", "Update_No", 0, Nothing) = False Then
-                PD_SQLSTRING_WORK = "Alter Table DYData Add Column Update_No Integer Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table DYData Add Column Update_No Integer Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             End If
             If PF_TABLEEXISTS("DYDataLines", 0, Nothing, True) Then
                 If PF_TABLE_FIELDCHECK("DYDataLines", "Update_No", 0, Nothing) = False Then
-                    PD_SQLSTRING_WORK = "Alter Table DYDataLines Add Column Update_No Integer Default 0"
-                    PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                    PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                    PD_SQLWORK = "Alter Table DYDataLines Add Column Update_No Integer Default 0"
+                    PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                    PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                 End If
             End If
         Catch ex As Exception
@@ -428,150 +428,150 @@ ComOut1:
         End Try
 COMOUT2:
 
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("PLTable", 0, Nothing, True) Then
             ' Every column shares one Try, so an exception thrown by one statement skips the rest
             ' of the list.
             Try
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column AllHead Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column AllFoot Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column PageHead Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column PageFoot Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group1Head Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group1Foot Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group2Head Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group2Foot Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group3Head Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group3Foot Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group4Head Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group4Foot Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group5Head Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Group5Foot Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
-                PD_SQLSTRING_WORK = "Alter Table PLTable Alter Column Details Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column AllHead Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column AllFoot Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column PageHead Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column PageFoot Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group1Head Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group1Foot Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group2Head Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group2Foot Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group3Head Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group3Foot Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group4Head Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group4Foot Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group5Head Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Group5Foot Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable Alter Column Details Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
 
             End Try
         End If
 COMOUT3:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("PPPrinter", 0, Nothing, True) Then
             Try
-                PD_SQLSTRING_WORK = "Alter Table PPPrinter Alter Column margintop Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PPPrinter Alter Column margintop Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
         If PF_TABLEEXISTS("PLPrinter", 0, Nothing, True) Then
             Try
-                PD_SQLSTRING_WORK = "Alter Table PLPrinter Alter Column margintop Single Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLPrinter Alter Column margintop Single Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
 COMOUT4:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("PPTable", 0, Nothing, True) Then
             Try
-                PD_SQLSTRING_WORK = "Alter Table PPTable ADD Column Required NVARCHAR(250) NULL"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PPTable ADD Column Required NVARCHAR(250) NULL"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
         If PF_TABLEEXISTS("PLPrinter", 0, Nothing, True) Then
             Try
-                PD_SQLSTRING_WORK = "Alter Table PLTable add Column  Required NVARCHAR(250) NULL"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable add Column  Required NVARCHAR(250) NULL"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
 COMOUT5:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("SMMask", 0, Nothing, True) Then
             Try
-                PD_SQLSTRING_WORK = "Alter Table SMMask ADD Column F_Simplicity NVARCHAR(10) NULL"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table SMMask ADD Column F_Simplicity NVARCHAR(10) NULL"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
 COMOUT6:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("PPTable", 0, Nothing, True) Then
             Try
-                PD_SQLSTRING_WORK = "Alter Table PPTable ADD Column Invisible bit  Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PPTable ADD Column Invisible bit  Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
         If PF_TABLEEXISTS("PLTable", 0, Nothing, True) Then
             Try
-                PD_SQLSTRING_WORK = "Alter Table PLTable ADD Column Invisible bit  Default 0"
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_SQLWORK = "Alter Table PLTable ADD Column Invisible bit  Default 0"
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
 COMOUT7:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
 
         Try
-            PD_SQLSTRING_WORK = "ALTER TABLE SWInOut ADD COLUMN InOutSpaceCut BIT DEFAULT 0"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+            PD_SQLWORK = "ALTER TABLE SWInOut ADD COLUMN InOutSpaceCut BIT DEFAULT 0"
+            PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+            PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
         Catch ex As Exception
         End Try
         Try
-            PD_SQLSTRING_WORK = "ALTER TABLE SWInOut ADD COLUMN InOutDigitCut BIT DEFAULT 0"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+            PD_SQLWORK = "ALTER TABLE SWInOut ADD COLUMN InOutDigitCut BIT DEFAULT 0"
+            PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+            PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
         Catch ex As Exception
         End Try
 COMOUT8:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
 
         Try
-            PD_SQLSTRING_WORK = "ALTER TABLE SWInOut ADD COLUMN InOutFieldCut BIT DEFAULT 0"
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+            PD_SQLWORK = "ALTER TABLE SWInOut ADD COLUMN InOutFieldCut BIT DEFAULT 0"
+            PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+            PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
         Catch ex As Exception
         End Try
 COMOUT9:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         For i = 0 To 1
             If i = 0 Then
                 sTableName = "PPImg"
@@ -580,70 +580,70 @@ COMOUT9:
             End If
             ' ImgTransparent is dropped and added again after AutoNo, so the values it held before
             ' are lost. Each statement has its own Try, so one failure does not stop the others.
-            PD_SQLSTRING_WORK = "Alter Table " & sTableName & " Drop Column ImgTransparent"
+            PD_SQLWORK = "Alter Table " & sTableName & " Drop Column ImgTransparent"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLSTRING_WORK = "ALTER TABLE " & sTableName & " ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
+            PD_SQLWORK = "ALTER TABLE " & sTableName & " ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLSTRING_WORK = "ALTER TABLE " & sTableName & " ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
+            PD_SQLWORK = "ALTER TABLE " & sTableName & " ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLSTRING_WORK = "Alter Table " & sTableName & " ADD Column ImgTransparent bit  Default 0"
+            PD_SQLWORK = "Alter Table " & sTableName & " ADD Column ImgTransparent bit  Default 0"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         Next
         ' The first-5-character match reaches every PPImg* and PLImg* table, not just the two base
         ' tables above.
-        sGetTable = PD_OLE_CONNECTION_DATA.GetSchema("Tables")                              'テーブル一覧の格納
+        sGetTable = PD_connection_DATA.GetSchema("Tables")                              'テーブル一覧の格納
         For i = 0 To sGetTable.Rows.Count - 1                                               'テーブル数分ループ
             Select Case Left(sGetTable.Rows(i).Item("TABLE_NAME").ToString, 5)                  '文字列が5文字のチェック
                 Case "PPImg", "PLImg"                                                           '項目追加を行う
-                    PD_SQLSTRING_WORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
+                    PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgFontSize Single Default 0"
                     Try
-                        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
-                    PD_SQLSTRING_WORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
+                    PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgLine Integer Default 0"
                     Try
-                        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
-                    PD_SQLSTRING_WORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
+                    PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgBarElementWidth Single Default 0"
                     Try
-                        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
-                    PD_SQLSTRING_WORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
+                    PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgBarWidth Single Default 0"
                     Try
-                        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
-                    PD_SQLSTRING_WORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
+                    PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgBarCharGap Single Default 0"
                     Try
-                        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK                     '追加用コマンド
-                        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
+                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
             End Select
@@ -651,7 +651,7 @@ COMOUT9:
         sGetTable.Dispose()
         sGetTable = Nothing
 COMOUT10:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
 
         For i = 0 To 1
             If i = 0 Then
@@ -659,102 +659,102 @@ COMOUT10:
             Else
                 sTableName = "PLTable"
             End If
-            PD_SQLSTRING_WORK = "Alter Table " & sTableName & " Add Column LinkageSetting Long Default 0"
+            PD_SQLWORK = "Alter Table " & sTableName & " Add Column LinkageSetting Long Default 0"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLSTRING_WORK = "ALTER TABLE " & sTableName & " ADD Column OutputPrinter Bit Default 1"
+            PD_SQLWORK = "ALTER TABLE " & sTableName & " ADD Column OutputPrinter Bit Default 1"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
             ' This sets every row, not only rows added by this step.
-            PD_SQLSTRING_WORK = "Update " & sTableName & " Set LinkageSetting = 0, OutputPrinter = True"
+            PD_SQLWORK = "Update " & sTableName & " Set LinkageSetting = 0, OutputPrinter = True"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
             ' This default applies only to rows inserted later. Existing Null values are filled by
             ' the next statement.
-            PD_SQLSTRING_WORK = "ALTER TABLE " & sTableName & " ALTER Class SET DEFAULT ""1234567890"""
+            PD_SQLWORK = "ALTER TABLE " & sTableName & " ALTER Class SET DEFAULT ""1234567890"""
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
             ' Only rows with a Null Class are changed, so values that are already set are kept.
-            PD_SQLSTRING_WORK = "Update " & sTableName & " Set Class = 1234567890 Where IsNull(Class)"
+            PD_SQLWORK = "Update " & sTableName & " Set Class = 1234567890 Where IsNull(Class)"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
         Next
         ' No check is made for an existing table, and an exception from this call is ignored.
-        PD_SQLSTRING_WORK = "CREATE TABLE SWDataLinkage ( ID  INTEGER IDENTITY(1,1) PRIMARY KEY, "
-        PD_SQLSTRING_WORK += "LinkageNo Long Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageName NvarChar(255) Null, "
-        PD_SQLSTRING_WORK += "LinkagePath NvarChar(255) Null, "
-        PD_SQLSTRING_WORK += "LinkageTimeStamp Byte Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageType Byte Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageFieldDelimiter Byte Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageTextDelimiter Byte Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageHeader Byte Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageWriting Byte Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageComment NvarChar(255) Null, "
-        PD_SQLSTRING_WORK += "LinkageCode Byte Null Default 0)"
+        PD_SQLWORK = "CREATE TABLE SWDataLinkage ( ID  INTEGER IDENTITY(1,1) PRIMARY KEY, "
+        PD_SQLWORK += "LinkageNo Long Null Default 0, "
+        PD_SQLWORK += "LinkageName NvarChar(255) Null, "
+        PD_SQLWORK += "LinkagePath NvarChar(255) Null, "
+        PD_SQLWORK += "LinkageTimeStamp Byte Null Default 0, "
+        PD_SQLWORK += "LinkageType Byte Null Default 0, "
+        PD_SQLWORK += "LinkageFieldDelimiter Byte Null Default 0, "
+        PD_SQLWORK += "LinkageTextDelimiter Byte Null Default 0, "
+        PD_SQLWORK += "LinkageHeader Byte Null Default 0, "
+        PD_SQLWORK += "LinkageWriting Byte Null Default 0, "
+        PD_SQLWORK += "LinkageComment NvarChar(255) Null, "
+        PD_SQLWORK += "LinkageCode Byte Null Default 0)"
         Try
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         Catch ex As Exception
         End Try
-        PD_SQLSTRING_WORK = "CREATE TABLE SWDataLinkageField ( ID  INTEGER IDENTITY(1,1) PRIMARY KEY, "
-        PD_SQLSTRING_WORK += "LinkageNo Long Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageOrder Long Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageField NvarChar(255) Null, "
-        PD_SQLSTRING_WORK += "LinkageCharacter Byte Null Default 1, "
-        PD_SQLSTRING_WORK += "LinkageFullHalf Byte Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageDigit Long Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageType Byte Null Default 0, "
-        PD_SQLSTRING_WORK += "LinkageValue NvarChar(255) Null)"
+        PD_SQLWORK = "CREATE TABLE SWDataLinkageField ( ID  INTEGER IDENTITY(1,1) PRIMARY KEY, "
+        PD_SQLWORK += "LinkageNo Long Null Default 0, "
+        PD_SQLWORK += "LinkageOrder Long Null Default 0, "
+        PD_SQLWORK += "LinkageField NvarChar(255) Null, "
+        PD_SQLWORK += "LinkageCharacter Byte Null Default 1, "
+        PD_SQLWORK += "LinkageFullHalf Byte Null Default 0, "
+        PD_SQLWORK += "LinkageDigit Long Null Default 0, "
+        PD_SQLWORK += "LinkageType Byte Null Default 0, "
+        PD_SQLWORK += "LinkageValue NvarChar(255) Null)"
         Try
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         Catch ex As Exception
         End Try
 COMOUT11:
 
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
-        PD_SQLSTRING_WORK = "Alter TABLE SWDataLinkage Add Column LinkageAlertTime Single Default 0"
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
+        PD_SQLWORK = "Alter TABLE SWDataLinkage Add Column LinkageAlertTime Single Default 0"
         Try
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         Catch ex As Exception
         End Try
-        PD_SQLSTRING_WORK = "Alter TABLE SWDataLinkage Add Column LinkageTimeStampField Long Default -1"
+        PD_SQLWORK = "Alter TABLE SWDataLinkage Add Column LinkageTimeStampField Long Default -1"
         Try
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         Catch ex As Exception
         End Try
         ' This overwrites both values in every existing row.
-        PD_SQLSTRING_WORK = "Update SWDataLinkage Set LinkageTimeStampField = -1, LinkageAlertTime = 0"
+        PD_SQLWORK = "Update SWDataLinkage Set LinkageTimeStampField = -1, LinkageAlertTime = 0"
         Try
-            PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-            PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.CommandText = PD_SQLWORK
+            PD_command_DATA.ExecuteNonQueryAsync()
         Catch ex As Exception
         End Try
 COMOUT12:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("SWDropSetting", 0, Nothing, True) Then
-            PD_SQLSTRING_WORK = "Alter Table SWDropSetting Add Column PostalNormal Bit Default 0"
+            PD_SQLWORK = "Alter Table SWDropSetting Add Column PostalNormal Bit Default 0"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
         End If
@@ -762,13 +762,13 @@ COMOUT12:
 ' step.
 COMOUT13:
         If PF_TABLEEXISTS("WarifuImage", 2, Nothing, False) Then
-            PD_SQLSTRING_WORK = "Select * From PPImg"
-            dataAdapter = New OleDb.OleDbDataAdapter(PD_SQLSTRING_WORK, PD_OLE_CONNECTION_DATA)
+            PD_SQLWORK = "Select * From PPImg"
+            dataAdapter = New OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
             sTableData = New DataTable
             dataAdapter.Fill(sTableData)
             Dim intA As Integer = sTableData.Columns.Count
-            PD_SQLSTRING_WORK = "Select * From WarifuImage"
-            dataAdapter = New OleDb.OleDbDataAdapter(PD_SQLSTRING_WORK, PD_OLE_CONNECTION_HOJYO)
+            PD_SQLWORK = "Select * From WarifuImage"
+            dataAdapter = New OleDb.OleDbDataAdapter(PD_SQLWORK, PDCONNECTION_HOJYO)
             sTableData = New DataTable
             dataAdapter.Fill(sTableData)
             Dim intB As Integer = sTableData.Columns.Count
@@ -791,108 +791,108 @@ COMOUT13:
             ' WarifuImage is rebuilt only when its column count differs from PPImg's. Equal counts
             ' are taken as matching structure.
             If intA <> intB Then
-                If PD_OLE_CONNECTION_HOJYO.State = ConnectionState.Closed Then PD_OLE_CONNECTION_HOJYO.Open()
+                If PDCONNECTION_HOJYO.State = ConnectionState.Closed Then PDCONNECTION_HOJYO.Open()
                 ' The old rows are kept in WarifuImage_Back so they can be copied back after the
                 ' table is recreated from PPImg. The backup is dropped only at the end.
-                PD_SQLSTRING_WORK = "Select * Into WarifuImage_Back From WarifuImage"
-                Call PF_EXECUTENONQUERY(PD_SQLSTRING_WORK, 2, True)
-                PD_SQLSTRING_WORK = "Drop Table WarifuImage"
-                Call PF_EXECUTENONQUERY(PD_SQLSTRING_WORK, 2, True)
+                PD_SQLWORK = "Select * Into WarifuImage_Back From WarifuImage"
+                Call PF_EXECUTENONQUERY(PD_SQLWORK, 2, True)
+                PD_SQLWORK = "Drop Table WarifuImage"
+                Call PF_EXECUTENONQUERY(PD_SQLWORK, 2, True)
                 ' The [file].[table] form reads PPImg straight from the data .mdb through the
                 ' HOJYO connection. SELECT INTO copies both the structure and the rows of PPImg.
-                PD_SQLSTRING_WORK = "Select * Into WarifuImage From [" & PD_SYSTEM_SETTING.sDataFolder & PD_SYSTEM_SETTING.sMdbName & ".mdb].[PPImg]"
-                Call PF_EXECUTENONQUERY(PD_SQLSTRING_WORK, 2, True)
+                PD_SQLWORK = "Select * Into WarifuImage From [" & PD_SYSTEM_SETTING.sDataFolder & PD_SYSTEM_SETTING.sMdbName & ".mdb].[PPImg]"
+                Call PF_EXECUTENONQUERY(PD_SQLWORK, 2, True)
                 ' Only the columns collected in strSELECT are copied back, so each of them must
                 ' also exist in the new PPImg-shaped table.
-                PD_SQLSTRING_WORK = "Insert Into WarifuImage (" & strSELECT & ") Select " & strSELECT & " From WarifuImage_Back"
-                Call PF_EXECUTENONQUERY(PD_SQLSTRING_WORK, 2, True)
+                PD_SQLWORK = "Insert Into WarifuImage (" & strSELECT & ") Select " & strSELECT & " From WarifuImage_Back"
+                Call PF_EXECUTENONQUERY(PD_SQLWORK, 2, True)
                 ' Rows copied from the backup can have a Null ImgBarType, and this sets them to 0.
-                PD_SQLSTRING_WORK = "Update WarifuImage Set ImgBarType = 0 Where ImgBarType Is Null"
-                Call PF_EXECUTENONQUERY(PD_SQLSTRING_WORK, 2, True)
-                PD_SQLSTRING_WORK = "Drop Table WarifuImage_Back"
-                Call PF_EXECUTENONQUERY(PD_SQLSTRING_WORK, 2, True)
-                If PD_OLE_CONNECTION_HOJYO.State = ConnectionState.Open Then PD_OLE_CONNECTION_HOJYO.Close()
+                PD_SQLWORK = "Update WarifuImage Set ImgBarType = 0 Where ImgBarType Is Null"
+                Call PF_EXECUTENONQUERY(PD_SQLWORK, 2, True)
+                PD_SQLWORK = "Drop Table WarifuImage_Back"
+                Call PF_EXECUTENONQUERY(PD_SQLWORK, 2, True)
+                If PDCONNECTION_HOJYO.State = ConnectionState.Open Then PDCONNECTION_HOJYO.Close()
             End If
         End If
 COMOUT14:
         'Ver1.0.1.0237 add sta <2016.02.19 ファイルを出力設定による連結項目設定>
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("SWInOut", 0, Nothing, True) Then
-            PD_SQLSTRING_WORK = "Alter Table SWInOut Add Column InOutNotQuotation Bit Default 0"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutNotQuotation Bit Default 0"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
         End If
         ' VERSION_INFO is first written here. Runs that start at an earlier label carry on down to
         ' the later writes, so they also end at 101.0246. A database stopped after this write
         ' jumps to COMOUT15 on its next start.
-        PD_SQLSTRING_WORK = "Update SSSetting Set VERSION_INFO=101.0237"
-        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+        PD_SQLWORK = "Update SSSetting Set VERSION_INFO=101.0237"
+        PD_command_DATA.CommandText = PD_SQLWORK
+        PD_command_DATA.ExecuteNonQueryAsync()
         'Ver1.0.1.0237 add end <2016.02.19 ファイルを出力設定による連結項目設定>
 COMOUT15:
         '行番号ゼロパディング対応バージョンアップ
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("SWInOut", 0, Nothing, True) Then
-            PD_SQLSTRING_WORK = "Alter Table SWInOut Add Column InOutPrintNoZeroPad  NvarChar(2) '" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutPrintNoZeroPad  NvarChar(2) '" & "'"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
         End If
         ' After this write, the next start jumps to COMOUT16.
-        PD_SQLSTRING_WORK = "Update SSSetting Set VERSION_INFO=101.0245"
-        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+        PD_SQLWORK = "Update SSSetting Set VERSION_INFO=101.0245"
+        PD_command_DATA.CommandText = PD_SQLWORK
+        PD_command_DATA.ExecuteNonQueryAsync()
 COMOUT16:
-        If PD_OLE_CONNECTION_DATA.State = ConnectionState.Closed Then PD_OLE_CONNECTION_DATA.Open()
+        If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("SWInOut", 0, Nothing, True) Then
-            PD_SQLSTRING_WORK = "Alter Table SWInOut Add Column InOutFileType  NvarChar(5) " & "'" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutFileType  NvarChar(5) " & "'" & "'"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLSTRING_WORK = "Alter Table SWInOut Add Column InOutKugiriMoji  NvarChar(5) " & "'" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutKugiriMoji  NvarChar(5) " & "'" & "'"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLSTRING_WORK = "Alter Table SWInOut Add Column InOutQuotation  NvarChar(10) " & "'" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutQuotation  NvarChar(10) " & "'" & "'"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLSTRING_WORK = "Alter Table SWInOut Add Column InOutEncode NvarChar(10) " & "'" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutEncode NvarChar(10) " & "'" & "'"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
             ' This maps the old InOutType onto the new columns. Excel gives Excel, '' and ''.
             ' TextCsv gives Text, ',' and Shift-JIS. TextTab gives Text, 'Tab' and Unicode. Any
             ' other value gives Text, 'Tab' and Shift-JIS. InOutNotQuotation of -1 (Access True)
             ' gives 'Nothing'; any other value gives a double quote.
-            PD_SQLSTRING_WORK = "Update SWInOut Set " & _
+            PD_SQLWORK = "Update SWInOut Set " & _
                                 " InoutFileType=IIf(InOutType ='Excel', 'Excel', 'Text')," & _
                                 "InOutKugiriMoji=IIf(InOutType ='Excel', '', IIf(InOutType ='TextCsv', ',', 'Tab'))," & _
                                 "InOutQuotation=IIf(InOutNotQuotation =-1, 'Nothing', '""')," & _
                                 "InOutEncode=IIf(InOutType ='Excel', '', IIf(InOutType ='TextTab', 'Unicode', 'Shift-JIS'))"
             Try
-                PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-                PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.CommandText = PD_SQLWORK
+                PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
         End If
         ' After this write, the next start takes Case Else and returns at once.
-        PD_SQLSTRING_WORK = "Update SSSetting Set VERSION_INFO=101.0246"
-        PD_OLE_COMMAND_DATA.CommandText = PD_SQLSTRING_WORK
-        PD_OLE_COMMAND_DATA.ExecuteNonQueryAsync()
+        PD_SQLWORK = "Update SSSetting Set VERSION_INFO=101.0246"
+        PD_command_DATA.CommandText = PD_SQLWORK
+        PD_command_DATA.ExecuteNonQueryAsync()
         '宛先ファイル→出力ファイル対応 Up End 2018.07.13
     End Sub
     ''' <summary>
@@ -902,48 +902,47 @@ COMOUT16:
     Public Sub PS_VERUPHOJYO()
         Dim strSQL As String = Nothing
         Dim i As Integer
-        If PD_OLE_CONNECTION_HOJYO.State = ConnectionState.Closed Then PD_OLE_CONNECTION_HOJYO.Open()
+        If PDCONNECTION_HOJYO.State = ConnectionState.Closed Then PDCONNECTION_HOJYO.Open()
         ' The rows are inserted only when the table is created, so later runs do not add them
         ' again.
         If PF_TABLEEXISTS("MailSectionMove", 2, Nothing, True) = False Then
             strSQL = "CREATE TABLE MailSectionMove (ID INTEGER IDENTITY(1,1) PRIMARY KEY,MoveNumber NvarChar(10) Null)"
-            PD_OLE_COMMAND_HOJYO.CommandText = strSQL
-            PD_OLE_COMMAND_HOJYO.ExecuteNonQueryAsync()
+            PDCOMMAND_HOJYO.CommandText = strSQL
+            PDCOMMAND_HOJYO.ExecuteNonQueryAsync()
             strSQL = "Insert Into MailSectionMove (MoveNumber) Values('00')"
-            PD_OLE_COMMAND_HOJYO.CommandText = strSQL
-            PD_OLE_COMMAND_HOJYO.ExecuteNonQueryAsync()
+            PDCOMMAND_HOJYO.CommandText = strSQL
+            PDCOMMAND_HOJYO.ExecuteNonQueryAsync()
             strSQL = "Insert Into MailSectionMove (MoveNumber) Values('08')"
-            PD_OLE_COMMAND_HOJYO.CommandText = strSQL
-            PD_OLE_COMMAND_HOJYO.ExecuteNonQueryAsync()
+            PDCOMMAND_HOJYO.CommandText = strSQL
+            PDCOMMAND_HOJYO.ExecuteNonQueryAsync()
             strSQL = "Insert Into MailSectionMove (MoveNumber) Values('09')"
-            Call PF_EXECUTENONQUERY(strSQL, 2, False)
-            PD_OLE_COMMAND_HOJYO.CommandText = strSQL
-            PD_OLE_COMMAND_HOJYO.ExecuteNonQueryAsync()
+            PDCOMMAND_HOJYO.CommandText = strSQL
+            PDCOMMAND_HOJYO.ExecuteNonQueryAsync()
             For i = 80 To 89
                 ' i.ToString is already two digits for 80 to 89, so no padding is needed.
                 strSQL = "Insert Into MailSectionMove (MoveNumber) Values('" & i.ToString & "')"
-                PD_OLE_COMMAND_HOJYO.CommandText = strSQL
-                PD_OLE_COMMAND_HOJYO.ExecuteNonQueryAsync()
+                PDCOMMAND_HOJYO.CommandText = strSQL
+                PDCOMMAND_HOJYO.ExecuteNonQueryAsync()
             Next
         End If
         If PF_TABLEEXISTS("YMT_QNO", 2, Nothing, True) = False Then
             strSQL = "CREATE TABLE YMT_QNO " & _
                     "(ID INTEGER IDENTITY(1,1) PRIMARY KEY,YMT_ID Integer Null,YMT_TEXT NVARCHAR(50) NULL" & _
                     ",YMT_MIN FLOAT NULL DEFAULT 0,YMT_MAX FLOAT NULL DEFAULT 0,YMT_NO FLOAT NULL DEFAULT 0)"
-            PD_OLE_COMMAND_HOJYO.CommandText = strSQL
-            PD_OLE_COMMAND_HOJYO.ExecuteNonQueryAsync()
+            PDCOMMAND_HOJYO.CommandText = strSQL
+            PDCOMMAND_HOJYO.ExecuteNonQueryAsync()
         End If
         ' This runs right after a new YMT_QNO is created too, so a fresh table also gets LoopOK
         ' here.
         If PF_TABLE_FIELDCHECK("YMT_QNO", "LoopOK", 2, Nothing) = True Then
         Else
             strSQL = "Alter Table YMT_QNO Add Column LoopOK Bit Default 0"
-            PD_OLE_COMMAND_HOJYO.CommandText = strSQL
-            PD_OLE_COMMAND_HOJYO.ExecuteNonQueryAsync()
+            PDCOMMAND_HOJYO.CommandText = strSQL
+            PDCOMMAND_HOJYO.ExecuteNonQueryAsync()
         End If
 
         ' The connection is closed even if it was open before this call.
-        If PD_OLE_CONNECTION_HOJYO.State = ConnectionState.Open Then PD_OLE_CONNECTION_HOJYO.Close()
+        If PDCONNECTION_HOJYO.State = ConnectionState.Open Then PDCONNECTION_HOJYO.Close()
     End Sub
     ''' <summary>
     ''' This creates the PrintJob table in the POST database if it does not exist.
@@ -951,15 +950,15 @@ COMOUT16:
     Public Sub PS_VERUPYBFILE()
         Dim strSQL As String = Nothing
         Dim oldzz As Exception
-        If PD_OLE_CONNECTION_POST.State = ConnectionState.Closed Then PD_OLE_CONNECTION_POST.Open()
-        If Not PF_TABLEEXISTS("PrintJob", 3, PD_OLE_CONNECTION_POST, True) Then
+        If PDCONNECTION_POST.State = ConnectionState.Closed Then PDCONNECTION_POST.Open()
+        If Not PF_TABLEEXISTS("PrintJob", 3, PDCONNECTION_POST, True) Then
             strSQL = "CREATE TABLE PrintJob (ID INTEGER IDENTITY(1,1) PRIMARY KEY," & _
                      "PrinterName Nvarchar(255) Null," & _
                      "JobName NVARCHAR(255) NULL," & _
                      "StartTime Datetime Null)"
             Try
-                PD_OLE_COMMAND_POST.CommandText = strSQL
-                PD_OLE_COMMAND_POST.ExecuteNonQuery()
+                PDCOMMAND_POST.CommandText = strSQL
+                PDCOMMAND_POST.ExecuteNonQuery()
             Catch ex As Exception
                 ' The exception is kept in a local variable and not raised, so callers never see a
                 ' failed CREATE.
@@ -967,7 +966,7 @@ COMOUT16:
             End Try
         End If
         ' The connection is closed even if it was open before this call.
-        PD_OLE_CONNECTION_POST.Close()
+        PDCONNECTION_POST.Close()
     End Sub
 
 End Module

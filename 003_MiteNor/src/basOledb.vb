@@ -48,8 +48,8 @@ Exit_Sub:
 
     ''' <summary>
     ''' Checks up to ten table names against a single schema read. No_Mdb 1 uses
-    ''' PD_OLE_CONNECTION_WORK, 2 uses PD_OLE_CONNECTION_HOJYO, and any other value uses
-    ''' PD_OLE_CONNECTION_DATA. Names must be packed from Be_Tbl0 onward.
+    ''' PD_connection_WORK, 2 uses PDCONNECTION_HOJYO, and any other value uses
+    ''' PD_connection_DATA. Names must be packed from Be_Tbl0 onward.
     ''' </summary>
     Public Sub PF_TABLEEXISTSFOR(ByVal No_Mdb As Integer, _
                         Optional ByVal Be_Tbl0 As String = "", Optional ByRef Be_Ret0 As Boolean = False, _
@@ -74,21 +74,21 @@ Exit_Sub:
             Case 1
                 ' An empty connection string returns at once and leaves every Be_Ret as the caller
                 ' set it.
-                If "" = PD_OLE_CONNECTION_WORK.ConnectionString Then Exit Sub
-                If ConnectionState.Closed = PD_OLE_CONNECTION_WORK.State Then PD_OLE_CONNECTION_WORK.Open()
-                PD_TBL_WORK = PD_OLE_CONNECTION_WORK.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
-                PD_OLE_CONNECTION_WORK.Close()
+                If "" = PD_connection_WORK.ConnectionString Then Exit Sub
+                If ConnectionState.Closed = PD_connection_WORK.State Then PD_connection_WORK.Open()
+                PD_TBL_WORK = PD_connection_WORK.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                PD_connection_WORK.Close()
             Case 2
-                If "" = PD_OLE_CONNECTION_HOJYO.ConnectionString Then Exit Sub
-                If ConnectionState.Closed = PD_OLE_CONNECTION_HOJYO.State Then PD_OLE_CONNECTION_HOJYO.Open()
-                PD_TBL_WORK = PD_OLE_CONNECTION_HOJYO.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
-                PD_OLE_CONNECTION_HOJYO.Close()
+                If "" = PDCONNECTION_HOJYO.ConnectionString Then Exit Sub
+                If ConnectionState.Closed = PDCONNECTION_HOJYO.State Then PDCONNECTION_HOJYO.Open()
+                PD_TBL_WORK = PDCONNECTION_HOJYO.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                PDCONNECTION_HOJYO.Close()
             Case Else
-                If "" = PD_OLE_CONNECTION_DATA.ConnectionString Then Exit Sub
-                If ConnectionState.Closed = PD_OLE_CONNECTION_DATA.State Then PD_OLE_CONNECTION_DATA.Open()
-                ' Unlike cases 1 and 2, this branch leaves PD_OLE_CONNECTION_DATA open after
+                If "" = PD_connection_DATA.ConnectionString Then Exit Sub
+                If ConnectionState.Closed = PD_connection_DATA.State Then PD_connection_DATA.Open()
+                ' Unlike cases 1 and 2, this branch leaves PD_connection_DATA open after
                 ' reading the schema.
-                PD_TBL_WORK = PD_OLE_CONNECTION_DATA.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                PD_TBL_WORK = PD_connection_DATA.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
         End Select
 
         For i As Integer = 0 To PD_TBL_WORK.Rows.Count - 1
@@ -184,11 +184,11 @@ Exit_Sub:
         On Error Resume Next
         Select Case No_Mdb
             Case 0
-                PD_OLE_CONNECTION_DATA.Close()
+                PD_connection_DATA.Close()
             Case 1
-                PD_OLE_COMMAND_WORK.Connection.Close()
+                PD_command_WORK.Connection.Close()
             Case 2
-                PD_OLE_COMMAND_HOJYO.Connection.Close()
+                PDCOMMAND_HOJYO.Connection.Close()
         End Select
         GoTo Exit_Function
     End Sub
@@ -212,22 +212,22 @@ Exit_Sub:
 
         Select Case No_Mdb
             Case 1
-                If "" = PD_OLE_CONNECTION_WORK.ConnectionString Then Return False
+                If "" = PD_connection_WORK.ConnectionString Then Return False
                 If OpenClose = False Then
-                    If ConnectionState.Closed = PD_OLE_CONNECTION_WORK.State Then PD_OLE_CONNECTION_WORK.Open()
-                    PD_TBL_WORK = PD_OLE_CONNECTION_WORK.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
-                    PD_OLE_CONNECTION_WORK.Close()
+                    If ConnectionState.Closed = PD_connection_WORK.State Then PD_connection_WORK.Open()
+                    PD_TBL_WORK = PD_connection_WORK.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                    PD_connection_WORK.Close()
                 Else
-                    PD_TBL_WORK = PD_OLE_CONNECTION_WORK.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                    PD_TBL_WORK = PD_connection_WORK.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
                 End If
             Case 2
-                If "" = PD_OLE_CONNECTION_HOJYO.ConnectionString Then Return False
+                If "" = PDCONNECTION_HOJYO.ConnectionString Then Return False
                 If OpenClose = False Then
-                    If ConnectionState.Closed = PD_OLE_CONNECTION_HOJYO.State Then PD_OLE_CONNECTION_HOJYO.Open()
-                    PD_TBL_WORK = PD_OLE_CONNECTION_HOJYO.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
-                    PD_OLE_CONNECTION_HOJYO.Close()
+                    If ConnectionState.Closed = PDCONNECTION_HOJYO.State Then PDCONNECTION_HOJYO.Open()
+                    PD_TBL_WORK = PDCONNECTION_HOJYO.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                    PDCONNECTION_HOJYO.Close()
                 Else
-                    PD_TBL_WORK = PD_OLE_CONNECTION_HOJYO.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                    PD_TBL_WORK = PDCONNECTION_HOJYO.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
                 End If
             Case 3
                 ' If con is Nothing this raises an error, and the handler makes the function
@@ -241,13 +241,13 @@ Exit_Sub:
                     PD_TBL_WORK = con.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
                 End If
             Case Else
-                If "" = PD_OLE_CONNECTION_DATA.ConnectionString Then Return False
+                If "" = PD_connection_DATA.ConnectionString Then Return False
                 If OpenClose = False Then
-                    If ConnectionState.Closed = PD_OLE_CONNECTION_DATA.State Then PD_OLE_CONNECTION_DATA.Open()
-                    PD_TBL_WORK = PD_OLE_CONNECTION_DATA.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
-                    PD_OLE_CONNECTION_DATA.Close()
+                    If ConnectionState.Closed = PD_connection_DATA.State Then PD_connection_DATA.Open()
+                    PD_TBL_WORK = PD_connection_DATA.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                    PD_connection_DATA.Close()
                 Else
-                    PD_TBL_WORK = PD_OLE_CONNECTION_DATA.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                    PD_TBL_WORK = PD_connection_DATA.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
                 End If
         End Select
 
@@ -273,11 +273,11 @@ Exit_Sub:
         On Error Resume Next
         Select Case No_Mdb
             Case 0
-                PD_OLE_CONNECTION_DATA.Close()
+                PD_connection_DATA.Close()
             Case 1
-                PD_OLE_COMMAND_WORK.Connection.Close()
+                PD_command_WORK.Connection.Close()
             Case 2
-                PD_OLE_COMMAND_HOJYO.Connection.Close()
+                PDCOMMAND_HOJYO.Connection.Close()
         End Select
 
         GoTo Exit_Function
@@ -304,11 +304,11 @@ Exit_Sub:
 
         Select Case SETMDB
             Case 0
-                PD_ADP = New OleDbDataAdapter(PD_SQL, PD_OLE_CONNECTION_DATA)
+                PD_ADP = New OleDbDataAdapter(PD_SQL, PD_connection_DATA)
             Case 1
-                PD_ADP = New OleDbDataAdapter(PD_SQL, PD_OLE_CONNECTION_WORK)
+                PD_ADP = New OleDbDataAdapter(PD_SQL, PD_connection_WORK)
             Case 2
-                PD_ADP = New OleDbDataAdapter(PD_SQL, PD_OLE_CONNECTION_HOJYO)
+                PD_ADP = New OleDbDataAdapter(PD_SQL, PDCONNECTION_HOJYO)
         End Select
 
         ' Without AddWithKey, Fill loads no key information and PrimaryKey would always be empty.
@@ -343,11 +343,11 @@ Exit_Sub:
         Try
             Select Case SETMDB
                 Case 0
-                    PD_ADP = New OleDbDataAdapter("Select * From " & SETTABLENAME, PD_OLE_CONNECTION_DATA)
+                    PD_ADP = New OleDbDataAdapter("Select * From " & SETTABLENAME, PD_connection_DATA)
                 Case 1
-                    PD_ADP = New OleDbDataAdapter("Select * From " & SETTABLENAME, PD_OLE_CONNECTION_WORK)
+                    PD_ADP = New OleDbDataAdapter("Select * From " & SETTABLENAME, PD_connection_WORK)
                 Case 2
-                    PD_ADP = New OleDbDataAdapter("Select * From " & SETTABLENAME, PD_OLE_CONNECTION_HOJYO)
+                    PD_ADP = New OleDbDataAdapter("Select * From " & SETTABLENAME, PDCONNECTION_HOJYO)
                 Case 3
                     If "" = con.ConnectionString Then
                         Return False
@@ -420,33 +420,33 @@ Exit_Sub:
         Select Case prData
             Case 0
                 If OpenClose = False Then
-                    If ConnectionState.Closed = PD_OLE_CONNECTION_DATA.State Then PD_OLE_CONNECTION_DATA.Open()
-                    PD_OLE_COMMAND_DATA.CommandText = prSql
-                    PF_EXECUTENONQUERY = PD_OLE_COMMAND_DATA.ExecuteNonQuery()
-                    PD_OLE_CONNECTION_DATA.Close()
+                    If ConnectionState.Closed = PD_connection_DATA.State Then PD_connection_DATA.Open()
+                    PD_command_DATA.CommandText = prSql
+                    PF_EXECUTENONQUERY = PD_command_DATA.ExecuteNonQuery()
+                    PD_connection_DATA.Close()
                 Else
-                    PD_OLE_COMMAND_DATA.CommandText = prSql
-                    PF_EXECUTENONQUERY = PD_OLE_COMMAND_DATA.ExecuteNonQuery()
+                    PD_command_DATA.CommandText = prSql
+                    PF_EXECUTENONQUERY = PD_command_DATA.ExecuteNonQuery()
                 End If
             Case 1
                 If OpenClose = False Then
-                    If ConnectionState.Closed = PD_OLE_CONNECTION_WORK.State Then PD_OLE_CONNECTION_WORK.Open()
-                    PD_OLE_COMMAND_WORK.CommandText = prSql
-                    PF_EXECUTENONQUERY = PD_OLE_COMMAND_WORK.ExecuteNonQuery()
-                    PD_OLE_CONNECTION_WORK.Close()
+                    If ConnectionState.Closed = PD_connection_WORK.State Then PD_connection_WORK.Open()
+                    PD_command_WORK.CommandText = prSql
+                    PF_EXECUTENONQUERY = PD_command_WORK.ExecuteNonQuery()
+                    PD_connection_WORK.Close()
                 Else
-                    PD_OLE_COMMAND_WORK.CommandText = prSql
-                    PF_EXECUTENONQUERY = PD_OLE_COMMAND_WORK.ExecuteNonQuery()
+                    PD_command_WORK.CommandText = prSql
+                    PF_EXECUTENONQUERY = PD_command_WORK.ExecuteNonQuery()
                 End If
             Case 2
                 If OpenClose = False Then
-                    If ConnectionState.Closed = PD_OLE_CONNECTION_HOJYO.State Then PD_OLE_CONNECTION_HOJYO.Open()
-                    PD_OLE_COMMAND_HOJYO.CommandText = prSql
-                    PF_EXECUTENONQUERY = PD_OLE_COMMAND_HOJYO.ExecuteNonQuery()
-                    PD_OLE_CONNECTION_HOJYO.Close()
+                    If ConnectionState.Closed = PDCONNECTION_HOJYO.State Then PDCONNECTION_HOJYO.Open()
+                    PDCOMMAND_HOJYO.CommandText = prSql
+                    PF_EXECUTENONQUERY = PDCOMMAND_HOJYO.ExecuteNonQuery()
+                    PDCONNECTION_HOJYO.Close()
                 Else
-                    PD_OLE_COMMAND_HOJYO.CommandText = prSql
-                    PF_EXECUTENONQUERY = PD_OLE_COMMAND_HOJYO.ExecuteNonQuery()
+                    PDCOMMAND_HOJYO.CommandText = prSql
+                    PF_EXECUTENONQUERY = PDCOMMAND_HOJYO.ExecuteNonQuery()
                 End If
             Case Else
                 Return -1
@@ -463,16 +463,16 @@ Exit_Sub:
 
         Select Case prData
             Case 0
-                If ConnectionState.Open = PD_OLE_CONNECTION_DATA.State Then
-                    PD_OLE_CONNECTION_DATA.Close()
+                If ConnectionState.Open = PD_connection_DATA.State Then
+                    PD_connection_DATA.Close()
                 End If
             Case 1
-                If ConnectionState.Open = PD_OLE_CONNECTION_WORK.State Then
-                    PD_OLE_CONNECTION_WORK.Close()
+                If ConnectionState.Open = PD_connection_WORK.State Then
+                    PD_connection_WORK.Close()
                 End If
             Case 2
-                If ConnectionState.Open = PD_OLE_CONNECTION_HOJYO.State Then
-                    PD_OLE_CONNECTION_HOJYO.Close()
+                If ConnectionState.Open = PDCONNECTION_HOJYO.State Then
+                    PDCONNECTION_HOJYO.Close()
                 End If
         End Select
 
@@ -482,38 +482,38 @@ Exit_Sub:
     ''' <summary>
     ''' Returns "" for no row, a null value or an execution error. Returns Nothing for prData
     ''' outside 0 to 3 or when opening the connection fails, so callers must handle both. Case 3
-    ''' uses the PD_OLE_CONNECTION_POST pair, which no other function here uses.
+    ''' uses the PDCONNECTION_POST pair, which no other function here uses.
     ''' </summary>
     Public Function PF_EXECUTESCALAR(ByVal prSql As String, Optional ByVal prData As Byte = 0, Optional ByVal OpenClose As Boolean = False) As String
         Try
             Select Case prData
                 Case 0
                     If OpenClose = False Then
-                        If ConnectionState.Closed = PD_OLE_CONNECTION_DATA.State Then PD_OLE_CONNECTION_DATA.Open()
-                        PD_OLE_COMMAND_DATA.CommandText = prSql
+                        If ConnectionState.Closed = PD_connection_DATA.State Then PD_connection_DATA.Open()
+                        PD_command_DATA.CommandText = prSql
                         Try
                             ' ExecuteScalar runs the statement a second time to read the value.
                             ' prSql should therefore be a query without side effects, and the two
                             ' runs may see different data.
-                            If PD_OLE_COMMAND_DATA.ExecuteScalar() Is Nothing Then
+                            If PD_command_DATA.ExecuteScalar() Is Nothing Then
                                 PF_EXECUTESCALAR = ""
                             Else
                                 ' A DBNull result becomes "" through ToString.
-                                PF_EXECUTESCALAR = PD_OLE_COMMAND_DATA.ExecuteScalar().ToString()
+                                PF_EXECUTESCALAR = PD_command_DATA.ExecuteScalar().ToString()
                             End If
                         Catch ex As Exception
                             PF_EXECUTESCALAR = ""
                         End Try
                         ' Execution errors are caught by the inner Try, so this close is still
                         ' reached. Only an open failure skips it.
-                        PD_OLE_CONNECTION_DATA.Close()
+                        PD_connection_DATA.Close()
                     Else
-                        PD_OLE_COMMAND_DATA.CommandText = prSql
+                        PD_command_DATA.CommandText = prSql
                         Try
-                            If PD_OLE_COMMAND_DATA.ExecuteScalar() Is Nothing Then
+                            If PD_command_DATA.ExecuteScalar() Is Nothing Then
                                 PF_EXECUTESCALAR = ""
                             Else
-                                PF_EXECUTESCALAR = PD_OLE_COMMAND_DATA.ExecuteScalar().ToString()
+                                PF_EXECUTESCALAR = PD_command_DATA.ExecuteScalar().ToString()
                             End If
                         Catch ex As Exception
                             PF_EXECUTESCALAR = ""
@@ -521,25 +521,25 @@ Exit_Sub:
                     End If
                 Case 1
                     If OpenClose = False Then
-                        If ConnectionState.Closed = PD_OLE_CONNECTION_WORK.State Then PD_OLE_CONNECTION_WORK.Open()
-                        PD_OLE_COMMAND_WORK.CommandText = prSql
+                        If ConnectionState.Closed = PD_connection_WORK.State Then PD_connection_WORK.Open()
+                        PD_command_WORK.CommandText = prSql
                         Try
-                            If PD_OLE_COMMAND_WORK.ExecuteScalar() Is Nothing Then
+                            If PD_command_WORK.ExecuteScalar() Is Nothing Then
                                 PF_EXECUTESCALAR = ""
                             Else
-                                PF_EXECUTESCALAR = PD_OLE_COMMAND_WORK.ExecuteScalar().ToString()
+                                PF_EXECUTESCALAR = PD_command_WORK.ExecuteScalar().ToString()
                             End If
                         Catch ex As Exception
                             PF_EXECUTESCALAR = ""
                         End Try
-                        PD_OLE_CONNECTION_WORK.Close()
+                        PD_connection_WORK.Close()
                     Else
-                        PD_OLE_COMMAND_WORK.CommandText = prSql
+                        PD_command_WORK.CommandText = prSql
                         Try
-                            If PD_OLE_COMMAND_WORK.ExecuteScalar() Is Nothing Then
+                            If PD_command_WORK.ExecuteScalar() Is Nothing Then
                                 PF_EXECUTESCALAR = ""
                             Else
-                                PF_EXECUTESCALAR = PD_OLE_COMMAND_WORK.ExecuteScalar().ToString()
+                                PF_EXECUTESCALAR = PD_command_WORK.ExecuteScalar().ToString()
                             End If
                         Catch ex As Exception
                             PF_EXECUTESCALAR = ""
@@ -547,27 +547,27 @@ Exit_Sub:
                     End If
                 Case 2
                     If OpenClose = False Then
-                        If ConnectionState.Closed = PD_OLE_CONNECTION_HOJYO.State Then PD_OLE_CONNECTION_HOJYO.Open()
-                        PD_OLE_COMMAND_HOJYO.CommandText = prSql
+                        If ConnectionState.Closed = PDCONNECTION_HOJYO.State Then PDCONNECTION_HOJYO.Open()
+                        PDCOMMAND_HOJYO.CommandText = prSql
                         Try
-                            If PD_OLE_COMMAND_HOJYO.ExecuteScalar() Is Nothing Then
+                            If PDCOMMAND_HOJYO.ExecuteScalar() Is Nothing Then
                                 PF_EXECUTESCALAR = ""
                             Else
-                                PF_EXECUTESCALAR = PD_OLE_COMMAND_HOJYO.ExecuteScalar().ToString()
+                                PF_EXECUTESCALAR = PDCOMMAND_HOJYO.ExecuteScalar().ToString()
                             End If
                         Catch ex As Exception
                             PF_EXECUTESCALAR = ""
                         End Try
-                        PD_OLE_CONNECTION_HOJYO.Close()
+                        PDCONNECTION_HOJYO.Close()
                     Else
-                        PD_OLE_COMMAND_HOJYO.CommandText = prSql
+                        PDCOMMAND_HOJYO.CommandText = prSql
                         Try
                             ' Here ToString runs before the test, so an empty result raises inside
                             ' the Try and still yields "".
-                            If PD_OLE_COMMAND_HOJYO.ExecuteScalar().ToString() Is Nothing Then
+                            If PDCOMMAND_HOJYO.ExecuteScalar().ToString() Is Nothing Then
                                 PF_EXECUTESCALAR = ""
                             Else
-                                PF_EXECUTESCALAR = PD_OLE_COMMAND_HOJYO.ExecuteScalar().ToString()
+                                PF_EXECUTESCALAR = PDCOMMAND_HOJYO.ExecuteScalar().ToString()
                             End If
                         Catch ex As Exception
                             PF_EXECUTESCALAR = ""
@@ -576,25 +576,25 @@ Exit_Sub:
                     End If
                 Case 3
                     If OpenClose = False Then
-                        If ConnectionState.Closed = PD_OLE_CONNECTION_POST.State Then PD_OLE_CONNECTION_POST.Open()
-                        PD_OLE_COMMAND_POST.CommandText = prSql
+                        If ConnectionState.Closed = PDCONNECTION_POST.State Then PDCONNECTION_POST.Open()
+                        PDCOMMAND_POST.CommandText = prSql
                         Try
-                            If PD_OLE_COMMAND_POST.ExecuteScalar() Is Nothing Then
+                            If PDCOMMAND_POST.ExecuteScalar() Is Nothing Then
                                 PF_EXECUTESCALAR = ""
                             Else
-                                PF_EXECUTESCALAR = PD_OLE_COMMAND_POST.ExecuteScalar().ToString()
+                                PF_EXECUTESCALAR = PDCOMMAND_POST.ExecuteScalar().ToString()
                             End If
                         Catch ex As Exception
                             PF_EXECUTESCALAR = ""
                         End Try
-                        PD_OLE_CONNECTION_POST.Close()
+                        PDCONNECTION_POST.Close()
                     Else
-                        PD_OLE_COMMAND_POST.CommandText = prSql
+                        PDCOMMAND_POST.CommandText = prSql
                         Try
-                            If PD_OLE_COMMAND_POST.ExecuteScalar() Is Nothing Then
+                            If PDCOMMAND_POST.ExecuteScalar() Is Nothing Then
                                 PF_EXECUTESCALAR = ""
                             Else
-                                PF_EXECUTESCALAR = PD_OLE_COMMAND_POST.ExecuteScalar().ToString()
+                                PF_EXECUTESCALAR = PDCOMMAND_POST.ExecuteScalar().ToString()
                             End If
                         Catch ex As Exception
                             PF_EXECUTESCALAR = ""

@@ -397,7 +397,8 @@ nextsyori:
         Next
 
         Me.Close()
-        Me.Dispose()
+        ' Disposed from the message loop: Mono's ShowDialog still reads the Handle after this Enter handler returns.
+        Me.BeginInvoke(New MethodInvoker(AddressOf Dispose))
     End Sub
 
 

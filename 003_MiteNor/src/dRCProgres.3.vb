@@ -256,7 +256,7 @@ Partial Public Class dRCProgres
                         OleCmd.ExecuteNonQuery()
                         'mdbから
                         sSql = "Insert Into DHDataLines ( W_No, D_No, L_No, " & sF_Update & " ) "
-                        sSql = sSql & "Select PublNoS, DataNoS, LineNo, " & sF_Select & " From NifData In '" & sMdb & "' Order By PublNoS,LineNo;"
+                        sSql = sSql & "Select PublNoS, DataNoS, LineNo, " & sF_Select & " From DnpData In '" & sMdb & "' Order By PublNoS,LineNo;"
                         '##################################################
                         OleCmd.CommandText = sSql
                         OleCmd.ExecuteNonQuery()
@@ -306,7 +306,8 @@ COMMIT_MIGRATION:
         Next
         ' The form closes after the whole list is processed, whether or not any entry failed.
         Close()
-        Dispose()
+        ' Disposed from the message loop: Mono's ShowDialog still reads the Handle after this Enter handler returns.
+        BeginInvoke(New MethodInvoker(AddressOf Dispose))
     End Sub
 #End Region
 

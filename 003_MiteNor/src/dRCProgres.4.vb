@@ -2547,7 +2547,8 @@ Partial Public Class dRCProgres
 
 L1:
         Me.Close()
-        Me.Dispose()
+        ' Disposed from the message loop: Mono's ShowDialog still reads the Handle after this Enter handler returns.
+        Me.BeginInvoke(New MethodInvoker(AddressOf Dispose))
     End Sub
 
 End Class

@@ -163,8 +163,7 @@ Public Class fRConvert
             PF_XMLMSGBOX(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonRun"), "MsgBox" & PF_XMLSTRING_INDEX("NotList"))
             Exit Sub
         End If
-        ' Windows file names ignore case, so this finds the same file as "_MaskList.ap". An
-        ' existing list marks a previous conversion into this folder. Only an explicit No stops
+        ' An existing list marks a previous conversion into this folder. Only an explicit No stops
         ' the run.
         If PF_FILEEXISTS(textSaveFolder.Text & "\_MaskList.Ap") = True Then
             If MsgBoxResult.No = PF_XMLMSGBOX(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonRun"), "MsgBox" & PF_XMLSTRING_INDEX("Overlap")) Then Exit Sub
@@ -249,7 +248,7 @@ Public Class fRConvert
         End If
         ' Version clearing works on converted output, so it needs the "_"-prefixed list in the
         ' save folder.
-        If PF_FILEEXISTS(textSaveFolder.Text & "\_MaskList.ap") = False Then
+        If PF_FILEEXISTS(textSaveFolder.Text & "\_MaskList.Ap") = False Then
             PF_XMLMSGBOX(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("ButtonVerClear"), "MsgBox" & PF_XMLSTRING_INDEX("NotList"))
             Exit Sub
         End If
@@ -458,8 +457,8 @@ Public Class fRConvert
                         Next
                     End If
 
-                    ' Print layouts and list layouts below both take their printer rows from
-                    ' PPPrinter, keyed by the layout's FormNo and ordered by SettingNo.
+                    ' Print layouts and list layouts below take their printer rows from PPPrinter and
+                    ' PLPrinter, keyed by the layout's FormNo and ordered by SettingNo.
                     Sql = "Select * From PPTable Order By FormNo"
                     Adp = New OleDbDataAdapter(Sql, cn)
                     dt = New DataTable
@@ -524,7 +523,7 @@ Public Class fRConvert
                         strRecord = "リスト書式Ｎｏ,リスト書式名,ヘッダー,頁ヘッダー,グループ１ヘッダー,グループ２ヘッダー,グループ３ヘッダー,グループ４ヘッダー,グループ５ヘッダー,詳細,グループ５フッター,グループ４フッター,グループ３フッター,グループ２フッター,グループ１フッター,頁フッター,フッター,グループ１項目,グループ１改頁,グループ２項目,グループ２改頁,グループ３項目,グループ３改頁,グループ４項目,グループ４改頁,グループ５項目,グループ５改頁,集計項目１,集計項目２,集計項目３,集計項目４,集計項目５,他,プリンタ,用紙名,給紙方法,余白上,余白左,印刷の向き,面付縦,面付横,ラベルサイズ縦,ラベルサイズ横,ラベル間隔縦,ラベル間隔横"
                         SW.WriteLine(strRecord)
                         For ii = 0 To dt.Rows.Count - 1
-                            Sql = "Select * From PPPrinter Where PFormNo = ? Order by SettingNo"
+                            Sql = "Select * From PLPrinter Where PFormNo = ? Order by SettingNo"
                             Adp = New OleDbDataAdapter(Sql, cn)
                             Adp.SelectCommand.Parameters.AddWithValue("@PFormNo", dt.Rows(ii)("FormNo"))
                             dts = New DataTable
@@ -1043,7 +1042,7 @@ Public Class fRConvert
         End If
         ' Paper reset needs only converted output. The source folder is neither checked nor passed
         ' to the dialog.
-        If PF_FILEEXISTS(textSaveFolder.Text & "\_MaskList.ap") = False Then
+        If PF_FILEEXISTS(textSaveFolder.Text & "\_MaskList.Ap") = False Then
             PF_XMLMSGBOX(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("ButtonPaperReset"), "MsgBox" & PF_XMLSTRING_INDEX("NotList"))
             Exit Sub
         End If

@@ -366,6 +366,10 @@ Namespace Global.System.Data.OleDb
                     Target(ts, 1)
                     Dim iJoin = Find(ts, "JOIN", 1), iSet = Find(ts, "SET", 1)
                     If iJoin > 0 AndAlso iJoin < iSet Then Return UpdateJoin(ts, iJoin, iSet)
+                    Dim iWhere = Find(ts, "WHERE", iSet), sets = ts.GetRange(iSet + 1, If(iWhere < 0, ts.Count, iWhere) - iSet - 1)
+                    Unqualify(sets)
+                    ts.RemoveRange(iSet + 1, If(iWhere < 0, ts.Count, iWhere) - iSet - 1)
+                    ts.InsertRange(iSet + 1, sets)
                 Case "DELETE"
                     ' DELETE * FROM, DELETE t.* FROM, DELETE field FROM
                     ts.RemoveRange(1, Find(ts, "FROM", 1) - 1)
@@ -418,7 +422,15 @@ Namespace Global.System.Data.OleDb
                 Dim k = Find(ts, w, iOn)
                 If k > 0 AndAlso k < iNext Then iNext = k
             Next
-            Dim sets = ts.GetRange(iSet + 1, iWhere - iSet - 1), d = 0
+            Dim sets = ts.GetRange(iSet + 1, iWhere - iSet - 1)
+            Unqualify(sets)
+            Return "UPDATE" & Text(ts, 1, tEnd) & " SET" & Text(sets) & " FROM" & Text(ts, iJoin + 1, iOn) & Text(ts, iNext, iSet) &
+                   " WHERE (" & Text(ts, iOn + 1, iNext) & ")" & If(iWhere < ts.Count, " AND (" & Text(ts, iWhere + 1) & ")", "")
+        End Function
+
+        ' SET a.x = …, a.y = … → SET x = …, y = … (SQLite takes no table name before a SET column)
+        Private Shared Sub Unqualify(sets As List(Of Tok))
+            Dim d = 0
             For i = sets.Count - 1 To 0 Step -1
                 If sets(i).T = ")" Then d += 1
                 If sets(i).T = "(" Then d -= 1
@@ -427,9 +439,7 @@ Namespace Global.System.Data.OleDb
                     sets.RemoveRange(i, 2)
                 End If
             Next
-            Return "UPDATE" & Text(ts, 1, tEnd) & " SET" & Text(sets) & " FROM" & Text(ts, iJoin + 1, iOn) & Text(ts, iNext, iSet) &
-                   " WHERE (" & Text(ts, iOn + 1, iNext) & ")" & If(iWhere < ts.Count, " AND (" & Text(ts, iWhere + 1) & ")", "")
-        End Function
+        End Sub
 
         ' ---- DDL ----
 

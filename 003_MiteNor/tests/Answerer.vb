@@ -1,0 +1,26 @@
+Imports System.Reflection
+
+''' <summary>
+''' Answers each message box with its first button (Yes or OK), as a user would, and keeps its text.
+''' </summary>
+Friend NotInheritable Class Answerer
+    Implements IDisposable
+
+    Friend ReadOnly Texts As New List(Of String)
+    Private ReadOnly Tick As New Timer With {.Interval = 100}
+
+    Friend Sub New()
+        AddHandler Tick.Tick, Sub()
+                                  For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToArray()
+                                      Texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                      f.Controls.OfType(Of Button)().First().PerformClick()
+                                  Next
+                              End Sub
+        Tick.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Tick.Dispose()
+    End Sub
+
+End Class
