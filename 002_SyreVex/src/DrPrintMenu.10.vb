@@ -152,8 +152,8 @@ Partial Public Class DrPrintMenu
 
         If CS_Syori = "All" Then
             ' The label must be "current/total". Without a "/", s(1) throws.
-            Dim s() As String = DirectCast(FncMenu.Items("textPage"), ToolStripMenuItem).Text.Split("/"c)
-            DirectCast(FncMenu.Items("textPage"), ToolStripMenuItem).Text = SPageCount.ToString & "/" & s(1).ToString
+            Dim s() As String = DirectCast(FncMenu.Items("textPage"), ToolStripItem).Text.Split("/"c)
+            DirectCast(FncMenu.Items("textPage"), ToolStripItem).Text = SPageCount.ToString & "/" & s(1).ToString
 
             If SPageCount < CInt(s(1).ToString) Then
                 DirectCast(FncMenu.Items("PageDown"), ToolStripMenuItem).Enabled = True

@@ -16,7 +16,7 @@ Partial Public Class FSFormat
         ' reference. Another open layout screen is recognised by its Name.
         For Each f As Form In FMMain.MdiChildren
             If f Is Me Then
-            ElseIf f.Name = "FSFormat" Then
+            ElseIf f.Name = "fSFormat" Then
                 dummy = True
                 Exit For
             End If
