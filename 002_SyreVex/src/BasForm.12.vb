@@ -1,7 +1,6 @@
 Option Explicit On
 Imports System.Xml
 Imports VB = Microsoft.VisualBasic
-Imports System.Windows
 
 Partial Module BasForm
 

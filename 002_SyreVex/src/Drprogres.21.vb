@@ -65,11 +65,13 @@ Partial Public Class Drprogres
 
     ''' <summary>
     ''' The cleansing result (DrDataCleanResult "DataOutput"): PD_DATATABLE_DATACLEAN under the columns
-    ''' of the owner's grid, to .csv (.txt tab-separated) or to Excel (.xls, .xlsx).
+    ''' of the owner's grid, to .csv (.txt tab-separated) or to Excel (.xls, .xlsx) on a sheet named
+    ''' by the screen's title.
     ''' </summary>
     Private Sub SretdatacleanOUTPUT()
         CS_DGV = CType(CustomOwnerForm.Controls("DgvData"), DataGridView)
         CustomDatatable = PD_DATATABLE_DATACLEAN
+        CustomSetSheetName = CustomOwnerForm.Text
         Sgridsave(IO.Path.GetExtension(CustomSetFileName).ToLower.StartsWith(".xls"))
     End Sub
 

@@ -47,6 +47,13 @@ Partial Friend Class FMMenu
     ''' True skips the update and manual renames in Load.
     ''' </summary>
     Public Property CsUpdateSys As Boolean = False
+
+    ' Mono raises Shown while Load still waits in the drop dialogs; Shown then waits for the end of Load.
+    Private SLoading, SShownLate As Boolean
+    Protected Overrides Sub OnLoad(e As EventArgs)
+        SLoading = True : MyBase.OnLoad(e) : SLoading = False
+        If SShownLate Then OnShown(e)
+    End Sub
     '*******************************************************************************
     '* プロパティ名      : FMMenu_Activated
     '* 機能             : Activated処理
@@ -952,6 +959,7 @@ Partial Friend Class FMMenu
     '* 備考             : なし
     '*******************************************************************************
     Private Sub FMMain_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        If SLoading Then SShownLate = True : Return
 
         ' This lets the form paint before the menu is built and any dialog opens.
         Application.DoEvents()

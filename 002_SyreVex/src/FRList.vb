@@ -1154,7 +1154,10 @@ L0:
             .CustomFileDelete = dtS.Rows(0).Item("InOutFileDelete").ToString,
             .CustomBlankLine = dtS.Rows(0).Item("InOutBlankLine").ToString,
             .CustomDatatable = DtCol.Copy,
-            .CustomMatchField = dtS.Rows(0).Item("InOutMatch").ToString
+            .CustomMatchField = dtS.Rows(0).Item("InOutMatch").ToString,
+            .CustomKugiriMoji = dtS.Rows(0).Item("InOutKugiriMoji").ToString,
+            .CustomQuotation = dtS.Rows(0).Item("InOutQuotation").ToString,
+            .CustomEncode = dtS.Rows(0).Item("InOutEncode").ToString
         }
 
         ' These are the dialog's own codes: ShiftTab 3, Excel 2, Tab 1, otherwise 0.

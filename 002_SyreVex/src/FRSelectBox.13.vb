@@ -35,11 +35,11 @@ Partial Public Class FRSelectBox
 
             Dim SELID As Integer = 0
             PD_SQLWORK = "Select Count(SELECT_ID) From WSELECTSTRING"
-            If PF_EXECUTESCALAR(PD_SQLWORK) = "0" Then
+            If PF_EXECUTESCALAR(PD_SQLWORK, 1) = "0" Then
                 SELID = 1
             Else
                 PD_SQLWORK = "Select Max(SELECT_ID) From WSELECTSTRING"
-                SELID = CInt(PF_EXECUTESCALAR(PD_SQLWORK))
+                SELID = CInt(PF_EXECUTESCALAR(PD_SQLWORK, 1))
                 If PD_SYORI.sSelectOperator <> "" Then
                     SELID = SELID + 1
                 End If
@@ -59,10 +59,10 @@ Partial Public Class FRSelectBox
                 Case "MS0201"   '一括修正
                     Try
                         PD_SQLWORK = "Delete From DWData"
-                        PF_EXECUTENONQUERY(PD_SQLWORK)
-                        If PF_TABLEEXISTS("DWDataLines") Then
+                        PF_EXECUTENONQUERY(PD_SQLWORK, 1)
+                        If PF_TABLEEXISTS("DWDataLines", 1) Then
                             PD_SQLWORK = "Delete From DWDataLines"
-                            PF_EXECUTENONQUERY(PD_SQLWORK)
+                            PF_EXECUTENONQUERY(PD_SQLWORK, 1)
                         End If
                     Catch exx As Exception
                     End Try
@@ -77,12 +77,12 @@ Partial Public Class FRSelectBox
 
                     'DWData,DWDataのWNO設定
                     Dim LMINNO As Integer = 1
-                    If "" <> PF_EXECUTESCALAR("Select Min(AutoNo) As MinNo From DWData Where W_No Is Null") Then
-                        LMINNO = CInt(PF_EXECUTESCALAR("Select Min(AutoNo) As MinNo From DWData Where W_No Is Null"))
+                    If "" <> PF_EXECUTESCALAR("Select Min(AutoNo) As MinNo From DWData Where W_No Is Null", 1) Then
+                        LMINNO = CInt(PF_EXECUTESCALAR("Select Min(AutoNo) As MinNo From DWData Where W_No Is Null", 1))
                     End If
                     Dim LCOUNT As Integer = 1
-                    If "" <> PF_EXECUTESCALAR("Select Count(AutoNo) As CntNo From DWData Where W_No Is Null") Then
-                        LCOUNT = CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As CntNo From DWData Where W_No Is Null"))
+                    If "" <> PF_EXECUTESCALAR("Select Count(AutoNo) As CntNo From DWData Where W_No Is Null", 1) Then
+                        LCOUNT = CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As CntNo From DWData Where W_No Is Null", 1))
                     End If
                     Dim LWCOUNT As Integer = CInt(PF_EXECUTESCALAR("Select WorkNo_Count From SSSetting", 0))
                     PD_SQLWORK = "Update SSSetting Set WorkNo_Count = " & LWCOUNT + LCOUNT
@@ -95,14 +95,14 @@ Partial Public Class FRSelectBox
                             PD_SQLWORK = PD_SQLWORK & "-" & LMINNO - LWCOUNT
                         End If
                     End If
-                    PF_EXECUTENONQUERY(PD_SQLWORK)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, 1)
 
                     If PD_SYSTEM_SETTING.sLinesCheck Then   'Linesがある場合
                         HSQLF = PD_MASKLIST_LINE
 
                         PD_SQLWORK = "INSERT INTO DWDataLines ( W_No,D_No,L_No," & HSQLF & ") "
                         PD_SQLWORK = PD_SQLWORK & "SELECT W_No,DWData.D_NO,L_No," & HSQLF & " FROM DWData INNER JOIN [" & PD_SYSTEM_SETTING.sDataFolder & PD_SYSTEM_SETTING.sMdbName & ".mdb].[DMDataLines] ON DWData.D_No = DMDataLines.D_No;"
-                        PF_EXECUTENONQUERY(PD_SQLWORK)
+                        PF_EXECUTENONQUERY(PD_SQLWORK, 1)
                     End If
                     PD_DATATABLE_DATA = New DataTable
                     'Select Section

@@ -61,6 +61,7 @@ Partial Friend Class Drdatareadwrite
         migrationForm.CustomSyori = "ExcelOutput"
         migrationForm.CustomSetFileName = textFileSet.Text
         migrationForm.CustomSetSheetName = comboSheetName.Text
+        migrationForm.CustomDatatable = New DataTable
         With migrationForm.CustomDatatable
             .Columns.Add("OrderNo", GetType(Integer))
             .Columns.Add("FDsp", GetType(String))
@@ -172,6 +173,7 @@ EndSub:
         migrationForm.CustomKugiriMoji = Toolsep
         migrationForm.CustomQuotation = Toolstr
         migrationForm.CustomEncode = Encode1
+        migrationForm.CustomDatatable = New DataTable
         With migrationForm.CustomDatatable
             .Columns.Add("OrderNo", GetType(Integer))
             .Columns.Add("FDsp", GetType(String))

@@ -130,7 +130,7 @@ Public Class dRDropFieldSet
                             Case "ComboBoxList"
                                 Dim xTbl As New DataTable()
                                 xTbl.Columns.Add("Item", GetType(String))
-                                xTbl.Columns.Add("key", GetType(Integer))
+                                xTbl.Columns.Add("Key", GetType(Integer))
                                 For xK As Integer = 0 To xGridColumn(xI).ChildNodes(xJ).ChildNodes.Count - 1
                                     xNode = xGridColumn(xI).ChildNodes(xJ).ChildNodes(xK)
                                     xTbl.Rows.Add(xTbl.NewRow())

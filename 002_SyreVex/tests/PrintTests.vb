@@ -1,0 +1,152 @@
+Imports System.Reflection
+Imports System.Text
+Imports SyreVex.BasConst
+Imports SyreVex.basOledb
+
+''' <summary>
+''' A slip printed from the card (MS0101) through the print menu DrPrintMenu to the PDF printer (CUPS' cups-pdf
+''' queue "PDF", pages in ~/PDF), on an address database made like the drop job makes one from the template 楽送.mdb.
+''' </summary>
+Public Class PrintTests
+    Implements IDisposable
+
+    Private ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "SyreVex.Tests." & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Exe As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
+    ' Where cups-pdf puts the pages of a user's job (its Out setting) and of an anonymous one.
+    Private ReadOnly Pdf As String() = {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf/ANONYMOUS"}
+    Private ReadOnly Boxes As New List(Of String)
+    Private ReadOnly Tick As New Timer With {.Interval = 100}
+
+    Public Sub New()
+        ' Message boxes are kept and answered with their last button (No or OK), so that an unexpected question stops
+        ' the print instead of opening a further dialog.
+        AddHandler Tick.Tick, Sub()
+                                  For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToArray()
+                                      Boxes.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                      f.Controls.OfType(Of Button)().Last().PerformClick()
+                                  Next
+                              End Sub
+        Tick.Start()
+        ' The working folder as start.sh lays it out, with the preview of the print menu off (印刷プレビュー 非表示).
+        Directory.CreateDirectory(Work)
+        File.WriteAllText(Path.Combine(Work, "_Torbenor.xml"), File.ReadAllText(Path.Combine(Exe, "_Torbenor.xml")) _
+            .Replace("<Data></Data>", "<Data>" & Work & "/</Data>").Replace("<PreviewMenu>ON</PreviewMenu>", "<PreviewMenu>OFF</PreviewMenu>"))
+        For Each f In {"_MailFile.mdb", "_hojyo.mdb"}
+            File.Copy(Path.Combine(Exe, f), Path.Combine(Work, f))
+        Next
+        File.WriteAllText(Path.Combine(Work, "_MaskList.Ap"), "テスト" & vbCrLf, Encoding.GetEncoding("shift_jis"))
+        File.Copy(Path.Combine(Exe, "楽送.mdb"), Path.Combine(Work, "テスト.mdb"))
+        ' What FMMain_Load and FMMain_Shown set before the menu.
+        With PD_SYSTEM_SETTING
+            .sAppFolder = Exe
+            .sDspMessageXML = Exe & "TorbenorSetting.xml"
+            .sErrMessageXML = Exe & "TorbenorErr.xml"
+            .sRunMessageXML = Exe & "TorbenorRun.xml"
+            .sMenuListXML = Exe & "TorbenorMenu.xml"
+            .sSettingXML = Path.Combine(Work, "_Torbenor.xml")
+            .sWorkFolder = Work & "/"
+        End With
+        PD_SIZE_DPIX = 96 : PD_SIZE_DPIY = 96
+        PD_PIXELSMM_X = 25.4F / 96 : PD_PIXELSMM_Y = 25.4F / 96
+        Assert.True(0 = CInt(PF_SETTING_GET()), String.Join(" | ", Boxes))
+        ' The fields and data tables of a new address database, as Sretdropfilewrite makes them: お名前, 住所, and the
+        ' print date and count fields of SSSetting.
+        PD_connection_DATA.ConnectionString = "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & Path.Combine(Work, "テスト.mdb")
+        PD_command_DATA = PD_connection_DATA.CreateCommand
+        Dim fields As String = ""
+        For Each f In {"1,'お名前',40", "2,'住所',60", "3,'印刷日',20", "4,'印刷回数',4"}
+            PF_EXECUTENONQUERY("INSERT INTO SMMask (F_No, F_Name, F_Leng, F_Type, F_Ime, F_Section, F_Overlap, F_Dnp, F_Setting) VALUES(" & f & ", '文字列', 'ひらがな', True, 0, 0, null)", 0)
+        Next
+        For n = 1 To 4
+            fields &= ", F" & n.ToString("000") & " NVARCHAR(60) NULL"
+        Next
+        PF_EXECUTENONQUERY("CREATE TABLE DMData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY, D_No INTEGER" & fields & ")", 0)
+        PF_EXECUTENONQUERY("CREATE TABLE DRData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY, W_No INTEGER,D_No INTEGER" & fields & ")", 0)
+        PF_EXECUTENONQUERY("CREATE TABLE DHData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,Print_Date DATETIME Null DEFAULT Now(),W_No INTEGER,D_No INTEGER" & fields & ")", 0)
+        PF_EXECUTENONQUERY("CREATE TABLE DYData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,D_No INTEGER" & fields & ",Update_No Integer default 0,Update_Date DATETIME NULL,Update_Text NVARCHAR(100) NULL,Set_Date DATETIME NULL,Update_Check BIT DEFAULT 0)", 0)
+        PF_EXECUTENONQUERY("CREATE TABLE DigitData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,D_No INTEGER" & fields & ")", 0)
+        PF_EXECUTENONQUERY("UPDATE SSSetting SET DataName = 'テスト', PrintDateField = 'F003', PrintCountField = 'F004'", 0)
+        PF_EXECUTENONQUERY("INSERT INTO DMData (D_No, F001, F002) VALUES (1, '山田 太郎', '東京都千代田区千代田1-1')", 0)
+        ' A plain slip form as DsPrintFormNew and the layout designer save one: printer "PDF", A4, history on, the
+        ' driver data of the printer beside the names, and two items: a fixed text over the field お名前 (F001).
+        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
+        PD_connection_DATA.Open()
+        PD_command_DATA.CommandText = "UPDATE PPPrinter SET DriverData = ?"
+        PD_command_DATA.Parameters.AddWithValue("?", New Byte() {0, 0, 0, 0})
+        PD_command_DATA.ExecuteNonQuery()
+        PD_command_DATA.Parameters.Clear()
+        PD_connection_DATA.Close()
+        PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
+        PF_EXECUTENONQUERY("Alter Table PPImg00001 add Column AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY", 0)
+        Item("20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', 0")
+        Item("32, 20, 8, 120, 'Noto Sans CJK JP', 12, 1, 1, 100, 'F001', 1")
+        Assert.True(PF_SETMDBCHANGE("テスト"), String.Join(" | ", Boxes))
+    End Sub
+
+    ' A layout item as the designer saves it, every column written (the table made by SELECT INTO has no defaults):
+    ' top, left, height, width (mm), font, size, type (0 text, 1 field), field number, width ratio, text, z-order.
+    Private Sub Item(values As String)
+        PF_EXECUTENONQUERY("INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, " &
+            "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
+            "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
+            "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (" & values & ", 0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Tick.Dispose()
+        PD_connection_DATA.Close()
+        PD_connection_WORK.Close()
+        Directory.Delete(Work, True)
+    End Sub
+
+    <Fact>
+    Public Sub CardSlip_PrintsToThePdfPrinterAndWritesTheHistory()
+        ' The card's record in the work table and the print menu set up as FRCard.SRetPrintMenu does it.
+        PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002) VALUES (1, 1, '山田 太郎', '東京都千代田区千代田1-1')", 1)
+        PD_SYORI.sMenuRet = "MS0101"
+        PD_SYORI.sCurrentRow = 0
+        PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
+        PD_DATATABLE_WORK = New DataTable
+        PD_adapter_WORK.Fill(PD_DATATABLE_WORK)
+        PS_PRINTMENUSET("Single")
+        PS_PRINTMEMORYSET()
+        PD_ADAPTER_PRINT = PD_adapter_WORK
+        PD_DATATABLE_PRINT = PD_DATATABLE_WORK
+        PS_PRINTFIELDID()
+        Dim card As New Form With {.Name = "FRCard"}
+        Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = "Single", .CS_OwnerName = "FRCard", .CS_OwnerForm = card,
+                                                  .CS_IndexStart = 0, .CS_IndexEnd = 0, .CS_NinusiNo = -1}
+        Dim before As DateTime = DateTime.Now
+        menu.Show()
+        Application.DoEvents()
+        ' F5:印刷 of the menu's function strip.
+        menu.FncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick()
+        Application.DoEvents()
+
+        ' The page: cups-pdf writes it a moment after the job.
+        Dim page As String = Nothing
+        For i = 1 To 300
+            page = Pdf.Where(Function(d) Directory.Exists(d)).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).FirstOrDefault(Function(f) File.GetLastWriteTime(f) >= before.AddSeconds(-1))
+            If page IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.NotNull(page)
+        Threading.Thread.Sleep(500)
+        Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim text As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Assert.Contains("お届け先", text)
+            Assert.Contains("山田 太郎", text)
+        End Using
+        ' The history row (DHData) and the print date and count of the address (DMData).
+        Assert.Equal("1", PF_EXECUTESCALAR("SELECT Count(*) FROM DHData", 0))
+        Assert.Equal("山田 太郎", PF_EXECUTESCALAR("SELECT F001 FROM DHData WHERE W_No = 1", 0))
+        Assert.NotEqual("", PF_EXECUTESCALAR("SELECT Print_Date FROM DHData WHERE W_No = 1", 0))
+        Assert.Equal("1", PF_EXECUTESCALAR("SELECT F004 FROM DMData WHERE D_No = 1", 0))
+        Assert.NotEqual("", PF_EXECUTESCALAR("SELECT F003 FROM DMData WHERE D_No = 1", 0))
+        Assert.True(Boxes.Count = 0, String.Join(" | ", Boxes))
+        menu.Close()
+    End Sub
+
+End Class

@@ -1,0 +1,179 @@
+Imports System.Reflection
+Imports SyreVex
+Imports SyreVex.basOledb
+
+' The search-issue jobs (M1–M14 of the jobs survey): FRFind opened as FMMenu.SMenuRet opens it for MS0101, on a data
+' folder of TestData (郵便番号 F001, 住所1 F002, 氏名 F003, 変換コメント F004), each job run by clicking the item of the
+' function strip that the screen itself builds; message boxes answered with their first button.
+Public Class SearchTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
+    Private ReadOnly Dir As String = TestData.OpenNew()
+    Private ReadOnly Boxes As New Answerer
+
+    Public Sub New()
+        ' The main window as the program has it after its start (its own start and exit jobs are not these).
+        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
+            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
+            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
+        Next
+        Forms.FMMain.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Boxes.Dispose()
+        For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
+            f.Dispose()
+        Next
+    End Sub
+
+    ' 検索発行 as FMMenu.SMenuRet runs it for MS0101.
+    Private Shared Function Find() As FRFind
+        BasConst.PD_SYORI.sMenuRet = "MS0101"
+        Dim fr As New FRFind
+        fr.Show()
+        Application.DoEvents()
+        Return fr
+    End Function
+
+    ' The function-strip item (in FMMain.FncMenu) with the job's tag, clicked.
+    Private Shared Sub Click(tag As String)
+        For Each it As ToolStripMenuItem In Forms.FMMain.FncMenu.Items
+            If it.Name = tag Then it.PerformClick() : Application.DoEvents() : Return
+            For Each s As ToolStripItem In it.DropDownItems
+                If s.Name = tag Then s.PerformClick() : Application.DoEvents() : Return
+            Next
+        Next
+        Throw New ArgumentException(tag)
+    End Sub
+
+    ' A key pressed on a screen, as its own key handler takes it.
+    Private Shared Sub Key(fr As Form, k As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr, {New KeyEventArgs(k)})
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Open(Of T As Form)() As T
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) Not f.IsDisposed)
+    End Function
+
+    Private Shared Function Data(sql As String) As String
+        Return PF_EXECUTESCALAR(sql, 0, False)
+    End Function
+
+    Private Shared Function Work(sql As String) As String
+        Return PF_EXECUTESCALAR(sql, 1, False)
+    End Function
+
+    ' The card of one record, found by its name.
+    Private Shared Function Card(name As String) As FRCard
+        Find().Controls("textField3").Text = name
+        Click("FindRun")
+        Return Open(Of FRCard)()
+    End Function
+
+    ' The record's print layout is kept in 変換コメント, as the field setting's 印刷ＰＦ keeps it in SSSetting.
+    Private Shared Sub LayoutField()
+        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
+        PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+    End Sub
+
+    ' M1: no hit gives the program's message, one hit opens the card on it, several open the list and its Enter the card.
+    <Fact>
+    Public Sub FindRun_MessageCardOrList()
+        Find().Controls("textField3").Text = "該当なし"
+        Click("FindRun")
+        Assert.Contains("該当するデータがありません。", Boxes.Texts)
+        Assert.Null(Open(Of FRCard)())
+        Open(Of FRFind)().Controls("textField3").Text = "鈴木"
+        Click("FindRun")
+        Assert.Equal("2", Open(Of FRCard)().Controls("textD_No").Text)
+        Open(Of FRCard)().Dispose()
+        Find().Controls("textField3").Text = ""
+        Open(Of FRFind)().Controls("textField1").Text = "%0001"
+        Click("FindRun")
+        Dim grid = Open(Of FRGrid)()
+        Assert.Equal(3, CType(grid.Controls("dgvRead"), DataGridView).RowCount)
+        CType(grid.Controls("dgvRead"), DataGridView).CurrentCell = CType(grid.Controls("dgvRead"), DataGridView)(1, 2)
+        Click("DataRet")
+        Assert.Equal("鈴木花子", Open(Of FRCard)().Controls("textField3").Text)
+        Assert.Equal("2", Work("Select D_No From DWData"))
+    End Sub
+
+    ' M2: a new card saved (after the program's question) becomes a DMData row under the next data number, and the
+    ' counter in SSSetting moves on; an edited card is written back to its row.
+    <Fact>
+    Public Sub AddNewAndSave_WritesTheMasterRow()
+        Find()
+        Click("AddNew")
+        Dim fr = Open(Of FRCard)()
+        fr.Controls("textField3").Text = "新規花子"
+        Click("Save")
+        Assert.Contains("新規登録しますか？", Boxes.Texts)
+        Assert.Equal("4", Data("Select D_No From DMData Where F003 = '新規花子'"))
+        Assert.Equal("5", Data("Select DATANO_COUNT From SSSetting"))
+        fr.Controls("textField2").Text = "東京都港区1-1"
+        Click("Save")
+        Assert.Equal("東京都港区1-1", Data("Select F002 From DMData Where D_No = 4"))
+    End Sub
+
+    ' M2: CopyAddNew makes an unsaved copy of the card under a new work number; SaveAddNew saves it and opens a new one.
+    <Fact>
+    Public Sub CopyAddNewAndSaveAddNew_AddACopy()
+        Dim fr = Card("山田")
+        Key(fr, Keys.Control Or Keys.F1)
+        Assert.Equal("0", fr.Controls("textD_No").Text)
+        Key(fr, Keys.Control Or Keys.F7)
+        Assert.Equal("2", Data("Select Count(*) From DMData Where F003 = '山田太郎'"))
+        Assert.Equal("", fr.Controls("textField3").Text)
+    End Sub
+
+    ' M3: the card walks the list with PageDown/PageUp (a message at the end), Grid goes back to the list, Search to
+    ' the search screen.
+    <Fact>
+    Public Sub PageDownPageUpGridSearch_Browse()
+        Find().Controls("textField1").Text = "%0001"
+        Click("FindRun")
+        Click("DataRet")
+        Dim fr = Open(Of FRCard)()
+        Click("PageDown")
+        Assert.Equal("3", fr.Controls("textD_No").Text)
+        Click("PageUp")
+        Click("PageUp")
+        Assert.Contains("対象のデータがありません。", Boxes.Texts)
+        Assert.Equal("1", fr.Controls("textD_No").Text)
+        Click("Grid")
+        Assert.NotNull(Open(Of FRGrid)())
+        Click("DataRet")
+        Click("Search")
+        Assert.NotNull(Open(Of FRFind)())
+    End Sub
+
+    ' M6/M7: Reserve puts the card into DRData; the reserve list shows it under its layout, Delete takes it out, the
+    ' layout of its grid is saved into SMGridLayout.
+    <Fact>
+    Public Sub ReserveAndReserveList()
+        LayoutField()
+        Card("山田")
+        Click("Reserve")
+        Assert.Equal("1", Work("Select D_No From DRData"))
+        Click("Reserve")
+        Dim rs = Open(Of FRReserve)()
+        Assert.NotNull(rs)
+        Click("LayoutSave")
+        Assert.NotEqual("0", Data("Select Count(*) From SMGridLayout"))
+        Dim g = CType(rs.Controls("gridData"), DataGridView)
+        Console.WriteLine("rows " & g.RowCount & " " & BasConst.PD_DATATABLE_RESERVE.Rows.Count & " " & String.Join("|", Boxes.Texts))
+        Try
+            GetType(FRReserve).GetMethod("RET_DELETE", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(rs, Nothing)
+        Catch ex As Exception
+            Console.WriteLine(ex.ToString)
+        End Try
+        Console.WriteLine("rows " & g.RowCount & " " & BasConst.PD_DATATABLE_RESERVE.Rows.Count & " " & BasConst.PD_DATATABLE_RESERVE.Rows(0).RowState.ToString & String.Join("|", Boxes.Texts))
+        Assert.Equal("0", Work("Select Count(*) From DRData"))
+    End Sub
+
+End Class

@@ -1,0 +1,219 @@
+Imports System.Reflection
+Imports SyreVex
+Imports SyreVex.basOledb
+
+' The selection, history, master and list jobs (M15–M31 of the jobs survey): FRSelectBox opened as FMMenu.SRetSelect
+' opens it for MS0201/MS0301/MS0401, FRList as FMMenu opens it for MS0601, on a data folder of TestData, each job run by
+' clicking the item of the function strip that the screen itself builds; message boxes answered with their first button.
+Public Class SelectTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
+    Private ReadOnly Dir As String = TestData.OpenNew()
+    Private ReadOnly Boxes As New Answerer
+
+    Public Sub New()
+        ' The main window as the program has it after its start: its start and exit handlers (licence, settings,
+        ' backup) are FMMain's own job and were run by TestData's setup instead.
+        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
+            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
+            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
+        Next
+        Forms.FMMain.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Boxes.Dispose()
+        For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
+            f.Dispose()
+        Next
+    End Sub
+
+    ' The selection screen for a main-menu code, as FMMenu.SMenuRet and SRetSelect open it.
+    Private Function Open(menu As String) As FRSelectBox
+        BasConst.PD_SYORI.sMenuRet = menu
+        GetType(FMMenu).GetMethod("SRetSelect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.FMMenu, Nothing)
+        Application.DoEvents()
+        Return Forms.FRSelectBox
+    End Function
+
+    ' The function-strip item (in FMMain.FncMenu) with the job's tag, clicked.
+    Private Shared Sub Click(tag As String)
+        For Each it As ToolStripMenuItem In Forms.FMMain.FncMenu.Items
+            If it.Name = tag Then it.PerformClick() : Application.DoEvents() : Return
+            For Each s As ToolStripItem In it.DropDownItems
+                If s.Name = tag Then s.PerformClick() : Application.DoEvents() : Return
+            Next
+        Next
+        Throw New ArgumentException(tag & ": " & String.Join(",", Forms.FMMain.FncMenu.Items.Cast(Of ToolStripItem)().Select(Function(x) x.Name)))
+    End Sub
+
+    ' A condition row of the selection screen: field, value, operator.
+    Private Shared Sub Condition(fr As FRSelectBox, row As Integer, field As String, value As String, op As String)
+        CType(fr.Controls("comboField" & row), ComboBox).Text = field
+        CType(fr.Controls("comboField" & row), ComboBox).SelectedItem = field
+        fr.Controls("textWhere" & row).Text = value
+        CType(fr.Controls("comboWhere" & row), ComboBox).Text = op
+    End Sub
+
+    ' When a dialog of type T is open, the test's hand on it (once).
+    Private Sub OnDialog(Of T As Form)(hand As Action(Of T))
+        Dim tm As New Timer With {.Interval = 150}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                If f Is Nothing OrElse Not f.Visible Then Return
+                                tm.Dispose()
+                                hand(f)
+                            End Sub
+        tm.Start()
+    End Sub
+
+    Private Shared Function Work(sql As String) As String
+        Return PF_EXECUTESCALAR(sql, 1, False)
+    End Function
+
+    ' M15: a select with no condition gives the program's message; a condition fills DWData and WSELECTSTRING;
+    ' AddSelect (F1) widens the set, RefineSelect (F2) narrows it, FarstRelease (F3) takes back the last step.
+    <Fact>
+    Public Sub Select_BuildsTheWorkSetAndItsConditions()
+        Dim fr = Open("MS0201")
+        fr.buttonRun.PerformClick()
+        Assert.Equal({"エラーが発生しました。"}, Boxes.Texts)
+        Condition(fr, 1, "郵便番号", "100-0001", "一致")
+        fr.buttonRun.PerformClick()
+        Assert.Equal("1", Work("Select Count(*) From DWData"))
+        Assert.Equal("([F001] = '100-0001')", Work("Select SELECT_STRING From WSELECTSTRING"))
+        Click("AddSelect")
+        Condition(fr, 1, "氏名", "鈴木", "先頭一致")
+        fr.buttonRun.PerformClick()
+        Assert.Equal("1,2", Work("Select Group_Concat(D_No) From (Select D_No From DWData Order By D_No)"))
+        Click("RefineSelect")
+        Condition(fr, 1, "住所1", "大阪", "含む")
+        fr.buttonRun.PerformClick()
+        Assert.Equal({"大阪府大阪市北区梅田1-1"}, fr.dgvSelect.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("F002").Value)))
+        Assert.Equal("3", Work("Select Count(*) From WSELECTSTRING"))
+        Click("FarstRelease")
+        Assert.Equal(2, fr.dgvSelect.Rows.Count)
+        Click("AllRelease")
+        Assert.Equal(1, fr.dgvSelect.Rows.Count)
+        ' OR検索: one field, several values (dRSelectOR).
+        OnDialog(Of dRSelectOR)(Sub(d)
+                                    d.comboField.SelectedItem = "氏名"
+                                    d.comboEnzan.SelectedIndex = 0
+                                    d.Controls("textOR1").Text = "佐藤一郎"
+                                    d.Controls("textOR2").Text = "鈴木花子"
+                                    d.buttonOK.PerformClick()
+                                End Sub)
+        Click("OrSearch")
+        Assert.Equal("2,3", Work("Select Group_Concat(D_No) From (Select D_No From DWData Order By D_No)"))
+        ' 並べ替え (dROrderby): 氏名 descending.
+        OnDialog(Of dROrderby)(Sub(d)
+                                   d.listField.Items(3).Selected = True
+                                   d.buttonDesc.PerformClick()
+                                   d.buttonRun.PerformClick()
+                               End Sub)
+        Click("Orderby")
+        Assert.Equal({"鈴木花子", "佐藤一郎"}, fr.dgvSelect.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("F003").Value)))
+        Assert.Empty(Boxes.Texts.Skip(1))
+    End Sub
+
+    ' A value typed into the current cell of a grid, as a user types it.
+    Private Shared Sub Type(dgv As DataGridView, value As String)
+        dgv.Focus()
+        dgv.BeginEdit(True)
+        dgv.EditingControl.Text = value
+        dgv.NotifyCurrentCellDirty(True)
+    End Sub
+
+    ' The whole database selected (登録番号 1 or more).
+    Private Function OpenAll(menu As String) As FRSelectBox
+        Dim fr = Open(menu)
+        Condition(fr, 1, "登録番号", "1", "以上")
+        fr.buttonRun.PerformClick()
+        Return fr
+    End Function
+
+    ' M18: a value edited in the grid of the selection is saved (F7) into the master DMData.
+    <Fact>
+    Public Sub Update_SavesTheEditedRowIntoTheMaster()
+        Dim fr = OpenAll("MS0201")
+        fr.dgvSelect.CurrentCell = fr.dgvSelect.Rows(1).Cells("F003")
+        Type(fr.dgvSelect, "鈴木春子")
+        Click("Update")
+        Assert.Equal("鈴木春子", PF_EXECUTESCALAR("Select F003 From DMData Where D_No = 2", 0, False))
+        Assert.Equal({"更新を実行しますか？", "更新が完了しました。"}, Boxes.Texts)
+    End Sub
+
+    ' M30: in the master (MS0401) an edited row is saved and a deleted row (F8) leaves DMData.
+    <Fact>
+    Public Sub Master_SavesAndDeletesRows()
+        Dim fr = OpenAll("MS0401")
+        fr.dgvSelect.CurrentCell = fr.dgvSelect.Rows(0).Cells("F003")
+        Type(fr.dgvSelect, "山田一郎")
+        Click("Update")
+        Assert.Equal("山田一郎", PF_EXECUTESCALAR("Select F003 From DMData Where D_No = 1", 0, False))
+        fr.dgvSelect.ClearSelection()
+        fr.dgvSelect.CurrentCell = fr.dgvSelect.Rows(2).Cells("F003")
+        Click("Delete")
+        Assert.Equal("1,2", PF_EXECUTESCALAR("Select Group_Concat(D_No) From (Select D_No From DMData Order By D_No)", 0, False))
+    End Sub
+
+    ' M17: batch print from the selection opens the print menu (slip layouts, PPTable) on every selected row.
+    <Fact>
+    Public Sub AllPrint_OpensThePrintMenuOnTheSelection()
+        Dim fr = OpenAll("MS0201")
+        Click("AllPrint")
+        Dim pm = Application.OpenForms.OfType(Of DrPrintMenu)().Single()
+        Assert.Equal({"All", "0", "2", "3"}, {pm.CS_Syori, CStr(pm.CS_IndexStart), CStr(pm.CS_IndexEnd), CStr(pm.CS_TOTALPAGE)})
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    ' M19: a value given in the bulk-input card (dRSelectAllInput) goes into every selected row, and a mass change
+    ' (dRMassChange, 置換) replaces text in one field of them; both reach the work set DWData.
+    <Fact>
+    Public Sub AllInputAndMassChange_ChangeEverySelectedRow()
+        OpenAll("MS0201")
+        OnDialog(Of dRSelectAllInput)(Sub(d)
+                                          Dim n = d.Controls.OfType(Of Label)().First(Function(l) l.Text = "住所1").Name.Substring(10)
+                                          d.Controls("textField" & n).Text = "同上"
+                                          d.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) x.Name = "Run").PerformClick()
+                                      End Sub)
+        Click("AllInput")
+        Assert.Equal("同上,同上,同上", Work("Select Group_Concat(F002) From DWData"))
+        OnDialog(Of dRMassChange)(Sub(d)
+                                      d.comboField.Text = "氏名"
+                                      d.radioReplace.Checked = True
+                                      d.textBefore.Text = "郎"
+                                      d.textAfter.Text = "朗"
+                                      d.buttonRun.PerformClick()
+                                  End Sub)
+        Click("MassChange")
+        Assert.Equal("山田太朗,鈴木花子,佐藤一朗", Work("Select Group_Concat(F003) From (Select F003 From DWData Order By D_No)"))
+    End Sub
+
+    ' M20: work numbers with no issue history give the program's message; data numbers are given again from 1
+    ' (dRProgres "DataNoSet"); numbering writes a sequence from a start value into a numeric field (dRNumbering).
+    <Fact>
+    Public Sub Numbering_NumbersTheRows()
+        PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Section) Values (5, '番号', '数値', 10, -1)", 0, False)
+        PF_EXECUTENONQUERY("Alter Table DMData Add Column F005 Integer", 0, False)
+        PF_EXECUTENONQUERY("Delete From DMData Where D_No = 1", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Dim fr = Open("MS0201")
+        Click("WorkNoSet")
+        Assert.Equal({"対象のデータがありません。"}, Boxes.Texts)
+        Click("DataNoSet")
+        Assert.Equal("1,2", PF_EXECUTESCALAR("Select Group_Concat(D_No) From (Select D_No From DMData Order By D_No)", 0, False))
+        Condition(fr, 1, "登録番号", "1", "以上")
+        fr.buttonRun.PerformClick()
+        OnDialog(Of dRNumbering)(Sub(d)
+                                     d.comboField.SelectedItem = "番号"
+                                     d.comboSelect.SelectedIndex = d.comboSelect.Items.Count - 1
+                                     d.textStart.Text = "101"
+                                     d.buttonRun.PerformClick()
+                                 End Sub)
+        Click("Numbering")
+        Assert.Equal("101,102", Work("Select Group_Concat(F005) From (Select F005 From DWData Order By D_No)"))
+    End Sub
+
+End Class

@@ -1,0 +1,50 @@
+Imports System.Text
+Imports SyreVex
+
+' A data folder for a test, made as start.sh and the program's first run make it, with one address database of
+' three records made by the program's own drop job (dRProgres "DropNew", as FMMenu_Load runs it after the field
+' dialog) and opened as the current database (PF_SETMDBCHANGE).
+Friend Module TestData
+
+    Friend Const MdbName As String = "テスト住所録"
+
+    Friend Function OpenNew() As String
+        Dim app As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "/"
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "syrevex-test-" & Guid.NewGuid.ToString("N")) & "/"
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(dir & "_Torbenor.xml", File.ReadAllText(app & "_Torbenor.xml").Replace("<Data></Data>", "<Data>" & dir & "</Data>"))
+        File.Copy(app & "_MailFile.mdb", dir & "_MailFile.mdb")
+        File.Copy(app & "_hojyo.mdb", dir & "_hojyo.mdb")
+        File.WriteAllText(dir & "_MaskList.Ap", "")
+        ' What FMMain_Load sets before it reads the settings (started in the data folder).
+        With BasConst.PD_SYSTEM_SETTING
+            .sAppFolder = app
+            .sDspMessageXML = app & "TorbenorSetting.xml"
+            .sErrMessageXML = app & "TorbenorErr.xml"
+            .sRunMessageXML = app & "TorbenorRun.xml"
+            .sMenuListXML = app & "TorbenorMenu.xml"
+            .sSettingXML = dir & "_Torbenor.xml"
+            .sWorkFolder = dir
+        End With
+        Assert.Equal(0, CInt(basMask.PF_SETTING_GET()))
+        ' The dropped file and the field table dRDropFieldSet hands on (郵便番号 2, 住所1 3, 氏名 9).
+        Dim csv As String = dir & "住所.csv"
+        File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & "100-0001,東京都千代田区千代田1-1,山田太郎" & vbCrLf &
+                          "530-0001,大阪府大阪市北区梅田1-1,鈴木花子" & vbCrLf & "460-0001,愛知県名古屋市中区三の丸1-1,佐藤一郎" & vbCrLf,
+                          Encoding.GetEncoding("Shift_JIS"))
+        Dim tbl As New DataTable()
+        For Each c In {"ItemNam:S", "keyNo:I", "BarCode:B", "Digit:I", "KeisyoSet:B", "KeisyoString:S", "MailNoAdd:B", "FieldCheck:B", "PostalNormal:B", "AddressWide:S"}
+            tbl.Columns.Add(c.Split(":"c)(0), If(c.EndsWith("S"), GetType(String), If(c.EndsWith("I"), GetType(Integer), GetType(Boolean))))
+        Next
+        For Each f In {"郵便番号:2", "住所1:3", "氏名:9"}
+            tbl.Rows.Add(f.Split(":"c)(0), CInt(f.Split(":"c)(1)), False, 0, False, "", False, True, False, "Nothing")
+        Next
+        Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = csv, .CustomMDBNAME = MdbName,
+                                        .CustomDatatable = tbl, .CustomSyori = "DropNew"}
+            Assert.Equal(DialogResult.OK, dr.ShowDialog())
+        End Using
+        Assert.True(basMask.PF_SETMDBCHANGE(MdbName))
+        Return dir
+    End Function
+
+End Module
