@@ -4,6 +4,17 @@
 ''' </summary>
 Public Class CS_DATAGRIDVIEW
 	Inherits DataGridView
+
+	' Mono leaves the ValueType of a bound column empty; .NET gives it the type of the field it is bound to.
+	Protected Overrides Sub OnDataBindingComplete(e As DataGridViewBindingCompleteEventArgs)
+		Dim tbl As DataTable = TryCast(DataSource, DataTable)
+		If tbl IsNot Nothing Then
+			For Each col As DataGridViewColumn In Columns
+				If col.ValueType Is Nothing AndAlso tbl.Columns.Contains(col.DataPropertyName) Then col.ValueType = tbl.Columns(col.DataPropertyName).DataType
+			Next
+		End If
+		MyBase.OnDataBindingComplete(e)
+	End Sub
 End Class
 
 ''' <summary>

@@ -1143,8 +1143,9 @@ Partial Public Class Drprogres
         End If
 
 SRET_END:
+        ' A modal form is left for ShowDialog to end (under Mono the job runs before its modal loop, which then needs the form).
         Me.Close()
-        Me.Dispose()
+        If Not Modal Then Me.Dispose()
     End Sub
 
 #End Region

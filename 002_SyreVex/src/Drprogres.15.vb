@@ -1726,14 +1726,14 @@ Goto_FDataDefMsgOUT:
 Goto_OverlapMsgOUT:
         basXML.PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", "fSFset", "Function", "Item" & basXML.PF_XMLSTRING_INDEX("Save"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("Overlap"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
 ' Every path ends here, both after success and after each stopped check. The connection and the
-' form are closed.
+' form are closed; a check that answered No keeps it, so that the field screen stays open.
 Goto_FieldSaveEnd:
         Try
             PS_SETSTATUS(0, "")
 
             If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
 
-            Me.DialogResult = System.Windows.Forms.DialogResult.OK
+            If Me.DialogResult <> System.Windows.Forms.DialogResult.No Then Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
             Me.Dispose()
         Catch

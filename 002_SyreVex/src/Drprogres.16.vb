@@ -58,8 +58,9 @@ Partial Public Class Drprogres
             Next
         End If
 
+        ' A modal form is left for ShowDialog to end (Mono's modal loop still needs the form after the job).
         Me.Close()
-        MyBase.Dispose()
+        If Not Modal Then MyBase.Dispose()
     End Sub
 
     ''' <summary>

@@ -9,6 +9,9 @@ Partial Public Class Drprogres
     'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
     <System.Diagnostics.DebuggerNonUserCode()>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' A job that disposes the dialog inside its own modal loop: Mono's ShowDialog reads the window once the loop
+        ' has ended and would throw, so the dialog is left to the collector there, as the returned result still needs it.
+        If disposing AndAlso Modal Then Return
         ' The Finally block makes the base Dispose run even when disposing the components throws.
         Try
             If disposing AndAlso components IsNot Nothing Then

@@ -362,7 +362,8 @@ Err_Renamed:
     ''' </summary>
     Private Sub FRComboList_EnabledChanged(sender As Object, e As EventArgs) Handles Me.EnabledChanged
         Dim OBJtable As DataTable
-        If Me.Enabled Then
+        ' Mono also disables and enables the form around every message box: rows not saved yet are kept.
+        If Me.Enabled AndAlso DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).DataSource.GetChanges() Is Nothing Then
             '初期表示時　Fnc　と　Fix
             If PF_MENUSTRIPSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, "", FMMain.FncMenu, True) = False Then
                 MsgBox("Function Set Err")

@@ -949,7 +949,9 @@ L23:
     '終了　SaveChange	
     Private Sub RET_CLOSE()
         On Error GoTo L0
-        ' Writes every pending change of the list table to DSData before leaving.
+        ' Writes every pending change of the list table to DSData before leaving (the blank entry rows too, which
+        ' PS_SAVE_LIST leaves out by their empty W_No).
+        Dim Cb As New OleDbCommandBuilder(PDADAPTER_LIST)
         PDADAPTER_LIST.Update(PD_DATATABLE_LIST)
         If PD_AUTORUN_SETTING.sAutoRun = "AUTORUN" Then
             FMMain.Close()

@@ -411,7 +411,8 @@ PF_ERROR:
     ''' </summary>
     Private Sub FRRefernceList_EnabledChanged(sender As Object, e As EventArgs) Handles Me.EnabledChanged
 
-        If Me.Enabled = True Then
+        ' Mono also disables and enables the form around every message box: rows not saved yet are kept.
+        If Me.Enabled = True AndAlso DirectCast(Controls(SDGV), CS_DATAGRIDVIEW).DataSource.GetChanges() Is Nothing Then
 
             'Defaultメニュー表示
             If Not (BasForm.PF_MENUSTRIPSET(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, "", FMMain.FncMenu, True)) Then

@@ -248,7 +248,7 @@ Friend Class FRReserve
                     PD_SQLWORK = "Delete * From DRDataLines Where W_No=" & .Rows(iWno).Cells("W_No").Value.ToString
                     Call PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
                 End If
-                .Rows.RemoveAt(iWno)
+                CType(.Rows(iWno).DataBoundItem, DataRowView).Delete()
             Else
                 For i As Integer = .SelectedRows.Count - 1 To 0 Step -1
                     iWno = .SelectedRows(i).Index
@@ -257,7 +257,7 @@ Friend Class FRReserve
                         PD_SQLWORK = "Delete * From DRDataLines Where W_No=" & .Rows(iWno).Cells("W_No").Value.ToString
                         Call PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
                     End If
-                    .Rows.RemoveAt(iWno)
+                    CType(.Rows(iWno).DataBoundItem, DataRowView).Delete()
                 Next
             End If
         End With

@@ -49,27 +49,26 @@ Module basWeb
 	Function PF_WEBCHECK() As Boolean
 		Dim blnConnect As Boolean
 		
-		blnConnect = InternetGetConnectedState(0, 0)
+		Try : blnConnect = InternetGetConnectedState(0, 0) : Catch ex As DllNotFoundException : End Try ' no wininet.dll outside Windows
 		If blnConnect = True Then
 			Console.WriteLine("インターネットに接続されています。")
 		Else
 			Console.WriteLine("インターネットに接続されていません。")
 		End If
 		
-		Dim site As String = "http://www.yahoo.com"
+		' The reachability test asks the program's own update address (TorbenorRun.xml), not an outside site.
+		Dim site As String = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "FMMain", "URL", "SystemCheck")
 
-		Dim request As System.Net.HttpWebRequest = Nothing
-		Dim response As System.Net.HttpWebResponse = Nothing
+		Dim request As System.Net.WebRequest = Nothing
+		Dim response As System.Net.WebResponse = Nothing
 		Try
 			' HttpWebRequestオブジェクトの作成
-			request = CType(System.Net.WebRequest.Create(site),  _
-							System.Net.HttpWebRequest)
+			request = System.Net.WebRequest.Create(site)
 			'HEADメソッドを指定
 			request.Method = "HEAD"
 
 			'サーバーからの応答を受信するためのHttpWebResponseを取得
-			response = CType(request.GetResponse(),  _
-							 System.Net.HttpWebResponse)
+			response = request.GetResponse()
 
 
 			' Any response counts as reachable. A failing status raises WebException and
@@ -123,9 +122,9 @@ Module basWeb
 			Try
 				objHttp = New System.Net.WebClient
 				strCheck = objHttp.DownloadString(uri)
-				' The response must begin with "torbenor", case-insensitive. A response under 6
+				' The response must begin with "torbenor", case-insensitive. A response under 8
 				' characters throws and shows the UpdateCheckOut message.
-				If Not "torbenor" = strCheck.Substring(0, 6).ToLower Then
+				If Not "torbenor" = strCheck.Substring(0, 8).ToLower Then
 					Return False
 				End If
 				aryHttp = strCheck.Split(vbTab)
@@ -222,7 +221,7 @@ Module basWeb
 			Try
 				objHttp = New System.Net.WebClient
 				strCheck = objHttp.DownloadString(uri)
-				If Not "torbenor" = strCheck.Substring(0, 6).ToLower Then
+				If Not "torbenor" = strCheck.Substring(0, 8).ToLower Then
 					Return False
 				End If
 				aryHttp = strCheck.Split(vbTab)

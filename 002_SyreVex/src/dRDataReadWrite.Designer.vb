@@ -511,6 +511,7 @@ Partial Class Drdatareadwrite
         Me.ComboEncode.Location = New System.Drawing.Point(590, 108)
         Me.ComboEncode.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.ComboEncode.Name = "ComboEncode"
+        Me.ComboEncode.Items.AddRange(New Object() {"Shift-JIS", "Unicode"})
         Me.ComboEncode.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ComboEncode.Size = New System.Drawing.Size(90, 21)
         Me.ComboEncode.TabIndex = 59
@@ -537,6 +538,7 @@ Partial Class Drdatareadwrite
         Me.ComboQuotation.Location = New System.Drawing.Point(590, 82)
         Me.ComboQuotation.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.ComboQuotation.Name = "ComboQuotation"
+        Me.ComboQuotation.Items.AddRange(New Object() {"""", "'", "なし"})
         Me.ComboQuotation.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ComboQuotation.Size = New System.Drawing.Size(90, 21)
         Me.ComboQuotation.TabIndex = 58
@@ -563,6 +565,7 @@ Partial Class Drdatareadwrite
         Me.ComboKugiriMoji.Location = New System.Drawing.Point(590, 56)
         Me.ComboKugiriMoji.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.ComboKugiriMoji.Name = "ComboKugiriMoji"
+        Me.ComboKugiriMoji.Items.AddRange(New Object() {"カンマ", "セミコロン", "タブ"})
         Me.ComboKugiriMoji.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ComboKugiriMoji.Size = New System.Drawing.Size(90, 21)
         Me.ComboKugiriMoji.TabIndex = 57
@@ -602,6 +605,7 @@ Partial Class Drdatareadwrite
         Me.ComboFileType.Location = New System.Drawing.Point(590, 30)
         Me.ComboFileType.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.ComboFileType.Name = "ComboFileType"
+        Me.ComboFileType.Items.AddRange(New Object() {"テキスト", "Excel"})
         Me.ComboFileType.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ComboFileType.Size = New System.Drawing.Size(90, 21)
         Me.ComboFileType.TabIndex = 56

@@ -2111,6 +2111,9 @@ Public Class dRSectionPreview
                 End Select
                 ' Print() pages through the chosen range only if S_PREVIEWCHECK is already True,
                 ' which the first preview render sets. With it False the job ends after one page.
+                ' The preview control (Mono's) leaves its preview controller on the document, so the
+                ' default controller is set back first.
+                S_PRINTDOC.PrintController = New PrintControllerWithStatusDialog(New StandardPrintController)
                 S_PRINTDOC.Print()
 
                 Console.WriteLine("btnPrintDialog_Click:" & S_PRINTDOC.DefaultPageSettings.ToString)

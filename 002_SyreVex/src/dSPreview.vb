@@ -84,6 +84,9 @@ Public Class dSPreview
         CS_OWN.CS_TESTPAGE = CS_PSU
         CS_OWN.CS_PRINTGO = True
         PD_TESTPRINT_RUN = True
+        ' The preview control (Mono's) leaves its preview controller on the document; printing goes
+        ' through the default controller again.
+        Me.prtDocument.PrintController = New PrintControllerWithStatusDialog(New Printing.StandardPrintController)
         Me.prtDocument.Print()
     End Sub
 

@@ -125,6 +125,8 @@ Partial Public Class Drprogres
         ' a handler that is not attached does nothing.
         RemoveHandler Activated, AddressOf Drprogres_Activated
         AddHandler Activated, AddressOf Drprogres_Activated
+        ' A window that never gets the input focus (no window manager) is never activated, so the first Shown starts it too.
+        AddHandler Shown, AddressOf Drprogres_Activated
     End Sub
     ''' <summary>
     ''' Activated fires every time the window regains focus. The flag lets the job start only on the

@@ -88,7 +88,8 @@ Public Class fSFset
         Dim col_B0200 As System.Windows.Forms.DataGridViewCheckBoxColumn
         Dim strAlignment As String = ""
 
-
+        ' Mono raises Load again when the MdiParent set below recreates the window; the screen is built once.
+        If Me.MdiParent IsNot Nothing Then Exit Sub
         Me.MdiParent = fmMain
         Me.Font = New Font(PF_GETXMLSTRING(PD_SYSTEM_SETTING.sDspMessageXML,
                                           "DspMessage", Me.Name, "Form",

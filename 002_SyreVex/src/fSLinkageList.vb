@@ -53,7 +53,7 @@ Friend Class fSLinkageList
         WindowState = FormWindowState.Minimized
         ' The font is set before the grid setup because the grid copies Me.Font.
         Font = BasConst.PD_FONT_POPUP
-        Text = basXML.PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sSettingXML, "DspMessage", Name, "Form", "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText
+        Text = basXML.PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "Form", "Text", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText
         If BasForm.PF_MENUSTRIPSET(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, Me.Name, "", FMMain.FncMenu, True) = False Then
             MsgBox("Function Set Err")
         End If

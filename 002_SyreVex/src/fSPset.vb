@@ -201,7 +201,7 @@ Friend Class fSPset
 
         If PD_SYORI.sMenuRet = "MS8201" Then
 
-            Me.Text = PF_GETXMLSELECTNODES(PD_SYSTEM_SETTING.sSettingXML, "DspMessage", Me.Name, "Form", "Text" & PF_XMLSTRING_INDEX("List")).InnerText
+            Me.Text = PF_GETXMLSELECTNODES(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Form", "Text" & PF_XMLSTRING_INDEX("List")).InnerText
 
             strMenuNO = "ﾘｽﾄNo"
             strMenuNM = "ﾘｽﾄ名"

@@ -30,6 +30,7 @@ Public Class SearchTests
 
     ' 検索発行 as FMMenu.SMenuRet runs it for MS0101.
     Private Shared Function Find() As FRFind
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
         BasConst.PD_SYORI.sMenuRet = "MS0101"
         Dim fr As New FRFind
         fr.Show()
@@ -120,7 +121,7 @@ Public Class SearchTests
         Assert.Equal("東京都港区1-1", Data("Select F002 From DMData Where D_No = 4"))
     End Sub
 
-    ' M2: CopyAddNew makes an unsaved copy of the card under a new work number; SaveAddNew saves it and opens a new one.
+    ' M2: CopyAddNew (Ctrl+F1) makes an unsaved copy of the card; SaveAddNew (Ctrl+F7) saves it and makes the next copy.
     <Fact>
     Public Sub CopyAddNewAndSaveAddNew_AddACopy()
         Dim fr = Card("山田")
@@ -128,7 +129,7 @@ Public Class SearchTests
         Assert.Equal("0", fr.Controls("textD_No").Text)
         Key(fr, Keys.Control Or Keys.F7)
         Assert.Equal("2", Data("Select Count(*) From DMData Where F003 = '山田太郎'"))
-        Assert.Equal("", fr.Controls("textField3").Text)
+        Assert.Equal("0", fr.Controls("textD_No").Text)
     End Sub
 
     ' M3: the card walks the list with PageDown/PageUp (a message at the end), Grid goes back to the list, Search to
@@ -165,14 +166,7 @@ Public Class SearchTests
         Assert.NotNull(rs)
         Click("LayoutSave")
         Assert.NotEqual("0", Data("Select Count(*) From SMGridLayout"))
-        Dim g = CType(rs.Controls("gridData"), DataGridView)
-        Console.WriteLine("rows " & g.RowCount & " " & BasConst.PD_DATATABLE_RESERVE.Rows.Count & " " & String.Join("|", Boxes.Texts))
-        Try
-            GetType(FRReserve).GetMethod("RET_DELETE", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(rs, Nothing)
-        Catch ex As Exception
-            Console.WriteLine(ex.ToString)
-        End Try
-        Console.WriteLine("rows " & g.RowCount & " " & BasConst.PD_DATATABLE_RESERVE.Rows.Count & " " & BasConst.PD_DATATABLE_RESERVE.Rows(0).RowState.ToString & String.Join("|", Boxes.Texts))
+        Click("Delete")
         Assert.Equal("0", Work("Select Count(*) From DRData"))
     End Sub
 

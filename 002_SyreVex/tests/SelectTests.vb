@@ -11,6 +11,7 @@ Public Class SelectTests
     Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
     Private ReadOnly Dir As String = TestData.OpenNew()
     Private ReadOnly Boxes As New Answerer
+    Private ReadOnly Handled As New List(Of Form)
 
     Public Sub New()
         ' The main window as the program has it after its start: its start and exit handlers (licence, settings,
@@ -19,12 +20,19 @@ Public Class SelectTests
             Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
             ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
         Next
+        ' The main menu that a closing screen shows again: its start (drop handling, database preparation) is not run.
+        For Each h In {"Load:FMMenu_Load", "Shown:FMMain_Shown", "Activated:FMMenu_Activated"}
+            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
+            ev.RemoveEventHandler(Forms.FMMenu, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMenu, h.Split(":"c)(1)))
+        Next
         Forms.FMMain.Show()
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Boxes.Dispose()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
+        ' Dialogs that the program closes without disposing them are disposed here, not by the finalizer thread.
+        For Each f In Application.OpenForms.Cast(Of Form)().Concat(Handled).ToArray()
             f.Dispose()
         Next
     End Sub
@@ -62,8 +70,14 @@ Public Class SelectTests
         AddHandler tm.Tick, Sub()
                                 Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
                                 If f Is Nothing OrElse Not f.Visible Then Return
-                                tm.Dispose()
-                                hand(f)
+                                tm.Stop()
+                                Try
+                                    hand(f)
+                                    tm.Dispose()
+                                    Handled.Add(f)
+                                Catch ex As InvalidOperationException
+                                    tm.Start()      ' the dialog is not built yet (its Shown still runs)
+                                End Try
                             End Sub
         tm.Start()
     End Sub
@@ -172,6 +186,10 @@ Public Class SelectTests
     ' (dRMassChange, 置換) replaces text in one field of them; both reach the work set DWData.
     <Fact>
     Public Sub AllInputAndMassChange_ChangeEverySelectedRow()
+        ' The bulk-input card shows the fields not flagged F_Section (a drop flags every field): 住所1 unflagged, as the
+        ' field definition screen does it.
+        PF_EXECUTENONQUERY("Update SMMask Set F_Section = False Where F_No = 2", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
         OpenAll("MS0201")
         OnDialog(Of dRSelectAllInput)(Sub(d)
                                           Dim n = d.Controls.OfType(Of Label)().First(Function(l) l.Text = "住所1").Name.Substring(10)
@@ -182,7 +200,7 @@ Public Class SelectTests
         Assert.Equal("同上,同上,同上", Work("Select Group_Concat(F002) From DWData"))
         OnDialog(Of dRMassChange)(Sub(d)
                                       d.comboField.Text = "氏名"
-                                      d.radioReplace.Checked = True
+                                      d.radioReplace.PerformClick()
                                       d.textBefore.Text = "郎"
                                       d.textAfter.Text = "朗"
                                       d.buttonRun.PerformClick()
@@ -196,7 +214,9 @@ Public Class SelectTests
     <Fact>
     Public Sub Numbering_NumbersTheRows()
         PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Section) Values (5, '番号', '数値', 10, -1)", 0, False)
-        PF_EXECUTENONQUERY("Alter Table DMData Add Column F005 Integer", 0, False)
+        For Each t In {"DMData", "DHData"}
+            PF_EXECUTENONQUERY("Alter Table " & t & " Add Column F005 Integer", 0, False)
+        Next
         PF_EXECUTENONQUERY("Delete From DMData Where D_No = 1", 0, False)
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
         Dim fr = Open("MS0201")
@@ -214,6 +234,22 @@ Public Class SelectTests
                                  End Sub)
         Click("Numbering")
         Assert.Equal("101,102", Work("Select Group_Concat(F005) From (Select F005 From DWData Order By D_No)"))
+    End Sub
+
+    ' M31: a row typed into the list screen (MS0601 FRList) is kept on closing it (F12): DSData of the data file.
+    <Fact>
+    Public Sub List_KeepsTheTypedRowsOnClose()
+        BasConst.PD_SYORI.sMenuRet = "MS0601"
+        Dim fr As New FRList
+        fr.Show()
+        Application.DoEvents()
+        Dim dgv = CType(fr.Controls("DgvData"), DataGridView)
+        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        Type(dgv, "高橋三郎")
+        dgv.CurrentCell = dgv.Rows(1).Cells("F003")
+        Click("Close")
+        Assert.Equal("高橋三郎", PF_EXECUTESCALAR("Select Group_Concat(F003) From DSData", 0, False))
+        Assert.Empty(Boxes.Texts)
     End Sub
 
 End Class

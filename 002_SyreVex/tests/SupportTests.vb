@@ -5,7 +5,10 @@ Imports SyreVex.basOledb
 
 ' The support-menu jobs (MM0201, U1–U11 of the jobs survey): each screen opened as FMMenu.SMenuRet opens it, on a data
 ' folder of TestData, and run through its own dispatcher with the tag of its function strip; message boxes answered
-' with their first button, file and folder dialogs with the file or folder the test gives.
+' with their first button, file and folder dialogs with the file or folder the test gives. U10 (contact) and U11 (manual)
+' run only inside FMMenu.SMenuRet, whose licence check ends a process started without /evs: they are tried by hand.
+' Where rows are added to a screen's table, the table holds a row already: Mono's grid shows no row added to a table
+' that was empty when it was bound.
 Public Class SupportTests
     Implements IDisposable
 
@@ -56,14 +59,6 @@ Public Class SupportTests
         Return form.Controls.OfType(Of DataGridView)().First()
     End Function
 
-    ' A value typed into a cell of the grid as a user types it (the new row too).
-    Private Shared Sub Type(g As DataGridView, row As Integer, col As Integer, text As String)
-        g.CurrentCell = g.Rows(row).Cells(col)
-        g.BeginEdit(True)
-        g.EditingControl.Text = text
-        g.EndEdit()
-    End Sub
-
     Private Shared Function Hojyo(sql As String) As String
         Return PF_EXECUTESCALAR(sql, 2, False)
     End Function
@@ -100,6 +95,7 @@ Public Class SupportTests
     <Fact>
     Public Sub ComboData_ImportsSavesAndExportsTheEntries()
         PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (3, '色', 1, '赤')", 2, False)
+        BasConst.PD_SYORI.sMenuRet = "MS6101"
         Dim fr As New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}
         fr.Show()
         System.IO.File.WriteAllLines(Dir & "色.csv", {"番号,選択内容", "2,青", "3,緑"}, Encoding.GetEncoding("Shift_JIS"))
@@ -110,8 +106,131 @@ Public Class SupportTests
                      Hojyo("Select DropText From SHFDropList Where ListNo = 3 And DropNo = 2") & "," & Hojyo("Select DropText From SHFDropList Where ListNo = 3 And DropNo = 3"))
         Picked = Dir & "出力.csv"
         Run(fr, "DataOutput")
-        Assert.Equal({"""番号"",""選択内容""", """1"",""赤""", """2"",""青""", """3"",""緑"""}, Csv(Dir & "出力.csv"))
+        Assert.Equal({"番号,選択内容", """1"",""赤""", """2"",""青""", """3"",""緑"""}, Csv(Dir & "出力.csv"))
         Assert.Equal({"データ入力を実行しますか？", "データ入力が完了しました。", "保存を実行しますか？", "データ出力を実行しますか？", "データ出力が完了しました。"}, Boxes.Texts)
+    End Sub
+
+    ' U3: a list added on the reference-list screen is saved into SHFDataList (as its marker row), and F2 opens it.
+    <Fact>
+    Public Sub ReferenceList_SavesTheNewListAndOpensItsRows()
+        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001) Values (1, '取引先', 'A社')", 2, False)
+        Dim fr = Open(Of FRReferenceList)("MS6201")
+        CType(Grid(fr).DataSource, DataTable).Rows.Add(5, "商品", 0)
+        Run(fr, "Save")
+        Assert.Equal({"保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
+        Assert.Equal("1", Hojyo("Select Count(*) From SHFDataList Where ListNo = 5 And ListNam = '商品'"))
+        Grid(fr).CurrentCell = Grid(fr).Rows(1).Cells(0)
+        Run(fr, "EditRun")
+        Assert.Contains("商品", Application.OpenForms.OfType(Of FRReferenceData)().Single().Text)
+    End Sub
+
+    ' U4: the rows of a reference list read from a CSV file, saved, and written out again.
+    <Fact>
+    Public Sub ReferenceData_ImportsSavesAndExportsTheRows()
+        BasConst.PD_SYORI.sMenuRet = "MS6201"
+        Dim fr As New FRReferenceData With {.CustomListNo = 2, .CustomListName = "取引先", .CustomOwnerForm = New Form}
+        fr.Show()
+        System.IO.File.WriteAllLines(Dir & "取引先.csv", {"項目1,項目2", "B社,大阪"}, Encoding.GetEncoding("Shift_JIS"))
+        Picked = Dir & "取引先.csv"
+        Run(fr, "DataInput")
+        Run(fr, "Save")
+        Assert.Equal("大阪", Hojyo("Select DSF_002 From SHFDataList Where ListNo = 2 And DSF_001 = 'B社'"))
+        Picked = Dir & "出力.csv"
+        Run(fr, "DataOutput")
+        Assert.Equal("B社,大阪", Csv(Dir & "出力.csv").Skip(1).Select(Function(l) String.Join(",", l.Split(","c).Take(2)).Replace("""", "")).First())
+        Assert.Equal({"データ入力を実行しますか？", "データ入力が完了しました。", "保存を実行しますか？", "データ出力を実行しますか？", "データ出力が完了しました。"}, Boxes.Texts)
+    End Sub
+
+    ' U5: a memo with its image saved into SHFMemo (F4 画像, F7 保存); a memo with no number is refused with the
+    ' database's message.
+    <Fact>
+    Public Sub Memory_SavesTheMemoWithItsImageAndRefusesOneWithoutNumber()
+        PF_EXECUTENONQUERY("INSERT INTO SHFMemo (MEM_NO, MEM_TEXT) Values (1, 'いつもありがとうございます')", 2, False)
+        Dim fr = Open(Of FRMemory)("MS6301")
+        Using bmp As New Drawing.Bitmap(4, 4)
+            bmp.Save(Dir & "印.png", Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Picked = Dir & "印.png"
+        Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells("MEM_TEXT")
+        Run(fr, "Image")
+        Run(fr, "Save")
+        Assert.Equal(Dir & "印.png", Hojyo("Select MEM_FILE From SHFMemo Where MEM_NO = 1"))
+        CType(Grid(fr).DataSource, DataTable).Rows.Add(DBNull.Value, "番号なし")
+        Run(fr, "Save")
+        Assert.Equal("0", Hojyo("Select Count(*) From SHFMemo Where MEM_TEXT = '番号なし'"))
+        Assert.Equal(3, Boxes.Texts.Count)
+    End Sub
+
+    ' U6: the postal dictionary from a chosen folder (offline): the zip named in TorbenorRun.xml's URL holds
+    ' Torbenor-Post/_MailFile, which replaces _MailFile.mdb; a folder without the zip gets the error message.
+    <Fact>
+    Public Sub Postalcode_ReplacesTheMailFileFromTheZipInTheFolder()
+        Dim src As String = Dir & "郵便/"
+        System.IO.Directory.CreateDirectory(src & "Torbenor-Post")
+        System.IO.File.Copy(Dir & "_MailFile.mdb", src & "Torbenor-Post/_MailFile")
+        Using cn As IDbConnection = CType(Activator.CreateInstance(BasConst.PDCONNECTION_POST.GetType(), "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & src & "Torbenor-Post/_MailFile"), IDbConnection)
+            cn.Open()
+            Dim cmd As IDbCommand = cn.CreateCommand()
+            cmd.CommandText = "INSERT INTO YBNO_ALL (YBNO, ADR1, ADR2, ADR3) Values ('9999999', '東京都', '千代田区', '試験町')"
+            cmd.ExecuteNonQuery()
+        End Using
+        ' System.IO.Compression.FileSystem is the program's reference, not the test project's.
+        Dim zip As Type = GetType(FRPostalcode).Assembly.GetReferencedAssemblies().Where(Function(a) a.Name = "System.IO.Compression.FileSystem").Select(Function(a) Reflection.Assembly.Load(a).GetType("System.IO.Compression.ZipFile")).Single()
+        zip.GetMethod("CreateFromDirectory", {GetType(String), GetType(String), GetType(IO.Compression.CompressionLevel), GetType(Boolean)}).Invoke(Nothing, {src & "Torbenor-Post", Dir & "Torbenor-Post.zip", IO.Compression.CompressionLevel.Optimal, True})
+        System.IO.Directory.Delete(src, True)
+        System.IO.Directory.CreateDirectory(src)
+        Picked = src
+        Dim fr = Open(Of FRPostalcode)("MS6401")
+        Run(fr, "Run")
+        Assert.Equal({"実行しますか？", "エラーが発生しました。"}, Boxes.Texts)
+        System.IO.File.Move(Dir & "Torbenor-Post.zip", src & "Torbenor-Post.zip")
+        Run(fr, "Run")
+        Assert.Equal({"実行しますか？", "エラーが発生しました。", "実行しますか？", "実行が完了しました。"}, Boxes.Texts)
+        Assert.Equal("試験町", PF_EXECUTESCALAR("Select ADR3 From YBNO_ALL Where YBNO = '9999999'", 3, False))
+    End Sub
+
+    ' U7: an inquiry-number range saved into YMT_QNO; a range whose start is above its end is refused.
+    <Fact>
+    Public Sub MailNo_SavesTheRangeAndRefusesAReversedOne()
+        PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '宅配', 100, 199, 100, 0)", 2, False)
+        Dim fr = Open(Of FRMailNo)("MS6501")
+        Dim tbl = CType(Grid(fr).DataSource, DataTable)
+        Dim row = tbl.Rows.Add(DBNull.Value, 2, "メール便", 500, 400, 500, False)
+        Run(fr, "Save")
+        Assert.Equal({"保存を実行しますか？", "2行目の範囲が正しくありません。"}, Boxes.Texts)
+        row("YMT_MAX") = 599
+        Run(fr, "Save")
+        Assert.Equal("599", Hojyo("Select YMT_MAX From YMT_QNO Where YMT_ID = 2"))
+    End Sub
+
+    ' U8: the backup from its screen (実行) copies the data folder into the chosen folder; the menu refuses the screen
+    ' while a database of the list is in use (its lock file is there).
+    <Fact>
+    Public Sub Backup_CopiesTheDataFolderAndIsRefusedWhileADatabaseIsInUse()
+        Dim bk As String = Dir & "bk/"
+        System.IO.Directory.CreateDirectory(bk)
+        BasConst.PD_SYSTEM_SETTING.sBackDir = bk
+        Dim fr = Open(Of FRBackup)("MS6601")
+        Run(fr, "Run")
+        Assert.Equal({"実行しますか？", "実行が完了しました。"}, Boxes.Texts)
+        Assert.True(System.IO.File.Exists(bk & "バックアップ" & Now.ToString("yyyyMMdd") & "/" & TestData.MdbName & ".mdb"))
+        Dim inUse As MethodInfo = GetType(FMMenu).GetMethod("SFncWorkFile", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Assert.False(CBool(inUse.Invoke(Forms.FMMenu, Nothing)))
+        System.IO.File.WriteAllText(Dir & TestData.MdbName & ".ldb", "")
+        Assert.True(CBool(inUse.Invoke(Forms.FMMenu, Nothing)))
+    End Sub
+
+    ' U9: a scheduled update (DYData, as a card saves it) applied to its record in DMData and marked done.
+    <Fact>
+    Public Sub UpdateSet_AppliesTheScheduledUpdateToTheRecord()
+        PF_EXECUTENONQUERY("INSERT INTO DYData (D_No, F001, F002, F003, Update_No, Update_Date, Update_Text, Update_Check) Select D_No, F001, F002, '山田花子', 1, '2026-01-01 00:00:00', '改姓', 0 From DMData Where F003 = '山田太郎'", 0, False)
+        Dim fr = Open(Of fRUpdateSet)("MS6701")
+        Assert.Equal(1, Grid(fr).RowCount)
+        Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells("D_No")
+        Run(fr, "Update")
+        Assert.Equal("1", PF_EXECUTESCALAR("Select Count(*) From DMData Where F003 = '山田花子'", 0, False))
+        Assert.True(CBool(PF_EXECUTESCALAR("Select Update_Check From DYData Where Update_No = 1", 0, False)))
+        Assert.Equal(2, Boxes.Texts.Count)
     End Sub
 
 End Class

@@ -44,8 +44,10 @@ CREATE TABLE PPImg00001 (ImgSect INTEGER DEFAULT 0, ImgTop SINGLE DEFAULT 0, Img
 
 -- Form 1: a fixed text (ImgType 0, copied as it is) over address 1 (ImgType 1, ImgDataNo 10).
 INSERT INTO PPTable (FormNo, FormName, FormPcnt) VALUES (1, '伝票', 1);
-INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, PaperHeight, PaperWidht, DefaultCheck)
- VALUES (1, '伝票', 1, 'PDF', 'A4', 297, 210, -1);
+-- DriverData holds a printer's DEVMODE, which only Windows makes; one byte stands for it, so that the print menu
+-- goes on to the printer, paper and size named in the row.
+INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, PaperHeight, PaperWidht, DefaultCheck, DriverData)
+ VALUES (1, '伝票', 1, 'PDF', 'A4', 297, 210, -1, X'00');
 INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, ImgHenpei, ImgText, ImgColor, ImgZOrder)
  VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', -16777216, 0),
         (32, 20, 8, 120, 'Noto Sans CJK JP', 12, 1, 10, 100, '住所1', -16777216, 1);

@@ -2,7 +2,8 @@
 -- memo items (SHFMemo), reference lists (SHFDataList), drop-down lists (SHFDropList) and the system counters
 -- (SHFdCnt). MailSectionMove, YMT_QNO and WarifuImage are made by the code (PS_VERUPHOJYO, the section jobs).
 
-CREATE TABLE SHFMemo (MEM_NO INTEGER PRIMARY KEY, MEM_TEXT LONGTEXT, MEM_FILE VARCHAR(255));
+-- MEM_NO is a key that takes no null, as in Access (an INTEGER PRIMARY KEY would number a memo saved without one).
+CREATE TABLE SHFMemo (MEM_NO LONG NOT NULL PRIMARY KEY, MEM_TEXT LONGTEXT, MEM_FILE VARCHAR(255));
 CREATE TABLE SHFDataList (ID INTEGER PRIMARY KEY AUTOINCREMENT, ListNo INTEGER, ListNam VARCHAR(50),
  DSF_001 VARCHAR(255), DSF_002 VARCHAR(255), DSF_003 VARCHAR(255), DSF_004 VARCHAR(255), DSF_005 VARCHAR(255),
  DSF_006 VARCHAR(255), DSF_007 VARCHAR(255), DSF_008 VARCHAR(255), DSF_009 VARCHAR(255), DSF_010 VARCHAR(255),
