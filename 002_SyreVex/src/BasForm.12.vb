@@ -62,7 +62,8 @@ Partial Module BasForm
                                 ' Digit 5 sets the width of "00000" in the grid font, and 0
                                 ' measures an empty string and hides the column.
                                 intNum = strKind
-                                .Width = PF_STRINGWIDTH(setGrid.Font, "", intNum)
+                                ' Mono refuses a width below MinimumWidth where .NET raises it to that minimum.
+                                .Width = Math.Max(.MinimumWidth, PF_STRINGWIDTH(setGrid.Font, "", intNum))
                                 If 0 = intNum Then
                                     .Visible = False
                                 Else

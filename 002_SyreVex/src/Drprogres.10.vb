@@ -262,9 +262,10 @@ Partial Public Class Drprogres
             Next i
         End Using
 
-        ' The Using block has already closed and flushed the file before the form closes. The form is
-        ' not disposed here: under Mono a dialog disposed while ShowDialog opens it throws there.
+        ' The Using block has already closed and flushed the file before the form closes.
         Me.Close()
+
+        MyBase.Dispose()
     End Sub
     ''' <summary>
     ''' Builds the work table WInport from the FLine = 0 fields and, when needed, WInportLines for

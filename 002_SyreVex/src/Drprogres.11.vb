@@ -1143,9 +1143,8 @@ Partial Public Class Drprogres
         End If
 
 SRET_END:
-        ' A modal form is left for ShowDialog to end (under Mono the job runs before its modal loop, which then needs the form).
         Me.Close()
-        If Not Modal Then Me.Dispose()
+        Me.Dispose()
     End Sub
 
 #End Region

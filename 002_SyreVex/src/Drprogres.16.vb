@@ -58,9 +58,8 @@ Partial Public Class Drprogres
             Next
         End If
 
-        ' A modal form is left for ShowDialog to end (Mono's modal loop still needs the form after the job).
         Me.Close()
-        If Not Modal Then MyBase.Dispose()
+        MyBase.Dispose()
     End Sub
 
     ''' <summary>

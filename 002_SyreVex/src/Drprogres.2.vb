@@ -109,12 +109,12 @@ Partial Public Class Drprogres
     Public Property CustomKugiriPos As Byte
 
     'DataClean　2019/03/13
-    Public Property CustomDataCleanFields As String
-    Public Property CustomDataCleanFieldsGaiji As String
-    Public Property CustomDataCleanFieldsMailFile As String
+    Public Property CustomDataCleanFields As String = ""
+    Public Property CustomDataCleanFieldsGaiji As String = ""
+    Public Property CustomDataCleanFieldsMailFile As String = ""
 
     '「CustomDataCleanFieldsDigits」（該当項目・数字）追加・・・24/02/14
-    Public Property CustomDataCleanFieldsDigits As String
+    Public Property CustomDataCleanFieldsDigits As String = ""
 
 
     ''' <summary>

@@ -1166,10 +1166,9 @@ Partial Public Class Drprogres
         PD_SYSTEM_SETTING.sMdbName = CustomMDBNAME
         DialogResult = Windows.Forms.DialogResult.OK
 
-' Both the cancel and the success paths close the form here; a modal form is left for ShowDialog to end (Mono runs
-' the job before its modal loop, which then needs the form).
+' Both the cancel and the success paths close and dispose the form here.
 SretEnd:
         Close()
-        If Not Modal Then MyBase.Dispose()
+        MyBase.Dispose()
     End Sub
 End Class

@@ -139,7 +139,12 @@ Public Class PrintTests
             Assert.Contains("お届け先", text)
             Assert.Contains("山田 太郎", text)
         End Using
-        ' The history row (DHData) and the print date and count of the address (DMData).
+        ' The history row (DHData) and the print date and count of the address (DMData), written once the print ends.
+        For i = 1 To 100
+            If PF_EXECUTESCALAR("SELECT Count(*) FROM DHData", 0) <> "0" Then Exit For
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Next
         Assert.Equal("1", PF_EXECUTESCALAR("SELECT Count(*) FROM DHData", 0))
         Assert.Equal("山田 太郎", PF_EXECUTESCALAR("SELECT F001 FROM DHData WHERE W_No = 1", 0))
         Assert.NotEqual("", PF_EXECUTESCALAR("SELECT Print_Date FROM DHData WHERE W_No = 1", 0))

@@ -30,7 +30,6 @@ Public Class SearchTests
 
     ' 検索発行 as FMMenu.SMenuRet runs it for MS0101.
     Private Shared Function Find() As FRFind
-        BasConst.PD_SYORI.sDispMenu = "MM0101"
         BasConst.PD_SYORI.sMenuRet = "MS0101"
         Dim fr As New FRFind
         fr.Show()
@@ -53,6 +52,18 @@ Public Class SearchTests
     Private Shared Sub Key(fr As Form, k As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr, {New KeyEventArgs(k)})
         Application.DoEvents()
+    End Sub
+
+    ' When a dialog of type T is open, the test's hand on it (once).
+    Private Shared Sub OnDialog(Of T As Form)(hand As Action(Of T))
+        Dim tm As New Timer With {.Interval = 150}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                If f Is Nothing OrElse Not f.Visible Then Return
+                                tm.Dispose()
+                                hand(f)
+                            End Sub
+        tm.Start()
     End Sub
 
     Private Shared Function Open(Of T As Form)() As T
@@ -153,7 +164,7 @@ Public Class SearchTests
         Assert.NotNull(Open(Of FRFind)())
     End Sub
 
-    ' M6/M7: Reserve puts the card into DRData; the reserve list shows it under its layout, Delete takes it out, the
+    ' M6/M7: Reserve puts the card into DRData; the reserve list shows it under its layout, Delete takes one out, the
     ' layout of its grid is saved into SMGridLayout.
     <Fact>
     Public Sub ReserveAndReserveList()
@@ -161,13 +172,56 @@ Public Class SearchTests
         Card("山田")
         Click("Reserve")
         Assert.Equal("1", Work("Select D_No From DRData"))
+        Open(Of FRFind)().Controls("textField3").Text = "鈴木"
+        Click("FindRun")
+        Click("Reserve")
         Click("Reserve")
         Dim rs = Open(Of FRReserve)()
         Assert.NotNull(rs)
         Click("LayoutSave")
         Assert.NotEqual("0", Data("Select Count(*) From SMGridLayout"))
         Click("Delete")
-        Assert.Equal("0", Work("Select Count(*) From DRData"))
+        Assert.Equal("1", Work("Select Count(*) From DRData"))
+    End Sub
+
+    ' M8: ファイル入力 reads a CSV through the input dialog (all fields, header row) into DRData; the reserve list then
+    ' shows it.
+    <Fact>
+    Public Sub FileInput_ReadsTheCsvIntoTheReserve()
+        LayoutField()
+        Dim csv As String = Dir & "入力.csv"
+        File.WriteAllText(csv, "登録番号,郵便番号,住所1,氏名,変換コメント" & vbCrLf & "0,150-0001,東京都渋谷区神宮前1-1,田中一,伝票" & vbCrLf,
+                          Text.Encoding.GetEncoding("Shift_JIS"))
+        Dim dlg As Drdatareadwrite = Nothing
+        OnDialog(Of Drdatareadwrite)(Sub(d)
+                                         dlg = d
+                                         d.Controls.Find("textFileSet", True)(0).Text = csv
+                                         CType(d.Controls.Find("buttonAllSet", True)(0), Button).PerformClick()
+                                         CType(d.Controls.Find("buttonRun", True)(0), Button).PerformClick()
+                                         If d.Visible Then d.Close()
+                                     End Sub)
+        Find()
+        Click("FileInput")
+        dlg.Dispose()
+        Assert.Contains("データ入力が完了しました。", Boxes.Texts)
+        Assert.Equal("田中一", Work("Select F003 From DRData"))
+        Click("Reserve")
+        Assert.Equal(1, CType(Open(Of FRReserve)().Controls("gridData"), DataGridView).RowCount)
+    End Sub
+
+    ' M10: SaveReserve (Ctrl+F9) keeps the edited card as a dated master update in DYData (date and memo from its
+    ' dialog); the master row stays as it was until the date.
+    <Fact>
+    Public Sub SaveReserve_SchedulesTheUpdate()
+        Dim fr = Card("山田")
+        fr.Controls("textField3").Text = "山田次郎"
+        OnDialog(Of dRSaveReserve)(Sub(d)
+                                       d.Controls.Find("textMemo", True)(0).Text = "転居"
+                                       CType(d.Controls.Find("buttonOK", True)(0), Button).PerformClick()
+                                   End Sub)
+        Key(fr, Keys.Control Or Keys.F9)
+        Assert.Equal("山田次郎", Data("Select F003 From DYData Where D_No = 1 And Update_Text = '転居'"))
+        Assert.Equal("山田太郎", Data("Select F003 From DMData Where D_No = 1"))
     End Sub
 
 End Class

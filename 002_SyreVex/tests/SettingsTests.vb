@@ -2,15 +2,14 @@ Imports System.Reflection
 Imports SyreVex
 Imports SyreVex.basOledb
 
-' The settings-menu jobs (MM0301, C1–C12 of the jobs survey): each screen opened through FMMenu.SMenuRet with its menu
-' code, on a data folder of TestData, and run through its own dispatcher with the tag of its function strip; message
-' boxes answered with their first button.
+' The settings-menu jobs (MM0301, C1–C12 of the jobs survey): each screen opened as FMMenu.SMenuRet opens it for its
+' menu code, on a data folder of TestData, and run through its own dispatcher with the tag of its function strip;
+' message boxes answered with their first button.
 Public Class SettingsTests
     Implements IDisposable
 
     Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
-    ' One data folder for the class, made before the main window is shown (its progress dialog fails beside it).
-    Private Shared ReadOnly Dir As String = TestData.OpenNew()
+    Private ReadOnly Dir As String = TestData.OpenNew()
     Private ReadOnly Boxes As New Answerer
     Private ReadOnly Wm As New Timer With {.Interval = 100}
 
@@ -23,24 +22,18 @@ Public Class SettingsTests
                                 Next
                             End Sub
         Wm.Start()
-        ' Mono still sends messages to a dialog the program disposed inside its own job, and ends the application on
-        ' the ObjectDisposedException they raise; Windows does not. Other errors still end it.
-        AddHandler Application.ThreadException, AddressOf Disposed
         ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
         For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
             Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
             ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
         Next
         Forms.FMMain.Show()
+        ' The settings menu on screen, with a data folder set (else the menu shown again opens the system settings).
         BasConst.PD_SYORI.sDispMenu = "MM0301"
-    End Sub
-
-    Private Shared Sub Disposed(sender As Object, e As Threading.ThreadExceptionEventArgs)
-        If Not TypeOf e.Exception Is ObjectDisposedException Then Application.Exit()
+        BasConst.PD_DATAFOLDER_CHECK = True
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler Application.ThreadException, AddressOf Disposed
         Wm.Dispose()
         Boxes.Dispose()
         ' The main window last, after the closed screens' own messages: a screen closing shows the menu again, which
@@ -113,7 +106,7 @@ Public Class SettingsTests
         Assert.Equal("3", Data("Select Count(*) From DMData Where F005 Is Null"))
         Assert.Equal("山田太郎", Data("Select F003 From DMData Where F001 = '100-0001'"))
         Assert.Equal("保存が完了しました。", Boxes.Texts.Last())
-        Assert.False(fr.Visible, String.Join("|", Boxes.Texts))
+        Assert.False(fr.Visible)
     End Sub
 
     ' C1: in the slip-form list (MS8101), delete (F8) removes the current form with its printer settings and item table.
@@ -142,6 +135,20 @@ Public Class SettingsTests
         Assert.Equal("5", x.Element("BackupCount").Value)
         Assert.Equal("ON", x.Element("WindowMax").Value)
         Assert.Equal(5, BasConst.PD_SYSTEM_SETTING.sBackupCount)
+    End Sub
+
+    ' C6: a formula added in the formula screen (MS8301) and saved becomes an SMKeisan row.
+    <Fact>
+    Public Sub Formula_SavedIntoSMKeisan()
+        Dim fr = Open(Of fSFCalcu)()
+        Run(fr, "AddNew")
+        fr.gridCalcu.EndEdit()
+        Dim row = CType(fr.gridCalcu.DataSource, DataTable).Rows(0)
+        row("Siki") = "[1]+1"
+        row("Keka") = "[4]"
+        Run(fr, "Save")
+        Assert.Equal("[1]+1", Data("Select Siki From SMKeisan"))
+        Assert.Equal("[4]", Data("Select Keka From SMKeisan"))
     End Sub
 
 End Class
