@@ -729,13 +729,8 @@ Partial Friend Class FMMenu
                 Dim FR As New fSLinkageList
                 FR.Show()
 
-            Case "MS0501" : '** DB切替
-                Dim FR As New dRMdbChange
-                FR.ShowDialog(Me)
-                TextData.Text = PD_SYSTEM_SETTING.sMdbName
-                ListMenu.Focus()
-                ListMenu.Items(0).Selected = True
-                ListMenu.FocusedItem = ListMenu.SelectedItems(0)
+            Case "MS0501" : '** DB切替 (as the panel's button: the menu and the reserve count follow the switch)
+                ButtonMdbChange_Click(Me, EventArgs.Empty)
 
             Case "MS8901" : '** システム更新
                 If PD_SYSTEMTABLE_CHECK = False Then Exit Sub
