@@ -138,6 +138,8 @@ Namespace Global.System.Data.OleDb
                     End While
                     t.K = If(Char.IsDigit(c), "n"c, "w"c)
                     t.T = sql.Substring(i, j - i)
+                    ' Jet's binary literal 0x1A2B (LONGBINARY values) is SQLite's X'1A2B'.
+                    If t.T.StartsWith("0x", StringComparison.OrdinalIgnoreCase) Then t.T = "X'" & t.T.Substring(2) & "'"
                     i = j
                 ElseIf c = "?"c Then
                     t.K = "p"c : t.T = "?" : i += 1
