@@ -37,17 +37,6 @@ Public Class SearchTests
         Return fr
     End Function
 
-    ' The function-strip item (in FMMain.FncMenu) with the job's tag, clicked.
-    Private Shared Sub Click(tag As String)
-        For Each it As ToolStripMenuItem In Forms.FMMain.FncMenu.Items
-            If it.Name = tag Then it.PerformClick() : Application.DoEvents() : Return
-            For Each s As ToolStripItem In it.DropDownItems
-                If s.Name = tag Then s.PerformClick() : Application.DoEvents() : Return
-            Next
-        Next
-        Throw New ArgumentException(tag)
-    End Sub
-
     ' A key pressed on a screen, as its own key handler takes it.
     Private Shared Sub Key(fr As Form, k As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr, {New KeyEventArgs(k)})

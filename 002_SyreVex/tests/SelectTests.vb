@@ -45,17 +45,6 @@ Public Class SelectTests
         Return Forms.FRSelectBox
     End Function
 
-    ' The function-strip item (in FMMain.FncMenu) with the job's tag, clicked.
-    Private Shared Sub Click(tag As String)
-        For Each it As ToolStripMenuItem In Forms.FMMain.FncMenu.Items
-            If it.Name = tag Then it.PerformClick() : Application.DoEvents() : Return
-            For Each s As ToolStripItem In it.DropDownItems
-                If s.Name = tag Then s.PerformClick() : Application.DoEvents() : Return
-            Next
-        Next
-        Throw New ArgumentException(tag & ": " & String.Join(",", Forms.FMMain.FncMenu.Items.Cast(Of ToolStripItem)().Select(Function(x) x.Name)))
-    End Sub
-
     ' A condition row of the selection screen: field, value, operator.
     Private Shared Sub Condition(fr As FRSelectBox, row As Integer, field As String, value As String, op As String)
         CType(fr.Controls("comboField" & row), ComboBox).Text = field

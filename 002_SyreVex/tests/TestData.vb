@@ -47,4 +47,16 @@ Friend Module TestData
         Return dir
     End Function
 
+
+    ' The function-strip item (in FMMain.FncMenu) with the job's tag, clicked.
+    Friend Sub Click(tag As String)
+        For Each it As ToolStripMenuItem In SyreVex.My.MyProject.Forms.FMMain.FncMenu.Items
+            If it.Name = tag Then it.PerformClick() : Application.DoEvents() : Return
+            For Each s As ToolStripItem In it.DropDownItems
+                If s.Name = tag Then s.PerformClick() : Application.DoEvents() : Return
+            Next
+        Next
+        Throw New ArgumentException(tag & ": " & String.Join(",", SyreVex.My.MyProject.Forms.FMMain.FncMenu.Items.Cast(Of ToolStripItem)().Select(Function(x) x.Name)))
+    End Sub
+
 End Module
