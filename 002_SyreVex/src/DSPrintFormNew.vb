@@ -98,6 +98,7 @@ Partial Public Class DsPrintFormNew
         ' after the dashes are removed, giving 0x1A2B.
         Dim wStrData As String = "0x"
         Try
+        Try
             Dim pname As String = S_Doc.PrinterSettings.PrinterName.ToString()
 
             Dev1 = S_Doc.PrinterSettings.GetHdevmode(S_Doc.DefaultPageSettings)
@@ -131,6 +132,10 @@ Partial Public Class DsPrintFormNew
             GlobalUnlock(Dev5)
             GlobalFree(Dev5)
             ClosePrinter(Dev3)
+        End Try
+        Catch ex As DllNotFoundException
+            ' No winspool on this host (Mono, whose GetHdevmode is not implemented either): the setting is saved
+            ' with empty driver data, and printing applies its named paper, tray and orientation.
         End Try
 
         Select Case Me.CS_Syori

@@ -747,6 +747,9 @@ Partial Friend Class FMMenu
                 MsgBox(Str, MsgBoxStyle.Information, "楽送")
             Case "MS0601" : '** リスト
                 Dim FR As New FRList
+                ' The parent set before Show: Mono, given it in Load, leaves a copy of the window on screen, which paints on
+                ' after the screen is closed (ObjectDisposedException); Load sets the same parent again.
+                FR.MdiParent = FMMain
                 FR.Show()
             Case "MC0808" : '** マニュアル
                 Dim SMan As String

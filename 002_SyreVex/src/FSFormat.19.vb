@@ -37,6 +37,8 @@ Partial Public Class FSFormat
 				PUL_Y = .Width * 0.254
 			End If
 		End With
+		' Mono leaves PrintableArea empty: the paper of the form's printer setting is taken.
+		If PUL_X = 0 Then PUL_X = S_PAPERSIZE_WIDTH : PUL_Y = S_PAPERSIZE_HEIGHT
 
 		'用紙余白値設定
 		PMARGIN_LEFT = S_PAPERMARGIN_LEFT

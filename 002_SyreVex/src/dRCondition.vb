@@ -180,9 +180,9 @@ Public Class dRCondition
         strMSG.sMSGTEXT = "番号 = " & strItemName + strMSG.sMSGTEXT
 
         If MsgBoxResult.Yes = MsgBox(strMSG.sMSGTEXT, strMSG.sMSGSTYLE, strMSG.sMSGTITLE) Then
-            ' The grid is bound to the DataTable, so removing a grid row deletes the underlying
-            ' DataRow. The following Update sends it as a DELETE.
-            dgvQueryList.Rows.RemoveAt(dgvQueryList.CurrentRow.Index)
+            ' The current row's DataRow is deleted (Mono's grid ignores RemoveAt on a bound row). The
+            ' following Update sends it as a DELETE.
+            CType(dgvQueryList.CurrentRow.DataBoundItem, DataRowView).Delete()
             dgvQueryList.EndEdit()
 
             ' The command builder must exist during Update so the adapter can generate INSERT,
@@ -369,7 +369,9 @@ Public Class dRCondition
     End Sub
 
     Private Sub dgvCondition_DoubleClick(sender As Object, e As EventArgs)
-        Call S_RET_REFLECTION()
+        ' After the grid's double-click is done: Mono's grid still reads its window once the handlers ran, and the
+        ' reflection disposes this form.
+        BeginInvoke(New MethodInvoker(AddressOf S_RET_REFLECTION))
     End Sub
 
     Private Sub S_RET_REFLECTION()

@@ -24,7 +24,7 @@ Partial Class dRDropReadData
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.labelList = New System.Windows.Forms.Label()
-        Me.gridList = New System.Windows.Forms.DataGridView()
+        Me.gridList = New SyreVex.CS_DATAGRIDVIEW()
         Me.buttonCancel = New System.Windows.Forms.Button()
         Me.labelHint = New System.Windows.Forms.Label()
         Me.buttonOK = New System.Windows.Forms.Button()
@@ -101,7 +101,7 @@ Partial Class dRDropReadData
     End Sub
 
     Friend WithEvents labelList As Label
-    Friend WithEvents gridList As DataGridView
+    Friend WithEvents gridList As CS_DATAGRIDVIEW
     Friend WithEvents buttonCancel As Button
     Friend WithEvents labelHint As Label
     Friend WithEvents buttonOK As Button

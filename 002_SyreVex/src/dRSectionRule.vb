@@ -259,9 +259,9 @@ Public Class dRSectionRule
             ' The new-row placeholder is not a bound row and cannot be removed.
             If .CurrentRow IsNot Nothing AndAlso Not .CurrentRow.IsNewRow Then
                 intR = .CurrentRow.Index
-                ' Removing a bound row deletes its DataRow. The database changes only on save or
-                ' on close.
-                .Rows.RemoveAt(intR)
+                ' The row's DataRow is deleted (Mono's grid ignores RemoveAt on a bound row). The
+                ' database changes only on save or on close.
+                CType(.Rows(intR).DataBoundItem, DataRowView).Delete()
             End If
         End With
 

@@ -129,6 +129,15 @@ Partial Public Class Drprogres
         AddHandler Shown, AddressOf Drprogres_Activated
     End Sub
     ''' <summary>
+    ''' Each job ends with Close. Mono drops a modal dialog's close while another modal dialog is still the active form (a
+    ''' job started from Shown or the cancel button's Enter runs before this one is activated) and ShowDialog never
+    ''' returns; the dialog is ended by its result then, as Windows ends it.
+    ''' </summary>
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        If m.Msg = &H10 AndAlso Modal AndAlso DialogResult = DialogResult.None Then DialogResult = DialogResult.Cancel : Return
+        MyBase.WndProc(m)
+    End Sub
+    ''' <summary>
     ''' Activated fires every time the window regains focus. The flag lets the job start only on the
     ''' first activation of this instance.
     ''' </summary>

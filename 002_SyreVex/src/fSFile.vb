@@ -97,10 +97,21 @@ Friend Class fSFile
         Me.Cursor = Cursors.WaitCursor
         Try
             IO.File.Copy(strMoto, strSaki)
+            Dim cn As New OleDbConnection("PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & strSaki)
+            Dim cmd As OleDbCommand = cn.CreateCommand
+            ' The template holds no data tables, which PF_SETMDBCHANGE and the field setting read:
+            ' they are made without fields, as the drop job makes them.
+            If bytSyori = 1 Then
+                cn.Open()
+                For Each strTable As String In {"DMData:D_No INTEGER", "DWData:W_No INTEGER,D_No INTEGER", "DRData:W_No INTEGER,D_No INTEGER", "DigitData:D_No INTEGER",
+                                                 "DHData:Print_Date DATETIME Null DEFAULT Now(),W_No INTEGER,D_No INTEGER", "DYData:D_No INTEGER,Update_No Integer default 0,Update_Date DATETIME NULL,Update_Text NVARCHAR(100) NULL,Set_Date DATETIME NULL,Update_Check BIT DEFAULT 0"}
+                    cmd.CommandText = "CREATE TABLE " & strTable.Replace(":", " (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,") & ")"
+                    cmd.ExecuteNonQuery()
+                Next
+                cn.Close()
+            End If
             '複写時データクリア
             If dsName.customSyori = 2 Then
-                Dim cn As New OleDbConnection("PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & strSaki)
-                Dim cmd As OleDbCommand = cn.CreateCommand
                 cn.Open()
                 For Each strTable As String In {"DMData", "DMDataLines", "DWData", "DWDataLines", "DRData", "DRDataLines", "DSData", "DSDataLines", "DHData", "DHDataLines", "DYData", "DYDataLines", "DigitData", "DigitDataLines"}
                     ' A table the file does not have (the Lines tables without line fields) is

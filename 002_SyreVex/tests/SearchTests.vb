@@ -213,4 +213,87 @@ Public Class SearchTests
         Assert.Equal("山田太郎", Data("Select F003 From DMData Where D_No = 1"))
     End Sub
 
+    ' M5: PrintCopy (Ctrl+F5) turns the card into a copy under the next work number of SSSetting, a new issue of the
+    ' same record: a copy of the copy takes the number after, and is what Reserve then puts into DRData.
+    <Fact>
+    Public Sub PrintCopy_MakesANewIssue()
+        LayoutField()
+        Dim fr = Card("山田")
+        Dim n As Integer = CInt(Data("Select WorkNo_Count From SSSetting"))
+        Key(fr, Keys.Control Or Keys.F5)
+        Key(fr, Keys.Control Or Keys.F5)
+        Assert.Equal((n + 2).ToString, Data("Select WorkNo_Count From SSSetting"))
+        Assert.Equal("山田太郎", fr.Controls("textField3").Text)
+        Click("Reserve")
+        Assert.Equal((n + 1).ToString, Work("Select W_No From DRData Where D_No = 1"))
+        Assert.Equal("1", Work("Select Count(*) From DRData"))
+    End Sub
+
+    ' M9: a definition saved from the input dialog (設定保存 → 新規) is the default one (既定 clears and sets it again,
+    ' each after its own question); 自動入力 then reads its file with it, without the dialog, into DRData and opens
+    ' the reserve list. (The dialogs are closed with their window's close box: Mono's modal loop does not end on a
+    ' form disposed from a timer.)
+    <Fact>
+    Public Sub AutoInput_ReadsTheDefaultDefinitionsFile()
+        LayoutField()
+        Dim csv As String = Dir & "自動.csv"
+        File.WriteAllText(csv, "登録番号,郵便番号,住所1,氏名,変換コメント" & vbCrLf & "0,150-0001,東京都渋谷区神宮前1-1,田中一,伝票" & vbCrLf,
+                          Text.Encoding.GetEncoding("Shift_JIS"))
+        OnDialog(Of Drdatareadwrite)(Sub(d)
+                                         d.Controls.Find("textFileSet", True)(0).Text = csv
+                                         CType(d.Controls.Find("buttonAllSet", True)(0), Button).PerformClick()
+                                         OnDialog(Of dRInOutSetting)(Sub(s)
+                                                                         OnDialog(Of dRInOutSettingNew)(Sub(n)
+                                                                                                            n.textNo.Text = "1"
+                                                                                                            n.textTitle.Text = "自動"
+                                                                                                            n.buttonOK.PerformClick()
+                                                                                                        End Sub)
+                                                                         Menu(s.fncMenu, "AddNew")
+                                                                         Dim g = CType(s.Controls("dgvInOutSetting"), DataGridView)
+                                                                         g.CurrentCell = g(2, 0)
+                                                                         Menu(s.fncMenu, "Default")
+                                                                         Menu(s.fncMenu, "Default")
+                                                                         OnDialog(Of dRInOutSetting)(Sub(s2) s2.Close())
+                                                                     End Sub)
+                                         Menu(d.fncMenu, "Save")
+                                         d.Close()
+                                     End Sub)
+        Find()
+        Click("FileInput")
+        Assert.Equal({"新規が完了しました。", "既定を解除しますか？", "既定に設定しますか？"}, Boxes.Texts.Skip(1))
+        Click("AutoInput")
+        Assert.Contains("データ入力が完了しました。", Boxes.Texts)
+        Assert.Equal("田中一", Work("Select F003 From DRData"))
+        Assert.NotNull(Open(Of FRReserve)())
+    End Sub
+
+    ' M11: 履歴呼出 (Ctrl+F10) lists the record's earlier issues (DHData) and 呼出 puts the chosen one's fields into
+    ' the card; a record with no history gets the program's message instead.
+    <Fact>
+    Public Sub HistorySearch_RecallsAnEarlierIssue()
+        PF_EXECUTENONQUERY("Insert Into DHData (Print_Date, W_No, D_No, F001, F002, F003) Values ('2026-11-01 10:00:00', 7, 1, '100-0002', '東京都千代田区皇居外苑1-1', '山田太郎')", 0, False)
+        Dim fr = Card("鈴木")
+        Key(fr, Keys.Control Or Keys.F10)
+        Assert.Contains("該当するデータがありません。", Boxes.Texts)
+        Console.WriteLine("FIRST DONE")
+        fr.Dispose()
+        fr = Card("山田")
+        OnDialog(Of dRHistorySearch)(Sub(d)
+                                         Dim g = CType(d.Controls("dgvRead"), DataGridView)
+                                         g.CurrentCell = g(0, 0)
+                                         Console.WriteLine("ROWS " & g.RowCount)
+                                         d.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "Copy").PerformClick()
+                                         Console.WriteLine("COPIED " & d.DialogResult.ToString & d.IsDisposed & d.customWNO & String.Join(",", CType(g.DataSource, DataTable).Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName)))
+                                     End Sub)
+        Key(fr, Keys.Control Or Keys.F10)
+        Console.WriteLine("AFTER " & String.Join("|", Boxes.Texts) & BasConst.PD_DATATABLE_WORK.Rows(BasConst.PD_SYORI.sCurrentRow)("F002").ToString & BasConst.PD_SYORI.sCurrentRow & Data("Select Count(*) From DHData Where W_No = 7"))
+        Assert.Equal("東京都千代田区皇居外苑1-1", fr.Controls("textField2").Text)
+        Assert.Equal("100-0002", fr.Controls("textField1").Text)
+    End Sub
+
+    Private Shared Sub Menu(m As MenuStrip, tag As String)
+        m.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = tag).PerformClick()
+        Application.DoEvents()
+    End Sub
+
 End Class

@@ -58,7 +58,7 @@ Public Class SelectTests
         Dim tm As New Timer With {.Interval = 150}
         AddHandler tm.Tick, Sub()
                                 Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                If f Is Nothing OrElse Not f.Visible Then Return
+                                If f Is Nothing OrElse Not f.Visible OrElse Form.ActiveForm IsNot f Then Return     ' a user's hand works on the active window
                                 tm.Stop()
                                 Try
                                     hand(f)
@@ -75,11 +75,12 @@ Public Class SelectTests
         Return PF_EXECUTESCALAR(sql, 1, False)
     End Function
 
-    ' M15: a select with no condition gives the program's message; a condition fills DWData and WSELECTSTRING;
+    ' M15: a condition field with no value gives the program's message; a condition fills DWData and WSELECTSTRING;
     ' AddSelect (F1) widens the set, RefineSelect (F2) narrows it, FarstRelease (F3) takes back the last step.
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub Select_BuildsTheWorkSetAndItsConditions()
         Dim fr = Open("MS0201")
+        Condition(fr, 1, "郵便番号", "", "一致")
         fr.buttonRun.PerformClick()
         Assert.Equal({"エラーが発生しました。"}, Boxes.Texts)
         Condition(fr, 1, "郵便番号", "100-0001", "一致")
@@ -120,6 +121,71 @@ Public Class SelectTests
         Assert.Empty(Boxes.Texts.Skip(1))
     End Sub
 
+    ' M16: the conditions on the screen are saved under a number and a name (条件登録 → dRCondition, F1 新規 →
+    ' dRConditionNew; no name gives the program's message) into UserCondition, the saved row, double-clicked, puts
+    ' them back on the screen, and F8 deletes it.
+    <Fact>
+    Public Sub ConditionRec_SavesAndRestoresTheConditions()
+        Dim fr = Open("MS0201")
+        Condition(fr, 1, "氏名", "鈴木", "先頭一致")
+        OnDialog(Of dRCondition)(Sub(d)
+                                     OnDialog(Of dRConditionNew)(Sub(n)
+                                                                     n.textNo.Text = "1"
+                                                                     n.buttonOK.PerformClick()
+                                                                     n.textTitle.Text = "鈴木さん"
+                                                                     n.buttonOK.PerformClick()
+                                                                 End Sub)
+                                     d.fncMenu.Items("AddNew").PerformClick()
+                                     Condition(fr, 1, "指定なし", "", "")
+                                     OnDialog(Of dRCondition)(Sub(d2) GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(d2.Controls("dgvCondition"), {EventArgs.Empty}))
+                                 End Sub)
+        Click("ConditionRec")
+        Assert.Equal("鈴木さん", PF_EXECUTESCALAR("Select SelectTitle From UserCondition Where MenuRet = 'MS0201' And SelectNo = 1 And ItemNo1 = 4 And SelectWord1 = '鈴木' And Operator1 = '先頭一致'", 0, False))
+        Assert.Equal({"氏名", "鈴木", "先頭一致"}, {fr.Controls("comboField1").Text, fr.Controls("textWhere1").Text, fr.Controls("comboWhere1").Text})
+        fr.buttonRun.PerformClick()
+        Assert.Equal("2", Work("Select Group_Concat(D_No) From DWData"))
+        ' F8 削除 takes the saved row away again.
+        OnDialog(Of dRCondition)(Sub(d)
+                                     d.fncMenu.Items("Delete").PerformClick()
+                                     d.fncMenu.Items("Close").PerformClick()
+                                 End Sub)
+        Click("ConditionRec")
+        Assert.Equal("0", PF_EXECUTESCALAR("Select Count(*) From UserCondition", 0, False))
+        Assert.Equal({"番号と名称を入力してください。", "番号 = 1" & vbCrLf & "鈴木さん新規登録しますか？",
+                      "番号 = 1" & vbCrLf & "鈴木さん選択した設定を削除しますか？"}, Boxes.Texts)
+    End Sub
+
+    ' M24: the section work (区分作業, DrSection) opens on the selection with the postal-code field of the field settings;
+    ' a separator position without a separator gives the program's message and runs nothing; a move rule is deleted in
+    ' its rule list. The run itself takes its SQL from DrSection/Source nodes of TorbenorRun.xml, which the first commit
+    ' does not have.
+    <Fact>
+    Public Sub SectionWork_WantsTheSeparatorBeforeItRuns()
+        OpenAll("MS0201")
+        Dim field As String = Nothing
+        OnDialog(Of DrSection)(Sub(d)
+                                   field = d.comboMailNo.Text
+                                   d.ComboKugiriPos.SelectedIndex = 1
+                                   d.buttonSectionRun.PerformClick()
+                                   OnDialog(Of dRSectionRule)(Sub(r)
+                                                                  Dim g = CType(r.Controls("dgvRule"), DataGridView)
+                                                                  g.CurrentCell = g.Rows(1).Cells("MoveNumber")
+                                                                  r.buttonDelete.PerformClick()
+                                                                  r.buttonSave.PerformClick()
+                                                                  r.buttonClose.PerformClick()
+                                                                  OnDialog(Of DrSection)(Sub(d2) d2.buttonClose.PerformClick())
+                                                              End Sub)
+                                   d.buttonRule.PerformClick()
+                               End Sub)
+        Click("SectionWork")
+        Assert.Equal("郵便番号", field)
+        Assert.Equal({"区番号のテーブルがありません。郵便辞書を更新してください。", "区切文字を入力してください。", "F8:削除を実行しますか？",
+                      "F7:保存を実行しますか？", "F7:保存が完了しました。"}, Boxes.Texts)
+        Assert.False(PF_TABLEEXISTS("MailData", 1, Nothing, False))
+        ' The rule removed from the section rules (ルール確認, dRSectionRule: F8 削除, F7 保存).
+        Assert.Equal("0", PF_EXECUTESCALAR("Select Count(*) From MailSectionMove Where MoveNumber = '08'", 2, False))
+    End Sub
+
     ' A value typed into the current cell of a grid, as a user types it.
     Private Shared Sub Type(dgv As DataGridView, value As String)
         dgv.Focus()
@@ -137,7 +203,7 @@ Public Class SelectTests
     End Function
 
     ' M18: a value edited in the grid of the selection is saved (F7) into the master DMData.
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub Update_SavesTheEditedRowIntoTheMaster()
         Dim fr = OpenAll("MS0201")
         fr.dgvSelect.CurrentCell = fr.dgvSelect.Rows(1).Cells("F003")
@@ -148,7 +214,7 @@ Public Class SelectTests
     End Sub
 
     ' M30: in the master (MS0401) an edited row is saved and a deleted row (F8) leaves DMData.
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub Master_SavesAndDeletesRows()
         Dim fr = OpenAll("MS0401")
         fr.dgvSelect.CurrentCell = fr.dgvSelect.Rows(0).Cells("F003")
@@ -162,7 +228,7 @@ Public Class SelectTests
     End Sub
 
     ' M17: batch print from the selection opens the print menu (slip layouts, PPTable) on every selected row.
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub AllPrint_OpensThePrintMenuOnTheSelection()
         Dim fr = OpenAll("MS0201")
         Click("AllPrint")
@@ -173,7 +239,7 @@ Public Class SelectTests
 
     ' M19: a value given in the bulk-input card (dRSelectAllInput) goes into every selected row, and a mass change
     ' (dRMassChange, 置換) replaces text in one field of them; both reach the work set DWData.
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub AllInputAndMassChange_ChangeEverySelectedRow()
         ' The bulk-input card shows the fields not flagged F_Section (a drop flags every field): 住所1 unflagged, as the
         ' field definition screen does it.
@@ -199,7 +265,7 @@ Public Class SelectTests
     End Sub
 
     ' M31: a row typed into the list screen (MS0601 FRList) is kept on closing it (F12): DSData of the data file.
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub List_KeepsTheTypedRowsOnClose()
         BasConst.PD_SYORI.sMenuRet = "MS0601"
         Dim fr As New FRList
@@ -215,7 +281,7 @@ Public Class SelectTests
     End Sub
 
     ' M29: the issue history (MS0301, DHData, here two issued records) is searched and an edited row saved back.
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub History_SearchesAndSavesTheIssuedRecords()
         PF_EXECUTENONQUERY("Insert Into DHData (W_No, D_No, F001, F002, F003) Select D_No + 10, D_No, F001, F002, F003 From DMData Where D_No < 3", 0, False)
         Dim fr = Open("MS0301")
@@ -230,7 +296,7 @@ Public Class SelectTests
     End Sub
 
     ' M28: the grid layout of the selection is saved (column widths into SMGridLayout) and reset (removed).
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub Layout_IsSavedAndReset()
         Dim fr = OpenAll("MS0201")
         fr.dgvSelect.Columns("F002").Width = 321
@@ -241,7 +307,7 @@ Public Class SelectTests
     End Sub
 
     ' M23: the selection is written to a text file through the import/export dialog (Drdatareadwrite, all fields).
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub DataOutput_WritesTheSelectionToAFile()
         OpenAll("MS0201")
         OnDialog(Of Drdatareadwrite)(Sub(d)
@@ -259,7 +325,7 @@ Public Class SelectTests
 
     ' M21: the duplicate search (dRDaburi, field 郵便番号 double-clicked into the check list) selects the records that
     ' share a value.
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub DuplicateSearch_SelectsTheRecordsSharingAValue()
         PF_EXECUTENONQUERY("Update DMData Set F001 = '100-0001' Where D_No = 3", 0, False)
         Dim fr = Open("MS0201")
@@ -275,7 +341,7 @@ Public Class SelectTests
 
     ' M21: data cleansing (DrDataClean, 郵便番号 put on the duplicate list by its pop-up menu) runs its check
     ' (dRProgres "DataClean") and lists the flagged records in its result window (DrDataCleanResult).
-    <Fact(Skip:="Hangs at times when the class runs as a whole (select18 report)")>
+    <Fact>
     Public Sub DataClean_ListsTheDuplicateRecords()
         PF_EXECUTENONQUERY("Update DMData Set F001 = '100-0001' Where D_No = 3", 0, False)
         Dim fr = OpenAll("MS0201")

@@ -61,6 +61,25 @@ Public Class SettingsTests
         m.Invoke(form, {tag})
     End Sub
 
+    ' When a modal dialog of type T is shown, the test's hand on it (once).
+    Private Shared Sub OnDialog(Of T As Form)(hand As Action(Of T))
+        Dim tm As New Timer With {.Interval = 150}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                If f Is Nothing Then Return
+                                tm.Dispose()
+                                ' A dialog left open by a hand that failed (a job's error may be only written out) is closed, so
+                                ' that the test ends on its checks instead of waiting.
+                                Try
+                                    hand(f)
+                                Catch ex As Exception
+                                    Console.WriteLine(ex)
+                                End Try
+                                If f.Visible AndAlso f.DialogResult = DialogResult.None Then f.DialogResult = DialogResult.Cancel
+                            End Sub
+        tm.Start()
+    End Sub
+
     Private Shared Function Grid(form As Form) As DataGridView
         Return form.Controls.OfType(Of DataGridView)().First()
     End Function
@@ -68,22 +87,6 @@ Public Class SettingsTests
     Private Shared Function Data(sql As String) As String
         Return CStr(PF_EXECUTESCALAR(sql, 0, False))
     End Function
-
-    ' A slip form as DsPrintFormNew and the layout designer save one (the driver data, a Windows DEVMODE that this
-    ' host cannot capture, stands as a few bytes): printer "PDF", A4, one fixed text in its item table.
-    Private Shared Sub SlipForm(no As Integer, name As String)
-        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName) VALUES (" & no & ", '" & name & "')", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (" & no & ", '" & name & "', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
-        Using cmd = BasConst.PD_connection_DATA.CreateCommand()
-            BasConst.PD_connection_DATA.Open()
-            cmd.CommandText = "UPDATE PPPrinter SET DriverData = ? WHERE PFormNo = " & no
-            cmd.Parameters.AddWithValue("?", New Byte() {0, 0, 0, 0})
-            cmd.ExecuteNonQuery()
-            BasConst.PD_connection_DATA.Close()
-        End Using
-        PF_EXECUTENONQUERY("SELECT * INTO PPImg" & no.ToString("00000") & " FROM PPImg", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPImg" & no.ToString("00000") & " (ImgTop, ImgLeft, ImgHeight, ImgWidth) VALUES (10, 20, 5, 40)", 0)
-    End Sub
 
     ' C7: a field typed in the next free row of the field screen is refused with the program's message while it has no
     ' type; with one, saving makes it an SMMask row and a new column of the data tables, the stored data kept.
@@ -109,10 +112,10 @@ Public Class SettingsTests
         Assert.False(fr.Visible)
     End Sub
 
-    ' C1: in the slip-form list (MS8101), delete (F8) removes the current form with its printer settings and item table.
+    ' C1: in the slip-form list (MS8101), delete (F8) removes the current form (伝票, the one the drop job copies from
+    ' _MailFile.mdb) with its printer settings and item table.
     <Fact>
     Public Sub PrintFormList_DeletesAForm()
-        SlipForm(1, "伝票")
         BasConst.PD_SYORI.sMenuRet = "MS8101"
         Dim fr = Open(Of fSPset)()
         Assert.Equal("伝票", CStr(Grid(fr).Rows(0).Cells(1).Value))
@@ -122,6 +125,42 @@ Public Class SettingsTests
         Assert.Equal("0", Data("Select Count(*) From PPPrinter Where PFormNo = 1"))
         Assert.False(PF_TABLEEXISTS("PPImg00001"))
         Assert.Equal(0, Grid(fr).Rows.Count)
+    End Sub
+
+    ' C1: copy (F11 その他 → 複写, 複写実行 under number 2) makes form 2 with the printer settings and items of form 1.
+    <Fact>
+    Public Sub PrintFormList_CopiesAForm()
+        BasConst.PD_SYORI.sMenuRet = "MS8101"
+        Dim fr = Open(Of fSPset)()
+        Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(0)
+        OnDialog(Of dSPrintFormCopy)(Sub(d)
+                                         d.textFormNo.Text = "2"
+                                         d.buttonCopy.PerformClick()
+                                     End Sub)
+        Run(fr, "ChangeCopy")
+        Assert.Equal("伝票", Data("Select FormName From PPTable Where FormNo = 2"))
+        Assert.Equal("PDF", Data("Select PrinterName From PPPrinter Where PFormNo = 2"))
+        Assert.Equal(Data("Select Count(*) From PPImg00001"), Data("Select Count(*) From PPImg00002"))
+        Assert.Equal(2, Grid(fr).Rows.Count)
+    End Sub
+
+    ' C4: the printer setting of the slip form (F4:プリンター, F2:変更) saved with a new top margin keeps the PDF printer
+    ' and A4 paper; this host has no Windows DEVMODE to capture, so the form is saved without driver data.
+    <Fact>
+    Public Sub PrinterSetting_ChangeIsSaved()
+        BasConst.PD_SYORI.sMenuRet = "MS8101"
+        Dim fr = Open(Of fSPset)()
+        Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(0)
+        OnDialog(Of DsPrintFormNew)(Sub(d)
+                                        d.textMarginTop.Text = "5.00"
+                                        d.buttonOK.PerformClick()
+                                    End Sub)
+        OnDialog(Of dSPrinterSettingList)(Sub(d)
+                                              Run(d, "Change")
+                                              d.Close()
+                                          End Sub)
+        Run(fr, "Printer")
+        Assert.Equal("PDF|A4|5", Data("Select PrinterName & '|' & PaperName & '|' & MarginTop From PPPrinter Where PFormNo = 1"))
     End Sub
 
     ' C10: the system settings (MS8801) write what is set into _Torbenor.xml and into the running settings.
@@ -150,5 +189,98 @@ Public Class SettingsTests
         Assert.Equal("[1]+1", Data("Select Siki From SMKeisan"))
         Assert.Equal("[4]", Data("Select Keka From SMKeisan"))
     End Sub
+
+    ' C3: in the layout designer (fSPset F3:編集 on a slip form) the field 氏名 added from 項目追加 and moved 30 mm right and
+    ' 40 mm down with Ctrl+arrow keys is saved (F7) there, and a slip printed to the PDF printer puts the name there.
+    <Fact>
+    Public Sub LayoutDesigner_SavedItemPrintsWhereItWasPut()
+        ' The slip form 1 that the drop job copied from _MailFile.mdb. Its item table ends in AutoNo, as DsPrintFormNew makes
+        ' the template PPImg end in it (its own statement), and the database opened again reads that column order.
+        If Not PF_TABLE_FIELDCHECK("PPImg", "AutoNo", 0, Nothing) Then PF_EXECUTENONQUERY("Alter Table PPImg add Column AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY", 0)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        ' The screen's pixel size as FMMain_Load measures it.
+        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
+        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        ' The support memos (a tab of 項目追加) as FMMain_Shown reads them.
+        BasConst.PD_DATATABLE_MEMO = New DataTable
+        CType(Activator.CreateInstance(BasConst.PDCONNECTION_HOJYO.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"),
+            "SELECT MEM_NO, MEM_TEXT, MEM_FILE FROM SHFMemo ORDER BY MEM_NO;", BasConst.PDCONNECTION_HOJYO), Common.DbDataAdapter).Fill(BasConst.PD_DATATABLE_MEMO)
+        BasConst.PD_SYORI.sMenuRet = "MS8101"
+        Dim ps = Open(Of fSPset)()
+        Grid(ps).CurrentCell = Grid(ps).Rows(0).Cells(0)
+        Run(ps, "Edit")
+        Dim fs = Application.OpenForms.OfType(Of FSFormat)().Single()
+        OnDialog(Of dSFieldAdd)(Sub(d)
+                                    d.lstDFld1.Items.Cast(Of ListViewItem)().First(Function(x) x.SubItems(1).Text = "氏名").Selected = True
+                                    d.GetType().GetMethod("lstDFld_MouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(d, {Nothing, Nothing})
+                                    d.Close()
+                                End Sub)
+        Run(fs, "ItemAdd")
+        For Each k In {Keys.Right, Keys.Right, Keys.Right, Keys.Down, Keys.Down, Keys.Down, Keys.Down}
+            GetType(Control).GetMethod("OnPreviewKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fs.picCps, {New PreviewKeyDownEventArgs(Keys.Control Or k)})
+        Next
+        GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fs.picCps, {New KeyEventArgs(Keys.Control Or Keys.Down)})
+        Run(fs, "Save")
+        Assert.Equal("保存を実行しますか？", Boxes.Texts.Last())
+        Assert.Equal(30, CDbl(Data("Select ImgLeft From PPImg00001 Where ImgDataNo = 3")), 0)
+        Assert.Equal(40, CDbl(Data("Select ImgTop From PPImg00001 Where ImgDataNo = 3")), 0)
+        fs.Close()
+        ps.Close()
+
+        ' The card of 山田太郎 (検索発行) printed from its print menu (F5:印刷): the name stands where the item was put, the
+        ' top of its box a font ascent below the item's top.
+        BasConst.PD_SYORI.sMenuRet = "MS0101"
+        Dim fr As New FRFind
+        fr.Show()
+        fr.Controls("textField3").Text = "山田太郎"
+        TestData.Click("FindRun")
+        TestData.Click("PrintMenu")
+        Dim before As DateTime = DateTime.Now
+        TestData.Click("PrintGo")
+        Dim page As String = Nothing
+        For i = 1 To 300
+            page = Directory.GetFiles(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "*.pdf").FirstOrDefault(Function(f) File.GetLastWriteTime(f) >= before.AddSeconds(-1))
+            If page IsNot Nothing Then Exit For
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Next
+        Threading.Thread.Sleep(500)
+        Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-bbox """ & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim w = System.Text.RegularExpressions.Regex.Match(p.StandardOutput.ReadToEnd(), "xMin=""([\d.]+)"" yMin=""([\d.]+)""[^>]*>山田太郎<")
+            Assert.True(w.Success)
+            Assert.InRange(CDbl(w.Groups(1).Value) * 25.4 / 72, 29.5, 30.5)
+            Assert.InRange(CDbl(w.Groups(2).Value) * 25.4 / 72, 40, 42.5)
+        End Using
+    End Sub
+
+    ' C11: a data-linkage definition (MS8A01, F1:新規) saved with no number gets the program's message; filled in, with an
+    ' output row whose value is the field 氏名 double-clicked in the data items, it is saved into SWDataLinkage and
+    ' SWDataLinkageField and listed.
+    <Fact>
+    Public Sub Linkage_SavedDefinitionIsListed()
+        Dim fr = Open(Of fSLinkageList)()
+        OnDialog(Of fSLinkageField)(Sub(d)
+                                        Run(d, "Save")
+                                        d.TextLinkageNo.Text = "1"
+                                        d.TextLinkageName.Text = "出荷"
+                                        d.TextLinkagePath.Text = Dir & "出荷.csv"
+                                        For Each c In {d.ComboLinkageType, d.ComboLinkageFieldDelimiter, d.ComboLinkageTextDelimiter, d.ComboLinkageCode, d.ComboLinkageWriting, d.ComboLinkageTimeStamp, d.ComboLinkageHeader}
+                                            c.SelectedIndex = 1
+                                        Next
+                                        For Each v In {"LinkageField:お届け先", "DgvCharacter:文字", "DgvFullHalf:変換なし", "LinkageDigit:20", "DgvType:項目"}
+                                            d.DgvSetting.Rows(0).Cells(v.Split(":"c)(0)).Value = v.Split(":"c)(1)
+                                        Next
+                                        d.DgvField.CurrentCell = d.DgvField.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "氏名").Cells(1)
+                                        d.GetType().GetMethod("DgvField_CellDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(d, {Nothing, Nothing})
+                                        Run(d, "Save")
+                                        d.Close()
+                                    End Sub)
+        Run(fr, "AddNew")
+        Assert.Equal({"設定Noを入力してください。", "保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
+        Assert.Equal("出荷|1|1|1|1|1|1|1", Data("Select LinkageName & '|' & LinkageType & '|' & LinkageFieldDelimiter & '|' & LinkageTextDelimiter & '|' & LinkageCode & '|' & LinkageWriting & '|' & LinkageTimeStamp & '|' & LinkageHeader From SWDataLinkage Where LinkageNo = 1"))
+        Assert.Equal("お届け先|[003]|20", Data("Select LinkageField & '|' & LinkageValue & '|' & LinkageDigit From SWDataLinkageField Where LinkageNo = 1"))
+        Assert.Equal(1, Grid(fr).Rows.Count)
+    End Sub
+
 
 End Class

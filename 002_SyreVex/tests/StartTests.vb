@@ -50,4 +50,147 @@ Public Class StartTests
         End Try
     End Sub
 
+    ' The named button of the open forms of type T clicked once the form is up, as a user clicks it (after picking
+    ' the first entry of the named list, when one is given).
+    Private Shared Function Clicker(Of T As Form)(button As String, Optional list As String = Nothing) As Timer
+        Dim tm As New Timer With {.Interval = 200}
+        AddHandler tm.Tick, Sub()
+                                For Each f In Application.OpenForms.OfType(Of T)().ToArray()
+                                    If list IsNot Nothing Then CType(f.Controls.Find(list, True)(0), ComboBox).SelectedIndex = 0
+                                    CType(f.Controls.Find(button, True)(0), Button).PerformClick()
+                                Next
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
+    Private Shared Function Count() As Integer
+        Return CInt(basOledb.PF_EXECUTESCALAR("Select Count(*) From DMData", 0, False))
+    End Function
+
+    ' A12: a CSV dropped onto an existing database (kind 5, ③ データの追加登録): dRDropReadData picks the database
+    ' and its saved field settings (SWDropSetting), dRProgres "DropAddTo" adds the rows to DMData.
+    <Fact>
+    Public Sub DropAddTo_AddsTheRowsToTheChosenDatabase()
+        Dim dir As String = TestData.OpenNew()
+        Dim csv As String = dir & "追加.csv"
+        File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & "060-0001,北海道札幌市中央区北1条西1,高橋次郎" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        Dim flds As Integer
+        Assert.Equal("|郵便番号|住所1|氏名", BasFunction.PF_DROPFILECHECK(csv, flds))
+        Using boxes As New Answerer, ok = Clicker(Of dRDropReadData)("buttonOK"), rd As New dRDropReadData With {.csSyori = 5, .csFldCt = flds}
+            Assert.Equal(DialogResult.OK, rd.ShowDialog())
+            Assert.Equal({"OKを実行しますか？"}, boxes.Texts)
+            Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = csv, .CustomMDBNAME = rd.csMdbName,
+                                            .CustomDatatable = rd.csTBL, .CustomSyori = "DropAddTo"}
+                Assert.Equal(DialogResult.OK, dr.ShowDialog())
+            End Using
+        End Using
+        Assert.Equal(4, Count())
+        Assert.Equal("060-0001", basOledb.PF_EXECUTESCALAR("Select F001 From DMData Where F003 = '高橋次郎'", 0, False))
+    End Sub
+
+    ' A9: opening a database with a scheduled update due (DYData) shows dRUpdateRun, whose OK applies it to DMData.
+    <Fact>
+    Public Sub MdbChange_AppliesTheDueScheduledUpdates()
+        TestData.OpenNew()
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO DYData (D_No, F001, F002, F003, Update_No, Update_Date, Update_Text, Update_Check) Select D_No, F001, F002, '鈴木一子', 1, '2026-01-01 00:00:00', '改姓', 0 From DMData Where F003 = '鈴木花子'", 0, False)
+        Using boxes As New Answerer, ok = Clicker(Of dRUpdateRun)("buttonOK")
+            Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+            Assert.Single(boxes.Texts)
+        End Using
+        Assert.Equal("1", basOledb.PF_EXECUTESCALAR("Select Count(*) From DMData Where F003 = '鈴木一子'", 0, False))
+        Assert.Equal("1", basOledb.PF_EXECUTESCALAR("Select Count(*) From DYData Where Update_Check <> 0", 0, False))
+    End Sub
+
+    ' A11: a tab-separated Unicode text makes a new database as a CSV does; one with a blank header cell is refused
+    ' with the program's message.
+    <Fact>
+    Public Sub DropNew_ReadsTheUnicodeTextAndRefusesOneWithoutHeader()
+        Dim dir As String = TestData.OpenNew()
+        Dim txt As String = dir & "住所.txt"
+        File.WriteAllText(txt, vbTab & "住所1" & vbCrLf, Text.Encoding.Unicode)
+        Using boxes As New Answerer
+            Dim refused As String = txt
+            Assert.Null(BasFunction.PF_DROPFILECHECK(refused, 0))
+            Assert.Equal({"見出し行がありません。続けますか？"}, boxes.Texts)
+        End Using
+        File.WriteAllText(txt, "郵便番号" & vbTab & "住所1" & vbTab & "氏名" & vbCrLf & "100-0001" & vbTab & "東京都千代田区千代田1-1" & vbTab & "山田太郎" & vbCrLf, Text.Encoding.Unicode)
+        Assert.Equal("|郵便番号|住所1|氏名", BasFunction.PF_DROPFILECHECK(txt, 0))
+        Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = txt, .CustomMDBNAME = "テキスト",
+                                        .CustomDatatable = FieldTable(), .CustomSyori = "DropNew"}
+            Assert.Equal(DialogResult.OK, dr.ShowDialog())
+        End Using
+        Assert.True(basMask.PF_SETMDBCHANGE("テキスト"))
+        Assert.Equal("山田太郎", basOledb.PF_EXECUTESCALAR("Select F003 From DMData", 0, False))
+    End Sub
+
+    ' A11: an Excel file (.xlsx): its sheet picked in dRDropExcelSheet, its rows made into a new database.
+    <Fact>
+    Public Sub DropNew_ReadsTheExcelSheet()
+        Dim dir As String = TestData.OpenNew()
+        Dim xlsx As String = dir & "住所.xlsx"
+        Using wb As New ClosedXML.Excel.XLWorkbook()
+            Dim ws = wb.Worksheets.Add("名簿")
+            ws.Cell(1, 1).Value = "郵便番号" : ws.Cell(1, 2).Value = "住所1" : ws.Cell(1, 3).Value = "氏名"
+            ws.Cell(2, 1).Value = "530-0001" : ws.Cell(2, 2).Value = "大阪府大阪市北区梅田1-1" : ws.Cell(2, 3).Value = "鈴木花子"
+            wb.SaveAs(xlsx)
+        End Using
+        Dim sheet As String = Nothing
+        Using ok = Clicker(Of dRDropExcelSheet)("buttonOK", "comboSheet")
+            Assert.Equal("|郵便番号|住所1|氏名", BasFunction.PF_DROPFILECHECK(xlsx, 0, sheet))
+        End Using
+        Assert.Equal("名簿$", sheet)
+        Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = xlsx, .CustomSetSheetName = sheet, .CustomMDBNAME = "エクセル",
+                                        .CustomDatatable = FieldTable(), .CustomSyori = "DropNew"}
+            Assert.Equal(DialogResult.OK, dr.ShowDialog())
+        End Using
+        Assert.True(basMask.PF_SETMDBCHANGE("エクセル"))
+        Assert.Equal("鈴木花子", basOledb.PF_EXECUTESCALAR("Select F003 From DMData", 0, False))
+    End Sub
+
+    ' A13: a CSV dropped against an existing database (kind 1, ④): the selection screen opened as マスタ編集 (MS0401)
+    ' reads it into DMData with the database's default import setting (SWInOut, SWInOutList) and lists the new rows.
+    <Fact>
+    Public Sub DropMaster_ReadsTheFileWithTheDefaultSetting()
+        Dim dir As String = TestData.OpenNew()
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOut (MenuRet, InOutNo, InOutName, InOutType, DefaultCheck, InOutFile, InOutSheet, InOutHeader, InOutDNoAdd, InOutEncode, InOutKugiriMoji, InOutQuotation) Values ('MS0401', 1, 'CSV', 'TextCsv', True, '', '', True, True, 'shift_jis', ',', '""')", 0, False)
+        For Each f In {"1:郵便番号:F001", "2:住所1:F002", "3:氏名:F003"}
+            basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOutList (MenuRet, InOutNo, InOutOrder, InOutDsp, InOutName, InOutType, InOutLines, InOutLeng) Values ('MS0401', 1, " & f.Split(":"c)(0) & ", '" & f.Split(":"c)(1) & "', '" & f.Split(":"c)(2) & "', 'String', 0, 30)", 0, False)
+        Next
+        Dim csv As String = dir & "追加.csv"
+        File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & "060-0001,北海道札幌市中央区北1条西1,高橋次郎" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        Dim main = SyreVex.My.MyProject.Forms.FMMain
+        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
+            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
+            ev.RemoveEventHandler(main, [Delegate].CreateDelegate(ev.EventHandlerType, main, h.Split(":"c)(1)))
+        Next
+        main.Show()
+        ' The work table of conditions FMMenu.SRetSelect makes before it opens the screen.
+        basOledb.PF_EXECUTENONQUERY("CREATE TABLE WSELECTSTRING (SELECT_ID INTEGER,SELECT_STRING NText)", 1, False)
+        Using boxes As New Answerer
+            BasConst.PD_SYORI.sMenuRet = "MS0401"
+            Dim fr As New FRSelectBox With {.CsDropSyori = 1, .CsDropFile = csv}
+            fr.Show()
+            Application.DoEvents()
+            Assert.Equal({"データ入力が完了しました。"}, boxes.Texts)
+        End Using
+        Assert.Equal("060-0001", basOledb.PF_EXECUTESCALAR("Select F001 From DMData Where F003 = '高橋次郎'", 0, False))
+        Assert.Equal(1, BasConst.PD_DATATABLE_DATA.Rows.Count)
+        For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
+            f.Dispose()
+        Next
+    End Sub
+
+    ' The field table dRDropFieldSet hands on for the columns 郵便番号, 住所1, 氏名.
+    Private Shared Function FieldTable() As DataTable
+        Dim tbl As New DataTable()
+        For Each c In {"ItemNam:S", "keyNo:I", "BarCode:B", "Digit:I", "KeisyoSet:B", "KeisyoString:S", "MailNoAdd:B", "FieldCheck:B", "PostalNormal:B", "AddressWide:S"}
+            tbl.Columns.Add(c.Split(":"c)(0), If(c.EndsWith("S"), GetType(String), If(c.EndsWith("I"), GetType(Integer), GetType(Boolean))))
+        Next
+        For Each f In {"郵便番号:2", "住所1:3", "氏名:9"}
+            tbl.Rows.Add(f.Split(":"c)(0), CInt(f.Split(":"c)(1)), False, 0, False, "", False, True, False, "Nothing")
+        Next
+        Return tbl
+    End Function
+
 End Class

@@ -6,7 +6,8 @@ Imports SyreVex.basOledb
 ' The support-menu jobs (MM0201, U1–U11 of the jobs survey): each screen opened as FMMenu.SMenuRet opens it, on a data
 ' folder of TestData, and run through its own dispatcher with the tag of its function strip; message boxes answered
 ' with their first button, file and folder dialogs with the file or folder the test gives. U10 (contact) and U11 (manual)
-' run only inside FMMenu.SMenuRet, whose licence check ends a process started without /evs: they are tried by hand.
+' run only inside FMMenu.SMenuRet, whose licence check ends a process started without /evs: their tests give the process
+' the trial switch /evs, as start.sh /evs does.
 ' Where rows are added to a screen's table, the table holds a row already: Mono's grid shows no row added to a table
 ' that was empty when it was bound.
 Public Class SupportTests
@@ -231,6 +232,33 @@ Public Class SupportTests
         Assert.Equal("1", PF_EXECUTESCALAR("Select Count(*) From DMData Where F003 = '山田花子'", 0, False))
         Assert.True(CBool(PF_EXECUTESCALAR("Select Update_Check From DYData Where Update_No = 1", 0, False)))
         Assert.Equal(2, Boxes.Texts.Count)
+    End Sub
+
+    ' The process's command line as Mono hands it to Environment.GetCommandLineArgs (Mono's embedding call).
+    <Runtime.InteropServices.DllImport("__Internal")>
+    Private Shared Function mono_runtime_set_main_args(argc As Integer, argv As String()) As Integer
+    End Function
+
+    Private Shared Sub StartedWithEvs()
+        Dim args As String() = Environment.GetCommandLineArgs().Concat({"/evs"}).ToArray()
+        mono_runtime_set_main_args(args.Length, args)
+    End Sub
+
+    ' U10: お問い合わせ shows the contact text of _Message.xml in the data folder.
+    <Fact>
+    Public Sub Contact_ShowsTheContactInformationOfMessageXml()
+        StartedWithEvs()
+        System.IO.File.WriteAllText(Dir & "_Message.xml", "<?xml version=""1.0"" encoding=""utf-8""?><Message><ContactInformation>開発元 TEL 00-0000-0000</ContactInformation></Message>")
+        Forms.FMMenu.SMenuRet("MC0909")
+        Assert.Equal({"開発元 TEL 00-0000-0000"}, Boxes.Texts)
+    End Sub
+
+    ' U11: マニュアル looks for the manual PDF beside the exe and says so when it is missing.
+    <Fact>
+    Public Sub Manual_SaysSoWhenThePdfIsMissing()
+        StartedWithEvs()
+        Forms.FMMenu.SMenuRet("MC0808")
+        Assert.Equal({"マニュアルが見つかりません。"}, Boxes.Texts)
     End Sub
 
 End Class

@@ -9,8 +9,8 @@ Namespace Global.System.Data.OleDb
 
     Friend Module JetSql
 
-        ' SQLite has date, time, format, round and instr of its own, and reads left, right, isnull and asc as keywords.
-        Private ReadOnly Renamed As String() = {"Date", "Time", "Format", "Round", "InStr", "Left", "Right", "IsNull", "Asc"}
+        ' SQLite has date, time, format, round, instr and hex of its own, and reads left, right, isnull and asc as keywords.
+        Private ReadOnly Renamed As String() = {"Date", "Time", "Format", "Round", "InStr", "Left", "Right", "IsNull", "Asc", "Hex"}
         Private Registered As Boolean
 
         ' Functions bind to the connections opened after this.
@@ -62,6 +62,7 @@ Namespace Global.System.Data.OleDb
         <SqliteFunction(Name:="IIf", Arguments:=-1)> Friend Class FnIIf : Inherits JetFn : End Class
         <SqliteFunction(Name:="Switch", Arguments:=-1)> Friend Class FnSwitch : Inherits JetFn : End Class
         <SqliteFunction(Name:="JetIsNull", Arguments:=1)> Friend Class FnIsNull : Inherits JetFn : End Class
+        <SqliteFunction(Name:="JetText", Arguments:=1)> Friend Class FnText : Inherits JetFn : End Class
         <SqliteFunction(Name:="IsNumeric", Arguments:=1)> Friend Class FnIsNumeric : Inherits JetFn : End Class
         <SqliteFunction(Name:="Nz", Arguments:=-1)> Friend Class FnNz : Inherits JetFn : End Class
         <SqliteFunction(Name:="JetDate", Arguments:=0)> Friend Class FnDate : Inherits JetFn : End Class
@@ -99,6 +100,14 @@ Namespace Global.System.Data.OleDb
         <SqliteFunction(Name:="DateAdd", Arguments:=3)> Friend Class FnDateAdd : Inherits JetFn : End Class
         <SqliteFunction(Name:="DateDiff", Arguments:=3)> Friend Class FnDateDiff : Inherits JetFn : End Class
         <SqliteFunction(Name:="DateSerial", Arguments:=3)> Friend Class FnDateSerial : Inherits JetFn : End Class
+        <SqliteFunction(Name:="DatePart", Arguments:=-1)> Friend Class FnDatePart : Inherits JetFn : End Class
+        <SqliteFunction(Name:="Weekday", Arguments:=-1)> Friend Class FnWeekday : Inherits JetFn : End Class
+        <SqliteFunction(Name:="JetHex", Arguments:=1)> Friend Class FnHex : Inherits JetFn : End Class
+        <SqliteFunction(Name:="Sqr", Arguments:=1)> Friend Class FnSqr : Inherits JetFn : End Class
+        ' Operators that JetTranslate turns into calls: ^, \ and date ± days.
+        <SqliteFunction(Name:="JetPower", Arguments:=2)> Friend Class FnPower : Inherits JetFn : End Class
+        <SqliteFunction(Name:="JetIntDiv", Arguments:=2)> Friend Class FnIntDiv : Inherits JetFn : End Class
+        <SqliteFunction(Name:="JetDatePlus", Arguments:=3)> Friend Class FnDatePlus : Inherits JetFn : End Class
 
         Friend Class JetFn
             Inherits SqliteFunction
@@ -124,6 +133,7 @@ Namespace Global.System.Data.OleDb
                     Next
                     Return Nothing
                 Case "IsNull" : Return If(Nul(a(0)), -1, 0)
+                Case "Text" : Return If(Nul(a(0)), "", AsText(a(0)))
                 Case "IsNumeric" : Return If(Not Nul(a(0)) AndAlso IsNumeric(a(0)), -1, 0)
                 Case "Nz" : Return If(Nul(a(0)), If(a.Length > 1, a(1), ""), a(0))
                 Case "Date" : Return DateText(Today)
@@ -176,6 +186,17 @@ Namespace Global.System.Data.OleDb
                     Dim u = If(i = "d" OrElse i = "y", TimeSpan.TicksPerDay, If(i = "h", TimeSpan.TicksPerHour, If(i = "n", TimeSpan.TicksPerMinute, 1L)))
                     Return DateDiff(i, New Date(d1.Ticks - d1.Ticks Mod u), New Date(d2.Ticks - d2.Ticks Mod u))
                 Case "DateSerial" : Return DateText(DateSerial(CInt(a(0)), CInt(a(1)), CInt(a(2))))
+                Case "DatePart" : Return DatePart(AsText(a(0)), AsDate(a(1)))
+                Case "Weekday" : Return Weekday(AsDate(a(0)), If(a.Length > 1, CType(CInt(a(1)), FirstDayOfWeek), FirstDayOfWeek.Sunday))
+                Case "Hex" : Return Hex(CLng(a(0)))
+                Case "Sqr" : Return Whole(Math.Sqrt(CDbl(a(0))))
+                Case "Power" : Return Whole(CDbl(a(0)) ^ CDbl(a(1)))
+                Case "IntDiv" : Return CLng(a(0)) \ CLng(a(1))
+                Case "DatePlus"
+                    ' a date less a date is the days between; a date plus or less a number of days is a date.
+                    Dim d As Date
+                    If TypeOf a(1) Is String AndAlso Date.TryParseExact(CStr(a(1)), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return AsDate(a(0)).ToOADate() - d.ToOADate()
+                    Return DateText(Date.FromOADate(AsDate(a(0)).ToOADate() + CDbl(a(2)) * CDbl(a(1))))
             End Select
             Return Nothing
         End Function
@@ -193,8 +214,12 @@ Namespace Global.System.Data.OleDb
             Return If(x = Math.Floor(x) AndAlso Math.Abs(x) < 1.0E+15, CObj(CLng(x)), x)
         End Function
 
-        ' Reals are written with 15 digits, as VBA's CStr does.
+        ' Reals are written with 15 digits, as VBA's CStr does, and dates (stored as text) as VBA writes them in Japan.
         Private Function AsText(o As Object) As String
+            Dim d As Date
+            If TypeOf o Is String AndAlso Date.TryParseExact(CStr(o), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then
+                Return d.ToString(If(d.TimeOfDay.Ticks = 0, "yyyy/MM/dd", If(d.Date = Date.FromOADate(0), "H:mm:ss", "yyyy/MM/dd H:mm:ss")), CultureInfo.InvariantCulture)
+            End If
             Return If(TypeOf o Is Double, DirectCast(o, Double).ToString(), CStr(o))
         End Function
 
@@ -211,6 +236,18 @@ Namespace Global.System.Data.OleDb
         ' VBA's Format: text patterns with @ and &, date patterns (y m d h n s in any case; m is minutes after h or
         ' before s), and otherwise numeric patterns, where .NET reads 0 # , . % as VBA does.
         Private Function JetFormat(v As Object, f As String) As String
+            ' The named formats, as Japanese Windows writes them.
+            Select Case LCase(f)
+                Case "general number" : f = ""
+                Case "currency" : f = "¥#,##0"
+                Case "fixed" : f = "0.00"
+                Case "standard" : f = "#,##0.00"
+                Case "percent" : f = "0.00%"
+                Case "short date" : f = "yyyy/mm/dd"
+                Case "long date" : f = "yyyy年m月d日"
+                Case "short time" : f = "hh:nn"
+                Case "long time" : f = "h:nn:ss"
+            End Select
             If f = "" Then Return AsText(v)
             If f.IndexOfAny("@&".ToCharArray) >= 0 Then
                 ' Placeholders fill from the right: @ pads with a space, & with nothing.

@@ -147,6 +147,7 @@ Namespace Global.System.Data.OleDb
                     Dim two = If(i + 1 < n, sql.Substring(i, 2), "")
                     t.T = If(two = "<>" OrElse two = "<=" OrElse two = ">=", two, c.ToString())
                     i += t.T.Length
+                    If t.T = "-" AndAlso ts.Count > 0 AndAlso ts.Last().T = "-" Then t.Sp = " "     ' 10--5 is 10 - -5, not a comment
                 End If
                 If t.B Is Nothing Then t.B = t.T
                 ts.Add(t)
@@ -198,6 +199,7 @@ Namespace Global.System.Data.OleDb
         Private Function AliasOf(body As String) As String
             Dim m = Regex.Match(body, "DATABASE=([^;]*)", RegexOptions.IgnoreCase)
             Dim f = Path.GetFullPath(If(m.Success, m.Groups(1).Value, body).Replace("\"c, "/"c))
+            If Not File.Exists(f) AndAlso File.Exists(f & ".mdb") Then f &= ".mdb"     ' a name without extension is an .mdb
             If f = MainFile Then Return "main"
             If Not Attached.ContainsKey(f) Then
                 If Not File.Exists(f) Then Throw New OleDbException("Could not find file '" & f & "'.", OleDbException.EFail)
@@ -260,13 +262,73 @@ Namespace Global.System.Data.OleDb
                     t.K = "n"c : t.T = "0"
                 ElseIf t.K = "s"c AndAlso i > 0 AndAlso ts(i - 1).U() = "LIKE" Then
                     t.T = t.T.Replace("*"c, "%"c).Replace("?"c, "_"c)
+                ElseIf t.K = "s"c AndAlso {i - 1, i + 1}.Any(Function(k) k >= 0 AndAlso k < ts.Count AndAlso {"=", "<>", "<", ">", "<=", ">="}.Contains(ts(k).T)) Then
+                    t.T &= " COLLATE NOCASE"        ' Jet compares text without regard to case
                 ElseIf t.K = "p"c Then
                     t.T = "@p" & np : np += 1
                 End If
             Next
         End Sub
 
-        ' a & b → (IFNULL(a,'')||IFNULL(b,'')): Jet's & takes Null as "".
+        ' Jet's operators that SQLite lacks: a ^ b → JetPower(a, b), a \ b → JetIntDiv(a, b) (^ binds above all, \ below
+        ' * and /), "a" + "b" → 'a' || 'b' (+ of two texts joins them), and a date ± n → JetDatePlus(date, n, ±1).
+        Private Shared Sub Ops(ts As List(Of Tok))
+            Dim dates = {"DATE", "NOW", "DATEADD", "DATESERIAL", "CDATE", "JETDATEPLUS"}
+            For Each op In {"^", "\", "+-"}
+                Dim i = 1
+                While i < ts.Count - 1
+                    If ts(i).K = "o"c AndAlso op.Contains(ts(i).T) Then
+                        Dim a = Operand(ts, i, -1, op = "\")
+                        If op.Length = 1 Then
+                            Wrap(ts, a, i, Operand(ts, i, 1, op = "\"), If(op = "^", "JetPower", "JetIntDiv"), {})
+                            i = a
+                        ElseIf ts(i - 1).K = "s"c AndAlso ts(i + 1).K = "s"c AndAlso ts(i).T = "+" Then
+                            ts(i).T = "||"
+                        ElseIf dates.Contains(ts(a).U()) OrElse Regex.IsMatch(ts(a).T, "^'\d{4}-\d\d-\d\d \d\d:\d\d:\d\d'") Then
+                            Wrap(ts, a, i, Operand(ts, i, 1, True), "JetDatePlus", {Tk("", ","), Tk("", ts(i).T & "1")})
+                            i = a
+                        End If
+                    End If
+                    i += 1
+                End While
+            Next
+        End Sub
+
+        ' The first (dir -1) or last (dir 1) token of the operand beside the operator at i: a value, a name (a.b), a
+        ' call or a (…) group, with a sign on the right; with mul, such terms joined by * and /.
+        Private Shared Function Operand(ts As List(Of Tok), i As Integer, dir As Integer, mul As Boolean) As Integer
+            Dim j = i + dir
+            Do
+                If dir > 0 AndAlso (ts(j).T = "-" OrElse ts(j).T = "+") Then j += 1
+                If dir > 0 AndAlso j + 1 < ts.Count AndAlso ts(j).K = "w"c AndAlso ts(j + 1).T = "(" Then j += 1
+                If dir > 0 AndAlso ts(j).T = "(" Then j = Close(ts, j)
+                If dir < 0 AndAlso ts(j).T = ")" Then
+                    Dim d = 0
+                    Do
+                        If ts(j).T = ")" Then d += 1
+                        If ts(j).T = "(" Then d -= 1
+                        If d = 0 Then Exit Do
+                        j -= 1
+                    Loop
+                    If j > 0 AndAlso ts(j - 1).K = "w"c AndAlso Not Stops.Contains(ts(j - 1).T) Then j -= 1
+                End If
+                While j + 2 * dir >= 0 AndAlso j + 2 * dir < ts.Count AndAlso ts(j + dir).T = "."
+                    j += 2 * dir
+                End While
+                If Not (mul AndAlso j + 2 * dir >= 0 AndAlso j + 2 * dir < ts.Count AndAlso (ts(j + dir).T = "*" OrElse ts(j + dir).T = "/")) Then Return j
+                j += 2 * dir
+            Loop
+        End Function
+
+        ' ts(a … i-1) op ts(i+1 … b) → fn(left, right, more…)
+        Private Shared Sub Wrap(ts As List(Of Tok), a As Integer, i As Integer, b As Integer, fn As String, more As Tok())
+            Dim l = ts.GetRange(a, i - a), r = ts.GetRange(i + 1, b - i), sp = ts(a).Sp
+            l(0).Sp = "" : r(0).Sp = ""
+            ts.RemoveRange(a, b - a + 1)
+            ts.InsertRange(a, {New Tok With {.K = "w"c, .T = fn, .B = fn, .Sp = sp}, Tk("", "(")}.Concat(l).Concat({Tk("", ",")}).Concat(r).Concat(more).Concat({Tk("", ")")}))
+        End Sub
+
+        ' a & b → (JetText(a)||JetText(b)): Jet's & takes Null as "" and writes numbers and dates as VBA's CStr does.
         Private Shared Function Cat(ts As List(Of Tok), a As Integer, b As Integer) As List(Of Tok)
             Dim res As New List(Of Tok), seg As New List(Of List(Of Tok)) From {New List(Of Tok)}
             Dim flush = Sub()
@@ -277,9 +339,9 @@ Namespace Global.System.Data.OleDb
                                 For k = 0 To seg.Count - 1
                                     If seg(k).Count > 0 Then seg(k)(0).Sp = ""
                                     If k > 0 Then res.Add(Tk("", "||"))
-                                    res.Add(Tk("", "IFNULL("))
+                                    res.Add(Tk("", "JetText("))
                                     res.AddRange(seg(k))
-                                    res.Add(Tk("", ",'')"))
+                                    res.Add(Tk("", ")"))
                                 Next
                                 res.Add(Tk("", ")"))
                             End If
@@ -336,6 +398,7 @@ Namespace Global.System.Data.OleDb
             End While
             Files(ts)
             Words(ts)
+            Ops(ts)
             If ts.Exists(Function(t) t.T = "&") Then ts = Cat(ts, 0, ts.Count)
             For Each a In Attached
                 Exec("ATTACH DATABASE '" & a.Key.Replace("'", "''") & "' AS " & a.Value)
@@ -388,7 +451,8 @@ Namespace Global.System.Data.OleDb
 
         ' SELECT … INTO t FROM …: t gets the declared types of the selected columns (or, for an expression,
         ' a type from its first value), then the rows. As in Jet an AutoNumber column stays one (SQLite has it
-        ' only as the primary key); other keys are not copied (the code adds them with ADD CONSTRAINT).
+        ' only as the primary key); other keys and the defaults are not copied (the code adds the keys with ADD
+        ' CONSTRAINT), but a Yes/No column stays one that holds No where a row gives no value.
         Private Sub SelectInto(ts As List(Of Tok), iInto As Integer, iFrom As Integer)
             Dim tgt = ts.GetRange(iInto + 1, iFrom - iInto - 1)
             Target(tgt, 0)
@@ -405,6 +469,7 @@ Namespace Global.System.Data.OleDb
                         Dim v = r.GetValue(i)
                         d = If(TypeOf v Is Long, "INTEGER", If(TypeOf v Is Double, "DOUBLE", If(TypeOf v Is Byte(), "LONGBINARY", If(DateText.IsMatch(v.ToString()), "DATETIME", "VARCHAR(255)"))))
                     End If
+                    If JetType(d) Is GetType(Boolean) Then d &= " DEFAULT 0"
                     cols.Add(Q(r.GetName(i)) & " " & d)
                 Next
             End Using
@@ -472,6 +537,8 @@ Namespace Global.System.Data.OleDb
                     If i + 1 < n AndAlso ts(i).T = "(" AndAlso ts(i + 1).T = ")" Then i += 2
                 End If
             End While
+            ' A Yes/No column is never Null in Jet: a row added without it holds No (0).
+            If n > 1 AndAlso JetType(ts(1).T) Is GetType(Boolean) AndAlso Not o.ToString().ToUpperInvariant().Contains(" DEFAULT") Then o.Append(" DEFAULT 0")
             Return {ts(0).B, o.ToString().Trim()}
         End Function
 

@@ -54,7 +54,8 @@ Namespace Microsoft.VisualBasic.PowerPacks
         End Property
 
         Friend Overrides Sub Draw(g As Graphics)
-            If BorderWidth <= 0 OrElse BorderColor.A = 0 Then Return
+            ' A width of 0 draws the thinnest line, as a pen of width 0 does.
+            If BorderColor.A = 0 Then Return
             Using pen As New Pen(BorderColor, BorderWidth)
                 pen.DashStyle = BorderStyle
                 g.DrawLine(pen, _x1, _y1, _x2, _y2)

@@ -166,7 +166,8 @@ Namespace Microsoft.VisualBasic.PowerPacks
                 g.DrawImage(_image, p.X, p.Y, _image.Width, _image.Height)
                 g.Clip = clip
             End If
-            If BorderWidth > 0 AndAlso BorderColor.A > 0 Then
+            ' A width of 0 draws the thinnest line, as a pen of width 0 does.
+            If BorderColor.A > 0 Then
                 Using pen As New Pen(BorderColor, BorderWidth)
                     pen.DashStyle = BorderStyle
                     g.DrawRectangle(pen, _bounds.X, _bounds.Y, _bounds.Width - 1, _bounds.Height - 1)

@@ -107,17 +107,18 @@ Namespace Microsoft.VisualBasic.PowerPacks
             _pressed.OnMouseDown(ForShape(_pressed, e))
         End Sub
 
-        ''' <summary>While a button is held on a shape, the parent gets no moves.</summary>
+        ''' <summary>While a button is held on a shape, the parent gets no moves; held elsewhere, it gets them all.</summary>
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
             MyBase.OnMouseMove(e)
             e = OnHost(e)
-            If _pressed Is Nothing AndAlso ShapeAt(e.Location) Is Nothing Then PassOn("OnMouseMove", e)
+            If _pressed Is Nothing AndAlso (e.Button <> MouseButtons.None OrElse ShapeAt(e.Location) Is Nothing) Then PassOn("OnMouseMove", e)
         End Sub
 
         Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
             MyBase.OnMouseUp(e)
             e = OnHost(e)
-            Dim s = If(_pressed, ShapeAt(e.Location))
+            ' The release goes where the press went.
+            Dim s = _pressed
             _pressed = Nothing
             If s Is Nothing Then PassOn("OnMouseUp", e) Else s.OnMouseUp(ForShape(s, e))
         End Sub

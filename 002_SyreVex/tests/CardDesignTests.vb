@@ -1,0 +1,95 @@
+Imports System.Reflection
+Imports Microsoft.VisualBasic.PowerPacks
+Imports SyreVex
+
+' The card-screen designer (C8, MS8501 under the settings menu): fSCset opened as FMMenu.SMenuRet opens it, on a data
+' folder of TestData; its fields are shapes of the designer's ShapeContainer, driven through the container's own mouse
+' and key events; message boxes answered with their first button.
+Public Class CardDesignTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
+    Private ReadOnly Dir As String = TestData.OpenNew()
+    Private ReadOnly Boxes As New Answerer
+
+    Public Sub New()
+        ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
+        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
+            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
+            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
+        Next
+        Forms.FMMain.Show()
+        ' The screen's pixel size as FMMain_Load measures it.
+        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
+        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Boxes.Dispose()
+        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot Forms.FMMain).ToArray()
+            f.Dispose()
+        Next
+        Application.DoEvents()
+        Forms.FMMain.Dispose()
+    End Sub
+
+    ' MS8501 as FMMenu.SMenuRet opens it; the shape container a user clicks (the front one of the sheet) and its
+    ' input field 氏名.
+    Private Shared Function Open(ByRef cont As ShapeContainer) As RectangleShape
+        Dim fr As New fSCset
+        fr.Show()
+        Application.DoEvents()
+        cont = fr.picBox.Controls(0).Controls.OfType(Of ShapeContainer)().First()
+        Return cont.Shapes.OfType(Of RectangleShape)().Single(Function(s) BasConst.PD_CARD_CONTROL(CInt(s.Tag)).sTEXT = "氏名" AndAlso
+                                                                          BasConst.PD_CARD_CONTROL(CInt(s.Tag)).sTYPE = 1)
+    End Function
+
+    ' A control's own event method (OnMouseDown, OnPreviewKeyDown, …), as the window system raises it.
+    Private Shared Sub Raise(c As Control, name As String, e As EventArgs)
+        GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
+        Application.DoEvents()
+    End Sub
+
+    ' A press inside the shape, in the container's client coordinates.
+    Private Shared Sub Press(cont As ShapeContainer, s As RectangleShape)
+        Raise(cont, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, s.Left + 5 - cont.Left, s.Top + 5 - cont.Top, 0))
+        Raise(cont, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, s.Left + 5 - cont.Left, s.Top + 5 - cont.Top, 0))
+    End Sub
+
+    ' C8: a click selects the field (its frame in the selection colour); each Right arrow moves it 1 mm, the shape
+    ' follows at the key's release, and F7:保存 stores the new place in SMCARDFORM, which FRFind and FRCard read.
+    <Fact>
+    Public Sub CardDesigner_FieldMovedByKeysIsSaved()
+        Dim cont As ShapeContainer = Nothing
+        Dim s = Open(cont)
+        Dim left As Single = BasConst.PD_CARD_CONTROL(CInt(s.Tag)).sCTLLEFT
+        Press(cont, s)
+        Assert.Equal(BasConst.PD_TARGETCOLOR, s.BorderColor)
+        For i = 1 To 3
+            Raise(cont, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Right))
+        Next
+        Raise(cont, "OnKeyUp", New KeyEventArgs(Keys.Right))
+        Assert.Equal(CInt((left + 3) / BasConst.PD_PIXELSMM_X), s.Left)
+        TestData.Click("Save")
+        Assert.Equal({"保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
+        Dim saved = basOledb.PF_EXECUTESCALAR("Select CtlLeft From SMCARDFORM Where CtlType = 1 And CtlText = '氏名'", 0, False)
+        Assert.Equal(left + 3, CSng(saved), 3)
+    End Sub
+
+    ' The right button released on a selected field opens the designer's menu, whose opening looks up its items by the
+    ' names of TorbenorSetting.xml: for one field 整列 (Position) is off and 複数行 on.
+    <Fact>
+    Public Sub CardDesigner_RightClickOpensFieldMenu()
+        Dim cont As ShapeContainer = Nothing
+        Dim s = Open(cont)
+        Press(cont, s)
+        Dim fr = Application.OpenForms.OfType(Of fSCset)().Single()
+        Raise(fr.picBox.Controls(0).Controls("Move" & s.Name), "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        Dim menu = CType(fr.GetType().GetProperty("popMenu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fr), ContextMenuStrip)
+        Assert.True(menu.Visible)
+        Assert.False(menu.Items("Position").Enabled)
+        Assert.True(menu.Items("MultiLine").Enabled)
+        menu.Close()
+    End Sub
+
+End Class

@@ -1,0 +1,87 @@
+Imports System.Reflection
+Imports System.Threading
+Imports SyreVex
+
+' Screens that set their MDI parent in Load (カード画面設計 fSCset, 項目設定 fSFset, 選択発行 FRSelectBox), opened as
+' FMMenu opens them on a data folder of TestData and closed through their dispatcher with the tag of F12:閉じる: the
+' window messages that follow must raise no error (under Mono one goes to Application.ThreadException, and the
+' next message raises it again).
+Public Class CloseTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
+    Private ReadOnly Dir As String = TestData.OpenNew()
+    Private ReadOnly Boxes As New Answerer
+    Private ReadOnly Errors As New List(Of Exception)
+
+    Public Sub New()
+        ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
+        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
+            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
+            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
+        Next
+        Forms.FMMain.Show()
+        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
+        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        BasConst.PD_SYORI.sDispMenu = "MM0301"
+        BasConst.PD_DATAFOLDER_CHECK = True
+        AddHandler Application.ThreadException, AddressOf Caught
+    End Sub
+
+    Private Sub Caught(sender As Object, e As ThreadExceptionEventArgs)
+        Console.WriteLine(e.Exception)
+        Errors.Add(e.Exception)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.ThreadException, AddressOf Caught
+        Boxes.Dispose()
+        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot Forms.FMMain).ToArray()
+            f.Dispose()
+        Next
+        Application.DoEvents()
+        Forms.FMMain.Dispose()
+    End Sub
+
+    ' The screen shown as FMMenu.SMenuRet shows it for its menu code.
+    Private Sub OpenClose(fr As Form, code As String)
+        BasConst.PD_SYORI.sMenuRet = code
+        fr.Show()
+        Closes(fr)
+    End Sub
+
+    ' The shown screen closed through its dispatcher with the tag of F12:閉じる, and the window messages that follow
+    ' handled.
+    Private Sub Closes(fr As Form)
+        Application.DoEvents()
+        Assert.True(fr.Visible)
+        fr.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).
+            First(Function(x) x.Name.ToUpper().EndsWith("FUNCTION_RET") OrElse x.Name.ToUpper() = "SFUNCTIONRET").Invoke(fr, {"Close"})
+        For i = 1 To 20
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Next
+        Assert.True(fr.IsDisposed)
+        Assert.Empty(Errors)
+    End Sub
+
+    <Fact>
+    Public Sub CardDesign_ClosesCleanly()
+        OpenClose(New fSCset, "MS8501")
+    End Sub
+
+    <Fact>
+    Public Sub Selection_ClosesCleanly()
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        BasConst.PD_SYORI.sMenuRet = "MS0201"
+        ' As FMMenu.SMenuRet opens the selection for MS0201.
+        GetType(FMMenu).GetMethod("SRetSelect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.FMMenu, Nothing)
+        Closes(Forms.FRSelectBox)
+    End Sub
+
+    <Fact>
+    Public Sub Field_ClosesCleanly()
+        OpenClose(Forms.fSFset, "MS8401")
+    End Sub
+
+End Class
