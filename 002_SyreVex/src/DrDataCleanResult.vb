@@ -131,6 +131,8 @@ Public Class DrDataCleanResult
             NewDr.CustomCardCheck = False
             NewDr.CsImeMode = .ImeMode
             NewDr.Owner = Me
+            ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+            NewDr.MdiParent = FMMain
             NewDr.Show()
 
         End With

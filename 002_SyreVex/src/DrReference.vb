@@ -1052,6 +1052,8 @@ Public Class DrReference
     End Sub
 
     Private Sub DrReference_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+        ' Hidden first: Mono's Dispose takes the owned MDI child off its owner and would activate it while still shown.
+        Hide()
         MyBase.Dispose()
     End Sub
 

@@ -663,13 +663,19 @@ Partial Friend Class FMMenu
                 SRetSelect()
             Case "MS6101" : '** 選択データ管理
                 Dim FR As New FRComboList
+                ' The parent set before Show, as for FRList below.
+                FR.MdiParent = FMMain
                 FR.Show()
             Case "MS6201" : '** 参照データ管理
                 Dim FR As New FRReferenceList
+                ' The parent set before Show, as for FRList below.
+                FR.MdiParent = FMMain
                 FR.Show()
             Case "MS6301" : '** 印刷メモリ
                 Dim FR As New FRMemory
                 FR.StartPosition = FormStartPosition.CenterParent
+                ' The parent set before Show, as for FRList below.
+                FR.MdiParent = FMMain
                 FR.Show()
             Case "MS6401" : '** 郵便辞書取り込み処理（郵便局の郵便辞書を取り込む）
                 Dim FR As New FRPostalcode
@@ -677,6 +683,8 @@ Partial Friend Class FMMenu
                 FR.ShowDialog()
             Case "MS6501" : '** 問い番号管理
                 Dim FR As New FRMailNo
+                ' The parent set before Show, as for FRList below.
+                FR.MdiParent = FMMain
                 FR.Show()
             Case "MS6601" : '** ファイル管理
                 ' The menu is rebuilt first, while sMenuRet is already "MS6601", so that rebuild
@@ -697,6 +705,8 @@ Partial Friend Class FMMenu
 
             Case "MS6701" : '** 更新予約確認
                 Dim FR As New fRUpdateSet
+                ' The parent set before Show, as for FRList below.
+                FR.MdiParent = FMMain
                 FR.Show()
 
             Case "MS8101", "MS8201" : '** かな印字設定
@@ -714,10 +724,14 @@ Partial Friend Class FMMenu
                 If PD_SYSTEMTABLE_CHECK = False Then Exit Sub
                 ' This uses the default form instance, so repeated calls reuse the same window
                 ' while it is open.
+                ' The parent set before Show, as for FRList below.
+                fSFset.MdiParent = FMMain
                 fSFset.Show()
             Case "MS8501" : '** リスト設定
                 If PD_SYSTEMTABLE_CHECK = False Then Exit Sub
                 Dim FR As New fSCset
+                ' The parent set before Show, as for FRList below.
+                FR.MdiParent = FMMain
                 FR.Show()
             Case "MS8701" : '** ファイル設定
                 Dim FR As New fSFile
@@ -821,6 +835,8 @@ Partial Friend Class FMMenu
         FRSelectBox.CsDropFile = CsDropFile
         FRSelectBox.CsDropSheet = SDropSheet
         CsDropFile = Nothing
+        ' The parent set before Show, as for FRList in SMenuRet.
+        FRSelectBox.MdiParent = FMMain
         FRSelectBox.Show()
     End Sub
 

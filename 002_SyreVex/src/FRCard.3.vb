@@ -169,6 +169,7 @@ Partial Friend Class FRCard
         End Try
         ' Show is modeless, so the card is disabled to block input while the menu is open.
         Enabled = False
+        drParent.MdiParent = FMMain
         drParent.Show()
     End Function
 
@@ -429,6 +430,7 @@ Partial Friend Class FRCard
             Enabled = False
             FrmL.Owner = Me
             CustomSearch = False
+            FrmL.MdiParent = FMMain
             FrmL.Show()
         Catch ex As Exception
         End Try

@@ -517,6 +517,7 @@ Partial Friend Class FRCard
                 FMMain.FncMenu.Enabled = False
                 Enabled = False
 
+                FrmR.MdiParent = FMMain
                 FrmR.Show() 'ダイアログ表示
                 FrmR.Activate()
 

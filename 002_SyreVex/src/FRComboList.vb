@@ -346,6 +346,8 @@ Err_Renamed:
                 ' The entry editor is not modal. This screen is minimized and disabled while it is
                 ' open. Enabling it again fires EnabledChanged, which refreshes the menu and the
                 ' counts.
+                ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+                fRComboData.MdiParent = FMMain
                 fRComboData.Show()
                 Me.WindowState = FormWindowState.Minimized
                 Me.Enabled = False

@@ -196,6 +196,7 @@ Public Class FRLines
         FrmR.CsDataTable = PD_DATATABLE_HOJYO.Copy
         Me.Enabled = False
 
+        FrmR.MdiParent = FMMain
         FrmR.Show()
         FrmR.Focus()
 
@@ -1621,6 +1622,7 @@ Public Class FRLines
                             End If
                         End With
                         Me.Enabled = False
+                        DrPrint.MdiParent = FMMain
                         DrPrint.Show()
                     Else
                         Dim ISearchRow As Integer = 0
@@ -1659,6 +1661,7 @@ Public Class FRLines
                             End If
                         End With
                         Me.Enabled = False
+                        DrPrint.MdiParent = FMMain
                         DrPrint.Show()
                     End If
                 Catch ex As Exception
@@ -1729,6 +1732,7 @@ Public Class FRLines
 
             End With
             Me.Enabled = False
+            DrPrint.MdiParent = FMMain
             DrPrint.Show()
             '
         End If

@@ -195,6 +195,8 @@ L0:
                         }
                     ' The reference dialog is modeless, so grid events keep running while it is
                     ' open.
+                    ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+                    fDialog.MdiParent = FMMain
                     fDialog.Show()
             End Select
         End With

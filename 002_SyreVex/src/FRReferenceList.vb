@@ -393,6 +393,8 @@ PF_ERROR:
                 wkFRReferenceData.CustomListNo = wkCD
                 wkFRReferenceData.CustomListName = wkNM
                 wkFRReferenceData.CustomOwnerForm = Me
+                ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+                wkFRReferenceData.MdiParent = FMMain
                 wkFRReferenceData.Show()
 
                 ' This form stays minimized and disabled while the detail editor is open. When it

@@ -221,6 +221,8 @@ Friend Class FRReserve
                 .Owner = Me
             End With
             Me.Enabled = False
+            ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+            frmLinesOpen.MdiParent = FMMain
             frmLinesOpen.Show()
         Catch exObject As Exception
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "FRLines", _
@@ -571,6 +573,8 @@ PROC_ERR:
                         End With
                         FRREF.CsImeMode = .ImeMode
                         Me.Enabled = False
+                        ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+                        FRREF.MdiParent = FMMain
                         FRREF.Show()
                         FRREF.Focus()
                         PD_SYORI.sReferenceOpen = True
@@ -701,6 +705,8 @@ PROC_ERR:
                 FRMDATA.CS_NinusiCD = PD_DATATABLE_PRINT.Rows(iCurrentIndex)(Mid(PD_SYSTEM_SETTING.sNinusiCDField, 2)).ToString
             End If
             Me.Enabled = False
+            ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+            FRMDATA.MdiParent = FMMain
             FRMDATA.Show()
             '任意のｶﾚﾝﾄ行へ移動
             Dim gBase As DataGridView = CType(Controls("gridLayout"), DataGridView)
@@ -798,6 +804,8 @@ PROC_ERR:
                 FRMDATA.CS_TOTALPAGE = iTOTAL
             End If
             Me.Enabled = False
+            ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+            FRMDATA.MdiParent = FMMain
             FRMDATA.Show()
             '任意のｶﾚﾝﾄ行へ移動
             Dim gBase As DataGridView = CType(Controls("gridLayout"), DataGridView)

@@ -179,9 +179,9 @@ Partial Public Class FRSelectBox
     Private Sub FRSelectBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.buttonRun.Enabled = False
         Me.MdiParent = FMMain
-        ' Mono leaves the window it made for the parent above on screen, painting on after the screen is closed
-        ' (ObjectDisposedException), unless it is hidden here; Show shows the screen after Load.
-        Me.Hide()
+        ' Mono sets off a resize loop between this docked screen's AutoSize and the main window's scroll bars (seconds
+        ' to minutes before it shows); the screen fills the main window anyway.
+        Me.AutoSize = False
         '割り込みハンドルオン
         Me.KeyPreview = True
         'メニューの表示

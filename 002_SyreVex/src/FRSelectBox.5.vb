@@ -52,6 +52,8 @@ Partial Public Class FRSelectBox
                         FrmR.CsImeMode = .ImeMode
                         FrmR.Owner = Me
                         Enabled = False
+                        ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+                        FrmR.MdiParent = FMMain
                         FrmR.Show()
                         FrmR.Focus()
                         PD_SYORI.sReferenceOpen = True

@@ -119,6 +119,8 @@ Partial Public Class FRSelectBox
                     .Owner = Me
                 }
                 Me.Enabled = False
+                ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+                LINES.MdiParent = FMMain
                 LINES.Show()
             Catch ex As Exception
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "FRLines", "Form", "MsgBox" & PF_XMLSTRING_INDEX("GridOpen"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
@@ -171,6 +173,8 @@ Partial Public Class FRSelectBox
                 ObjPrintMenue.CS_NinusiCD = PD_DATATABLE_DATA.Rows(INUM).Item(Mid(PD_SYSTEM_SETTING.sNinusiCDField, 2)).ToString
             End If
             Me.Enabled = False
+            ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+            ObjPrintMenue.MdiParent = FMMain
             ObjPrintMenue.Show()
             Return ObjPrintMenue.CS_Search
         Catch ex As Exception
@@ -294,6 +298,8 @@ Partial Public Class FRSelectBox
             ObjPrintMenue.CS_Syori = "List"
             ObjPrintMenue.CS_OwnerName = Me.Name
             Me.Enabled = False
+            ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+            ObjPrintMenue.MdiParent = FMMain
             ObjPrintMenue.Show()
         Catch ex As Exception
             MsgBox("リスト処理エラー/" & Err.Description)
@@ -341,6 +347,8 @@ Partial Public Class FRSelectBox
             ObjPrintMenue.CS_OwnerName = Me.Name
             ObjPrintMenue.CS_NinusiNo = -1
             Me.Enabled = False
+            ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+            ObjPrintMenue.MdiParent = FMMain
             ObjPrintMenue.Show()
             Return ObjPrintMenue.CS_Search
         Catch ex As Exception

@@ -148,6 +148,8 @@ Public Class dRListSelect
                         SansyoForm.Owner = Me
                         ' Modeless, with this form as Owner, so it stays above the list while the
                         ' list keeps running.
+                        ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+                        SansyoForm.MdiParent = FMMain
                         SansyoForm.Show()
                 End Select
             End If

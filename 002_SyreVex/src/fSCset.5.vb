@@ -118,11 +118,8 @@ Partial Public Class fSCset
         '============================================================
         'MDIフォームの子フォームとして、ボーダーなし最大化表示
         ' Mono raises Load again when the MdiParent set below recreates the window; the screen is built once.
-        If Me.MdiParent IsNot Nothing Then Exit Sub
+        If Me.RecreatingHandle Then Exit Sub
         Me.MdiParent = FMMain
-        ' Mono leaves the window it made for the parent above on screen, painting on after the screen is closed
-        ' (ObjectDisposedException), unless it is hidden here; Show shows the screen after Load.
-        Me.Hide()
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None                     '最大化表示
         Me.Size = FMMain.ClientSize
         Me.Dock = DockStyle.Fill

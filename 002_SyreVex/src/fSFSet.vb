@@ -89,11 +89,8 @@ Public Class fSFset
         Dim strAlignment As String = ""
 
         ' Mono raises Load again when the MdiParent set below recreates the window; the screen is built once.
-        If Me.MdiParent IsNot Nothing Then Exit Sub
+        If Me.RecreatingHandle Then Exit Sub
         Me.MdiParent = fmMain
-        ' Mono leaves the window it made for the parent above on screen, painting on after the screen is closed
-        ' (ObjectDisposedException), unless it is hidden here; Show shows the screen after Load.
-        Me.Hide()
         Me.Font = New Font(PF_GETXMLSTRING(PD_SYSTEM_SETTING.sDspMessageXML,
                                           "DspMessage", Me.Name, "Form",
                                           "Font", "Name"),

@@ -43,9 +43,10 @@ Public Class CloseTests
         Forms.FMMain.Dispose()
     End Sub
 
-    ' The screen shown as FMMenu.SMenuRet shows it for its menu code.
+    ' The screen shown as FMMenu.SMenuRet shows it for its menu code, in the main window.
     Private Sub OpenClose(fr As Form, code As String)
         BasConst.PD_SYORI.sMenuRet = code
+        fr.MdiParent = Forms.FMMain
         fr.Show()
         Closes(fr)
     End Sub

@@ -78,7 +78,6 @@ Public Class PrintTests
         PD_command_DATA.Parameters.Clear()
         PD_connection_DATA.Close()
         PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
-        PF_EXECUTENONQUERY("Alter Table PPImg00001 add Column AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY", 0)
         Item("20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', 0")
         Item("32, 20, 8, 120, 'Noto Sans CJK JP', 12, 1, 1, 100, 'F001', 1")
         Assert.True(PF_SETMDBCHANGE("テスト"), String.Join(" | ", Boxes))

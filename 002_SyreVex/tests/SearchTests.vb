@@ -23,6 +23,7 @@ Public Class SearchTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Boxes.Dispose()
+        BasConst.PD_SYSTEM_SETTING.sSyskbn = 0
         For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
             f.Dispose()
         Next
@@ -231,8 +232,7 @@ Public Class SearchTests
 
     ' M9: a definition saved from the input dialog (設定保存 → 新規) is the default one (既定 clears and sets it again,
     ' each after its own question); 自動入力 then reads its file with it, without the dialog, into DRData and opens
-    ' the reserve list. (The dialogs are closed with their window's close box: Mono's modal loop does not end on a
-    ' form disposed from a timer.)
+    ' the reserve list.
     <Fact>
     Public Sub AutoInput_ReadsTheDefaultDefinitionsFile()
         LayoutField()
@@ -253,10 +253,10 @@ Public Class SearchTests
                                                                          g.CurrentCell = g(2, 0)
                                                                          Menu(s.fncMenu, "Default")
                                                                          Menu(s.fncMenu, "Default")
-                                                                         OnDialog(Of dRInOutSetting)(Sub(s2) s2.Close())
+                                                                         Menu(s.fncMenu, "Close")
                                                                      End Sub)
                                          Menu(d.fncMenu, "Save")
-                                         d.Close()
+                                         Menu(d.fncMenu, "Close")
                                      End Sub)
         Find()
         Click("FileInput")
@@ -267,33 +267,205 @@ Public Class SearchTests
         Assert.NotNull(Open(Of FRReserve)())
     End Sub
 
-    ' M11: 履歴呼出 (Ctrl+F10) lists the record's earlier issues (DHData) and 呼出 puts the chosen one's fields into
-    ' the card; a record with no history gets the program's message instead.
+    ' M11: 履歴呼出 (Ctrl+F10) lists the record's earlier issues (DHData) and 呼出 puts the chosen one's issue fields
+    ' (those not marked 区分 in the field setting, here 変換コメント) into the card, the master fields staying; a
+    ' record with no history gets the program's message instead.
     <Fact>
     Public Sub HistorySearch_RecallsAnEarlierIssue()
-        PF_EXECUTENONQUERY("Insert Into DHData (Print_Date, W_No, D_No, F001, F002, F003) Values ('2026-11-01 10:00:00', 7, 1, '100-0002', '東京都千代田区皇居外苑1-1', '山田太郎')", 0, False)
+        PF_EXECUTENONQUERY("Update SMMask Set F_Section = False Where F_No = 4", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        PF_EXECUTENONQUERY("Insert Into DHData (Print_Date, W_No, D_No, F001, F002, F003, F004) Values ('2026-11-01 10:00:00', 7, 1, '100-0002', '東京都千代田区皇居外苑1-1', '山田太郎', '前回の品')", 0, False)
         Dim fr = Card("鈴木")
         Key(fr, Keys.Control Or Keys.F10)
         Assert.Contains("該当するデータがありません。", Boxes.Texts)
-        Console.WriteLine("FIRST DONE")
         fr.Dispose()
         fr = Card("山田")
         OnDialog(Of dRHistorySearch)(Sub(d)
                                          Dim g = CType(d.Controls("dgvRead"), DataGridView)
                                          g.CurrentCell = g(0, 0)
-                                         Console.WriteLine("ROWS " & g.RowCount)
-                                         d.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "Copy").PerformClick()
-                                         Console.WriteLine("COPIED " & d.DialogResult.ToString & d.IsDisposed & d.customWNO & String.Join(",", CType(g.DataSource, DataTable).Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName)))
+                                         Menu(d.fncMenu, "Copy")
                                      End Sub)
         Key(fr, Keys.Control Or Keys.F10)
-        Console.WriteLine("AFTER " & String.Join("|", Boxes.Texts) & BasConst.PD_DATATABLE_WORK.Rows(BasConst.PD_SYORI.sCurrentRow)("F002").ToString & BasConst.PD_SYORI.sCurrentRow & Data("Select Count(*) From DHData Where W_No = 7"))
-        Assert.Equal("東京都千代田区皇居外苑1-1", fr.Controls("textField2").Text)
-        Assert.Equal("100-0002", fr.Controls("textField1").Text)
+        Assert.Equal("前回の品", fr.Controls("textField4").Text)
+        Assert.Equal("東京都千代田区千代田1-1", fr.Controls("textField2").Text)
     End Sub
 
+    ' A detail field 品名 (F005, 明細) of three lines, with the line tables the field setting's job makes for it.
+    Private Shared Sub LinesField()
+        PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_Section, F_Overlap, F_Dnp) Values (5, '品名', '文字列', 20, 'ひらがな', False, False, True)", 0, False)
+        PF_EXECUTENONQUERY("Update SSSetting Set DBLTABLE_LINE = 3", 0, False)
+        For Each t In {"DMDataLines", "DHDataLines"}
+            PF_EXECUTENONQUERY("Create Table " & t & " (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY, " & If(t = "DHDataLines", "W_No INTEGER, ", "") & "D_No INTEGER, L_No INTEGER, F005 NVARCHAR(20) NULL)", 0, False)
+        Next
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+    End Sub
+
+    ' M12: 明細 (F9) opens the card's detail lines; a line typed there and saved (F7, after the question) is kept in
+    ' DMDataLines under the record; closing the lines window gives the card back.
+    <Fact>
+    Public Sub Lines_SavesTheDetailLines()
+        LinesField()
+        Dim fr = Card("山田")
+        Click("Lines")
+        Dim ln = Open(Of FRLines)()
+        Assert.NotNull(ln)
+        Dim g = CType(ln.Controls("LineGrid"), DataGridView)
+        Assert.Equal(3, g.RowCount)
+        g.CurrentCell = g(g.Columns("F005").Index, 0)
+        g.CurrentCell.Value = "りんご"
+        Menu(ln.FncMenu, "Save")
+        Assert.Equal({"更新しますか？", "更新しました。"}, Boxes.Texts)
+        Assert.Equal("りんご", Data("Select F005 From DMDataLines Where D_No = 1 And L_No = 1"))
+        ln.Close()
+        Assert.True(fr.Enabled)
+    End Sub
+
+    ' M13: データ連携 (F10) writes the card's record through the chosen linkage definition (delimited, quoted, with a
+    ' header: 氏名 from field 3, 住所 from field 2) into its text file.
+    <Fact>
+    Public Sub DataLinkage_WritesTheRecordToTheLinkageFile()
+        PF_EXECUTENONQUERY("Insert Into SWDataLinkage (LinkageNo, LinkageName, LinkagePath, LinkageType, LinkageHeader) Values (1, '連携', '" & Dir & "連携.txt', 1, 1)", 0, False)
+        PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField, LinkageType, LinkageValue) Values (1, 1, '氏名', 2, '[003]')", 0, False)
+        PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField, LinkageType, LinkageValue) Values (1, 2, '住所', 2, '[002]')", 0, False)
+        Card("山田")
+        OnDialog(Of dRDataLinkage)(Sub(d)
+                                       Dim g = CType(d.Controls.Find("gridLinkageList", True)(0), DataGridView)
+                                       g.CurrentCell = g(1, 0)
+                                       Menu(d.fncMenu, "PrintGo")
+                                       Menu(d.fncMenu, "Close")
+                                   End Sub)
+        Click("DataLinkage")
+        Assert.Equal({"""氏名"",""住所""", """山田太郎"",""東京都千代田区千代田1-1"""}, File.ReadAllLines(Dir & "連携.txt", Text.Encoding.GetEncoding("Shift_JIS")))
+    End Sub
+
+    ' M14: with 郵便番号002 on 郵便番号 and 住所001 on 住所1 (the field setting's 機能), a postcode typed into a new card
+    ' brings its address from the postal dictionary (_MailFile.mdb YBNO_ALL), and an address its postcode.
+    <Fact>
+    Public Sub PostalSupport_FillsAddressAndPostcode()
+        PF_EXECUTENONQUERY("Update SMMask Set F_Setting = '郵便番号002' Where F_No = 1", 0, False)
+        PF_EXECUTENONQUERY("Update SMMask Set F_Setting = '住所001' Where F_No = 2", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Postal("渋谷区神宮前")
+        Find()
+        Click("AddNew")
+        Dim fr = Open(Of FRCard)()
+        Typed(fr.Controls("textField1"), "150-0001")
+        Assert.Equal("東京都渋谷区神宮前", fr.Controls("textField2").Text)
+        Typed(fr.Controls("textField1"), "")
+        Typed(fr.Controls("textField2"), "東京都渋谷区神宮前1-1")
+        Assert.Equal("150-0001", fr.Controls("textField1").Text)
+    End Sub
+
+    ' M14: with ｶｽﾀﾏ001002 on 変換コメント (the customer-barcode field of 郵便番号 and 住所1), leaving the address
+    ' sets the barcode's data there: the postcode and the address numbers after the dictionary's town.
+    <Fact>
+    Public Sub CustomerBarcode_SetsTheBarcodeField()
+        PF_EXECUTENONQUERY("Update SMMask Set F_Setting = 'ｶｽﾀﾏ001002' Where F_No = 4", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Postal("東京都渋谷区神宮前")
+        Find()
+        Click("AddNew")
+        Dim fr = Open(Of FRCard)()
+        Typed(fr.Controls("textField1"), "150-0001")
+        Typed(fr.Controls("textField2"), "東京都渋谷区神宮前1-1")
+        Assert.Equal("15000011-1", fr.Controls("textField4").Text)
+    End Sub
+
+    ' M14: a メモ画像 field offers the memo numbers (_hojyo.mdb SHFMemo); a double click on its label shows the memo's
+    ' image file.
+    <Fact>
+    Public Sub MemoImage_ShowsTheMemosImage()
+        PF_EXECUTENONQUERY("Update SMMask Set F_Type = 'メモ画像' Where F_No = 4", 0, False)
+        Using b As New Drawing.Bitmap(8, 8)
+            b.Save(Dir & "memo.png", Drawing.Imaging.ImageFormat.Png)
+        End Using
+        PF_EXECUTENONQUERY("Insert Into SHFMemo (MEM_NO, MEM_TEXT, MEM_FILE) Values (1, '地図', '" & Dir & "memo.png')", 2, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        ' The memo items, as FMMain_Shown reads them at the start.
+        BasConst.PD_DATATABLE_MEMO = New DataTable
+        CallByName(Activator.CreateInstance(BasConst.PDCONNECTION_HOJYO.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "SELECT MEM_NO, MEM_TEXT, MEM_FILE FROM SHFMemo ORDER BY MEM_NO;", BasConst.PDCONNECTION_HOJYO), "Fill", CallType.Method, BasConst.PD_DATATABLE_MEMO)
+        Find()
+        Click("AddNew")
+        Dim fr = Open(Of FRCard)()
+        fr.Controls("comboField4").Text = "1"
+        Dim shown As Drawing.Image = Nothing
+        OnDialog(Of dRMemoImage)(Sub(d)
+                                     shown = d.BackgroundImage
+                                     d.Close()
+                                 End Sub)
+        GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr.Controls("labelField4"), {New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0)})
+        Assert.Equal(8, shown.Width)
+    End Sub
+
+    ' M14: with 参照001001W100I004 (list 1, one column 100 wide, into field 4) on 変換コメント, entering the field opens
+    ' the reference pop-up of list 1 (_hojyo.mdb SHFDataList); Enter on a row puts it into the field.
+    <Fact>
+    Public Sub Reference_PutsThePickedRowIntoTheField()
+        PF_EXECUTENONQUERY("Update SMMask Set F_Setting = '参照001001W100I004' Where F_No = 4", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        For Each v In {"お中元", "お歳暮"}
+            PF_EXECUTENONQUERY("Insert Into SHFDataList (ListNo, ListNam, DSF_001) Values (1, '贈答', '" & v & "')", 2, False)
+        Next
+        Find()
+        Click("AddNew")
+        Dim fr = Open(Of FRCard)()
+        GetType(Control).GetMethod("OnEnter", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr.Controls("textField4"), {EventArgs.Empty})
+        Dim r = Open(Of DrReference)()
+        Dim g = CType(r.Controls("GrvReference"), DataGridView)
+        Assert.Equal(2, g.RowCount)
+        g.Focus()
+        g.CurrentCell = g(0, 1)
+        Key(r, Keys.Enter)
+        Assert.Equal("お歳暮", fr.Controls("textField4").Text)
+        Assert.True(fr.Enabled)
+    End Sub
+
+    ' M14: a formula of the calculation setting (SMKeisan: 変換コメント = 氏名 & "様") is worked out on the card when
+    ' the name is typed.
+    <Fact>
+    Public Sub Formula_WorksOutTheResultField()
+        PF_EXECUTENONQUERY("Insert Into SMKeisan (Siki, Keka, RecCk) Values ('文[003]様', '[004]', False)", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Find()
+        Click("AddNew")
+        Dim fr = Open(Of FRCard)()
+        Typed(fr.Controls("textField3"), "田中一")
+        Assert.Equal("田中一様", fr.Controls("textField4").Text)
+    End Sub
+
+    ' Edition 3 (/rp): the search opens the simple card FRCardSimp, with its own function strip (一覧, 検索, 印刷, 前へ,
+    ' 次へ, 閉じる).
+    <Fact>
+    Public Sub Edition3_FindOpensTheSimpleCard()
+        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
+        BasConst.PD_SYSTEM_SETTING.sSyskbn = 3
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Find().Controls("textD_No").Text = "2"
+        Click("FindRun")
+        Assert.NotNull(Open(Of FRCardSimp)())
+        Assert.Equal({"Grid", "Search", "PrintMenu", "PageUp", "PageDown", "Close"}, Forms.FMMain.FncMenu.Items.Cast(Of ToolStripItem)().Select(Function(x) x.Name))
+    End Sub
+
+    ' A town of the postal dictionary (_MailFile.mdb YBNO_ALL), as the postal import lays it down.
+    Private Shared Sub Postal(fadr As String)
+        BasConst.PDCOMMAND_POST.CommandText = "Insert Into YBNO_ALL (YBNO, ADR1, ADR2, ADR3, Fadr) Values ('1500001', '東京都', '渋谷区', '神宮前', '" & fadr & "')"
+        BasConst.PDCOMMAND_POST.Connection.Open()
+        BasConst.PDCOMMAND_POST.ExecuteNonQuery()
+        BasConst.PDCOMMAND_POST.Connection.Close()
+    End Sub
+
+    ' Text typed into a card field and the field left, as the card's own events see it.
+    Private Shared Sub Typed(c As Control, text As String)
+        c.Focus()
+        c.Text = text
+        GetType(Control).GetMethod("OnLeave", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
+    ' The item of a dialog's function strip with the tag, clicked (the dialog's loop runs on by itself: a DoEvents
+    ' after a dialog has closed and disposed itself leaves Mono's modal loop waiting).
     Private Shared Sub Menu(m As MenuStrip, tag As String)
         m.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = tag).PerformClick()
-        Application.DoEvents()
     End Sub
 
 End Class

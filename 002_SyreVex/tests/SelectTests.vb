@@ -9,8 +9,8 @@ Public Class SelectTests
     Implements IDisposable
 
     Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
+    Private ReadOnly Boxes As New Answerer           ' first, so that no box of the data folder's setup is left unanswered
     Private ReadOnly Dir As String = TestData.OpenNew()
-    Private ReadOnly Boxes As New Answerer
     Private ReadOnly Handled As New List(Of Form)
 
     Public Sub New()

@@ -109,7 +109,7 @@ Public Class SettingsTests
         Assert.Equal("3", Data("Select Count(*) From DMData Where F005 Is Null"))
         Assert.Equal("山田太郎", Data("Select F003 From DMData Where F001 = '100-0001'"))
         Assert.Equal("保存が完了しました。", Boxes.Texts.Last())
-        Assert.False(fr.Visible)
+        Assert.True(fr.IsDisposed)
     End Sub
 
     ' C1: in the slip-form list (MS8101), delete (F8) removes the current form (伝票, the one the drop job copies from
@@ -194,10 +194,7 @@ Public Class SettingsTests
     ' 40 mm down with Ctrl+arrow keys is saved (F7) there, and a slip printed to the PDF printer puts the name there.
     <Fact>
     Public Sub LayoutDesigner_SavedItemPrintsWhereItWasPut()
-        ' The slip form 1 that the drop job copied from _MailFile.mdb. Its item table ends in AutoNo, as DsPrintFormNew makes
-        ' the template PPImg end in it (its own statement), and the database opened again reads that column order.
-        If Not PF_TABLE_FIELDCHECK("PPImg", "AutoNo", 0, Nothing) Then PF_EXECUTENONQUERY("Alter Table PPImg add Column AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY", 0)
-        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        ' The slip form 1 that the drop job copied from _MailFile.mdb.
         ' The screen's pixel size as FMMain_Load measures it.
         BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
         BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96

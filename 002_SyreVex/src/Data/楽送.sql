@@ -62,7 +62,7 @@ CREATE TABLE UserCondition (ID INTEGER PRIMARY KEY AUTOINCREMENT, MenuRet NVARCH
  UserName Nvarchar(255) Null, OrderBy Nvarchar(255) Null);
 
 -- Slip layouts: PPTable (one row a form), PPPrinter (its printer settings), PPImg (the empty item table a new form
--- copies) and PPImg<FormNo 00000> (the items of a form, AutoNo last as the code adds it). The list layouts are the
+-- copies, AutoNo last as DsPrintFormNew adds it) and PPImg<FormNo 00000> (the items of a form). The list layouts are the
 -- same in PLTable, PLPrinter and PLImg, with the section heights, groups and totals. Printer "PDF" is the CUPS
 -- PDF queue, paper A4 in millimetres; sections 1 and 7 of a list are the page head and the details.
 CREATE TABLE PPTable (ID INTEGER PRIMARY KEY AUTOINCREMENT, FormNo SHORT, FormName VARCHAR(50), FormPcnt INTEGER DEFAULT 0,
@@ -110,7 +110,7 @@ CREATE TABLE PPImg (ImgSect INTEGER DEFAULT 0, ImgTop SINGLE DEFAULT 0, ImgLeft 
  ImgBmpWidth SINGLE DEFAULT 0, ImgAutoSet BYTE DEFAULT 0, ImgAutoWidth SINGLE DEFAULT 0, ImgAutoLines SINGLE DEFAULT 0,
  ImgAutoBegin VARCHAR(50), ImgGraphicType BYTE DEFAULT 0, ImgGraphicFill BYTE DEFAULT 0, ImgGraphicLine SINGLE DEFAULT 0,
  ImgGraphicColor INTEGER DEFAULT 0, ImgGraphicSlope BYTE DEFAULT 0, ImgZOrder INTEGER DEFAULT 0, ImgLock BIT DEFAULT 0,
- ImgTransparent BIT DEFAULT 0);
+ ImgTransparent BIT DEFAULT 0, AutoNo INTEGER PRIMARY KEY AUTOINCREMENT);
 CREATE TABLE PLImg (ImgSect INTEGER DEFAULT 0, ImgTop SINGLE DEFAULT 0, ImgLeft SINGLE DEFAULT 0, ImgHeight SINGLE DEFAULT 0,
  ImgWidth SINGLE DEFAULT 0, ImgFontName VARCHAR(255), ImgFontSize SINGLE DEFAULT 0, ImgType INTEGER DEFAULT 0,
  ImgDataNo INTEGER DEFAULT 0, ImgLine INTEGER DEFAULT 0, ImgAlign BYTE DEFAULT 0, ImgHenpei INTEGER DEFAULT 0,
@@ -126,5 +126,5 @@ CREATE TABLE PLImg (ImgSect INTEGER DEFAULT 0, ImgTop SINGLE DEFAULT 0, ImgLeft 
  ImgBmpWidth SINGLE DEFAULT 0, ImgAutoSet BYTE DEFAULT 0, ImgAutoWidth SINGLE DEFAULT 0, ImgAutoLines SINGLE DEFAULT 0,
  ImgAutoBegin VARCHAR(50), ImgGraphicType BYTE DEFAULT 0, ImgGraphicFill BYTE DEFAULT 0, ImgGraphicLine SINGLE DEFAULT 0,
  ImgGraphicColor INTEGER DEFAULT 0, ImgGraphicSlope BYTE DEFAULT 0, ImgZOrder INTEGER DEFAULT 0, ImgLock BIT DEFAULT 0,
- ImgTransparent BIT DEFAULT 0);
+ ImgTransparent BIT DEFAULT 0, AutoNo INTEGER PRIMARY KEY AUTOINCREMENT);
 
