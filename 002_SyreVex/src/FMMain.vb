@@ -404,6 +404,7 @@ ExitFor:
         Dim sTimeLimit As String
         Dim chk As Boolean
 
+        If Me.IsDisposed Then Exit Sub ' Mono raises Shown inside Show, also after the autorun close in Load; .NET posts it and drops it.
         ' In unattended mode the window stays hidden, and FMMenu is not opened at the end.
         If PD_AUTORUN_SETTING.sAutoRun = "AUTORUN" Then
             Me.Hide()

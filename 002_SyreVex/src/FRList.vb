@@ -120,6 +120,7 @@ L1:
     End Sub
 
     Private Sub FRList_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        If Me.IsDisposed Then Exit Sub ' Mono raises Shown inside Show, also after the autorun close; .NET posts it and drops it.
         Me.Activate()
         CType(Me.Controls(CDGV), DataGridView).Focus()
         Call SFORECOLOR(-1)

@@ -118,7 +118,7 @@ Err_Renamed:
 
         '-- Form上の項目にﾃﾞｰﾀをセットする-------------------------------------------
         If BasForm.PF_FORMCONTROLSET(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, Me, ToolTip1, Nothing) = False Then
-            Me.sMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sErrMessageXML, "DspMessage", "MsgBox" + basXML.PF_XMLSTRING_INDEX("FormControlSetErr"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+            Me.sMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sErrMessageXML, "ErrMessage", "MsgBox" + basXML.PF_XMLSTRING_INDEX("FormControlSetErr"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             MsgBox(Me.sMsg.sMSGTEXT, Me.sMsg.sMSGSTYLE, Me.sMsg.sMSGTITLE + "(" + Me.Name + ")")
         End If
         ' customEdit, customItemNo and customItemName must be set before the form is shown,

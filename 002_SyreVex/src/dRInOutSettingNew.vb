@@ -177,7 +177,7 @@ L1:
         Me.Font = PD_FONT_POPUP
         If Not PF_FORMCONTROLSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, Me, ToolTip1, Nothing) Then
             sMsg = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sErrMessageXML,
-                                  "DspMessage",
+                                  "ErrMessage",
                                   "MsgBox" & PF_XMLSTRING_INDEX("FormControlSetErr"),
                                   Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             ' A failed control setup only warns, and the form still opens.

@@ -30,7 +30,8 @@ Public Class dSDeliveryDate
         Dim sLicensePeriod As String        'ライセンス期間格納ファイル保存先
 
         If Me.textPassword.Visible = True Then
-            If S_PAS = Me.textPassword.Text Then
+            ' No password in the message file (none is shipped) opens nothing: a blank entry would equal it.
+            If S_PAS <> "" AndAlso S_PAS = Me.textPassword.Text Then
                 labelDeliverydate.Visible = True
                 textDeliverydate.Visible = True
                 labelPeriod.Visible = True

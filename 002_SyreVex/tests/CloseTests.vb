@@ -2,10 +2,10 @@ Imports System.Reflection
 Imports System.Threading
 Imports SyreVex
 
-' Screens that set their MDI parent in Load (カード画面設計 fSCset, 項目設定 fSFset, 選択発行 FRSelectBox), opened as
-' FMMenu opens them on a data folder of TestData and closed through their dispatcher with the tag of F12:閉じる: the
-' window messages that follow must raise no error (under Mono one goes to Application.ThreadException, and the
-' next message raises it again).
+' Screens that set their MDI parent in Load (カード画面設計 fSCset, 項目設定 fSFset, 選択発行 FRSelectBox, the entry
+' editors FRComboData and FRReferenceData), opened as FMMenu (or their list screen) opens them on a data folder of
+' TestData and closed through their dispatcher with the tag of F12:閉じる: the window messages that follow must raise
+' no error (under Mono one goes to Application.ThreadException, and the next message raises it again).
 Public Class CloseTests
     Implements IDisposable
 
@@ -56,14 +56,29 @@ Public Class CloseTests
     Private Sub Closes(fr As Form)
         Application.DoEvents()
         Assert.True(fr.Visible)
-        fr.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).
-            First(Function(x) x.Name.ToUpper().EndsWith("FUNCTION_RET") OrElse x.Name.ToUpper() = "SFUNCTIONRET").Invoke(fr, {"Close"})
+        Run(fr, "Close")
         For i = 1 To 20
             Application.DoEvents()
             Thread.Sleep(20)
         Next
         Assert.True(fr.IsDisposed)
         Assert.Empty(Errors)
+    End Sub
+
+    ' The screen's dispatcher with a strip tag.
+    Private Shared Sub Run(fr As Form, tag As String)
+        fr.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).
+            First(Function(x) x.Name.ToUpper().EndsWith("FUNCTION_RET") OrElse x.Name.ToUpper() = "SFUNCTIONRET").Invoke(fr, {tag})
+    End Sub
+
+    ' The editor of a list's entries, opened from the list screen (shown as SMenuRet shows it) by its F2 (EditRun).
+    Private Sub EditCloses(Of T As Form)(list As Form, code As String)
+        BasConst.PD_SYORI.sMenuRet = code
+        list.MdiParent = Forms.FMMain
+        list.Show()
+        Application.DoEvents()
+        Run(list, "EditRun")
+        Closes(Application.OpenForms.OfType(Of T)().Single())
     End Sub
 
     <Fact>
@@ -83,6 +98,18 @@ Public Class CloseTests
     <Fact>
     Public Sub Field_ClosesCleanly()
         OpenClose(Forms.fSFset, "MS8401")
+    End Sub
+
+    <Fact>
+    Public Sub ComboData_ClosesCleanly()
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (1, '県名', 1, '東京都')", 2, False)
+        EditCloses(Of FRComboData)(New FRComboList, "MS6101")
+    End Sub
+
+    <Fact>
+    Public Sub ReferenceData_ClosesCleanly()
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001) Values (1, '取引先', 'A社')", 2, False)
+        EditCloses(Of FRReferenceData)(New FRReferenceList, "MS6201")
     End Sub
 
 End Class

@@ -92,6 +92,11 @@ Public Class PrintTests
             "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (" & values & ", 0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
     End Sub
 
+    ' The pages cups-pdf has written so far: a test's page is the one that is new after its print.
+    Private Function Pages() As String()
+        Return Pdf.Where(Function(d) Directory.Exists(d)).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).ToArray()
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Tick.Dispose()
         PD_connection_DATA.Close()
@@ -116,7 +121,7 @@ Public Class PrintTests
         Dim card As New Form With {.Name = "FRCard"}
         Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = "Single", .CS_OwnerName = "FRCard", .CS_OwnerForm = card,
                                                   .CS_IndexStart = 0, .CS_IndexEnd = 0, .CS_NinusiNo = -1}
-        Dim before As DateTime = DateTime.Now
+        Dim before As String() = Pages()
         menu.Show()
         Application.DoEvents()
         ' F5:印刷 of the menu's function strip.
@@ -126,7 +131,7 @@ Public Class PrintTests
         ' The page: cups-pdf writes it a moment after the job.
         Dim page As String = Nothing
         For i = 1 To 300
-            page = Pdf.Where(Function(d) Directory.Exists(d)).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).FirstOrDefault(Function(f) File.GetLastWriteTime(f) >= before.AddSeconds(-1))
+            page = Pages().Except(before).FirstOrDefault()
             If page IsNot Nothing Then Exit For
             Threading.Thread.Sleep(100)
         Next
@@ -150,6 +155,48 @@ Public Class PrintTests
         Assert.Equal("1", PF_EXECUTESCALAR("SELECT F004 FROM DMData WHERE D_No = 1", 0))
         Assert.NotEqual("", PF_EXECUTESCALAR("SELECT F003 FROM DMData WHERE D_No = 1", 0))
         Assert.True(Boxes.Count = 0, String.Join(" | ", Boxes))
+        menu.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CardSlip_OfTheDropsTemplateForm_Prints()
+        ' The slip form 1 that a new database made by the drop job copies from _MailFile.mdb, printed from the card with
+        ' the preview on: its one byte of driver data passes the menu's check, and its field item follows 住所1.
+        TestData.OpenNew()
+        PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002, F003) VALUES (1, 1, '100-0001', '東京都千代田区千代田1-1', '山田太郎')", 1)
+        PD_SYORI.sMenuRet = "MS0101"
+        PD_SYORI.sCurrentRow = 0
+        PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
+        PD_DATATABLE_WORK = New DataTable
+        PD_adapter_WORK.Fill(PD_DATATABLE_WORK)
+        PS_PRINTMENUSET("Single")
+        PS_PRINTMEMORYSET()
+        PD_ADAPTER_PRINT = PD_adapter_WORK
+        PD_DATATABLE_PRINT = PD_DATATABLE_WORK
+        PS_PRINTFIELDID()
+        Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = "Single", .CS_OwnerName = "FRCard", .CS_OwnerForm = New Form With {.Name = "FRCard"},
+                                                  .CS_IndexStart = 0, .CS_IndexEnd = 0, .CS_NinusiNo = -1}
+        Dim before As String() = Pages()
+        menu.Show()
+        Application.DoEvents()
+        menu.FncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick()
+        Application.DoEvents()
+        Dim page As String = Nothing
+        For i = 1 To 300
+            page = Pages().Except(before).FirstOrDefault()
+            If page IsNot Nothing OrElse Boxes.Count > 0 Then Exit For
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.True(Boxes.Count = 0, String.Join(" | ", Boxes))
+        Assert.NotNull(page)
+        Threading.Thread.Sleep(500)
+        Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim text As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Assert.Contains("お届け先", text)
+            Assert.Contains("東京都千代田区千代田1-1", text)
+        End Using
         menu.Close()
     End Sub
 

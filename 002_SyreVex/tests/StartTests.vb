@@ -193,4 +193,24 @@ Public Class StartTests
         Return tbl
     End Function
 
+    ' A5: the unattended run (/ap, as start.sh starts it) with a list (MS0601) import setting reads the file into the
+    ' list, saves the list to the database on its close and, with SHUTDOWN ON, ends the program.
+    <Fact>
+    Public Sub AutoRun_ReadsTheFileIntoTheListAndEnds()
+        Dim dir As String = TestData.OpenNew()
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOut (MenuRet, InOutNo, InOutName, InOutType, DefaultCheck, InOutFile, InOutSheet, InOutHeader, InOutDNoAdd, InOutEncode, InOutKugiriMoji, InOutQuotation) Values ('MS0601', 1, 'CSV', 'TextCsv', True, '', '', True, False, 'shift_jis', ',', '""')", 0, False)
+        For Each f In {"1:郵便番号:F001", "2:住所1:F002", "3:氏名:F003"}
+            basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOutList (MenuRet, InOutNo, InOutOrder, InOutDsp, InOutName, InOutType, InOutLines, InOutLeng) Values ('MS0601', 1, " & f.Split(":"c)(0) & ", '" & f.Split(":"c)(1) & "', '" & f.Split(":"c)(2) & "', 'String', 0, 30)", 0, False)
+        Next
+        File.WriteAllText(dir & "追加.csv", "郵便番号,住所1,氏名" & vbCrLf & "060-0001,北海道札幌市中央区北1条西1,高橋次郎" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        File.WriteAllText(dir & "auto.xml", "<AutoRun_Setting><DATA>" & TestData.MdbName & "</DATA><READSET>1</READSET><READFILE/><PRINT>OFF</PRINT><SHUTDOWN>ON</SHUTDOWN></AutoRun_Setting>")
+        Dim si As New Diagnostics.ProcessStartInfo("mono", """" & BasConst.PD_SYSTEM_SETTING.sAppFolder & "SyreVex.exe"" /ap auto.xml 追加.csv /evs") With {.WorkingDirectory = dir, .UseShellExecute = False}
+        si.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p = Diagnostics.Process.Start(si)
+            If Not p.WaitForExit(120000) Then p.Kill()
+            Assert.Equal(0, p.ExitCode)
+        End Using
+        Assert.Equal("高橋次郎", basOledb.PF_EXECUTESCALAR("Select F003 From DSData Where F001 = '060-0001'", 0, False))
+    End Sub
+
 End Class

@@ -3,7 +3,7 @@
 -- tables (YBNO_SHIP), the post offices for sorting (YBNO_KESO), the postage (POSTAGE, POSTAGEDATE) and the date of
 -- the dictionary (_Date), all empty: the postal update fills them. PPTable, PPPrinter and PPImg00001 are the slip
 -- layout a new database copies (Drprogres.8): ImgDataNo of a field item is the item number picked for the imported
--- column (10 = address 1), renumbered to the new field on copy.
+-- column (3 = 住所1), renumbered to the new field on copy.
 
 CREATE TABLE YBNO_ALL (YBID INTEGER PRIMARY KEY AUTOINCREMENT, YBNO VARCHAR(7), JISCD VARCHAR(10), ADR1 VARCHAR(10),
  ADR2 VARCHAR(50), ADR3 VARCHAR(255), ADR4 VARCHAR(255), Fadr VARCHAR(255), SYANM VARCHAR(255));
@@ -42,7 +42,7 @@ CREATE TABLE PPImg00001 (ImgSect INTEGER DEFAULT 0, ImgTop SINGLE DEFAULT 0, Img
  ImgGraphicColor INTEGER DEFAULT 0, ImgGraphicSlope BYTE DEFAULT 0, ImgZOrder INTEGER DEFAULT 0, ImgLock BIT DEFAULT 0,
  ImgTransparent BIT DEFAULT 0, AutoNo INTEGER PRIMARY KEY AUTOINCREMENT);
 
--- Form 1: a fixed text (ImgType 0, copied as it is) over address 1 (ImgType 1, ImgDataNo 10).
+-- Form 1: a fixed text (ImgType 0, copied as it is) over address 1 (ImgType 1, ImgDataNo 3).
 INSERT INTO PPTable (FormNo, FormName, FormPcnt) VALUES (1, '伝票', 1);
 -- DriverData holds a printer's DEVMODE, which only Windows makes; one byte stands for it, so that the print menu
 -- goes on to the printer, paper and size named in the row.
@@ -50,4 +50,4 @@ INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, Pa
  VALUES (1, '伝票', 1, 'PDF', 'A4', 297, 210, -1, X'00');
 INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, ImgHenpei, ImgText, ImgColor, ImgZOrder)
  VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', -16777216, 0),
-        (32, 20, 8, 120, 'Noto Sans CJK JP', 12, 1, 10, 100, '住所1', -16777216, 1);
+        (32, 20, 8, 120, 'Noto Sans CJK JP', 12, 1, 3, 100, '住所1', -16777216, 1);
