@@ -506,6 +506,22 @@ Public Class dRDropFieldSet
             textKeisyo.Enabled = False
         End If
     End Sub
+    ''' <summary>Mono keeps a picked combo item's shown text as the cell's value: the cell takes its Key instead.</summary>
+    Private Sub gridList_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles gridList.CellValueChanged
+        If TypeOf gridList.Columns(e.ColumnIndex) Is DataGridViewComboBoxColumn Then
+            For Each xRow As DataRow In CType(CType(gridList.Columns(e.ColumnIndex), DataGridViewComboBoxColumn).DataSource, DataTable).Rows
+                If xRow("Item").Equals(gridList(e.ColumnIndex, e.RowIndex).Value) Then gridList(e.ColumnIndex, e.RowIndex).Value = xRow("Key")
+            Next
+        End If
+    End Sub
+    ''' <summary>Mono shows a combo cell's Key as it is: the cell shows its item instead.</summary>
+    Private Sub gridList_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles gridList.CellFormatting
+        If TypeOf gridList.Columns(e.ColumnIndex) Is DataGridViewComboBoxColumn Then
+            For Each xRow As DataRow In CType(CType(gridList.Columns(e.ColumnIndex), DataGridViewComboBoxColumn).DataSource, DataTable).Rows
+                If xRow("Key").Equals(e.Value) Then e.Value = xRow("Item") : e.FormattingApplied = True
+            Next
+        End If
+    End Sub
     ''' <summary>
     ''' Entering a combo cell opens its list straight away, so one click picks a value. BeginEdit
     ''' must come first so that EditingControl exists.
@@ -516,6 +532,8 @@ Public Class dRDropFieldSet
         If TypeOf dgv(e.ColumnIndex, e.RowIndex) Is DataGridViewComboBoxCell Then
             'すぐ編集モードにする
             dgv.BeginEdit(False)
+            ' Mono keeps the item last picked in another cell: the list starts from this cell's own item.
+            DirectCast(dgv.EditingControl, ComboBox).SelectedIndex = DirectCast(dgv.EditingControl, ComboBox).FindStringExact(dgv(e.ColumnIndex, e.RowIndex).FormattedValue.ToString)
             'すぐドロップダウンする
             DirectCast(dgv.EditingControl, DataGridViewComboBoxEditingControl).DroppedDown = True
         End If

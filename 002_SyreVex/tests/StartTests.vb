@@ -213,4 +213,28 @@ Public Class StartTests
         Assert.Equal("高橋次郎", basOledb.PF_EXECUTESCALAR("Select F003 From DSData Where F001 = '060-0001'", 0, False))
     End Sub
 
+    ' A11: the field dialog (dRDropFieldSet, as FMMenu opens it for a new database): a kind picked in a column's combo, as
+    ' the user picks it, is handed on as its key (住所1 → 3); the columns left without a kind get 0.
+    <Fact>
+    Public Sub DropFieldSet_HandsOnThePickedKindAsItsKey()
+        TestData.OpenNew()
+        Dim tm As New Timer With {.Interval = 200}
+        AddHandler tm.Tick, Sub()
+                                For Each f In Application.OpenForms.OfType(Of dRDropFieldSet)().ToArray()
+                                    tm.Stop()
+                                    Dim grid = CType(f.Controls.Find("gridList", True)(0), DataGridView)
+                                    grid.CurrentCell = grid(1, 1)
+                                    CType(grid.EditingControl, ComboBox).SelectedIndex = 3
+                                    grid.CurrentCell = grid(0, 2)
+                                    CType(f.Controls.Find("buttonOK", True)(0), Button).PerformClick()
+                                Next
+                            End Sub
+        Using boxes As New Answerer, fs As New dRDropFieldSet With {.csFIELDNAME = "|郵便番号|住所1|氏名"}
+            tm.Start()
+            Assert.Equal(DialogResult.OK, fs.ShowDialog())
+            Assert.Equal({0, 3, 0}, fs.csTBL.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("keyNo"))).Take(3))
+        End Using
+        tm.Dispose()
+    End Sub
+
 End Class
