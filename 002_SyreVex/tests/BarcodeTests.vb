@@ -135,13 +135,7 @@ Public Class BarcodeTests
     ' by TestData instead), with every record selected (登録番号 1 or more).
     Private Shared Function OpenSelection() As FRSelectBox
         Dim forms = SyreVex.My.MyProject.Forms
-        For Each h In {"FMMain:Load:FMMain_Load", "FMMain:FormClosing:FMMain_FormClosing", "FMMain:Shown:FMMain_Shown",
-                       "FMMenu:Load:FMMenu_Load", "FMMenu:Shown:FMMain_Shown", "FMMenu:Activated:FMMenu_Activated"}
-            Dim p = h.Split(":"c), f As Form = If(p(0) = "FMMain", CType(forms.FMMain, Form), forms.FMMenu)
-            Dim ev = GetType(Form).GetEvent(p(1))
-            ev.RemoveEventHandler(f, [Delegate].CreateDelegate(ev.EventHandlerType, f, p(2)))
-        Next
-        forms.FMMain.Show()
+        TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
         BasConst.PD_SYORI.sMenuRet = "MS0201"
         GetType(FMMenu).GetMethod("SRetSelect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(forms.FMMenu, Nothing)
@@ -153,18 +147,6 @@ Public Class BarcodeTests
         fr.buttonRun.PerformClick()
         Return fr
     End Function
-
-    ' The job's dialog (of type T), when it is shown, filled in by hand and run.
-    Private Shared Sub OnDialog(Of T As Form)(hand As Action(Of T))
-        Dim tm As New Timer With {.Interval = 150}
-        AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                If f Is Nothing OrElse Not f.Visible Then Return
-                                tm.Dispose()
-                                hand(f)
-                            End Sub
-        tm.Start()
-    End Sub
 
     ' A few rows in the postal database (_MailFile.mdb), as the postal update would have put them.
     Private Shared Sub Post(ParamArray sql As String())
@@ -187,7 +169,7 @@ Public Class BarcodeTests
     Public Sub ZipBarSet_WritesTheCustomerBarcodeCodes()
         Post("INSERT INTO YBNO_ALL (YBNO, ADR1, ADR2, ADR3, Fadr) VALUES ('4600001', '愛知県', '名古屋市中区', '三の丸', '愛知県名古屋市中区三の丸')")
         Dim fr = OpenSelection()
-        OnDialog(Of dRYbBarcode)(Sub(d)
+        TestData.OnDialog(Of dRYbBarcode)(Sub(d)
                                      d.buttonRun.PerformClick()
                                      d.comboYBBarcode.SelectedItem = "変換コメント"
                                      d.comboYBCode.SelectedItem = "郵便番号"
@@ -205,7 +187,7 @@ Public Class BarcodeTests
     Public Sub PostalNormal_NormalisesThePostcodesAndKeepsTheOriginals()
         PF_EXECUTENONQUERY("Update DMData Set F001 = '１０００００１' Where D_No = 1", 0, False)
         Dim fr = OpenSelection()
-        OnDialog(Of dRPostalNormal)(Sub(d)
+        TestData.OnDialog(Of dRPostalNormal)(Sub(d)
                                         d.comboOrigin.SelectedValue = 4
                                         d.buttonRun.PerformClick()
                                     End Sub)
@@ -224,7 +206,7 @@ Public Class BarcodeTests
              "CREATE TABLE ZIPSIWAKE (PostCode VARCHAR(7), SiwakeCode VARCHAR(6))",
              "INSERT INTO ZIPSIWAKE (PostCode, SiwakeCode) VALUES ('1000001', '123456'), ('5300001', '654321')")
         Dim fr = OpenSelection()
-        OnDialog(Of dRSortingCode)(Sub(d)
+        TestData.OnDialog(Of dRSortingCode)(Sub(d)
                                        d.ComboSort1.SelectedValue = 4
                                        d.buttonRun.PerformClick()
                                    End Sub)

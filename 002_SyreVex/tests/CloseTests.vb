@@ -16,11 +16,7 @@ Public Class CloseTests
 
     Public Sub New()
         ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
-        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
-            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
-            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
-        Next
-        Forms.FMMain.Show()
+        TestData.ShowMain()
         BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
         BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
         BasConst.PD_SYORI.sDispMenu = "MM0301"
@@ -36,11 +32,7 @@ Public Class CloseTests
     Public Sub Dispose() Implements IDisposable.Dispose
         RemoveHandler Application.ThreadException, AddressOf Caught
         Boxes.Dispose()
-        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot Forms.FMMain).ToArray()
-            f.Dispose()
-        Next
-        Application.DoEvents()
-        Forms.FMMain.Dispose()
+        TestData.CloseAll()
     End Sub
 
     ' The screen shown as FMMenu.SMenuRet shows it for its menu code, in the main window.

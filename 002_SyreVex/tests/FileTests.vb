@@ -16,13 +16,7 @@ Public Class FileTests
 
     Public Sub New()
         ' The main window and menu as after the start, without their start and exit handlers (TestData's setup did the start).
-        For Each h In {"FMMain:Load:FMMain_Load", "FMMain:FormClosing:FMMain_FormClosing", "FMMain:Shown:FMMain_Shown",
-                       "FMMenu:Load:FMMenu_Load", "FMMenu:Shown:FMMain_Shown", "FMMenu:Activated:FMMenu_Activated"}
-            Dim p = h.Split(":"c), f As Form = If(p(0) = "FMMain", CType(Forms.FMMain, Form), Forms.FMMenu)
-            Dim ev = GetType(Form).GetEvent(p(1))
-            ev.RemoveEventHandler(f, [Delegate].CreateDelegate(ev.EventHandlerType, f, p(2)))
-        Next
-        Forms.FMMain.Show()
+        TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
         BasConst.PD_SYSTEM_SETTING.sMdbName = TestData.MdbName
     End Sub

@@ -13,23 +13,14 @@ Public Class JetTests
 
     Public Sub New()
         ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
-        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
-            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
-            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
-        Next
-        Forms.FMMain.Show()
+        TestData.ShowMain()
         BasConst.PD_SYORI.sDispMenu = "MM0301"
         BasConst.PD_DATAFOLDER_CHECK = True
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Boxes.Dispose()
-        ' The main window last: a screen closing shows the menu again.
-        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot Forms.FMMain).ToArray()
-            f.Dispose()
-        Next
-        Application.DoEvents()
-        Forms.FMMain.Dispose()
+        TestData.CloseAll()
     End Sub
 
     ' A formula of MS8301 as PF_FORM_CALCUl hands it on (field values put in, text in double quotes), with the value

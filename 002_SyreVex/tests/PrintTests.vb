@@ -106,43 +106,14 @@ Public Class PrintTests
 
     <Fact>
     Public Sub CardSlip_PrintsToThePdfPrinterAndWritesTheHistory()
-        ' The card's record in the work table and the print menu set up as FRCard.SRetPrintMenu does it.
+        ' The card's record in the work table, printed from its print menu.
         PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002) VALUES (1, 1, '山田 太郎', '東京都千代田区千代田1-1')", 1)
-        PD_SYORI.sMenuRet = "MS0101"
-        PD_SYORI.sCurrentRow = 0
-        PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
-        PD_DATATABLE_WORK = New DataTable
-        PD_adapter_WORK.Fill(PD_DATATABLE_WORK)
-        PS_PRINTMENUSET("Single")
-        PS_PRINTMEMORYSET()
-        PD_ADAPTER_PRINT = PD_adapter_WORK
-        PD_DATATABLE_PRINT = PD_DATATABLE_WORK
-        PS_PRINTFIELDID()
-        Dim card As New Form With {.Name = "FRCard"}
-        Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = "Single", .CS_OwnerName = "FRCard", .CS_OwnerForm = card,
-                                                  .CS_IndexStart = 0, .CS_IndexEnd = 0, .CS_NinusiNo = -1}
-        Dim before As String() = Pages()
-        menu.Show()
-        Application.DoEvents()
-        ' F5:印刷 of the menu's function strip.
-        menu.FncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick()
-        Application.DoEvents()
-
-        ' The page: cups-pdf writes it a moment after the job.
         Dim page As String = Nothing
-        For i = 1 To 300
-            page = Pages().Except(before).FirstOrDefault()
-            If page IsNot Nothing Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
+        Dim menu As SyreVex.DrPrintMenu = CardPrint(page)
         Assert.NotNull(page)
-        Threading.Thread.Sleep(500)
-        Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Dim text As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Assert.Contains("お届け先", text)
-            Assert.Contains("山田 太郎", text)
-        End Using
+        Dim text As String = PdfText(page)
+        Assert.Contains("お届け先", text)
+        Assert.Contains("山田 太郎", text)
         ' The history row (DHData) and the print date and count of the address (DMData), written once the print ends.
         For i = 1 To 100
             If PF_EXECUTESCALAR("SELECT Count(*) FROM DHData", 0) <> "0" Then Exit For
@@ -164,6 +135,19 @@ Public Class PrintTests
         ' the preview on: its one byte of driver data passes the menu's check, and its field item follows 住所1.
         TestData.OpenNew()
         PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002, F003) VALUES (1, 1, '100-0001', '東京都千代田区千代田1-1', '山田太郎')", 1)
+        Dim page As String = Nothing
+        Dim menu As SyreVex.DrPrintMenu = CardPrint(page)
+        Assert.True(Boxes.Count = 0, String.Join(" | ", Boxes))
+        Assert.NotNull(page)
+        Dim text As String = PdfText(page)
+        Assert.Contains("お届け先", text)
+        Assert.Contains("東京都千代田区千代田1-1", text)
+        menu.Close()
+    End Sub
+
+    ' The card's print menu set up as FRCard.SRetPrintMenu does it for the work table's row, and its F5:印刷; the page
+    ' is the one cups-pdf writes a moment after the job (Nothing if none comes or a message box does).
+    Private Function CardPrint(ByRef page As String) As SyreVex.DrPrintMenu
         PD_SYORI.sMenuRet = "MS0101"
         PD_SYORI.sCurrentRow = 0
         PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
@@ -179,25 +163,26 @@ Public Class PrintTests
         Dim before As String() = Pages()
         menu.Show()
         Application.DoEvents()
+        ' F5:印刷 of the menu's function strip.
         menu.FncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick()
         Application.DoEvents()
-        Dim page As String = Nothing
         For i = 1 To 300
             page = Pages().Except(before).FirstOrDefault()
             If page IsNot Nothing OrElse Boxes.Count > 0 Then Exit For
             Application.DoEvents()
             Threading.Thread.Sleep(100)
         Next
-        Assert.True(Boxes.Count = 0, String.Join(" | ", Boxes))
-        Assert.NotNull(page)
+        Return menu
+    End Function
+
+    ' The text of a page, read a moment after it appears (cups-pdf may still be writing it).
+    Private Shared Function PdfText(page As String) As String
         Threading.Thread.Sleep(500)
         Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Dim text As String = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
-            Assert.Contains("お届け先", text)
-            Assert.Contains("東京都千代田区千代田1-1", text)
+            Return text
         End Using
-        menu.Close()
-    End Sub
+    End Function
 
 End Class

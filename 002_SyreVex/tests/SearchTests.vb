@@ -14,11 +14,7 @@ Public Class SearchTests
 
     Public Sub New()
         ' The main window as the program has it after its start (its own start and exit jobs are not these).
-        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
-            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
-            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
-        Next
-        Forms.FMMain.Show()
+        TestData.ShowMain()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -42,18 +38,6 @@ Public Class SearchTests
     Private Shared Sub Key(fr As Form, k As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr, {New KeyEventArgs(k)})
         Application.DoEvents()
-    End Sub
-
-    ' When a dialog of type T is open, the test's hand on it (once).
-    Private Shared Sub OnDialog(Of T As Form)(hand As Action(Of T))
-        Dim tm As New Timer With {.Interval = 150}
-        AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                If f Is Nothing OrElse Not f.Visible Then Return
-                                tm.Dispose()
-                                hand(f)
-                            End Sub
-        tm.Start()
     End Sub
 
     Private Shared Function Open(Of T As Form)() As T
@@ -183,7 +167,7 @@ Public Class SearchTests
         File.WriteAllText(csv, "登録番号,郵便番号,住所1,氏名,変換コメント" & vbCrLf & "0,150-0001,東京都渋谷区神宮前1-1,田中一,伝票" & vbCrLf,
                           Text.Encoding.GetEncoding("Shift_JIS"))
         Dim dlg As Drdatareadwrite = Nothing
-        OnDialog(Of Drdatareadwrite)(Sub(d)
+        TestData.OnDialog(Of Drdatareadwrite)(Sub(d)
                                          dlg = d
                                          d.Controls.Find("textFileSet", True)(0).Text = csv
                                          CType(d.Controls.Find("buttonAllSet", True)(0), Button).PerformClick()
@@ -205,7 +189,7 @@ Public Class SearchTests
     Public Sub SaveReserve_SchedulesTheUpdate()
         Dim fr = Card("山田")
         fr.Controls("textField3").Text = "山田次郎"
-        OnDialog(Of dRSaveReserve)(Sub(d)
+        TestData.OnDialog(Of dRSaveReserve)(Sub(d)
                                        d.Controls.Find("textMemo", True)(0).Text = "転居"
                                        CType(d.Controls.Find("buttonOK", True)(0), Button).PerformClick()
                                    End Sub)
@@ -239,11 +223,11 @@ Public Class SearchTests
         Dim csv As String = Dir & "自動.csv"
         File.WriteAllText(csv, "登録番号,郵便番号,住所1,氏名,変換コメント" & vbCrLf & "0,150-0001,東京都渋谷区神宮前1-1,田中一,伝票" & vbCrLf,
                           Text.Encoding.GetEncoding("Shift_JIS"))
-        OnDialog(Of Drdatareadwrite)(Sub(d)
+        TestData.OnDialog(Of Drdatareadwrite)(Sub(d)
                                          d.Controls.Find("textFileSet", True)(0).Text = csv
                                          CType(d.Controls.Find("buttonAllSet", True)(0), Button).PerformClick()
-                                         OnDialog(Of dRInOutSetting)(Sub(s)
-                                                                         OnDialog(Of dRInOutSettingNew)(Sub(n)
+                                         TestData.OnDialog(Of dRInOutSetting)(Sub(s)
+                                                                         TestData.OnDialog(Of dRInOutSettingNew)(Sub(n)
                                                                                                             n.textNo.Text = "1"
                                                                                                             n.textTitle.Text = "自動"
                                                                                                             n.buttonOK.PerformClick()
@@ -280,7 +264,7 @@ Public Class SearchTests
         Assert.Contains("該当するデータがありません。", Boxes.Texts)
         fr.Dispose()
         fr = Card("山田")
-        OnDialog(Of dRHistorySearch)(Sub(d)
+        TestData.OnDialog(Of dRHistorySearch)(Sub(d)
                                          Dim g = CType(d.Controls("dgvRead"), DataGridView)
                                          g.CurrentCell = g(0, 0)
                                          Menu(d.fncMenu, "Copy")
@@ -328,7 +312,7 @@ Public Class SearchTests
         PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField, LinkageType, LinkageValue) Values (1, 1, '氏名', 2, '[003]')", 0, False)
         PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField, LinkageType, LinkageValue) Values (1, 2, '住所', 2, '[002]')", 0, False)
         Card("山田")
-        OnDialog(Of dRDataLinkage)(Sub(d)
+        TestData.OnDialog(Of dRDataLinkage)(Sub(d)
                                        Dim g = CType(d.Controls.Find("gridLinkageList", True)(0), DataGridView)
                                        g.CurrentCell = g(1, 0)
                                        Menu(d.fncMenu, "PrintGo")
@@ -389,7 +373,7 @@ Public Class SearchTests
         Dim fr = Open(Of FRCard)()
         fr.Controls("comboField4").Text = "1"
         Dim shown As Drawing.Image = Nothing
-        OnDialog(Of dRMemoImage)(Sub(d)
+        TestData.OnDialog(Of dRMemoImage)(Sub(d)
                                      shown = d.BackgroundImage
                                      d.Close()
                                  End Sub)

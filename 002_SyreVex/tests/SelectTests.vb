@@ -14,18 +14,7 @@ Public Class SelectTests
     Private ReadOnly Handled As New List(Of Form)
 
     Public Sub New()
-        ' The main window as the program has it after its start: its start and exit handlers (licence, settings,
-        ' backup) are FMMain's own job and were run by TestData's setup instead.
-        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
-            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
-            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
-        Next
-        ' The main menu that a closing screen shows again: its start (drop handling, database preparation) is not run.
-        For Each h In {"Load:FMMenu_Load", "Shown:FMMain_Shown", "Activated:FMMenu_Activated"}
-            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
-            ev.RemoveEventHandler(Forms.FMMenu, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMenu, h.Split(":"c)(1)))
-        Next
-        Forms.FMMain.Show()
+        TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
     End Sub
 

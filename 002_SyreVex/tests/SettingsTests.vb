@@ -23,11 +23,7 @@ Public Class SettingsTests
                             End Sub
         Wm.Start()
         ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
-        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
-            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
-            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
-        Next
-        Forms.FMMain.Show()
+        TestData.ShowMain()
         ' The settings menu on screen, with a data folder set (else the menu shown again opens the system settings).
         BasConst.PD_SYORI.sDispMenu = "MM0301"
         BasConst.PD_DATAFOLDER_CHECK = True
@@ -36,13 +32,7 @@ Public Class SettingsTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Wm.Dispose()
         Boxes.Dispose()
-        ' The main window last, after the closed screens' own messages: a screen closing shows the menu again, which
-        ' would otherwise make a new main window with its start.
-        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot Forms.FMMain).ToArray()
-            f.Dispose()
-        Next
-        Application.DoEvents()
-        Forms.FMMain.Dispose()
+        TestData.CloseAll()
     End Sub
 
     ' A screen shown as FMMenu.SMenuRet shows it for its menu code (SMenuRet itself first ends the program without the

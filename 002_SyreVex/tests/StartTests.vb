@@ -117,7 +117,7 @@ Public Class StartTests
         File.WriteAllText(txt, "郵便番号" & vbTab & "住所1" & vbTab & "氏名" & vbCrLf & "100-0001" & vbTab & "東京都千代田区千代田1-1" & vbTab & "山田太郎" & vbCrLf, Text.Encoding.Unicode)
         Assert.Equal("|郵便番号|住所1|氏名", BasFunction.PF_DROPFILECHECK(txt, 0))
         Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = txt, .CustomMDBNAME = "テキスト",
-                                        .CustomDatatable = FieldTable(), .CustomSyori = "DropNew"}
+                                        .CustomDatatable = TestData.FieldTable(), .CustomSyori = "DropNew"}
             Assert.Equal(DialogResult.OK, dr.ShowDialog())
         End Using
         Assert.True(basMask.PF_SETMDBCHANGE("テキスト"))
@@ -141,7 +141,7 @@ Public Class StartTests
         End Using
         Assert.Equal("名簿$", sheet)
         Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = xlsx, .CustomSetSheetName = sheet, .CustomMDBNAME = "エクセル",
-                                        .CustomDatatable = FieldTable(), .CustomSyori = "DropNew"}
+                                        .CustomDatatable = TestData.FieldTable(), .CustomSyori = "DropNew"}
             Assert.Equal(DialogResult.OK, dr.ShowDialog())
         End Using
         Assert.True(basMask.PF_SETMDBCHANGE("エクセル"))
@@ -159,12 +159,7 @@ Public Class StartTests
         Next
         Dim csv As String = dir & "追加.csv"
         File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & "060-0001,北海道札幌市中央区北1条西1,高橋次郎" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
-        Dim main = SyreVex.My.MyProject.Forms.FMMain
-        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
-            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
-            ev.RemoveEventHandler(main, [Delegate].CreateDelegate(ev.EventHandlerType, main, h.Split(":"c)(1)))
-        Next
-        main.Show()
+        TestData.ShowMain()
         ' The work table of conditions FMMenu.SRetSelect makes before it opens the screen.
         basOledb.PF_EXECUTENONQUERY("CREATE TABLE WSELECTSTRING (SELECT_ID INTEGER,SELECT_STRING NText)", 1, False)
         Using boxes As New Answerer
@@ -180,18 +175,6 @@ Public Class StartTests
             f.Dispose()
         Next
     End Sub
-
-    ' The field table dRDropFieldSet hands on for the columns 郵便番号, 住所1, 氏名.
-    Private Shared Function FieldTable() As DataTable
-        Dim tbl As New DataTable()
-        For Each c In {"ItemNam:S", "keyNo:I", "BarCode:B", "Digit:I", "KeisyoSet:B", "KeisyoString:S", "MailNoAdd:B", "FieldCheck:B", "PostalNormal:B", "AddressWide:S"}
-            tbl.Columns.Add(c.Split(":"c)(0), If(c.EndsWith("S"), GetType(String), If(c.EndsWith("I"), GetType(Integer), GetType(Boolean))))
-        Next
-        For Each f In {"郵便番号:2", "住所1:3", "氏名:9"}
-            tbl.Rows.Add(f.Split(":"c)(0), CInt(f.Split(":"c)(1)), False, 0, False, "", False, True, False, "Nothing")
-        Next
-        Return tbl
-    End Function
 
     ' A5: the unattended run (/ap, as start.sh starts it) with a list (MS0601) import setting reads the file into the
     ' list, saves the list to the database on its close and, with SHUTDOWN ON, ends the program.

@@ -21,11 +21,7 @@ Public Class SupportTests
 
     Public Sub New()
         ' The main window as the program has it after its start (whose handlers TestData's setup stands for).
-        For Each h In {"Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown"}
-            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
-            ev.RemoveEventHandler(Forms.FMMain, [Delegate].CreateDelegate(ev.EventHandlerType, Forms.FMMain, h.Split(":"c)(1)))
-        Next
-        Forms.FMMain.Show()
+        TestData.ShowMain()
         ' A file or folder dialog gets the path in Picked and its OK (Mono's dialog form: CommonDialog+DialogForm).
         AddHandler Pick.Tick, Sub()
                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "DialogForm").ToArray()

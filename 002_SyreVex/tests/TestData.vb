@@ -27,11 +27,21 @@ Friend Module TestData
             .sWorkFolder = dir
         End With
         Assert.Equal(0, CInt(basMask.PF_SETTING_GET()))
-        ' The dropped file and the field table dRDropFieldSet hands on (郵便番号 2, 住所1 3, 氏名 9).
+        ' The dropped file and the field table dRDropFieldSet hands on.
         Dim csv As String = dir & "住所.csv"
         File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & "100-0001,東京都千代田区千代田1-1,山田太郎" & vbCrLf &
                           "530-0001,大阪府大阪市北区梅田1-1,鈴木花子" & vbCrLf & "460-0001,愛知県名古屋市中区三の丸1-1,佐藤一郎" & vbCrLf,
                           Encoding.GetEncoding("Shift_JIS"))
+        Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = csv, .CustomMDBNAME = MdbName,
+                                        .CustomDatatable = FieldTable(), .CustomSyori = "DropNew"}
+            Assert.Equal(DialogResult.OK, dr.ShowDialog())
+        End Using
+        Assert.True(basMask.PF_SETMDBCHANGE(MdbName))
+        Return dir
+    End Function
+
+    ' The field table dRDropFieldSet hands on for the columns 郵便番号 (kind 2), 住所1 (3) and 氏名 (9).
+    Friend Function FieldTable() As DataTable
         Dim tbl As New DataTable()
         For Each c In {"ItemNam:S", "keyNo:I", "BarCode:B", "Digit:I", "KeisyoSet:B", "KeisyoString:S", "MailNoAdd:B", "FieldCheck:B", "PostalNormal:B", "AddressWide:S"}
             tbl.Columns.Add(c.Split(":"c)(0), If(c.EndsWith("S"), GetType(String), If(c.EndsWith("I"), GetType(Integer), GetType(Boolean))))
@@ -39,14 +49,48 @@ Friend Module TestData
         For Each f In {"郵便番号:2", "住所1:3", "氏名:9"}
             tbl.Rows.Add(f.Split(":"c)(0), CInt(f.Split(":"c)(1)), False, 0, False, "", False, True, False, "Nothing")
         Next
-        Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = csv, .CustomMDBNAME = MdbName,
-                                        .CustomDatatable = tbl, .CustomSyori = "DropNew"}
-            Assert.Equal(DialogResult.OK, dr.ShowDialog())
-        End Using
-        Assert.True(basMask.PF_SETMDBCHANGE(MdbName))
-        Return dir
+        Return tbl
     End Function
 
+    ' A window without the named handlers ("Event:Handler").
+    Friend Sub Detach(frm As Form, ParamArray handlers() As String)
+        For Each h In handlers
+            Dim ev = GetType(Form).GetEvent(h.Split(":"c)(0))
+            ev.RemoveEventHandler(frm, [Delegate].CreateDelegate(ev.EventHandlerType, frm, h.Split(":"c)(1)))
+        Next
+    End Sub
+
+    ' The main window shown as the program has it after its start, without its start and exit handlers (licence,
+    ' settings, backup), for which OpenNew stands; and, where asked, the main menu that a closing screen shows again,
+    ' without its start (drop handling, database preparation).
+    Friend Sub ShowMain(Optional menuStart As Boolean = True)
+        Dim main As Form = SyreVex.My.MyProject.Forms.FMMain
+        Detach(main, "Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown")
+        If Not menuStart Then Detach(SyreVex.My.MyProject.Forms.FMMenu, "Load:FMMenu_Load", "Shown:FMMain_Shown", "Activated:FMMenu_Activated")
+        main.Show()
+    End Sub
+
+    ' Every open window disposed, the main window last, after the closed screens' own messages: a screen closing shows
+    ' the menu again, which would otherwise make a new main window with its start.
+    Friend Sub CloseAll()
+        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot SyreVex.My.MyProject.Forms.FMMain).ToArray()
+            f.Dispose()
+        Next
+        Application.DoEvents()
+        SyreVex.My.MyProject.Forms.FMMain.Dispose()
+    End Sub
+
+    ' When a dialog of type T is shown, the test's hand on it (once).
+    Friend Sub OnDialog(Of T As Form)(hand As Action(Of T))
+        Dim tm As New Timer With {.Interval = 150}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                If f Is Nothing OrElse Not f.Visible Then Return
+                                tm.Dispose()
+                                hand(f)
+                            End Sub
+        tm.Start()
+    End Sub
 
     ' The function-strip item (in FMMain.FncMenu) with the job's tag, clicked.
     Friend Sub Click(tag As String)
