@@ -153,12 +153,7 @@ Public Class StartTests
     <Fact>
     Public Sub DropMaster_ReadsTheFileWithTheDefaultSetting()
         Dim dir As String = TestData.OpenNew()
-        basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOut (MenuRet, InOutNo, InOutName, InOutType, DefaultCheck, InOutFile, InOutSheet, InOutHeader, InOutDNoAdd, InOutEncode, InOutKugiriMoji, InOutQuotation) Values ('MS0401', 1, 'CSV', 'TextCsv', True, '', '', True, True, 'shift_jis', ',', '""')", 0, False)
-        For Each f In {"1:郵便番号:F001", "2:住所1:F002", "3:氏名:F003"}
-            basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOutList (MenuRet, InOutNo, InOutOrder, InOutDsp, InOutName, InOutType, InOutLines, InOutLeng) Values ('MS0401', 1, " & f.Split(":"c)(0) & ", '" & f.Split(":"c)(1) & "', '" & f.Split(":"c)(2) & "', 'String', 0, 30)", 0, False)
-        Next
-        Dim csv As String = dir & "追加.csv"
-        File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & "060-0001,北海道札幌市中央区北1条西1,高橋次郎" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        Dim csv As String = CsvWithSetting(dir, "MS0401", True)
         TestData.ShowMain()
         ' The work table of conditions FMMenu.SRetSelect makes before it opens the screen.
         basOledb.PF_EXECUTENONQUERY("CREATE TABLE WSELECTSTRING (SELECT_ID INTEGER,SELECT_STRING NText)", 1, False)
@@ -181,11 +176,7 @@ Public Class StartTests
     <Fact>
     Public Sub AutoRun_ReadsTheFileIntoTheListAndEnds()
         Dim dir As String = TestData.OpenNew()
-        basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOut (MenuRet, InOutNo, InOutName, InOutType, DefaultCheck, InOutFile, InOutSheet, InOutHeader, InOutDNoAdd, InOutEncode, InOutKugiriMoji, InOutQuotation) Values ('MS0601', 1, 'CSV', 'TextCsv', True, '', '', True, False, 'shift_jis', ',', '""')", 0, False)
-        For Each f In {"1:郵便番号:F001", "2:住所1:F002", "3:氏名:F003"}
-            basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOutList (MenuRet, InOutNo, InOutOrder, InOutDsp, InOutName, InOutType, InOutLines, InOutLeng) Values ('MS0601', 1, " & f.Split(":"c)(0) & ", '" & f.Split(":"c)(1) & "', '" & f.Split(":"c)(2) & "', 'String', 0, 30)", 0, False)
-        Next
-        File.WriteAllText(dir & "追加.csv", "郵便番号,住所1,氏名" & vbCrLf & "060-0001,北海道札幌市中央区北1条西1,高橋次郎" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        CsvWithSetting(dir, "MS0601", False)
         File.WriteAllText(dir & "auto.xml", "<AutoRun_Setting><DATA>" & TestData.MdbName & "</DATA><READSET>1</READSET><READFILE/><PRINT>OFF</PRINT><SHUTDOWN>ON</SHUTDOWN></AutoRun_Setting>")
         Dim si As New Diagnostics.ProcessStartInfo("mono", """" & BasConst.PD_SYSTEM_SETTING.sAppFolder & "SyreVex.exe"" /ap auto.xml 追加.csv /evs") With {.WorkingDirectory = dir, .UseShellExecute = False}
         si.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -219,5 +210,17 @@ Public Class StartTests
         End Using
         tm.Dispose()
     End Sub
+
+    ' A file of one address (追加.csv in the data folder) and the menu's default CSV import setting for it (SWInOut,
+    ' SWInOutList: 郵便番号, 住所1, 氏名 into F001–F003, with or without new data numbers).
+    Private Shared Function CsvWithSetting(dir As String, menuRet As String, dNoAdd As Boolean) As String
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOut (MenuRet, InOutNo, InOutName, InOutType, DefaultCheck, InOutFile, InOutSheet, InOutHeader, InOutDNoAdd, InOutEncode, InOutKugiriMoji, InOutQuotation) Values ('" & menuRet & "', 1, 'CSV', 'TextCsv', True, '', '', True, " & dNoAdd & ", 'shift_jis', ',', '""')", 0, False)
+        For Each f In {"1:郵便番号:F001", "2:住所1:F002", "3:氏名:F003"}
+            basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOutList (MenuRet, InOutNo, InOutOrder, InOutDsp, InOutName, InOutType, InOutLines, InOutLeng) Values ('" & menuRet & "', 1, " & f.Split(":"c)(0) & ", '" & f.Split(":"c)(1) & "', '" & f.Split(":"c)(2) & "', 'String', 0, 30)", 0, False)
+        Next
+        Dim csv As String = dir & "追加.csv"
+        File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & "060-0001,北海道札幌市中央区北1条西1,高橋次郎" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        Return csv
+    End Function
 
 End Class
