@@ -195,7 +195,7 @@ Namespace Global.System.Data.OleDb
                 Case "DatePlus"
                     ' a date less a date is the days between; a date plus or less a number of days is a date.
                     Dim d As Date
-                    If TypeOf a(1) Is String AndAlso Date.TryParseExact(CStr(a(1)), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return AsDate(a(0)).ToOADate() - d.ToOADate()
+                    If Stored(a(1), d) Then Return AsDate(a(0)).ToOADate() - d.ToOADate()
                     Return DateText(Date.FromOADate(AsDate(a(0)).ToOADate() + CDbl(a(2)) * CDbl(a(1))))
             End Select
             Return Nothing
@@ -217,7 +217,7 @@ Namespace Global.System.Data.OleDb
         ' Reals are written with 15 digits, as VBA's CStr does, and dates (stored as text) as VBA writes them in Japan.
         Private Function AsText(o As Object) As String
             Dim d As Date
-            If TypeOf o Is String AndAlso Date.TryParseExact(CStr(o), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then
+            If Stored(o, d) Then
                 Return d.ToString(If(d.TimeOfDay.Ticks = 0, "yyyy/MM/dd", If(d.Date = Date.FromOADate(0), "H:mm:ss", "yyyy/MM/dd H:mm:ss")), CultureInfo.InvariantCulture)
             End If
             Return If(TypeOf o Is Double, DirectCast(o, Double).ToString(), CStr(o))
@@ -225,8 +225,13 @@ Namespace Global.System.Data.OleDb
 
         Private Function AsDate(o As Object) As Date
             Dim d As Date
-            If TypeOf o Is String AndAlso Date.TryParseExact(o, "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return d
+            If Stored(o, d) Then Return d
             Return If(TypeOf o Is String, CDate(o), Date.FromOADate(CDbl(o)))
+        End Function
+
+        ' A date as the stand-in stores it (text 'yyyy-MM-dd HH:mm:ss').
+        Private Function Stored(o As Object, ByRef d As Date) As Boolean
+            Return TypeOf o Is String AndAlso Date.TryParseExact(CStr(o), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, d)
         End Function
 
         Private Function DateText(d As Date) As String
