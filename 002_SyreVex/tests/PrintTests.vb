@@ -14,19 +14,11 @@ Public Class PrintTests
     Private ReadOnly Exe As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
     ' Where cups-pdf puts the pages of a user's job (its Out setting) and of an anonymous one.
     Private ReadOnly Pdf As String() = {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf/ANONYMOUS"}
-    Private ReadOnly Boxes As New List(Of String)
-    Private ReadOnly Tick As New Timer With {.Interval = 100}
+    ' Message boxes are kept and answered with their last button (No or OK), so that an unexpected question stops the
+    ' print instead of opening a further dialog.
+    Private ReadOnly Boxes As New Answerer(last:=True)
 
     Public Sub New()
-        ' Message boxes are kept and answered with their last button (No or OK), so that an unexpected question stops
-        ' the print instead of opening a further dialog.
-        AddHandler Tick.Tick, Sub()
-                                  For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToArray()
-                                      Boxes.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                      f.Controls.OfType(Of Button)().Last().PerformClick()
-                                  Next
-                              End Sub
-        Tick.Start()
         ' The working folder as start.sh lays it out, with the preview of the print menu off (印刷プレビュー 非表示).
         Directory.CreateDirectory(Work)
         File.WriteAllText(Path.Combine(Work, "_Torbenor.xml"), File.ReadAllText(Path.Combine(Exe, "_Torbenor.xml")) _
@@ -48,7 +40,7 @@ Public Class PrintTests
         End With
         PD_SIZE_DPIX = 96 : PD_SIZE_DPIY = 96
         PD_PIXELSMM_X = 25.4F / 96 : PD_PIXELSMM_Y = 25.4F / 96
-        Assert.True(0 = CInt(PF_SETTING_GET()), String.Join(" | ", Boxes))
+        Assert.True(0 = CInt(PF_SETTING_GET()), String.Join(" | ", Boxes.Texts))
         ' The fields and data tables of a new address database, as Sretdropfilewrite makes them: お名前, 住所, and the
         ' print date and count fields of SSSetting.
         PD_connection_DATA.ConnectionString = "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & Path.Combine(Work, "テスト.mdb")
@@ -80,7 +72,7 @@ Public Class PrintTests
         PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
         Item("20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', 0")
         Item("32, 20, 8, 120, 'Noto Sans CJK JP', 12, 1, 1, 100, 'F001', 1")
-        Assert.True(PF_SETMDBCHANGE("テスト"), String.Join(" | ", Boxes))
+        Assert.True(PF_SETMDBCHANGE("テスト"), String.Join(" | ", Boxes.Texts))
     End Sub
 
     ' A layout item as the designer saves it, every column written (the table made by SELECT INTO has no defaults):
@@ -98,7 +90,7 @@ Public Class PrintTests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Tick.Dispose()
+        Boxes.Dispose()
         PD_connection_DATA.Close()
         PD_connection_WORK.Close()
         Directory.Delete(Work, True)
@@ -125,7 +117,7 @@ Public Class PrintTests
         Assert.NotEqual("", PF_EXECUTESCALAR("SELECT Print_Date FROM DHData WHERE W_No = 1", 0))
         Assert.Equal("1", PF_EXECUTESCALAR("SELECT F004 FROM DMData WHERE D_No = 1", 0))
         Assert.NotEqual("", PF_EXECUTESCALAR("SELECT F003 FROM DMData WHERE D_No = 1", 0))
-        Assert.True(Boxes.Count = 0, String.Join(" | ", Boxes))
+        Assert.True(Boxes.Texts.Count = 0, String.Join(" | ", Boxes.Texts))
         menu.Close()
     End Sub
 
@@ -137,7 +129,7 @@ Public Class PrintTests
         PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002, F003) VALUES (1, 1, '100-0001', '東京都千代田区千代田1-1', '山田太郎')", 1)
         Dim page As String = Nothing
         Dim menu As SyreVex.DrPrintMenu = CardPrint(page)
-        Assert.True(Boxes.Count = 0, String.Join(" | ", Boxes))
+        Assert.True(Boxes.Texts.Count = 0, String.Join(" | ", Boxes.Texts))
         Assert.NotNull(page)
         Dim text As String = PdfText(page)
         Assert.Contains("お届け先", text)
@@ -168,7 +160,7 @@ Public Class PrintTests
         Application.DoEvents()
         For i = 1 To 300
             page = Pages().Except(before).FirstOrDefault()
-            If page IsNot Nothing OrElse Boxes.Count > 0 Then Exit For
+            If page IsNot Nothing OrElse Boxes.Texts.Count > 0 Then Exit For
             Application.DoEvents()
             Threading.Thread.Sleep(100)
         Next

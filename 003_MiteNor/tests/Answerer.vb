@@ -1,7 +1,8 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Answers each message box with its first button (Yes or OK), as a user would, and keeps its text.
+''' Answers each message box with its first button (Yes or OK), as a user would, or with its last (No or OK), and
+''' keeps its text.
 ''' </summary>
 Friend NotInheritable Class Answerer
     Implements IDisposable
@@ -9,11 +10,12 @@ Friend NotInheritable Class Answerer
     Friend ReadOnly Texts As New List(Of String)
     Private ReadOnly Tick As New Timer With {.Interval = 100}
 
-    Friend Sub New()
+    Friend Sub New(Optional last As Boolean = False)
         AddHandler Tick.Tick, Sub()
                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToArray()
                                       Texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                      f.Controls.OfType(Of Button)().First().PerformClick()
+                                      Dim b = f.Controls.OfType(Of Button)()
+                                      Call If(last, b.Last(), b.First()).PerformClick()
                                   Next
                               End Sub
         Tick.Start()
