@@ -322,6 +322,8 @@ Partial Public Class Drprogres
                 PD_adapter_WORK = New OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_WORK)
                 PD_adapter_WORK.Fill(PD_DATATABLE_DATA)
                 Dim dgvView As CS_DATAGRIDVIEW = CustomOwnerForm.Controls("dgvSelect")
+                ' Unbound first: Mono's grid binds the columns that Fill adds to its table only on a new data source.
+                dgvView.DataSource = Nothing
                 dgvView.DataSource = PD_DATATABLE_DATA
                 dgvView = Nothing
             Catch ex As Exception

@@ -73,8 +73,8 @@ Public Class dRMailNumberTable
             ' px, for example 30 + 500 + 17 + 10 = 557.
             .Width = .RowHeadersWidth + Li_WIDTH + SystemInformation.VerticalScrollBarWidth + 10
             ' Height takes the first row's height for every row, for example 18 + 22 * 5 + 17 =
-            ' 145.
-            .Height = .ColumnHeadersHeight + .Rows(0).Height * .Rows.Count + SystemInformation.HorizontalScrollBarHeight
+            ' 145; with no range yet there is no first row and no row height.
+            .Height = .ColumnHeadersHeight + If(.Rows.Count = 0, 0, .Rows(0).Height * .Rows.Count) + SystemInformation.HorizontalScrollBarHeight
             ' Handlers are attached after binding, so filling the grid does not raise
             ' CellValueChanged or set S_CHK.
             AddHandler .CellEnter, AddressOf GridView_CellEnter
