@@ -1254,6 +1254,7 @@ L0:
 
         Call PS_DEFAULTUPDATESQL_LINE(SWno)
         Call NEWLINE()
+        CType(Me.Controls(CDGV), DataGridView).CurrentCell = CType(Me.Controls(CDGV), DataGridView).Rows(0).Cells(0) ' The first row current, as .NET makes it when rows come into the emptied list (Mono leaves none; PRINTDATA reads it).
     End Sub
 
 #End Region

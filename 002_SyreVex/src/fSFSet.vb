@@ -449,10 +449,10 @@ Public Class fSFset
         Next
         'DataGridViewのWidthを計算
         Wid = Wid + dgv.RowHeadersWidth + SystemInformation.VerticalScrollBarWidth
-        ' When the columns overflow the grid, F_Setting absorbs the excess. For example, a total
-        ' of 957 against a grid width of 920 narrows F_Setting by 37.
+        ' When the columns overflow the grid, F_Setting absorbs the excess down to its MinimumWidth (the grid
+        ' scrolls beyond). For example, a total of 957 against a grid width of 920 narrows F_Setting by 37.
         If dgv.Width < Wid Then
-            dgv.Columns("F_Setting").Width = dgv.Columns("F_Setting").Width - (Wid - dgv.Width)
+            dgv.Columns("F_Setting").Width = Math.Max(dgv.Columns("F_Setting").MinimumWidth, dgv.Columns("F_Setting").Width - (Wid - dgv.Width))
         End If
 
         CType(Me.Controls("txt_Line"), System.Windows.Forms.TextBox).Text = PD_SYSTEM_SETTING.sLinesCount.ToString

@@ -82,6 +82,7 @@ Public Class SettingsTests
     ' type; with one, saving makes it an SMMask row and a new column of the data tables, the stored data kept.
     <Fact>
     Public Sub FieldSet_SavedFieldBecomesAColumn()
+        Forms.FMMain.Size = New Drawing.Size(700, 700) ' the size FMMain_Load gives a first start (MainWidth/MainHeight default 700)
         Forms.fSFset.Show()
         Dim fr = Forms.fSFset
         Assert.Equal(1, fr.Controls.OfType(Of DataGridView)().Count())

@@ -187,6 +187,64 @@ Public Class StartTests
         Assert.Equal("高橋次郎", basOledb.PF_EXECUTESCALAR("Select F003 From DSData Where F001 = '060-0001'", 0, False))
     End Sub
 
+    ' A5 with PRINT ON: the list shown as SAutoRun shows it for /ap imports the file and its print menu (DrPrintMenuSimp)
+    ' prints the rows at once with the form named in the layout field (SSSetting LAYOUT_FIELD; here the drop's template
+    ' form 伝票, printer PDF). Run with SHUTDOWN OFF, so the menu stays open to be closed as a user closes it (its own
+    ' close in Load under SHUTDOWN ON, where the program ends, leaves Mono's dialog state stale in this process). Under
+    ' Mono (no winspool) the menu cannot check the form's printer driver data and asks twice, answered as a user does:
+    ' 用紙の設定が異なります。続けますか？ No (the form's named paper), 用紙設定をしますか？ Yes (print).
+    <Fact>
+    Public Sub AutoRun_PrintsTheImportedRows()
+        Dim dir As String = TestData.OpenNew()
+        Dim csv As String = CsvWithSetting(dir, "MS0601", False)
+        File.WriteAllText(csv, "郵便番号,住所1,氏名,様式" & vbCrLf & "060-0001,北海道札幌市中央区北1条西1,高橋次郎,伝票" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOutList (MenuRet, InOutNo, InOutOrder, InOutDsp, InOutName, InOutType, InOutLines, InOutLeng) Values ('MS0601', 1, 4, '様式', 'F004', 'String', 0, 30)", 0, False)
+        basOledb.PF_EXECUTENONQUERY("UPDATE SSSetting SET LAYOUT_FIELD = 'F004'", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96 : BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        ' The pages cups-pdf writes (in ~/PDF, or in its ANONYMOUS folder for a job without a user).
+        Dim pages = Function() {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf/ANONYMOUS"} _
+            .Where(AddressOf Directory.Exists).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).ToArray()
+        Dim before As String() = pages()
+        TestData.ShowMain()
+        Dim boxes As New Timer With {.Interval = 100}
+        AddHandler boxes.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToArray()
+                                       Dim b = f.Controls.OfType(Of Button)()
+                                       Dim text = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                       Call If(text.EndsWith("続けますか？"), b.Last(), b.First()).PerformClick()
+                                   Next
+                               End Sub
+        boxes.Start()
+        Dim menu As DrPrintMenuSimp = Nothing
+        TestData.OnDialog(Of DrPrintMenuSimp)(Sub(f)
+                                                  menu = f
+                                                  f.Close()
+                                              End Sub)
+        Try
+            BasConst.PD_AUTORUN_SETTING = New BasConst.T_AUTORUN_SETTING With {.sAutoRun = "AUTORUN", .sAutoMode = "AUTO", .sReadSet = "1", .sReadFile = csv, .sPrint = "ON", .sShutdown = "OFF"}
+            BasConst.PD_SYORI.sMenuRet = "MS0601"
+            SyreVex.My.MyProject.Forms.FRList.Show()
+        Finally
+            BasConst.PD_AUTORUN_SETTING = Nothing
+            boxes.Dispose()
+            menu?.Dispose()
+            TestData.CloseAll()
+        End Try
+        Dim printed As String = ""
+        For i = 1 To 100
+            Threading.Thread.Sleep(300)
+            For Each page In pages().Except(before)
+                Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", """" & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                    printed = p.StandardOutput.ReadToEnd()
+                End Using
+                If printed.Contains("北海道札幌市中央区北1条西1") Then Exit For
+            Next
+            If printed.Contains("北海道札幌市中央区北1条西1") Then Exit For
+        Next
+        Assert.Contains("北海道札幌市中央区北1条西1", printed)
+    End Sub
+
     ' A11: the field dialog (dRDropFieldSet, as FMMenu opens it for a new database): a kind picked in a column's combo, as
     ' the user picks it, is handed on as its key (住所1 → 3); the columns left without a kind get 0.
     <Fact>
