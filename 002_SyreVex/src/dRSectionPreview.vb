@@ -141,7 +141,7 @@ Public Class dRSectionPreview
     ''' <param name="sngLeft">印刷開始位置 Left</param>
     ''' <param name="sngTop">印刷開始位置 Top</param>
     ''' <remarks></remarks>
-    Private Sub S_LAYOUT_WARIFUSMALL(ByVal E_GRAPHICS As Graphics, ByVal strKuwakeKubun As String, ByVal intKuwakePage As Integer, ByVal sngLeft As Single, ByVal sngTop As Single)
+    Private Sub S_LAYOUT_WARIFUSMALL(ByVal E_GRAPHICS As S_PAGEGRAPHICS, ByVal strKuwakeKubun As String, ByVal intKuwakePage As Integer, ByVal sngLeft As Single, ByVal sngTop As Single)
         '割符表示調整処理
         If Me.csXXDsp Then
 
@@ -237,7 +237,7 @@ Public Class dRSectionPreview
     ''' <param name="sngLeft">印刷開始位置 Left</param>
     ''' <param name="sngTop">印刷開始位置 Top</param>
     ''' <remarks></remarks>
-    Private Sub S_LAYOUT_WARIFULARGE(ByVal E_GRAPHICS As Graphics, ByVal strKuwakeKubun As String, ByVal intKuwakePage As Integer, ByVal sngLeft As Single, ByVal sngTop As Single)
+    Private Sub S_LAYOUT_WARIFULARGE(ByVal E_GRAPHICS As S_PAGEGRAPHICS, ByVal strKuwakeKubun As String, ByVal intKuwakePage As Integer, ByVal sngLeft As Single, ByVal sngTop As Single)
         '割符表示調整処理
         If Me.csXXDsp Then
 
@@ -308,7 +308,7 @@ Public Class dRSectionPreview
     ''' <param name="sngLeft">印刷開始位置 Left</param>
     ''' <param name="sngTop">印刷開始位置 Top</param>
     ''' <remarks></remarks>
-    Private Sub S_LAYOUT_WARIFUMEDIUM(ByVal E_GRAPHICS As Graphics, ByVal strKuwakeKubun As String, ByVal intKuwakePage As Integer, ByVal sngLeft As Single, ByVal sngTop As Single)
+    Private Sub S_LAYOUT_WARIFUMEDIUM(ByVal E_GRAPHICS As S_PAGEGRAPHICS, ByVal strKuwakeKubun As String, ByVal intKuwakePage As Integer, ByVal sngLeft As Single, ByVal sngTop As Single)
         '割符表示調整処理
         If Me.csXXDsp Then
 
@@ -379,7 +379,7 @@ Public Class dRSectionPreview
     ''' <param name="sngLeft">印刷開始位置 Left</param>
     ''' <param name="sngTop">印刷開始位置 Top</param>
     ''' <remarks></remarks>
-    Private Sub S_LAYOUT_WARIFUUSER(ByVal E_GRAPHICS As Graphics, ByVal strKuwakeKubun As String, ByVal intKuwakePage As Integer, ByVal sngLeft As Single, ByVal sngTop As Single)
+    Private Sub S_LAYOUT_WARIFUUSER(ByVal E_GRAPHICS As S_PAGEGRAPHICS, ByVal strKuwakeKubun As String, ByVal intKuwakePage As Integer, ByVal sngLeft As Single, ByVal sngTop As Single)
         '割符表示調整処理
         If Me.csXXDsp Then
 
@@ -591,7 +591,7 @@ Public Class dRSectionPreview
     Private Sub S_PRINTPAGE_WARIFUSINGLE(ByVal sender As Object, ByVal e As PrintPageEventArgs)
 
         'グラフィック定義
-        Dim E_GRAPHICS As Graphics = e.Graphics
+        Dim E_GRAPHICS As New S_PAGEGRAPHICS(e.Graphics)
 
         'ペン定義
         E_GRAPHICS.PageUnit = GraphicsUnit.Millimeter
@@ -625,7 +625,7 @@ Public Class dRSectionPreview
             Case Else
                 Call S_LAYOUT_WARIFUUSER(E_GRAPHICS, strKuwakeKubun, intKuwakePage, S_MARGINLEFT, S_MARGINTOP)
         End Select
-        E_GRAPHICS.Dispose()
+        ' e.Graphics is the print controller's: Mono's draws every page of a job on one Graphics, so it is not disposed here.
 
         '印刷設定選択
         If Me.S_PREVIEWCHECK = False Then
@@ -680,7 +680,7 @@ Public Class dRSectionPreview
     Private Sub S_PRINTPAGE_WARIFUA4(ByVal sender As Object, ByVal e As PrintPageEventArgs)
 
         'グラフィック定義
-        Dim E_GRAPHICS As Graphics = e.Graphics
+        Dim E_GRAPHICS As New S_PAGEGRAPHICS(e.Graphics)
 
         'ペン定義
         E_GRAPHICS.PageUnit = GraphicsUnit.Millimeter
@@ -742,7 +742,7 @@ Public Class dRSectionPreview
                 Exit For
             End If
         Next
-        E_GRAPHICS.Dispose()
+        ' e.Graphics is the print controller's: Mono's draws every page of a job on one Graphics, so it is not disposed here.
 
         '印刷設定選択
         If S_PREVIEWCHECK = False Then
@@ -798,7 +798,7 @@ Public Class dRSectionPreview
     Private Sub S_PRINTPAGE_WARIFUA4CONFLICT(ByVal sender As Object, ByVal e As PrintPageEventArgs)
 
         'グラフィック定義
-        Dim E_GRAPHICS As Graphics = e.Graphics
+        Dim E_GRAPHICS As New S_PAGEGRAPHICS(e.Graphics)
 
         'ペン定義
         E_GRAPHICS.PageUnit = GraphicsUnit.Millimeter
@@ -864,7 +864,7 @@ Public Class dRSectionPreview
                 Exit For
             End If
         Next
-        E_GRAPHICS.Dispose()
+        ' e.Graphics is the print controller's: Mono's draws every page of a job on one Graphics, so it is not disposed here.
         ' The next sheet starts one row after this sheet's first row, not after the last slip
         ' drawn.
         S_DATATABLE_ROWS = IntCheckRows + 1
@@ -933,7 +933,7 @@ Public Class dRSectionPreview
         Dim sngMarginLeft As Single = (e.PageSettings.Margins.Left - e.PageSettings.HardMarginX) * 0.254 + 10
 
         'プリンターに対応したグラフィックを取得
-        Dim E_GRAPHICS As Graphics = e.Graphics
+        Dim E_GRAPHICS As New S_PAGEGRAPHICS(e.Graphics)
         E_GRAPHICS.PageUnit = GraphicsUnit.Millimeter
 
         '料金表更新日 表示対応
@@ -1147,7 +1147,7 @@ Public Class dRSectionPreview
         Dim sngMarginLeft As Single = (e.PageSettings.Margins.Left - e.PageSettings.HardMarginX) * 0.254 + 10
 
         'プリンターに対応したグラフィックを取得
-        Dim E_GRAPHICS As Graphics = e.Graphics
+        Dim E_GRAPHICS As New S_PAGEGRAPHICS(e.Graphics)
         E_GRAPHICS.PageUnit = GraphicsUnit.Millimeter
 
         'オブジェクト定義
@@ -1262,7 +1262,7 @@ Public Class dRSectionPreview
         Dim sngMarginLeft As Single = (e.PageSettings.Margins.Left - e.PageSettings.HardMarginX) * 0.254 + 10
 
         'プリンターに対応したグラフィックを取得
-        Dim E_GRAPHICS As Graphics = e.Graphics
+        Dim E_GRAPHICS As New S_PAGEGRAPHICS(e.Graphics)
         E_GRAPHICS.PageUnit = GraphicsUnit.Millimeter
 
         'オブジェクト定義
@@ -1410,7 +1410,7 @@ Public Class dRSectionPreview
         Dim sngMarginLeft As Single = (e.PageSettings.Margins.Left - e.PageSettings.HardMarginX) * 0.254 + 10
 
         'プリンターに対応したグラフィックを取得
-        Dim E_GRAPHICS As Graphics = e.Graphics
+        Dim E_GRAPHICS As New S_PAGEGRAPHICS(e.Graphics)
         E_GRAPHICS.PageUnit = GraphicsUnit.Millimeter
 
         'オブジェクト定義
@@ -1929,7 +1929,7 @@ Public Class dRSectionPreview
             S_PREVIEWCHECK = False
 
             S_PRINTDOC.DefaultPageSettings.PrinterSettings.FromPage = S_PAGECOUNT - 1
-            Me.prtPreview.Document = Me.S_PRINTDOC
+            Me.prtPreview.Document = Me.S_PRINTDOC : Me.prtPreview.InvalidatePreview() ' Mono's preview shows the same document again only when told
 
             '次ページテキストボックス表示
             Me.txtPage.Text = S_PAGECOUNT.ToString
@@ -1992,7 +1992,7 @@ Public Class dRSectionPreview
 
             '補正ページ数設定
             S_PRINTDOC.DefaultPageSettings.PrinterSettings.FromPage = S_PAGECOUNT - 1
-            Me.prtPreview.Document = Me.S_PRINTDOC
+            Me.prtPreview.Document = Me.S_PRINTDOC : Me.prtPreview.InvalidatePreview()
 
             '次ページテキストボックス表示
             Me.txtPage.Text = S_PAGECOUNT.ToString
@@ -2038,7 +2038,7 @@ Public Class dRSectionPreview
             ' before rendering again.
             S_MARGINLEFT = (S_PRINTDOC.DefaultPageSettings.Margins.Left - S_PRINTDOC.DefaultPageSettings.HardMarginX) * 0.254
 
-            Me.prtPreview.Document = Me.S_PRINTDOC
+            Me.prtPreview.Document = Me.S_PRINTDOC : Me.prtPreview.InvalidatePreview()
 
         End If
     End Sub
@@ -2178,7 +2178,7 @@ Public Class dRSectionPreview
             '補正ページ数設定
             S_PRINTDOC.DefaultPageSettings.PrinterSettings.FromPage = S_PAGECOUNT - 1
             '内部印刷処理
-            Me.prtPreview.Document = Me.S_PRINTDOC
+            Me.prtPreview.Document = Me.S_PRINTDOC : Me.prtPreview.InvalidatePreview()
 
         End If
     End Sub
@@ -2316,7 +2316,7 @@ Public Class dRSectionPreview
         '印刷用データテーブル次レコードポイント設定
         S_PRINTDOC.DefaultPageSettings.PrinterSettings.FromPage = S_PAGECOUNT
         'プレビュー印刷
-        prtPreview.Document = S_PRINTDOC
+        prtPreview.Document = S_PRINTDOC : prtPreview.InvalidatePreview()
     End Sub
 
     ''' <summary>出力順 プロパティ</summary>
@@ -2373,7 +2373,7 @@ Public Class dRSectionPreview
                     S_DATATABLE_ROWS = S_PAGECOUNT - 1
                     S_COPIES = 1
                 End If
-                S_DRIVERSAVE()
+                Try : S_DRIVERSAVE() : Catch ex As DllNotFoundException : End Try ' as in btnPrintDialog_Click: no DEVMODE on Mono
 
             Case Else
 
@@ -2381,7 +2381,7 @@ Public Class dRSectionPreview
 
         S_PREVIEWCHECK = False
         S_PRINTDOC.DefaultPageSettings.PrinterSettings.FromPage = S_PAGECOUNT - 1
-        Me.prtPreview.Document = Me.S_PRINTDOC
+        Me.prtPreview.Document = Me.S_PRINTDOC : Me.prtPreview.InvalidatePreview()
     End Sub
 
     ''' <summary>割符レイアウトサイズ編集 実行処理</summary>
@@ -2418,7 +2418,7 @@ Public Class dRSectionPreview
         '印刷用データテーブル次レコードポイント設定
         S_PRINTDOC.DefaultPageSettings.PrinterSettings.FromPage = S_PAGECOUNT
         'プレビュー印刷
-        prtPreview.Document = S_PRINTDOC
+        prtPreview.Document = S_PRINTDOC : prtPreview.InvalidatePreview()
     End Sub
 
     ''' <summary>割符ドライバー設定 ものっそ特殊</summary>
