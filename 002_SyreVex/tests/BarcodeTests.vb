@@ -134,18 +134,9 @@ Public Class BarcodeTests
     ' The selection screen (MS0201) as FMMenu.SRetSelect opens it over the main window (whose start handlers were run
     ' by TestData instead), with every record selected (登録番号 1 or more).
     Private Shared Function OpenSelection() As FRSelectBox
-        Dim forms = SyreVex.My.MyProject.Forms
         TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
-        BasConst.PD_SYORI.sMenuRet = "MS0201"
-        GetType(FMMenu).GetMethod("SRetSelect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(forms.FMMenu, Nothing)
-        Application.DoEvents()
-        Dim fr = forms.FRSelectBox
-        CType(fr.Controls("comboField1"), ComboBox).SelectedItem = "登録番号"
-        fr.Controls("textWhere1").Text = "1"
-        CType(fr.Controls("comboWhere1"), ComboBox).Text = "以上"
-        fr.buttonRun.PerformClick()
-        Return fr
+        Return TestData.SelectAll()
     End Function
 
     ' A few rows in the postal database (_MailFile.mdb), as the postal update would have put them.

@@ -15,8 +15,7 @@ Public Class SectionListTests
     Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
     Private ReadOnly Boxes As New Answerer
     Private ReadOnly Dir As String = TestData.OpenNew()
-    Private ReadOnly Handled As New List(Of Form)
-    Private ReadOnly Pdf As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Private ReadOnly Pdf As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
     Private ReadOnly Before As New List(Of String)
 
     Public Sub New()
@@ -36,32 +35,10 @@ Public Class SectionListTests
         Next
     End Sub
 
-    ' When a dialog of type T is the active window, the test's hand on it (once).
-    Private Sub OnDialog(Of T As Form)(hand As Action(Of T))
-        Dim tm As New Timer With {.Interval = 150}
-        AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                If f Is Nothing OrElse Not f.Visible OrElse Form.ActiveForm IsNot f Then Return
-                                tm.Dispose()
-                                Handled.Add(f)
-                                hand(f)
-                            End Sub
-        tm.Start()
-    End Sub
-
     ' The whole database selected on the selection screen, and its section dialog run with sections of one record
     ' (区分枚数 1); then the test's hand on the dialog, which it closes.
     Private Sub RunSection(hand As Action(Of DrSection))
-        BasConst.PD_SYORI.sMenuRet = "MS0201"
-        BasConst.PD_SYORI.sPreviousMenu = "MS0201"
-        GetType(FMMenu).GetMethod("SRetSelect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.FMMenu, Nothing)
-        Application.DoEvents()
-        Dim fr = Forms.FRSelectBox
-        CType(fr.Controls("comboField1"), ComboBox).Text = "登録番号"
-        CType(fr.Controls("comboField1"), ComboBox).SelectedItem = "登録番号"
-        fr.Controls("textWhere1").Text = "1"
-        CType(fr.Controls("comboWhere1"), ComboBox).Text = "以上"
-        fr.buttonRun.PerformClick()
+        SelectAll()
         OnDialog(Of DrSection)(Sub(d)
                                    d.textNumOfKuwake.Text = "1"
                                    d.buttonSectionRun.PerformClick()
@@ -70,7 +47,7 @@ Public Class SectionListTests
                                    Finally
                                        d.buttonClose.PerformClick()
                                    End Try
-                               End Sub)
+                               End Sub, active:=True)
         Click("SectionWork")
     End Sub
 
@@ -83,12 +60,12 @@ Public Class SectionListTests
                                           Finally
                                               p.Close()
                                           End Try
-                                      End Sub)
+                                      End Sub, active:=True)
     End Sub
 
     ' The preview's 印刷 with the printer dialog (dRPrinter) confirmed.
     Private Sub Print(p As dRSectionPreview)
-        OnDialog(Of dRPrinter)(Sub(d) d.buttonOK.PerformClick())
+        OnDialog(Of dRPrinter)(Sub(d) d.buttonOK.PerformClick(), active:=True)
         p.btnPrintDialog.PerformClick()
     End Sub
 
@@ -144,7 +121,7 @@ Public Class SectionListTests
         OnDialog(Of dRSectionWarifuPageSetting)(Sub(s)
                                                     s.Controls.Find("textMarginTop", True)(0).Text = "10.00"
                                                     s.buttonOK.PerformClick()
-                                                End Sub)
+                                                End Sub, active:=True)
         Preview(Sub(p)
                     Print(p)
                     top = Page("100-00", 0).First(Function(w) w.Text = "100-00").Y
@@ -203,11 +180,11 @@ Public Class SectionListTests
                                                CType(f.fncMenu.Items("Other"), ToolStripMenuItem).DropDownItems("FontWidth").PerformClick()
                                                f.fncMenu.Items("Save").PerformClick()
                                                f.fncMenu.Items("Close").PerformClick()
-                                           End Sub)
+                                           End Sub, active:=True)
         OnDialog(Of dRSectionWarifuScal)(Sub(w)
                                              w.textScal.Text = "80"
                                              w.buttonOK.PerformClick()
-                                         End Sub)
+                                         End Sub, active:=True)
         Preview(Sub(p)
                     p.itemEdit.PerformClick()
                     Print(p)

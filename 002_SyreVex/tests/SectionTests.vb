@@ -18,14 +18,7 @@ Public Class SectionTests
         TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
         BasConst.PD_DATATABLE_SECTIONSET = Nothing      ' no run of an earlier test applied, as at a start
-        BasConst.PD_SYORI.sMenuRet = "MS0201"
-        GetType(FMMenu).GetMethod("SRetSelect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.FMMenu, Nothing)
-        Application.DoEvents()
-        Fr = Forms.FRSelectBox
-        CType(Fr.Controls("comboField1"), ComboBox).SelectedItem = "登録番号"
-        Fr.Controls("textWhere1").Text = "1"
-        CType(Fr.Controls("comboWhere1"), ComboBox).Text = "以上"
-        Fr.buttonRun.PerformClick()
+        Fr = TestData.SelectAll()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -12,8 +12,7 @@ Public Class SectionWorkTests
     Private Shared ReadOnly Forms As SyreVex.My.MyProject.MyForms = SyreVex.My.MyProject.Forms
     Private ReadOnly Boxes As New Answerer
     Private ReadOnly Dir As String = TestData.OpenNew()
-    Private ReadOnly Handled As New List(Of Form)
-
+    
     Public Sub New()
         TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
@@ -27,33 +26,6 @@ Public Class SectionWorkTests
         For Each f In Application.OpenForms.Cast(Of Form)().Concat(Handled).ToArray()
             f.Dispose()
         Next
-    End Sub
-
-    ' The selection screen with the whole database selected (登録番号 1 or more).
-    Private Function OpenAll() As FRSelectBox
-        BasConst.PD_SYORI.sMenuRet = "MS0201"
-        BasConst.PD_SYORI.sPreviousMenu = "MS0201"
-        GetType(FMMenu).GetMethod("SRetSelect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.FMMenu, Nothing)
-        Application.DoEvents()
-        Dim fr = Forms.FRSelectBox
-        CType(fr.Controls("comboField1"), ComboBox).SelectedItem = "登録番号"
-        fr.Controls("textWhere1").Text = "1"
-        CType(fr.Controls("comboWhere1"), ComboBox).Text = "以上"
-        fr.buttonRun.PerformClick()
-        Return fr
-    End Function
-
-    ' When a dialog of type T is the active window, the test's hand on it (once).
-    Private Sub OnDialog(Of T As Form)(hand As Action(Of T))
-        Dim tm As New Timer With {.Interval = 150}
-        AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                If f Is Nothing OrElse Not f.Visible OrElse Form.ActiveForm IsNot f Then Return
-                                tm.Dispose()
-                                Handled.Add(f)
-                                hand(f)
-                            End Sub
-        tm.Start()
     End Sub
 
     Private Shared Sub Post(ParamArray sql As String())
@@ -86,12 +58,12 @@ Public Class SectionWorkTests
              "Insert Into POSTAGE (MailSize, MailWeight, Quantity, UnitPrice, DiscountName) Values ('定形', 25, 10, 80, '区分')",
              "Insert Into POSTAGE (MailSize, MailWeight, Quantity, UnitPrice, DiscountName) Values ('定形', 50, 1, 130, Null)",
              "Insert Into POSTAGE (MailSize, MailWeight, Quantity, UnitPrice, DiscountName) Values ('はがき', Null, 1, 70, Null)")
-        OpenAll()
+        SelectAll()
         Dim types As String() = Nothing, itemFits As Boolean, shown As DataTable = Nothing, price As Integer
         OnDialog(Of DrSection)(Sub(d)
                                    SectionRun(d)
                                    d.buttonPriceCheck.PerformClick()
-                               End Sub)
+                               End Sub, active:=True)
         OnDialog(Of dRPrice)(Sub(d)
                                  Dim cb = CType(d.Controls("cboType"), ComboBox)
                                  types = cb.Items.Cast(Of String)().ToArray()
@@ -100,13 +72,13 @@ Public Class SectionWorkTests
                                  CType(d.Controls("Run"), Button).PerformClick()
                                  CType(d.Controls("cboWeight"), ComboBox).SelectedItem = "25"
                                  CType(d.Controls("Run"), Button).PerformClick()
-                             End Sub)
+                             End Sub, active:=True)
         OnDialog(Of dRSectionPreview)(Sub(p)
                                           shown = CType(GetType(dRSectionPreview).GetField("S_DATATABLE_MAILTOTAL", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(p), DataTable).Copy()
                                           price = p.customPrice
                                           p.Close()
                                           Application.OpenForms.OfType(Of DrSection)().First().Close()
-                                      End Sub)
+                                      End Sub, active:=True)
         Click("SectionWork")
         Assert.Equal({"", "はがき", "封書", "定形外(規格内)", "定形外(規格外)"}, types)
         Assert.True(itemFits)
@@ -122,14 +94,14 @@ Public Class SectionWorkTests
     Public Sub MailNumbering_NumbersTheRecordsFromTheChosenRange()
         PF_EXECUTENONQUERY("Insert Into YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '残少', 1000, 1001, 1000, 0)", 2, False)
         PF_EXECUTENONQUERY("Insert Into YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (2, '通常', 5000, 5999, 5010, 0)", 2, False)
-        OpenAll()
+        SelectAll()
         Dim enabled As Boolean, shortRun As Boolean = True, itemFits As Boolean
         OnDialog(Of DrSection)(Sub(d)
                                    SectionRun(d, Sub(x) x.radioMailYamato.Checked = True)
                                    enabled = d.buttonNumberSet.Enabled
                                    d.buttonNumberSet.PerformClick()
                                    d.buttonClose.PerformClick()
-                               End Sub)
+                               End Sub, active:=True)
         OnDialog(Of dRMailNumbering)(Sub(m)
                                          itemFits = m.comboField.ItemHeight >= TextRenderer.MeasureText("住所1", m.comboField.Font).Height
                                          m.comboField.SelectedItem = "住所1"
@@ -137,7 +109,7 @@ Public Class SectionWorkTests
                                          shortRun = m.buttonRun.Enabled
                                          m.comboSelect.SelectedValue = 2
                                          m.buttonRun.PerformClick()
-                                     End Sub)
+                                     End Sub, active:=True)
         Click("SectionWork")
         Assert.True(enabled)
         Assert.True(itemFits)
@@ -153,14 +125,14 @@ Public Class SectionWorkTests
     ' again resumes it: the records in print order with their sections, the totals, and the dialog in its run state.
     <Fact>
     Public Sub UnfinishedWork_IsKeptOnLeavingAndResumed()
-        OpenAll()
+        SelectAll()
         Click("Close")
         Assert.False(PF_TABLEEXISTS("Save_DWData", 0, Nothing, False))
-        OpenAll()
+        SelectAll()
         OnDialog(Of DrSection)(Sub(d)
                                    SectionRun(d, Sub(x) x.textNumOfKuwake.Text = "1")
                                    d.buttonClose.PerformClick()
-                               End Sub)
+                               End Sub, active:=True)
         Click("SectionWork")
         Click("Close")
         Application.DoEvents()
@@ -176,7 +148,7 @@ Public Class SectionWorkTests
         OnDialog(Of DrSection)(Sub(d)
                                    runText = d.buttonSectionRun.Text
                                    d.buttonClose.PerformClick()
-                               End Sub)
+                               End Sub, active:=True)
         Click("SectionWork")
         Assert.Equal("区分解除", runText)
         Assert.Equal({"作業中のデータがあります。閉じますか？", "区分作業のデータを次回のために保存しますか？"}, Boxes.Texts.Where(Function(t) t.Contains("閉じ") OrElse t.Contains("保存")))

@@ -80,17 +80,35 @@ Friend Module TestData
         SyreVex.My.MyProject.Forms.FMMain.Dispose()
     End Sub
 
-    ' When a dialog of type T is shown, the test's hand on it (once).
-    Friend Sub OnDialog(Of T As Form)(hand As Action(Of T))
+    ' The dialogs a test's hand has worked on, for the test to dispose.
+    Friend ReadOnly Handled As New List(Of Form)
+
+    ' When a dialog of type T is shown (where asked, once it is the active window), the test's hand on it (once).
+    Friend Sub OnDialog(Of T As Form)(hand As Action(Of T), Optional active As Boolean = False)
         Dim tm As New Timer With {.Interval = 150}
         AddHandler tm.Tick, Sub()
                                 Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                If f Is Nothing OrElse Not f.Visible Then Return
+                                If f Is Nothing OrElse Not f.Visible OrElse (active AndAlso Form.ActiveForm IsNot f) Then Return
                                 tm.Dispose()
+                                Handled.Add(f)
                                 hand(f)
                             End Sub
         tm.Start()
     End Sub
+
+    ' The selection screen (MS0201) as FMMenu.SRetSelect opens it, with every record selected (登録番号 1 or more).
+    Friend Function SelectAll() As FRSelectBox
+        BasConst.PD_SYORI.sMenuRet = "MS0201"
+        BasConst.PD_SYORI.sPreviousMenu = "MS0201"
+        GetType(FMMenu).GetMethod("SRetSelect", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(SyreVex.My.MyProject.Forms.FMMenu, Nothing)
+        Application.DoEvents()
+        Dim fr = SyreVex.My.MyProject.Forms.FRSelectBox
+        CType(fr.Controls("comboField1"), ComboBox).SelectedItem = "登録番号"
+        fr.Controls("textWhere1").Text = "1"
+        CType(fr.Controls("comboWhere1"), ComboBox).Text = "以上"
+        fr.buttonRun.PerformClick()
+        Return fr
+    End Function
 
     ' The function-strip item (in FMMain.FncMenu) with the job's tag, clicked.
     Friend Sub Click(tag As String)
