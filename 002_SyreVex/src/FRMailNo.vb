@@ -121,12 +121,16 @@ ERROR_EXIT:
         End With
 
         '空行の削除
-        For Each ROW As DataGridViewRow In CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows
+        ' The current cell leaves the rows first: Mono keeps it on a row deleted below (the move at the save then fails),
+        ' and refuses to leave a key cell left empty, whose "" it cannot store as a number.
+        With CType(Me.Controls(SDGV), CS_DATAGRIDVIEW) : .CancelEdit() : .CurrentCell = .Item(1, 0) : End With
+        For Each ROW As DataGridViewRow In CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows.Cast(Of DataGridViewRow).ToArray()
             ' Rows with a blank key are dropped before Update so they are never inserted. Removing
-            ' the new row throws, and the Try ignores that.
+            ' the new row throws, and the Try ignores that. The row's DataRow is deleted (Mono's grid
+            ' leaves it in the table when a bound row is removed), from a copy of the list of rows.
             If Nothing = ROW.Cells(1).FormattedValue.ToString Then
                 Try
-                    CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows.Remove(ROW)
+                    CType(ROW.DataBoundItem, DataRowView).Delete()
                 Catch ex As Exception
 
                 End Try
@@ -255,6 +259,21 @@ ERROR_EXIT:
         End If
         DGV = Nothing
     End Sub
+    ''' <summary>Mono enters the new row twice: the position change of its AddNew enters it again, which leaves the
+    ''' first AddNew in the table as a blank row; the second, once committed, gets a second grid row, and Mono goes on
+    ''' taking the new row as being added, so the next new row is not entered. Afterwards the second becomes the
+    ''' table's row, the blank one goes and the grid is bound again.</summary>
+    Private Sub GridView_UserAddedRow(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs)
+        BeginInvoke(New MethodInvoker(Sub()
+                                          Dim CM As CurrencyManager = CType(BindingContext(SCOBTABLE), CurrencyManager)
+                                          Dim BLANK As DataRow() = SCOBTABLE.Select("YMT_ID Is Null", Nothing, DataViewRowState.Added)
+                                          If BLANK.Length = 0 OrElse Not CType(CM.Current, DataRowView).IsNew Then Exit Sub
+                                          Dim DGV As DataGridView = CType(sender, DataGridView), COL As Integer = DGV.CurrentCell.ColumnIndex
+                                          CM.EndCurrentEdit() : BLANK(0).Delete()
+                                          DGV.DataSource = Nothing : DGV.DataSource = SCOBTABLE
+                                          DGV.CurrentCell = DGV.Item(COL, SCOBTABLE.DefaultView.Count - 1)
+                                      End Sub))
+    End Sub
     ''' <summary>フォームクロース時の処理</summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
@@ -372,10 +391,14 @@ ERROR_EXIT:
         'データビューへセット
         SADP.Fill(SCOBTABLE) : With CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
             .DataSource = SCOBTABLE
+            ' Mono's check box cell gives an unset (DBNull) value as "", which the save takes for a missing entry (.NET
+            ' shows it unchecked): a new row takes No, the table's default.
+            SCOBTABLE.Columns("LoopOK").DefaultValue = False
             'DAtaGridのEventを追加
             AddHandler .CellValidating, AddressOf GridView_CellValidating
             AddHandler .CellEnter, AddressOf GridView_CellEnter
             AddHandler .EditingControlShowing, AddressOf GridView_EditingControlShowing
+            AddHandler .UserAddedRow, AddressOf GridView_UserAddedRow
             ' Form width = two row-header widths + visible column widths + one vertical scroll
             ' bar.
             Me.Width = (.RowHeadersWidth * 2) + GRIDWIDTH + SystemInformation.VerticalScrollBarWidth
@@ -394,6 +417,9 @@ ERROR_EXIT:
             Next : End With
         ' Editing starts in the current cell only when rows were loaded.
         If Not SCOBTABLE.Rows.Count = 0 Then CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).BeginEdit(True)
+        ' Mono's editing control starts here without the cell's text (the key looks blank, and its "" cannot be stored
+        ' as a number, so the cell cannot be left): the text is read again.
+        If Not SCOBTABLE.Rows.Count = 0 Then CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).RefreshEdit()
         ' FMMenu is closed while this screen is open; FormClosed shows it again.
         FMMenu.Close() : FMMenu.Dispose()
     End Sub

@@ -186,18 +186,32 @@ Public Class SupportTests
         Assert.Equal("試験町", PF_EXECUTESCALAR("Select ADR3 From YBNO_ALL Where YBNO = '9999999'", 3, False))
     End Sub
 
-    ' U7: an inquiry-number range saved into YMT_QNO; a range whose start is above its end is refused.
+    ' U7: an inquiry-number range entered in the grid's new row below a saved one as a user types it (cell by cell,
+    ' leaving each cell) and saved into YMT_QNO with its check box unset; a range whose start is above its end is refused.
     <Fact>
-    Public Sub MailNo_SavesTheRangeAndRefusesAReversedOne()
+    Public Sub MailNo_SavesTheRangeEnteredInTheNewRowAndRefusesAReversedOne()
         PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '宅配', 100, 199, 100, 0)", 2, False)
         Dim fr = Open(Of FRMailNo)("MS6501")
-        Dim tbl = CType(Grid(fr).DataSource, DataTable)
-        Dim row = tbl.Rows.Add(DBNull.Value, 2, "メール便", 500, 400, 500, False)
+        Dim g = Grid(fr)
+        g.CurrentCell = g(1, g.NewRowIndex)
+        Application.DoEvents()
+        ' Typed cell by cell from 番号 to 現在番号, each cell left for the next; 循環 is not touched.
+        For c As Integer = 1 To 5
+            g.CurrentCell = g(c, g.CurrentCell.RowIndex)
+            If g.EditingControl Is Nothing Then g.BeginEdit(True)
+            g.EditingControl.Text = {"2", "メール便", "500", "400", "500"}(c - 1)
+            g.NotifyCurrentCellDirty(True)
+        Next
         Run(fr, "Save")
         Assert.Equal({"保存を実行しますか？", "2行目の範囲が正しくありません。"}, Boxes.Texts)
-        row("YMT_MAX") = 599
+        g.CurrentCell = g(4, 1)
+        If g.EditingControl Is Nothing Then g.BeginEdit(True)
+        g.EditingControl.Text = "599"
+        g.NotifyCurrentCellDirty(True)
         Run(fr, "Save")
-        Assert.Equal("599", Hojyo("Select YMT_MAX From YMT_QNO Where YMT_ID = 2"))
+        Assert.Equal(3, Boxes.Texts.Count)
+        Assert.Equal("2", Hojyo("Select Count(*) From YMT_QNO"))
+        Assert.Equal("メール便,500.0,599.0,500.0,0", Hojyo("Select YMT_TEXT || ',' || YMT_MIN || ',' || YMT_MAX || ',' || YMT_NO || ',' || LoopOK From YMT_QNO Where YMT_ID = 2"))
     End Sub
 
     ' U8: the backup from its screen (実行) copies the data folder into the chosen folder; the menu refuses the screen
