@@ -4,7 +4,7 @@ Partial Public Class FSFormat
 	Inherits System.Windows.Forms.Form
 
 	Private Sub SPaperDisplay()
-		Dim GR As Graphics = Nothing
+		Dim GR As S_PAGEGRAPHICS = Nothing
 		Dim myDrawing As Pen
 		Dim myDrawing1 As Pen
 		Dim BrushRed As SolidBrush
@@ -286,7 +286,7 @@ Partial Public Class FSFormat
 		' negative bitmap and box sizes.
 		If WindowState = FormWindowState.Minimized Then Exit Sub
 
-		Dim GR As Graphics = Nothing
+		Dim GR As S_PAGEGRAPHICS = Nothing
 		Dim FontPaper As New System.Drawing.Font("メイリオ", 7)
 		Dim PSIZE_X, PSIZE_Y As Single
 		Dim PMARGIN_TOP, PMARGIN_LEFT As Single

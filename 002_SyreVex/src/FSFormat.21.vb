@@ -259,7 +259,7 @@ Partial Public Class FSFormat
     ''' Redraws both rulers whenever picCps moves, shifting the labels by its position.
     ''' </summary>
     Private Sub PiccpsMove(ByVal sender As Object, ByVal e As System.EventArgs) Handles picCps.Move
-        Dim g As Graphics
+        Dim g As S_PAGEGRAPHICS
         Dim f As Font = New Font("メイリオ", 8)
         Dim sOffset As Single = 0
 

@@ -35,7 +35,7 @@ Partial Public Class FSFormat
         '描画先とするImageオブジェクトを作成する
         Dim oImage As New Bitmap(S_MAINPICTUREBOX.Width, S_MAINPICTUREBOX.Height)
         'ImageオブジェクトのGraphicsオブジェクトを作成する
-        Dim oGraphics As Graphics = Graphics.FromImage(oImage)
+        Dim oGraphics As S_PAGEGRAPHICS = Graphics.FromImage(oImage)
         Dim iTmpWidth As Integer = CInt(S_MAINPICTUREBOX.Width * S_RATE)    '表示倍率を考慮する
         Dim iTmpHeight As Integer = CInt(S_MAINPICTUREBOX.Height * S_RATE)  '表示倍率を考慮する
 

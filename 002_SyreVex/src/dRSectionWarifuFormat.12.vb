@@ -361,7 +361,7 @@ Partial Public Class dRSectionWarifuFormat
     ''' 
     Private Sub S_PAPERDISPLAY()
 
-        Dim S_DRAW As Graphics = Nothing                        '描画
+        Dim S_DRAW As S_PAGEGRAPHICS = Nothing                        '描画
         Dim S_FONT As New Font("メイリオ", 7)              '目盛り文字
         Dim S_FMT As New StringFormat                           'タイトル設定
         Dim S_RECT As New RectangleF
@@ -518,7 +518,7 @@ Partial Public Class dRSectionWarifuFormat
         '最小化の場合
         If Me.WindowState = FormWindowState.Minimized Then Exit Sub
 
-        Dim S_DRAW As Graphics = Nothing                          '描画
+        Dim S_DRAW As S_PAGEGRAPHICS = Nothing                          '描画
         Dim S_FONT As New Font("メイリオ", 7)              '目盛り文字
         Dim S_PAPERMARGIN_X As Single = 0                       '用紙　マージン　左
         Dim S_PAPERMARGIN_Y As Single = 0                       '用紙　マージン　上

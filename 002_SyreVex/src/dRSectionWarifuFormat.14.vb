@@ -321,7 +321,7 @@ NextLoop:
             intLeft = S_MAINPICTUREBOX.Left
 
             Dim tBmp As Bitmap
-            Dim tGrp As Graphics = Nothing
+            Dim tGrp As S_PAGEGRAPHICS = Nothing
             Dim tFnt As Font = New Font("メイリオ", 7)
             '用紙情報
             Dim singPaperMarginLeft As Single = 0

@@ -24,7 +24,7 @@ Partial Class dRSectionWarifuFormat
         wPaperSizeHeight = S_PAPERSIZE_HEIGHT
 
         Dim KariP As System.Drawing.Bitmap = Nothing
-        Dim G As System.Drawing.Graphics
+        Dim G As S_PAGEGRAPHICS
 
         Dim BmpPageAll As Bitmap
         ' The page bitmap has the picture box's pixel size. The control bounds cloned below are

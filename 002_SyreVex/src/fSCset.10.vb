@@ -304,7 +304,7 @@ Partial Public Class fSCset
             Dim WJ As Integer = S_PICT.Left
 
             Dim WBMP As Bitmap
-            Dim WG As Graphics = Nothing
+            Dim WG As S_PAGEGRAPHICS = Nothing
             Dim WFONT As Font = New Font("メイリオ", 7)
             Dim WLEFT As Single = 0
             Dim WTOP As Single = 0

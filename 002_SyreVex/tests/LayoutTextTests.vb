@@ -1,0 +1,55 @@
+Imports System.Drawing
+Imports SyreVex
+Imports SyreVex.basOledb
+
+' The print layout designer (C3: 設定管理 → 印刷書式設定 → F3:編集): FSFormat opened as fSPset opens it, on a data folder
+' of TestData with a slip form of one fixed text (with the field item of the template), as DsPrintFormNew and the designer save one.
+Public Class LayoutTextTests
+    Implements IDisposable
+
+    Private ReadOnly Dir As String = TestData.OpenNew()
+    Private ReadOnly Boxes As New Answerer(last:=True)
+
+    Public Sub New()
+        TestData.ShowMain()
+        ' The screen's pixel size as FMMain_Load measures it.
+        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
+        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Boxes.Dispose()
+        TestData.CloseAll()
+    End Sub
+
+    ' C3: the designer paints each item's text, drawn in pixels on a bitmap of the item's box, onto the page it draws in
+    ' millimetres; the texts' ink lies inside the items' boxes and nowhere else on the page.
+    <Fact>
+    Public Sub LayoutDesigner_DrawsAnItemsTextInsideItsBox()
+        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
+        PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, " &
+            "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
+            "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
+            "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', 0, " &
+            "0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
+        Dim fr As New FSFormat With {.CS_FormatTable = "PPImg00001", .CS_FormNo = 1, .CS_FormName = "伝票"}
+        fr.Show()
+        Application.DoEvents()
+        ' The items' boxes, each with its dotted frame drawn just inside.
+        Dim items = fr.picCps.Controls.OfType(Of PictureBox)().Select(Function(c) Rectangle.Inflate(c.Bounds, 2, 2)).ToArray()
+        Dim page = DirectCast(fr.picCps.Image, Bitmap)
+        Dim inside, outside As Integer
+        For x = 0 To page.Width - 1
+            For y = 0 To page.Height - 1
+                Dim c As Color = page.GetPixel(x, y)
+                If c.A > 0 AndAlso c.GetBrightness() < 0.3 Then
+                    If items.Any(Function(b) b.Contains(x, y)) Then inside += 1 Else outside += 1
+                End If
+            Next
+        Next
+        Assert.True(inside > 0 AndAlso outside = 0, $"ink inside the boxes: {inside}, outside: {outside}")
+    End Sub
+
+End Class
