@@ -49,9 +49,9 @@ Partial Public Class DrPrintMenuSimp
 
                 End If
             Catch ex As DllNotFoundException
-                ' No winspool on this host (Mono): taken as a printer that cannot be opened, so
-                ' S_LOADPRINTERSETTING applies the named paper, tray and orientation.
-                Return False
+                ' No winspool on this host (Mono): no driver DEVMODE to measure the data against. It is
+                ' let through; S_LOADPRINTERSETTING then applies the named paper, tray and orientation.
+                Return True
             End Try
 
             ' The name is cached before the size is measured, so whatever DocumentProperties

@@ -29,7 +29,13 @@ Partial Public Class DrPrintMenuSimp
                 If F_PROPETYSIZE(bufdata, S_PRINTDOC.PrinterSettings.PrinterName) Then
                     pDevMode = Marshal.AllocHGlobal(bufdata.Length)
                     Marshal.Copy(bufdata, 0, pDevMode, bufdata.Length)
-                    S_PRINTDOC.PrinterSettings.SetHdevmode(pDevMode)
+                    Try
+                        S_PRINTDOC.PrinterSettings.SetHdevmode(pDevMode)
+                    Catch ex As NotImplementedException
+                        ' Where SetHdevmode is not implemented (Mono) no DEVMODE is ever applied, so the
+                        ' named settings below are used unasked.
+                        GoTo NAMEDSETTING
+                    End Try
 
                     'プリンタ設定からサイズにかんする情報をゲットしてある
                     With S_PRINTDOC.DefaultPageSettings
@@ -83,6 +89,7 @@ Partial Public Class DrPrintMenuSimp
                         End If
                     End If
 
+NAMEDSETTING:
                     Dim transName As String = S_PRINTERTABLE.Rows.Item(0).Item("papername").ToString
 
                     ' If no paper name matches, the stored size in millimetres (PaperWidht/

@@ -645,6 +645,9 @@ Partial Public Class DrPrintMenuSimp
 
     ''' <summary>Format Move</summary>
     Private Sub textFormNo_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' The box is disabled (designer), so .NET never validates it; Mono validates every child as
+        ' the form closes, where the list's (MS0601) grid has no FormNo column.
+        If Not textFormNo.Enabled Then Exit Sub
 
         Dim intRow As Integer
         For intRow = 0 To Me.gridFormList.Rows.Count - 1

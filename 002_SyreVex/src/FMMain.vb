@@ -404,7 +404,9 @@ ExitFor:
         Dim sTimeLimit As String
         Dim chk As Boolean
 
-        If Me.IsDisposed Then Exit Sub ' Mono raises Shown inside Show, also after the autorun close in Load; .NET posts it and drops it.
+        Static S_SHOWN As Boolean
+        If Me.IsDisposed OrElse S_SHOWN Then Exit Sub ' Mono raises Shown inside Show, on every show (the autorun's Hide, then FMMenu's Show) and after the autorun close in Load; .NET raises it once and drops it for a closed form.
+        S_SHOWN = True
         ' In unattended mode the window stays hidden, and FMMenu is not opened at the end.
         If PD_AUTORUN_SETTING.sAutoRun = "AUTORUN" Then
             Me.Hide()

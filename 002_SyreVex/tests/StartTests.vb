@@ -172,7 +172,7 @@ Public Class StartTests
     End Sub
 
     ' A5: the unattended run (/ap, as start.sh starts it) with a list (MS0601) import setting reads the file into the
-    ' list, saves the list to the database on its close and, with SHUTDOWN ON, ends the program.
+    ' list, saves the list to the database on its close and, with SHUTDOWN ON, ends the program; with SHUTDOWN OFF it stays.
     <Fact>
     Public Sub AutoRun_ReadsTheFileIntoTheListAndEnds()
         Dim dir As String = TestData.OpenNew()
@@ -185,14 +185,19 @@ Public Class StartTests
             Assert.Equal(0, p.ExitCode)
         End Using
         Assert.Equal("高橋次郎", basOledb.PF_EXECUTESCALAR("Select F003 From DSData Where F001 = '060-0001'", 0, False))
+        ' With SHUTDOWN OFF the program stays open on the list.
+        File.WriteAllText(dir & "auto.xml", File.ReadAllText(dir & "auto.xml").Replace("<SHUTDOWN>ON", "<SHUTDOWN>OFF"))
+        Using p = Diagnostics.Process.Start(si)
+            Assert.False(p.WaitForExit(20000))
+            p.Kill()
+        End Using
     End Sub
 
     ' A5 with PRINT ON: the list shown as SAutoRun shows it for /ap imports the file and its print menu (DrPrintMenuSimp)
     ' prints the rows at once with the form named in the layout field (SSSetting LAYOUT_FIELD; here the drop's template
     ' form 伝票, printer PDF). Run with SHUTDOWN OFF, so the menu stays open to be closed as a user closes it (its own
-    ' close in Load under SHUTDOWN ON, where the program ends, leaves Mono's dialog state stale in this process). Under
-    ' Mono (no winspool) the menu cannot check the form's printer driver data and asks twice, answered as a user does:
-    ' 用紙の設定が異なります。続けますか？ No (the form's named paper), 用紙設定をしますか？ Yes (print).
+    ' close in Load under SHUTDOWN ON, where the program ends, leaves Mono's dialog state stale in this process). It
+    ' asks nothing: without a driver to check the form's printer driver data against, the form's named paper is used.
     <Fact>
     Public Sub AutoRun_PrintsTheImportedRows()
         Dim dir As String = TestData.OpenNew()
@@ -207,20 +212,17 @@ Public Class StartTests
             .Where(AddressOf Directory.Exists).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).ToArray()
         Dim before As String() = pages()
         TestData.ShowMain()
-        Dim boxes As New Timer With {.Interval = 100}
-        AddHandler boxes.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToArray()
-                                       Dim b = f.Controls.OfType(Of Button)()
-                                       Dim text = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
-                                       Call If(text.EndsWith("続けますか？"), b.Last(), b.First()).PerformClick()
-                                   Next
-                               End Sub
-        boxes.Start()
+        Dim boxes As New Answerer(True)
         Dim menu As DrPrintMenuSimp = Nothing
-        TestData.OnDialog(Of DrPrintMenuSimp)(Sub(f)
-                                                  menu = f
-                                                  f.Close()
-                                              End Sub)
+        ' The menu closed as a user closes it, again until it is gone (a close while a box is up is lost).
+        Dim closer As New Timer With {.Interval = 500}
+        AddHandler closer.Tick, Sub()
+                                    For Each f In Application.OpenForms.OfType(Of DrPrintMenuSimp)().Where(Function(x) x.Visible).ToArray()
+                                        menu = f
+                                        f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
         Try
             BasConst.PD_AUTORUN_SETTING = New BasConst.T_AUTORUN_SETTING With {.sAutoRun = "AUTORUN", .sAutoMode = "AUTO", .sReadSet = "1", .sReadFile = csv, .sPrint = "ON", .sShutdown = "OFF"}
             BasConst.PD_SYORI.sMenuRet = "MS0601"
@@ -228,6 +230,7 @@ Public Class StartTests
         Finally
             BasConst.PD_AUTORUN_SETTING = Nothing
             boxes.Dispose()
+            closer.Dispose()
             menu?.Dispose()
             TestData.CloseAll()
         End Try
@@ -243,6 +246,7 @@ Public Class StartTests
             If printed.Contains("北海道札幌市中央区北1条西1") Then Exit For
         Next
         Assert.Contains("北海道札幌市中央区北1条西1", printed)
+        Assert.Empty(boxes.Texts)
     End Sub
 
     ' A11: the field dialog (dRDropFieldSet, as FMMenu opens it for a new database): a kind picked in a column's combo, as
