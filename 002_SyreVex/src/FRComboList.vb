@@ -182,7 +182,7 @@ Err_Renamed:
         Dim intRtn As Integer
         Dim OBJtable As DataTable
         With DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW)
-            .EndEdit()
+            .EndEdit() : PS_GRID_DROPBLANK(DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW))
             '新規処理
             For ROWCNT As Integer = 0 To .RowCount - 1 Step 1
                 If ROWCNT < .NewRowIndex Then
@@ -551,6 +551,7 @@ Err_Renamed:
             New DataGridViewCellEventHandler(AddressOf Me.GridView_CellDoubleClick)
             AddHandler .EditingControlShowing, _
                New DataGridViewEditingControlShowingEventHandler(AddressOf Me.GridView_EditingControlShowing)
+            AddHandler .UserAddedRow, AddressOf PS_GRID_USERADDEDROW
 
             ' Form width = twice the row header width + visible column widths + the scrollbar.
             ' This fits the columns without horizontal scrolling.

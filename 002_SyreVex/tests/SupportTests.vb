@@ -73,12 +73,26 @@ Public Class SupportTests
         Return System.IO.File.ReadAllLines(file, Encoding.GetEncoding("Shift_JIS"))
     End Function
 
-    ' U1: a list added on the list screen is saved into SHFDropList (as its marker row), and F2 opens its entries.
+    ' The grid's new row typed into as a user types it: cell by cell from the first, each cell left for the next.
+    Private Shared Sub TypeNewRow(g As DataGridView, ParamArray texts As String())
+        g.CurrentCell = g(0, g.NewRowIndex)
+        Application.DoEvents()
+        For c As Integer = 0 To texts.Length - 1
+            g.CurrentCell = g(c, g.CurrentCell.RowIndex)
+            If g.EditingControl Is Nothing Then g.BeginEdit(True)
+            Application.DoEvents()
+            g.EditingControl.Text = texts(c)
+            g.NotifyCurrentCellDirty(True)
+            Application.DoEvents()
+        Next
+    End Sub
+
+    ' U1: a list typed into the list screen's new row is saved into SHFDropList (as its marker row), and F2 opens its entries.
     <Fact>
     Public Sub ComboList_SavesTheNewListAndOpensItsEntries()
         PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo) Values (1, '地域', -999999999)", 2, False)
         Dim fr = Open(Of FRComboList)("MS6101")
-        CType(Grid(fr).DataSource, DataTable).Rows.Add(7, "色", 0)
+        TypeNewRow(Grid(fr), "7", "色")
         Run(fr, "Save")
         Assert.Equal({"保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
         Assert.Equal("色", Hojyo("Select ListNam From SHFDropList Where ListNo = 7 And DropNo = -999999999"))
@@ -107,12 +121,12 @@ Public Class SupportTests
         Assert.Equal({"データ入力を実行しますか？", "データ入力が完了しました。", "保存を実行しますか？", "データ出力を実行しますか？", "データ出力が完了しました。"}, Boxes.Texts)
     End Sub
 
-    ' U3: a list added on the reference-list screen is saved into SHFDataList (as its marker row), and F2 opens it.
+    ' U3: a list typed into the reference-list screen's new row is saved into SHFDataList (as its marker row), and F2 opens it.
     <Fact>
     Public Sub ReferenceList_SavesTheNewListAndOpensItsRows()
         PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001) Values (1, '取引先', 'A社')", 2, False)
         Dim fr = Open(Of FRReferenceList)("MS6201")
-        CType(Grid(fr).DataSource, DataTable).Rows.Add(5, "商品", 0)
+        TypeNewRow(Grid(fr), "5", "商品")
         Run(fr, "Save")
         Assert.Equal({"保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
         Assert.Equal("1", Hojyo("Select Count(*) From SHFDataList Where ListNo = 5 And ListNam = '商品'"))
