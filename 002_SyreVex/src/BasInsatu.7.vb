@@ -533,7 +533,7 @@ Partial Module BasInsatu
     ''' </summary>
     ''' <param name="strSyori">処理区分</param>
     ''' <remarks></remarks>
-    Public Async Sub PS_PRINTMENUSET(ByVal strSyori As String)
+    Public Sub PS_PRINTMENUSET(ByVal strSyori As String)
 
         ' "List" reads PLTable with PLPrinter; any other value reads PPTable with PPPrinter. The
         ' left join keeps forms that have no default-printer row.
@@ -567,13 +567,14 @@ Partial Module BasInsatu
             .DataType = System.Type.GetType("System.Boolean")
             .DefaultValue = True
         End With
-        ' Every row starts as True. The background loop clears it later, so readers see True until
-        ' that loop finishes.
+        ' Every row starts as True; the loop below clears it.
         PD_DATATABLE_PRINTMENU.Columns.Add(dc)
 
         '並行処理区間
         '全てのレコードデータはこのブロックで処理する
-        Await Task.Run(
+        ' Waited for: Mono refills one shared printer list on each lookup, and the caller's own printer work on
+        ' another thread at the same time fails ("Item has already been added. Key in dictionary: 'PDF'").
+        Task.Run(
             Sub()
                 Dim wintCount As Integer = 0
                 For wintCount = 0 To PD_DATATABLE_PRINTMENU.Rows.Count - 1
@@ -590,7 +591,7 @@ Partial Module BasInsatu
                     End If
                 Next
             End Sub
-        )
+        ).Wait()
 
     End Sub
     ''' <summary>

@@ -1,0 +1,61 @@
+Imports SyreVex
+Imports SyreVex.basOledb
+
+' Edition 3 (/rp): a record whose layout field names a form, shown on the simple card FRCardSimp as the search opens
+' it, and its 印刷 (PrintMenu) through the print menu DrPrintMenuSimp to the PDF printer.
+Public Class SimpleCardTests
+    Implements IDisposable
+
+    Private ReadOnly Dir As String = TestData.OpenNew()
+    Private ReadOnly Boxes As New Answerer
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Boxes.Dispose()
+        BasConst.PD_SYSTEM_SETTING.sSyskbn = 0
+        TestData.CloseAll()
+    End Sub
+
+    <Fact>
+    Public Sub PrintMenu_PrintsTheRecord()
+        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
+        PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
+        BasConst.PD_SYSTEM_SETTING.sSyskbn = 3
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96 : BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        Dim pages = Function() {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf/ANONYMOUS"} _
+            .Where(AddressOf Directory.Exists).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).ToArray()
+        Dim before As String() = pages()
+        TestData.ShowMain()
+        BasConst.PD_SYORI.sMenuRet = "MS0101"
+        Dim find As New FRFind
+        find.Show()
+        Application.DoEvents()
+        find.Controls("textD_No").Text = "2"
+        TestData.Click("FindRun")
+        Assert.NotNull(Application.OpenForms.OfType(Of FRCardSimp)().LastOrDefault())
+        ' The card builds its preview on another thread; 印刷 is refused until it has one.
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next
+        ' F5:印刷 on the print menu, and the menu closed.
+        TestData.OnDialog(Of DrPrintMenuSimp)(Sub(m)
+                                                  m.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick()
+                                                  m.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "Close").PerformClick()
+                                              End Sub)
+        TestData.Click("PrintMenu")
+        Assert.NotEmpty(TestData.Handled)
+        Dim printed As String = ""
+        For i = 1 To 100
+            Threading.Thread.Sleep(300)
+            For Each page In pages().Except(before)
+                Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", """" & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                    printed = p.StandardOutput.ReadToEnd()
+                End Using
+                If printed.Contains("大阪府大阪市北区梅田1-1") Then Exit For
+            Next
+            If printed.Contains("大阪府大阪市北区梅田1-1") Then Exit For
+        Next
+        Assert.Contains("大阪府大阪市北区梅田1-1", printed)
+        ' No error box (on Mono the card's paper check, which has no driver to ask, gives its paper notice).
+        Assert.All(Boxes.Texts, Sub(t) Assert.DoesNotContain("Err", t))
+    End Sub
+
+End Class
