@@ -22,9 +22,7 @@ Public Class SimpleCardTests
         BasConst.PD_SYSTEM_SETTING.sSyskbn = 3
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
         BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96 : BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
-        Dim pages = Function() {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf/ANONYMOUS"} _
-            .Where(AddressOf Directory.Exists).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).ToArray()
-        Dim before As String() = pages()
+        Dim before As String() = TestData.Pages()
         TestData.ShowMain()
         BasConst.PD_SYORI.sMenuRet = "MS0101"
         Dim find As New FRFind
@@ -42,18 +40,7 @@ Public Class SimpleCardTests
                                               End Sub)
         TestData.Click("PrintMenu")
         Assert.NotEmpty(TestData.Handled)
-        Dim printed As String = ""
-        For i = 1 To 100
-            Threading.Thread.Sleep(300)
-            For Each page In pages().Except(before)
-                Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", """" & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                    printed = p.StandardOutput.ReadToEnd()
-                End Using
-                If printed.Contains("大阪府大阪市北区梅田1-1") Then Exit For
-            Next
-            If printed.Contains("大阪府大阪市北区梅田1-1") Then Exit For
-        Next
-        Assert.Contains("大阪府大阪市北区梅田1-1", printed)
+        Assert.Contains("大阪府大阪市北区梅田1-1", TestData.Printed(before, "大阪府大阪市北区梅田1-1"))
         ' No error box (on Mono the card's paper check, which has no driver to ask, gives its paper notice).
         Assert.All(Boxes.Texts, Sub(t) Assert.DoesNotContain("Err", t))
     End Sub

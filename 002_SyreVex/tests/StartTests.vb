@@ -207,10 +207,7 @@ Public Class StartTests
         basOledb.PF_EXECUTENONQUERY("UPDATE SSSetting SET LAYOUT_FIELD = 'F004'", 0, False)
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
         BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96 : BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
-        ' The pages cups-pdf writes (in ~/PDF, or in its ANONYMOUS folder for a job without a user).
-        Dim pages = Function() {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf/ANONYMOUS"} _
-            .Where(AddressOf Directory.Exists).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).ToArray()
-        Dim before As String() = pages()
+        Dim before As String() = TestData.Pages()
         TestData.ShowMain()
         Dim boxes As New Answerer(True)
         Dim menu As DrPrintMenuSimp = Nothing
@@ -234,18 +231,7 @@ Public Class StartTests
             menu?.Dispose()
             TestData.CloseAll()
         End Try
-        Dim printed As String = ""
-        For i = 1 To 100
-            Threading.Thread.Sleep(300)
-            For Each page In pages().Except(before)
-                Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", """" & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                    printed = p.StandardOutput.ReadToEnd()
-                End Using
-                If printed.Contains("北海道札幌市中央区北1条西1") Then Exit For
-            Next
-            If printed.Contains("北海道札幌市中央区北1条西1") Then Exit For
-        Next
-        Assert.Contains("北海道札幌市中央区北1条西1", printed)
+        Assert.Contains("北海道札幌市中央区北1条西1", TestData.Printed(before, "北海道札幌市中央区北1条西1"))
         Assert.Empty(boxes.Texts)
     End Sub
 

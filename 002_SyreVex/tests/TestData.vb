@@ -110,6 +110,28 @@ Friend Module TestData
         Return fr
     End Function
 
+    ' The pages cups-pdf writes (in ~/PDF, or in its ANONYMOUS folder for a job without a user).
+    Friend Function Pages() As String()
+        Return {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf/ANONYMOUS"} _
+            .Where(AddressOf Directory.Exists).SelectMany(Function(d) Directory.GetFiles(d, "*.pdf")).ToArray()
+    End Function
+
+    ' The text of the first page written since the pages before that holds the text (waited for up to 30 s), else the
+    ' last page's text.
+    Friend Function Printed(before As String(), text As String) As String
+        Dim found As String = ""
+        For i = 1 To 100
+            Threading.Thread.Sleep(300)
+            For Each page In Pages().Except(before)
+                Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", """" & page & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                    found = p.StandardOutput.ReadToEnd()
+                End Using
+                If found.Contains(text) Then Return found
+            Next
+        Next
+        Return found
+    End Function
+
     ' The function-strip item (in FMMain.FncMenu) with the job's tag, clicked.
     Friend Sub Click(tag As String)
         For Each it As ToolStripMenuItem In SyreVex.My.MyProject.Forms.FMMain.FncMenu.Items
