@@ -109,8 +109,9 @@ ErrorProc:
 
                     ' A DBNull cell is written to the editor as DBNull's text, which is an empty
                     ' string, so the editor shows nothing.
+                    ' The value is given as text: Mono's text editor casts it to String (a number threw "Specified cast is not valid").
                     If IsDBNull(DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).CurrentCell.Value) = False Then
-                        WORK.EditingControlFormattedValue = DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).CurrentCell.Value
+                        WORK.EditingControlFormattedValue = CStr(DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).CurrentCell.Value)
                     Else
                         WORK.EditingControlFormattedValue = DBNull.Value.ToString
                     End If
@@ -155,10 +156,13 @@ ErrorProc:
         Dim GridCrtRow As Integer = DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).CurrentRow.Index
         Dim GridCrtCol As Integer = DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).CurrentCell.ColumnIndex
         'グリッド終了
-        DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).EndEdit()
+        DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).EndEdit() : PS_GRID_DROPBLANK(DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW))
         ' Moving the current cell commits the pending edit of the row being left to the bound
-        ' DataTable before Update runs.
-        DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).CurrentCell = DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).FirstDisplayedCell
+        ' DataTable before Update runs. Mono's FirstDisplayedCell stays Nothing until it is set (the move then leaves no
+        ' current row): the first displayed cell is taken by its indexes.
+        With DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW) : .CurrentCell = .Item(.FirstDisplayedScrollingColumnIndex, .FirstDisplayedScrollingRowIndex) : End With
+        ' PS_GRID_USERADDEDROW and PS_GRID_DROPBLANK bind the grid to a copy of the table: the copy is the one saved.
+        PD_DATATABLE_MEMO = DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).DataSource
 
         Dim OleDbCommandBuilder As OleDb.OleDbCommandBuilder
 
@@ -373,6 +377,10 @@ ErrorProc:
             AddHandler .DefaultValuesNeeded, AddressOf GridView_DefaultValuesNeeded     '新規行挿入時
             AddHandler .CellValueChanged, AddressOf GridView_CellValueChanged           'セル編集確定時
             AddHandler .CellMouseDoubleClick, AddressOf GridView_CellMouseDoubleClick   'セルでマウスダブルクリック時
+            AddHandler .UserAddedRow, AddressOf PS_GRID_USERADDEDROW
+            ' Mono's editing control (EditOnEnter) starts without the cell's text: the number looks blank, and its "" cannot
+            ' be stored as a number, so the cell cannot be left for the new row (as in FRReferenceList). It is read again.
+            AddHandler .Enter, Sub() BeginInvoke(New MethodInvoker(AddressOf .RefreshEdit))
 
             ' This allows two row-header widths plus the visible columns plus a scrollbar. For
             ' example, 50*2 + 200 + 17 = 317.

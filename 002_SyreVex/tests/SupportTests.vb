@@ -152,23 +152,28 @@ Public Class SupportTests
         Assert.Equal({"データ入力を実行しますか？", "データ入力が完了しました。", "保存を実行しますか？", "データ出力を実行しますか？", "データ出力が完了しました。"}, Boxes.Texts)
     End Sub
 
-    ' U5: a memo with its image saved into SHFMemo (F4 画像, F7 保存); a memo with no number is refused with the
-    ' database's message.
+    ' U5: a memo typed into the grid's new row as a user types it, under a number already taken, is refused with the
+    ' database's message; with its number mended and an image (F4 画像) it is saved into SHFMemo (F7 保存). (Mono's grid
+    ' cannot store a number cleared to "", so a memo without a number cannot be typed here.)
     <Fact>
-    Public Sub Memory_SavesTheMemoWithItsImageAndRefusesOneWithoutNumber()
+    Public Sub Memory_SavesTheTypedMemoWithItsImageAndRefusesATakenNumber()
         PF_EXECUTENONQUERY("INSERT INTO SHFMemo (MEM_NO, MEM_TEXT) Values (1, 'いつもありがとうございます')", 2, False)
         Dim fr = Open(Of FRMemory)("MS6301")
+        Dim g = Grid(fr)
         Using bmp As New Drawing.Bitmap(4, 4)
             bmp.Save(Dir & "印.png", Drawing.Imaging.ImageFormat.Png)
         End Using
         Picked = Dir & "印.png"
-        Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells("MEM_TEXT")
+        TypeNewRow(g, "1", "またどうぞ")
+        Run(fr, "Save")
+        Assert.Equal("0", Hojyo("Select Count(*) From SHFMemo Where MEM_TEXT = 'またどうぞ'"))
+        g.CurrentCell = g(0, 1)
+        g.EditingControl.Text = "2"
+        g.NotifyCurrentCellDirty(True)
+        g.CurrentCell = g(2, 1)
         Run(fr, "Image")
         Run(fr, "Save")
-        Assert.Equal(Dir & "印.png", Hojyo("Select MEM_FILE From SHFMemo Where MEM_NO = 1"))
-        CType(Grid(fr).DataSource, DataTable).Rows.Add(DBNull.Value, "番号なし")
-        Run(fr, "Save")
-        Assert.Equal("0", Hojyo("Select Count(*) From SHFMemo Where MEM_TEXT = '番号なし'"))
+        Assert.Equal("またどうぞ," & Dir & "印.png", Hojyo("Select MEM_TEXT || ',' || MEM_FILE From SHFMemo Where MEM_NO = 2"))
         Assert.Equal(3, Boxes.Texts.Count)
     End Sub
 
