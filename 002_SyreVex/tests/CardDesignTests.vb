@@ -15,9 +15,7 @@ Public Class CardDesignTests
     Public Sub New()
         ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
         TestData.ShowMain()
-        ' The screen's pixel size as FMMain_Load measures it.
-        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
-        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        TestData.MeasureScreen()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -17,8 +17,7 @@ Public Class CloseTests
     Public Sub New()
         ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
         TestData.ShowMain()
-        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
-        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        TestData.MeasureScreen()
         BasConst.PD_SYORI.sDispMenu = "MM0301"
         BasConst.PD_DATAFOLDER_CHECK = True
         AddHandler Application.ThreadException, AddressOf Caught

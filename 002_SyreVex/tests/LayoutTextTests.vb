@@ -12,9 +12,7 @@ Public Class LayoutTextTests
 
     Public Sub New()
         TestData.ShowMain()
-        ' The screen's pixel size as FMMain_Load measures it.
-        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
-        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        TestData.MeasureScreen()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -38,8 +38,7 @@ Public Class PrintTests
             .sSettingXML = Path.Combine(Work, "_Torbenor.xml")
             .sWorkFolder = Work & "/"
         End With
-        PD_SIZE_DPIX = 96 : PD_SIZE_DPIY = 96
-        PD_PIXELSMM_X = 25.4F / 96 : PD_PIXELSMM_Y = 25.4F / 96
+        TestData.MeasureScreen()
         Assert.True(0 = CInt(PF_SETTING_GET()), String.Join(" | ", Boxes.Texts))
         ' The fields and data tables of a new address database, as Sretdropfilewrite makes them: お名前, 住所, and the
         ' print date and count fields of SSSetting.

@@ -21,9 +21,7 @@ Public Class SectionListTests
     Public Sub New()
         TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
-        ' What FMMain_Load measures on the screen (the layout editor sizes its page with it).
-        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
-        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        TestData.MeasureScreen()
         If Directory.Exists(Pdf) Then Before.AddRange(Directory.GetFiles(Pdf))
     End Sub
 

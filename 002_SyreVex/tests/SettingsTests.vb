@@ -186,9 +186,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub LayoutDesigner_SavedItemPrintsWhereItWasPut()
         ' The slip form 1 that the drop job copied from _MailFile.mdb.
-        ' The screen's pixel size as FMMain_Load measures it.
-        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
-        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        TestData.MeasureScreen()
         ' The support memos (a tab of 項目追加) as FMMain_Shown reads them.
         BasConst.PD_DATATABLE_MEMO = New DataTable
         CType(Activator.CreateInstance(BasConst.PDCONNECTION_HOJYO.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"),

@@ -21,7 +21,7 @@ Public Class SimpleCardTests
         PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
         BasConst.PD_SYSTEM_SETTING.sSyskbn = 3
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
-        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96 : BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+        TestData.MeasureScreen()
         Dim before As String() = TestData.Pages()
         TestData.ShowMain()
         BasConst.PD_SYORI.sMenuRet = "MS0101"

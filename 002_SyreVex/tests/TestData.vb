@@ -110,6 +110,12 @@ Friend Module TestData
         Return fr
     End Function
 
+    ' The screen's pixel size as FMMain_Load measures it (the designers and print previews size their pages with it).
+    Friend Sub MeasureScreen()
+        BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
+        BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
+    End Sub
+
     ' The pages cups-pdf writes (in ~/PDF, or in its ANONYMOUS folder for a job without a user).
     Friend Function Pages() As String()
         Return {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf/ANONYMOUS"} _
