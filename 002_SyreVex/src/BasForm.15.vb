@@ -1,6 +1,7 @@
 Partial Module BasForm
 
-    ''' <summary>UserAddedRow of a grid bound to a DataTable whose first column is the key (FRComboList, FRReferenceList).
+    ''' <summary>UserAddedRow of a grid bound to a DataTable whose first column is the key (FRComboList, FRReferenceList,
+    ''' FRMailNo, FRMemory; the screen saves the table the grid shows).
     ''' Mono enters the new row twice: the position change of its AddNew enters it again, which leaves the first AddNew
     ''' in the table as a blank row, and goes on taking the row as being added. Afterwards the pending row is committed,
     ''' the blank one goes and the grid is bound to a copy of the table (bound again to the same table, Mono's grid takes

@@ -148,6 +148,8 @@ ERROR_EXIT:
             ' needs that SELECT to return a primary or unique key. Any Update failure is swallowed
             ' with no message.
             Dim COB As New OleDbCommandBuilder(SADP)
+            ' PS_GRID_USERADDEDROW binds the grid to a copy of the table: the copy is the one saved.
+            SCOBTABLE = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).DataSource
             SADP.Update(SCOBTABLE) : COB.Dispose()
         Catch ex As Exception
         End Try
@@ -258,21 +260,6 @@ ERROR_EXIT:
             End If
         End If
         DGV = Nothing
-    End Sub
-    ''' <summary>Mono enters the new row twice: the position change of its AddNew enters it again, which leaves the
-    ''' first AddNew in the table as a blank row; the second, once committed, gets a second grid row, and Mono goes on
-    ''' taking the new row as being added, so the next new row is not entered. Afterwards the second becomes the
-    ''' table's row, the blank one goes and the grid is bound again.</summary>
-    Private Sub GridView_UserAddedRow(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs)
-        BeginInvoke(New MethodInvoker(Sub()
-                                          Dim CM As CurrencyManager = CType(BindingContext(SCOBTABLE), CurrencyManager)
-                                          Dim BLANK As DataRow() = SCOBTABLE.Select("YMT_ID Is Null", Nothing, DataViewRowState.Added)
-                                          If BLANK.Length = 0 OrElse Not CType(CM.Current, DataRowView).IsNew Then Exit Sub
-                                          Dim DGV As DataGridView = CType(sender, DataGridView), COL As Integer = DGV.CurrentCell.ColumnIndex
-                                          CM.EndCurrentEdit() : BLANK(0).Delete()
-                                          DGV.DataSource = Nothing : DGV.DataSource = SCOBTABLE
-                                          DGV.CurrentCell = DGV.Item(COL, SCOBTABLE.DefaultView.Count - 1)
-                                      End Sub))
     End Sub
     ''' <summary>フォームクロース時の処理</summary>
     ''' <param name="sender"></param>
@@ -398,7 +385,7 @@ ERROR_EXIT:
             AddHandler .CellValidating, AddressOf GridView_CellValidating
             AddHandler .CellEnter, AddressOf GridView_CellEnter
             AddHandler .EditingControlShowing, AddressOf GridView_EditingControlShowing
-            AddHandler .UserAddedRow, AddressOf GridView_UserAddedRow
+            AddHandler .UserAddedRow, AddressOf PS_GRID_USERADDEDROW
             ' Form width = two row-header widths + visible column widths + one vertical scroll
             ' bar.
             Me.Width = (.RowHeadersWidth * 2) + GRIDWIDTH + SystemInformation.VerticalScrollBarWidth
