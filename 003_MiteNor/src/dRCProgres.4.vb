@@ -1207,7 +1207,7 @@ Partial Public Class dRCProgres
                 dbwCmd.ExecuteNonQuery()
 
                 sSQL = "INSERT INTO PPPrinter (PFormNo,PFormName,SettingNo,PrinterName,PaperName,SourceName,MarginTop,MarginLeft,Landscape,ImpositionVartical,ImpositionHorizontal,LabelSizeHeight,LabelSizeWidth,SpacingVartical,SpacingHorizontal,PaperHeight,PaperWidht ) " _
-                    & "SELECT RepNo, RepName, 2 AS sNo, PrnName2, PapName2, BinName2, [MrgTop2]*0.01 AS MarginTop, [MrgLeft2]*0.01 AS MarginLeft, IIf([PrnOrien]=1,0,1) AS Landscape, LblTate, LblYoko, [PitTate]*0.01 AS LSH, [PitYoko]*0.01 AS LSW, [PitTate]*0.01 AS LSH2, [PitYoko]*0.01 AS LSW2, [PaperX2]*0.01 AS PH, [PaperY2]*0.01 AS PW " _
+                    & "SELECT RepNo, RepName, 2 AS sNo, PrnName2, PapName2, BinName2, [MrgTop2]*0.01 AS MarginTop, [MrgLeft2]*0.01 AS MarginLeft, IIf([PrnOrien2]=1,0,1) AS Landscape, LblTate, LblYoko, [PitTate]*0.01 AS LSH, [PitYoko]*0.01 AS LSW, [PitTate]*0.01 AS LSH2, [PitYoko]*0.01 AS LSW2, [PaperX2]*0.01 AS PH, [PaperY2]*0.01 AS PW " _
                     & "FROM HrSysReport In '" & sMotoDat & "' WHERE PrnName2 Is Not Null ORDER BY HrSysReport.RepNo;"
                 dbwCmd.CommandText = sSQL
                 dbwCmd.ExecuteNonQuery()
@@ -1882,7 +1882,7 @@ Partial Public Class dRCProgres
                 dbwCmd.ExecuteNonQuery()
 
                 sSQL = "INSERT INTO PLPrinter (PFormNo,PFormName,SettingNo,PrinterName,PaperName,SourceName,MarginTop,MarginLeft,Landscape,PaperHeight,PaperWidht ) " _
-                    & "SELECT RepNo, RepName, 2 AS sNo, PrnName2, PapName2, BinName2, [MrgTop2]*0.01 AS MarginTop, [MrgLeft2]*0.01 AS MarginLeft, IIf([PrnOrien]=1,0,1) AS Landscape, [PaperX2]*0.01 AS PH, [PaperY2]*0.01 AS PW " _
+                    & "SELECT RepNo, RepName, 2 AS sNo, PrnName2, PapName2, BinName2, [MrgTop2]*0.01 AS MarginTop, [MrgLeft2]*0.01 AS MarginLeft, IIf([PrnOrien2]=1,0,1) AS Landscape, [PaperX2]*0.01 AS PH, [PaperY2]*0.01 AS PW " _
                     & "FROM HrSysList In '" & sMotoDat & "' WHERE PrnName2 Is Not Null ORDER BY HrSysList.RepNo;"
                 dbwCmd.CommandText = sSQL
                 dbwCmd.ExecuteNonQuery()

@@ -74,6 +74,9 @@ Public Class JobTests
             Assert.Equal("20", Saved(l, "Select InOutLeng From SWInOutList Where InOutName = 'F001' And MenuRet = 'MS0101'"))
             Assert.Equal("名前", Saved(l, "Select ImgText From PPImg00001 Where ImgType = 1"))
             Assert.Equal("名前", Saved(l, "Select ImgText From PLImg00001 Where ImgSect = 7"))
+            ' The second printer keeps its own orientation (PrnOrien2 2 and 1, where the first printer's are 1 and 2).
+            Assert.Equal("1", Saved(l, "Select Landscape From PPPrinter Where SettingNo = 2"))
+            Assert.Equal("0", Saved(l, "Select Landscape From PLPrinter Where SettingNo = 2"))
         Next
         Assert.Equal("登録番号;名前;住所;金額", Saved("得意先", "Select OutsideFields From SMOutsideData Where OutsideName = '仕入先'"))
     End Sub

@@ -33,11 +33,11 @@ Friend Module OldData
                T("HrSysInOut", "InOutNo Long,InOutName,InOutType,InOutFdNo,InOutSbNo Long,InOutKbn,InOutKNm", "0,'chekName',Null,Null,Null,Null,Null",
                  "1,'名前','Text','DataF1',0,Null,Null", "2,'番号','Text','DataNo',0,Null,Null"),
                T("HrSysReport", "RepNo Long,RepName,RepPcnt Long,RepRec Bit,hRecNam,hNextNo Long,hNextCk Bit,Renban Bit,RepNns Bit,LstKbn,hClass0,LblTate,LblYoko,PitTate,PitYoko," & Printer,
-                 "1,'宛名',1,False,Null,Null,False,False,False,0,0,1,1,5000,9000,'PDF','A4',Null,500,600,1,21000,29700"),
+                 "1,'宛名',1,False,Null,Null,False,False,False,0,0,1,1,5000,9000,'PDF','A4',Null,500,600,1,21000,29700,'PDF','B5',Null,700,800,2,18200,25700"),
                T("HrImg001", Img, "567,1134,400,2000,'ＭＳ 明朝',12,1001,Null,0,'名前',100,0,False"),
                T("HrSysList", "RepNo Long,RepName,LstKbn,hClass0,AllHed,AllFut,PagHed,PagFut,LagHed,LagFut,MidHed,MidFut,SmlHed,SmlFut,Meisai,LagFld,LagChk Bit," &
                  "MidFld,MidChk Bit,SmlFld,SmlChk Bit,SumFld1,SumFld2,SumFld3," & Printer,
-                 "1,'一覧',1,0,500,0,500,0,0,0,0,0,0,0,400,'DataF2',True,Null,False,Null,False,'DataF3',Null,Null,'PDF','A4',Null,800,600,2,21000,29700"),
+                 "1,'一覧',1,0,500,0,500,0,0,0,0,0,0,0,400,'DataF2',True,Null,False,Null,False,'DataF3',Null,Null,'PDF','A4',Null,800,600,2,21000,29700,'PDF','B5',Null,800,600,1,18200,25700"),
                T("HrLst001", "ImgSect Long," & Img, "5,0,567,300,2000,'ＭＳ 明朝',10,1001,Null,0,'名前',100,0,False"))
         Next
         Db(Path.Combine(src, "SytemexHjy.ap"),
