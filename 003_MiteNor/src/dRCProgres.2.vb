@@ -317,7 +317,8 @@ nextsyori:
         Me.Cursor = Cursors.Default
         ' The form closes itself when the loop ends, whether it completed or was cancelled.
         Me.Close()
-        Me.Dispose()
+        ' Disposed from the message loop: Mono's ShowDialog still reads the Handle after this Enter handler returns.
+        Me.BeginInvoke(New MethodInvoker(AddressOf Dispose))
     End Sub
 
     ''' <summary>

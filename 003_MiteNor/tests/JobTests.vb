@@ -108,6 +108,15 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub PaperReset_LogsEachPrinterRowAndEnds()
+        Main.ButtonPaperReset.PerformClick()
+
+        Answered(3)
+        Assert.Equal("用紙情報調整が完了しました。", Boxes.Texts.Last())
+        Assert.Contains("(得意先)の印刷書式 = 1の用紙情報が保存されていません。,Err", Csv(Save, "*-用紙情報調整履歴.csv").First())
+    End Sub
+
+    <Fact>
     Public Sub OldSettingsReport_WritesTheOldSettings()
         Main.buttonAP21.PerformClick()
 
