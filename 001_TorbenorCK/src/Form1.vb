@@ -511,9 +511,11 @@ Public Class Form1
             shortcut.Description = PxText
             ' ショートカットを保存
             shortcut.Save()
-            ' 参照の開放
-            Marshal.FinalReleaseComObject(shortcut)
-            Marshal.FinalReleaseComObject(WshShell)
+            ' 参照の開放 (the WSH stand-in's objects, stubs/Wsh, are no COM objects)
+            If Marshal.IsComObject(WshShell) Then
+                Marshal.FinalReleaseComObject(shortcut)
+                Marshal.FinalReleaseComObject(WshShell)
+            End If
 
             MsgBox("ショートカット " & PxText & " を作成しました。")
 
