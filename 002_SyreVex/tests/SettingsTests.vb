@@ -181,18 +181,16 @@ Public Class SettingsTests
         Assert.Equal("[4]", Data("Select Keka From SMKeisan"))
     End Sub
 
-    ' C3: in the layout designer (fSPset F3:編集 on a slip form) the field 氏名 added from 項目追加 and moved 30 mm right and
-    ' 40 mm down with Ctrl+arrow keys is saved (F7) there, and a slip printed to the PDF printer puts the name there.
-    <Fact>
-    Public Sub LayoutDesigner_SavedItemPrintsWhereItWasPut()
-        ' The slip form 1 that the drop job copied from _MailFile.mdb.
+    ' The layout designer (fSPset F3:編集) on the slip form 1 that the drop job copied from _MailFile.mdb, with the field 氏名
+    ' added from 項目追加 (the added item selected).
+    Private Shared Function DesignName(ByRef ps As fSPset) As FSFormat
         TestData.MeasureScreen()
         ' The support memos (a tab of 項目追加) as FMMain_Shown reads them.
         BasConst.PD_DATATABLE_MEMO = New DataTable
         CType(Activator.CreateInstance(BasConst.PDCONNECTION_HOJYO.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"),
             "SELECT MEM_NO, MEM_TEXT, MEM_FILE FROM SHFMemo ORDER BY MEM_NO;", BasConst.PDCONNECTION_HOJYO), Common.DbDataAdapter).Fill(BasConst.PD_DATATABLE_MEMO)
         BasConst.PD_SYORI.sMenuRet = "MS8101"
-        Dim ps = Open(Of fSPset)()
+        ps = Open(Of fSPset)()
         Grid(ps).CurrentCell = Grid(ps).Rows(0).Cells(0)
         Run(ps, "Edit")
         Dim fs = Application.OpenForms.OfType(Of FSFormat)().Single()
@@ -202,6 +200,14 @@ Public Class SettingsTests
                                     d.Close()
                                 End Sub)
         Run(fs, "ItemAdd")
+        Return fs
+    End Function
+
+    ' C3: in the layout designer the field 氏名 moved 30 mm right and 40 mm down with Ctrl+arrow keys is saved (F7) there,
+    ' and a slip printed to the PDF printer puts the name there.
+    <Fact>
+    Public Sub LayoutDesigner_SavedItemPrintsWhereItWasPut()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps)
         For Each k In {Keys.Right, Keys.Right, Keys.Right, Keys.Down, Keys.Down, Keys.Down, Keys.Down}
             GetType(Control).GetMethod("OnPreviewKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fs.picCps, {New PreviewKeyDownEventArgs(Keys.Control Or k)})
         Next
@@ -237,6 +243,21 @@ Public Class SettingsTests
             Assert.InRange(CDbl(w.Groups(1).Value) * 25.4 / 72, 29.5, 30.5)
             Assert.InRange(CDbl(w.Groups(2).Value) * 25.4 / 72, 40, 42.5)
         End Using
+    End Sub
+
+    ' C3: the designer's バーコード (right-click) on the added 氏名 lists the bar types of the print code (dSBarCode, from
+    ' TorbenorSetting.xml); QRコード with 訂正レベル M is saved (F7) as bar type 13, level 2.
+    <Fact>
+    Public Sub LayoutDesigner_BarcodeItemIsSavedWithTheChosenType()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps)
+        OnDialog(Of dSBarCode)(Sub(d)
+                                   d.comboType.SelectedItem = d.comboType.Items.Cast(Of Object)().First(Function(x) x.ToString() = "QRコード")
+                                   d.comboQRLevel.SelectedItem = d.comboQRLevel.Items.Cast(Of Object)().First(Function(x) x.ToString() = "M")
+                                   d.buttonOK.PerformClick()
+                               End Sub)
+        Run(fs, "Barcode")
+        Run(fs, "Save")
+        Assert.Equal("13,2", Data("Select ImgBarType & ',' & ImgBarQRLevel From PPImg00001 Where ImgDataNo = 3"))
     End Sub
 
     ' C11: a data-linkage definition (MS8A01, F1:新規) saved with no number gets the program's message; filled in, with an
