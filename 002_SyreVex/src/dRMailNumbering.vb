@@ -176,7 +176,7 @@ Partial Public Class dRMailNumbering
                 ' The rest of F_Count carries into the second range.
                 If D_NO + F_Count > D_MAX Then
                     Ymt_Table.Rows(F_SEQ1)("YMT_NO") = D_MAX + 1
-                    F_Count = F_Count - CInt(D_MAX - D_NO) + 1
+                    F_Count = F_Count - CInt(D_MAX - D_NO + 1)
                 Else
                     Ymt_Table.Rows(F_SEQ1)("YMT_NO") = D_NO + F_Count
                     F_Count = 0
@@ -199,7 +199,7 @@ Partial Public Class dRMailNumbering
             Else
                 If D_NO + F_Count > D_MAX Then
                     Ymt_Table.Rows(F_SEQ2)("YMT_NO") = D_MAX + 1
-                    F_Count = F_Count - CInt(D_MAX - D_NO) + 1
+                    F_Count = F_Count - CInt(D_MAX - D_NO + 1)
                 Else
                     Ymt_Table.Rows(F_SEQ2)("YMT_NO") = D_NO + F_Count
                     F_Count = 0

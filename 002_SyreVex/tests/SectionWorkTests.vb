@@ -88,8 +88,8 @@ Public Class SectionWorkTests
     End Sub
 
     ' M26: after a Yamato section run 問い番号付番 (dRMailNumbering) offers the ranges of YMT_QNO; a range with fewer
-    ' free numbers than records gives the program's message and keeps 実行 off, one with enough numbers the records in
-    ' print order (numbers with their check digit, modulus 7) and moves the range's next number on.
+    ' free numbers than records gives the program's message and keeps 実行 off until a 予備 range takes the rest: the
+    ' records get the numbers in print order (with their check digit, modulus 7) and each range's next number moves on.
     <Fact>
     Public Sub MailNumbering_NumbersTheRecordsFromTheChosenRange()
         PF_EXECUTENONQUERY("Insert Into YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '残少', 1000, 1001, 1000, 0)", 2, False)
@@ -107,7 +107,7 @@ Public Class SectionWorkTests
                                          m.comboField.SelectedItem = "住所1"
                                          m.comboSelect.SelectedValue = 1
                                          shortRun = m.buttonRun.Enabled
-                                         m.comboSelect.SelectedValue = 2
+                                         m.comboSelect2.SelectedValue = 2
                                          m.buttonRun.PerformClick()
                                      End Sub, active:=True)
         Click("SectionWork")
@@ -115,9 +115,9 @@ Public Class SectionWorkTests
         Assert.True(itemFits)
         Assert.False(shortRun)
         Assert.Contains("範囲外です。", Boxes.Texts)
-        Assert.Equal("50105,50116,50120", Work("Select Group_Concat(F002) From (Select F002 From DWData Order By PrintNo)"))
-        Assert.Equal("5013", PF_EXECUTESCALAR("Select YMT_NO From YMT_QNO Where YMT_ID = 2", 2, False))
-        Assert.Equal("1000", PF_EXECUTESCALAR("Select YMT_NO From YMT_QNO Where YMT_ID = 1", 2, False))
+        Assert.Equal("10006,10010,50105", Work("Select Group_Concat(F002) From (Select F002 From DWData Order By PrintNo)"))
+        Assert.Equal("1002", PF_EXECUTESCALAR("Select YMT_NO From YMT_QNO Where YMT_ID = 1", 2, False))
+        Assert.Equal("5011", PF_EXECUTESCALAR("Select YMT_NO From YMT_QNO Where YMT_ID = 2", 2, False))
     End Sub
 
     ' M27: leaving the selection (F12) without a section run only asks to close and keeps nothing; after a run the
