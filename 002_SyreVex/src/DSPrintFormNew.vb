@@ -151,6 +151,15 @@ Partial Public Class DsPrintFormNew
                     BasConst.PD_SQLWORK = "Insert Into " & wSQLTABLE & " (FormNo,FormName) " &
                                           "Values(" & SqlInt(Me.textFormNo.Text) & ",'" & Replace(Me.textFormName.Text, "'", "''") & "')"
                     basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                    ' A form table that the drop job copied (SELECT INTO, which keeps no defaults, as in Jet) gives the new form
+                    ' none: it gets the template's, without which it would not print (OutputPrinter), its print would stop at
+                    ' FormPcnt or LinkageSetting and the designer's 機能設定 would not open (Class).
+                    Using wCMD As New OleDbCommand("Update " & wSQLTABLE & " Set OutputPrinter = True, FormPcnt = 0, LinkageSetting = 0, Class = '1234567890' Where FormNo = ?", BasConst.PD_connection_DATA)
+                        wCMD.Parameters.AddWithValue("?", Integer.Parse(Me.textFormNo.Text))
+                        BasConst.PD_connection_DATA.Open()
+                        wCMD.ExecuteNonQuery()
+                        BasConst.PD_connection_DATA.Close()
+                    End Using
 
                     wSQLTABLE = "PPImg"
                     If BasConst.PD_SYORI.sMenuRet = "MS8201" Then
@@ -931,7 +940,7 @@ Partial Public Class DsPrintFormNew
         Select Case S_Doc.DefaultPageSettings.Landscape
             Case True
 
-                radioVartical.Checked = True
+                radioHorizontal.Checked = True
                 With S_Doc.DefaultPageSettings '余白値、用紙サイズ取得
                     '縦横逆対応
 
@@ -950,7 +959,7 @@ Partial Public Class DsPrintFormNew
                 End With
             Case False
 
-                radioHorizontal.Checked = True
+                radioVartical.Checked = True
                 With S_Doc.DefaultPageSettings '余白値、用紙サイズ取得
                     '縦横逆対応
                     If .PrintableArea.Width > .PaperSize.Width Then

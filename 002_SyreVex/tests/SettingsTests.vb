@@ -135,6 +135,26 @@ Public Class SettingsTests
         Assert.Equal(2, Grid(fr).Rows.Count)
     End Sub
 
+    ' C1: a new slip form (F1:新規) in the database the drop job made takes the paper of the printer picked in its list,
+    ' upright as the printer gives it, and the template's defaults that the drop's copy of PPTable lacks, so it prints.
+    <Fact>
+    Public Sub PrintFormList_NewFormTakesPickedPrinter()
+        TestData.MeasureScreen() ' the layout designer the new form opens in
+        BasConst.PD_SYORI.sMenuRet = "MS8101"
+        Dim fr = Open(Of fSPset)()
+        OnDialog(Of DsPrintFormNew)(Sub(d)
+                                        d.textFormNo.Text = "2"
+                                        d.textFormName.Text = "宛名"
+                                        d.comboPrinter.SelectedItem = "PDF2"
+                                        d.comboPrinter.SelectedItem = "PDF"
+                                        d.buttonOK.PerformClick()
+                                    End Sub)
+        Run(fr, "AddNew")
+        Assert.Equal("PDF|A4|0", Data("Select PrinterName & '|' & PaperName & '|' & Landscape From PPPrinter Where PFormNo = 2"))
+        Assert.Equal("True", Data("Select OutputPrinter From PPTable Where FormNo = 2"))
+        Assert.Equal("0|1234567890", Data("Select LinkageSetting & '|' & Class From PPTable Where FormNo = 2"))
+    End Sub
+
     ' C4: the printer setting of the slip form (F4:プリンター, F2:変更) saved with a new top margin keeps the PDF printer
     ' and A4 paper; this host has no Windows DEVMODE to capture, so the form is saved without driver data.
     <Fact>
