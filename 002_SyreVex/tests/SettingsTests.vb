@@ -103,6 +103,31 @@ Public Class SettingsTests
         Assert.True(fr.IsDisposed)
     End Sub
 
+    ' C7: a new field whose 種類 is left empty is refused once with the program's message and keeps the cell for the
+    ' user to correct (Mono validates the cell again when the message box gives back the focus).
+    <Fact>
+    Public Sub FieldSet_EmptyTypeRefusedOnce()
+        Forms.FMMain.Size = New Drawing.Size(700, 700)
+        Forms.fSFset.MdiParent = Forms.FMMain
+        Forms.fSFset.Show()
+        Dim fr = Forms.fSFset, g = Grid(fr)
+        Run(fr, "Edit")
+        Dim i = CType(g.DataSource, DataTable).Rows.IndexOf(CType(g.DataSource, DataTable).Select("F_Name Is Null")(0))
+        g.Rows(i).Cells("F_Name").Value = "会社名"
+        g.Focus()
+        g.CurrentCell = g.Rows(i).Cells("F_Type")
+        Try
+            g.CurrentCell = g.Rows(i).Cells("F_Leng")
+        Catch ex As InvalidOperationException
+        End Try
+        For n = 1 To 30
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal({"入力内容を確認してください。"}, Boxes.Texts)
+        Assert.Equal("F_Type", g.CurrentCell.OwningColumn.Name)
+    End Sub
+
     ' C1: in the slip-form list (MS8101), delete (F8) removes the current form (伝票, the one the drop job copies from
     ' _MailFile.mdb) with its printer settings and item table.
     <Fact>
