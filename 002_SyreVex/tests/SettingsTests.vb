@@ -307,7 +307,7 @@ Public Class SettingsTests
 
     ' C11: a data-linkage definition (MS8A01, F1:新規) saved with no number gets the program's message; filled in, with an
     ' output row whose value is the field 氏名 double-clicked in the data items, it is saved into SWDataLinkage and
-    ' SWDataLinkageField and listed.
+    ' SWDataLinkageField, its kind 項目 under the code the output (Drprogres.18) reads as a field, and listed.
     <Fact>
     Public Sub Linkage_SavedDefinitionIsListed()
         Dim fr = Open(Of fSLinkageList)()
@@ -330,7 +330,7 @@ Public Class SettingsTests
         Run(fr, "AddNew")
         Assert.Equal({"設定Noを入力してください。", "保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
         Assert.Equal("出荷|1|1|1|1|1|1|1", Data("Select LinkageName & '|' & LinkageType & '|' & LinkageFieldDelimiter & '|' & LinkageTextDelimiter & '|' & LinkageCode & '|' & LinkageWriting & '|' & LinkageTimeStamp & '|' & LinkageHeader From SWDataLinkage Where LinkageNo = 1"))
-        Assert.Equal("お届け先|[003]|20", Data("Select LinkageField & '|' & LinkageValue & '|' & LinkageDigit From SWDataLinkageField Where LinkageNo = 1"))
+        Assert.Equal("お届け先|[003]|20|2", Data("Select LinkageField & '|' & LinkageValue & '|' & LinkageDigit & '|' & LinkageType From SWDataLinkageField Where LinkageNo = 1"))
         Assert.Equal(1, Grid(fr).Rows.Count)
     End Sub
 
