@@ -65,7 +65,8 @@ Partial Public Class Drprogres
         Dim lineData() As String
         Dim kStrDataA() As String
 
-        delimiter_Moji = CustomKugiriMoji '区切り文字
+        ' A saved definition keeps a tab as the word Tab (dRDataReadWrite's setting save).
+        delimiter_Moji = If(CustomKugiriMoji = "Tab", vbTab, CustomKugiriMoji) '区切り文字
         Quotation = CustomQuotation 'テキスト区切り
 
         '文字エンコード設定

@@ -138,6 +138,8 @@ Partial Public Class dRInOutSetting
             STbl.Rows(Row).Item("InOutNotQuotation") = Me.CustomNotQuotation
             STbl.Rows(Row).Item("InOutPrintNoZeroPad") = Me.CustomPrintNoZeroPad
             STbl.Rows(Row).Item("InOutFileType") = Me.CustomFileType
+            ' The kind is also kept as InOutType, which the automatic imports read (FRList, FRFind, FRSelectBox).
+            STbl.Rows(Row).Item("InOutType") = If(Me.CustomFileType = "Excel", "Excel", If(Me.CustomKugiriMoji = "Tab", "TextTab", "TextCsv"))
             STbl.Rows(Row).Item("InOutKugiriMoji") = Me.CustomKugiriMoji
             STbl.Rows(Row).Item("InOutQuotation") = Me.CustomQuotation
             STbl.Rows(Row).Item("InOutEncode") = Me.CustomEncode
@@ -352,6 +354,7 @@ Partial Public Class dRInOutSetting
             STbl.Rows(ItemRow).Item("InOutNotQuotation") = Me.CustomNotQuotation
             STbl.Rows(ItemRow).Item("InOutPrintNoZeroPad") = Me.CustomPrintNoZeroPad
             STbl.Rows(ItemRow).Item("InOutFileType") = Me.CustomFileType
+            STbl.Rows(ItemRow).Item("InOutType") = If(Me.CustomFileType = "Excel", "Excel", If(Me.CustomKugiriMoji = "Tab", "TextTab", "TextCsv"))
             STbl.Rows(ItemRow).Item("InOutKugiriMoji") = Me.CustomKugiriMoji
             STbl.Rows(ItemRow).Item("InOutQuotation") = Me.CustomQuotation
             STbl.Rows(ItemRow).Item("InOutEncode") = Me.CustomEncode

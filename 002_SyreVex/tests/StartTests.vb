@@ -235,6 +235,44 @@ Public Class StartTests
         Assert.Empty(boxes.Texts)
     End Sub
 
+    ' A5: a definition saved in the list's input dialog (データ入力 → 設定保存 → 新規, here for a tab-separated Unicode
+    ' text) keeps its file kind where the list's import reads it: 自動入力, as the unattended run, reads the file into the list.
+    <Fact>
+    Public Sub ListAutoInput_ReadsTheFileOfTheSavedDefinition()
+        Dim dir As String = TestData.OpenNew()
+        Dim txt As String = dir & "追加.txt"
+        File.WriteAllText(txt, "登録番号" & vbTab & "郵便番号" & vbTab & "住所1" & vbTab & "氏名" & vbTab & "変換コメント" & vbCrLf &
+                          "0" & vbTab & "060-0001" & vbTab & "北海道札幌市中央区北1条西1" & vbTab & "高橋次郎" & vbTab & "" & vbCrLf, Text.Encoding.Unicode)
+        TestData.ShowMain()
+        BasConst.PD_SYORI.sMenuRet = "MS0601"
+        TestData.OnDialog(Of Drdatareadwrite)(Sub(d)
+                                                 d.textFileSet.Text = txt
+                                                 d.ComboKugiriMoji.SelectedIndex = 2
+                                                 d.ComboEncode.SelectedIndex = 1
+                                                 d.buttonAllSet.PerformClick()
+                                                 TestData.OnDialog(Of dRInOutSetting)(Sub(s)
+                                                                                         TestData.OnDialog(Of dRInOutSettingNew)(Sub(n)
+                                                                                                                                    n.textNo.Text = "1"
+                                                                                                                                    n.textTitle.Text = "タブ"
+                                                                                                                                    n.buttonOK.PerformClick()
+                                                                                                                                End Sub)
+                                                                                         s.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "AddNew").PerformClick()
+                                                                                         s.Close()
+                                                                                     End Sub)
+                                                 d.buttonSave.PerformClick()
+                                                 d.buttonClose.PerformClick()
+                                             End Sub)
+        Using boxes As New Answerer
+            Dim fr As New FRList With {.MdiParent = SyreVex.My.MyProject.Forms.FMMain}
+            fr.Show()
+            TestData.Click("DataInput")
+            TestData.Click("AutoInput")
+            TestData.Click("Close")
+        End Using
+        Assert.Equal("高橋次郎", basOledb.PF_EXECUTESCALAR("Select F003 From DSData Where F001 = '060-0001'", 0, False))
+        TestData.CloseAll()
+    End Sub
+
     ' A11: the field dialog (dRDropFieldSet, as FMMenu opens it for a new database): a kind picked in a column's combo, as
     ' the user picks it, is handed on as its key (住所1 → 3); the columns left without a kind get 0.
     <Fact>
