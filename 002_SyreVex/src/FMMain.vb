@@ -772,6 +772,8 @@ AppSet:
 
         PD_SYORI.sMenuRet = "MS0601"
         PD_SYORI.sPreviousMenu = "MS0601"
+        ' The parent set before Show, as for FRList in FMMenu.SMenuRet.
+        My.Forms.FRList.MdiParent = Me
         My.Forms.FRList.Show()
     End Sub
 

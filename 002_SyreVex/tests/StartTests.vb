@@ -180,17 +180,22 @@ Public Class StartTests
         File.WriteAllText(dir & "auto.xml", "<AutoRun_Setting><DATA>" & TestData.MdbName & "</DATA><READSET>1</READSET><READFILE/><PRINT>OFF</PRINT><SHUTDOWN>ON</SHUTDOWN></AutoRun_Setting>")
         Dim si As New Diagnostics.ProcessStartInfo("mono", """" & BasConst.PD_SYSTEM_SETTING.sAppFolder & "SyreVex.exe"" /ap auto.xml 追加.csv /evs") With {.WorkingDirectory = dir, .UseShellExecute = False}
         si.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim workNo = Function() CInt(basOledb.PF_EXECUTESCALAR("Select WorkNo_Count From SSSetting", 0, False))
+        Dim n0 As Integer = workNo()
         Using p = Diagnostics.Process.Start(si)
             If Not p.WaitForExit(120000) Then p.Kill()
             Assert.Equal(0, p.ExitCode)
         End Using
         Assert.Equal("高橋次郎", basOledb.PF_EXECUTESCALAR("Select F003 From DSData Where F001 = '060-0001'", 0, False))
-        ' With SHUTDOWN OFF the program stays open on the list.
+        ' With SHUTDOWN OFF the program stays open on the list, into which the file is read once (the work numbers it
+        ' takes, as many as the first run took).
         File.WriteAllText(dir & "auto.xml", File.ReadAllText(dir & "auto.xml").Replace("<SHUTDOWN>ON", "<SHUTDOWN>OFF"))
+        Dim n1 As Integer = workNo()
         Using p = Diagnostics.Process.Start(si)
             Assert.False(p.WaitForExit(20000))
             p.Kill()
         End Using
+        Assert.Equal(n1 - n0, workNo() - n1)
     End Sub
 
     ' A5 with PRINT ON: the list shown as SAutoRun shows it for /ap imports the file and its print menu (DrPrintMenuSimp)
