@@ -45,11 +45,11 @@ Public Class fRUpdate
             Dim newest As String = downloadClient.DownloadString(SetupURL)
             ' A reply that does not start with "torbenor" (any case) counts as no release
             ' information: a placeholder with the not-acquired text as its last field is shown and
-            ' the run button is disabled. A reply under six characters throws and goes to the
+            ' the run button is disabled. A reply under eight characters throws and goes to the
             ' Catch below.
-            If "torbenor" <> newest.Substring(0, 6).ToLower Then
+            If "torbenor" <> newest.Substring(0, 8).ToLower Then
                 '郵便番号更新時のチェック
-                If csSyori = "YbcodeCheck" Then
+                If csSyori = "Ybcode" Then
                     downloadFile = {"SyreVex", Date.Today.ToString("yyyy/MM/dd"), "コメント",
                                   PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name,
                                                                 "Control" & PF_XMLSTRING_INDEX("NotAcquired"),

@@ -50,6 +50,30 @@ Public Class StartTests
         End Try
     End Sub
 
+    ' A6: the update dialog (fRUpdate, as FMMain_Shown shows it after the check) shows the version in use and the
+    ' release text of the newer version, lets 実行 run, and 1週間は行わない sets the next check a week on (UpdateNext).
+    <Fact>
+    Public Sub UpdateDialog_OffersTheNewerVersionAndPostponesTheCheck()
+        Dim dir As String = TestData.OpenNew()
+        Dim run As String = BasConst.PD_SYSTEM_SETTING.sRunMessageXML
+        Try
+            File.WriteAllText(dir & "Run.xml", File.ReadAllText(run).Replace("file:///root/SyreVexData/_Update/", "file://" & dir))
+            BasConst.PD_SYSTEM_SETTING.sRunMessageXML = dir & "Run.xml"
+            File.WriteAllText(dir & "SystemCheck.txt", "torbenor" & vbTab & "99.0.0.0" & vbTab & "2026/12/01" & vbTab & "新しい版です。")
+            Using up As New fRUpdate With {.csSyori = "System"}
+                up.Show()
+                Assert.True(up.buttonRun.Enabled)
+                Assert.Equal("新しい版です。", up.rtxtNewest.Text)
+                Assert.Equal("使用中のバージョンは" & FileVersionInfo.GetVersionInfo(GetType(fRUpdate).Assembly.Location).FileVersion & "です", up.labelStatus.Text)
+                up.radioWeek.Checked = True
+                up.buttonRun.PerformClick()
+            End Using
+            Assert.Equal(Date.Today.AddDays(7).ToString("yyyy/MM/dd"), basXML.PF_GETXMLSTRING(BasConst.PD_SYSTEM_SETTING.sSettingXML, "System_Setting", "UpdateNext"))
+        Finally
+            BasConst.PD_SYSTEM_SETTING.sRunMessageXML = run
+        End Try
+    End Sub
+
     ' The named button of the open forms of type T clicked once the form is up, as a user clicks it (after picking
     ' the first entry of the named list, when one is given).
     Private Shared Function Clicker(Of T As Form)(button As String, Optional list As String = Nothing) As Timer
