@@ -37,6 +37,9 @@ Public Class dRMdbChange
         End If
 
         Me.Cursor = Cursors.WaitCursor
+        ' The reserve and the list held in _work.mdb go back to the database left, as at the exit.
+        PS_SAVE_RESERVE()
+        PS_SAVE_LIST()
         'データベース切替
         PD_SYSTEM_SETTING.sMdbName = listData.SelectedItem.ToString
         If PF_SETMDBCHANGE(PD_SYSTEM_SETTING.sMdbName) Then

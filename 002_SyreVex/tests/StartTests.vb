@@ -74,6 +74,32 @@ Public Class StartTests
         End Try
     End Sub
 
+    ' M32: データ切替 (dRMdbChange) hands the reserve held in the work file back to the database it leaves (after the
+    ' question of the exit), so that the reserve is there again on coming back to it.
+    <Fact>
+    Public Sub MdbChange_KeepsTheReserveOfTheDatabaseLeft()
+        Dim dir As String = TestData.OpenNew()
+        Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = dir & "住所.csv", .CustomMDBNAME = "支店",
+                                        .CustomDatatable = TestData.FieldTable(), .CustomSyori = "DropNew"}
+            Assert.Equal(DialogResult.OK, dr.ShowDialog())
+        End Using
+        BasConst.PD_SYSTEM_SETTING.sMdbName = TestData.MdbName
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        basOledb.PF_EXECUTENONQUERY("Insert Into DRData (W_No, D_No, F003) Values (1, 1, '山田太郎')", 1, False)
+        TestData.ShowMain()
+        Using boxes As New Answerer
+            For Each name In {"支店", TestData.MdbName}
+                Dim ch As New dRMdbChange
+                ch.Show()
+                ch.listData.SelectedItem = name
+                ch.buttonOK.PerformClick()
+            Next
+            Assert.Equal({"予約データを保存しますか？"}, boxes.Texts)
+        End Using
+        Assert.Equal("1", basOledb.PF_EXECUTESCALAR("Select Count(*) From DRData", 1, False))
+        TestData.CloseAll()
+    End Sub
+
     ' The named button of the open forms of type T clicked once the form is up, as a user clicks it (after picking
     ' the first entry of the named list, when one is given).
     Private Shared Function Clicker(Of T As Form)(button As String, Optional list As String = Nothing) As Timer
