@@ -51,7 +51,10 @@ Friend Class FMMain
 
         PD_SYORI.sAppEnd = False
         '起動チェック
-        If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).GetUpperBound(0) > 0 Then
+        ' Mono lists another copy under the runtime's name (mono-sgen, the main module's file): it is the one whose command
+        ' line names this same exe.
+        If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).GetUpperBound(0) > 0 OrElse Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension(Process.GetCurrentProcess.MainModule.FileName)).Any(
+            Function(p) p.Id <> Process.GetCurrentProcess.Id AndAlso IO.File.Exists("/proc/" & p.Id & "/cmdline") AndAlso IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ChrW(0)).Contains(Reflection.Assembly.GetExecutingAssembly.Location)) Then
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sAppFolder + "TorbenorErr.xml", "ErrMessage", "MsgBox" + PF_XMLSTRING_INDEX("Overlap"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             BolDbl = True
             Me.Close()
