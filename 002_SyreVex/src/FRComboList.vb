@@ -266,18 +266,19 @@ Err_Renamed:
         With DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW)
             MsgBoxType = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name, "Function", "Item" & PF_XMLSTRING_INDEX("Delete"), "MsgBox" & PF_XMLSTRING_INDEX("Run"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             ' The list name is put in front of the confirmation text, so the user sees which list
-            ' will be removed.
-            If MsgBoxResult.Yes = MsgBox(.Rows(.CurrentRow.Index).Cells("ListNam").FormattedValue & MsgBoxType.sMSGTEXT, MsgBoxType.sMSGSTYLE, MsgBoxType.sMSGTITLE) Then
+            ' will be removed. Its row is taken before the question: Mono disables and enables the form around a
+            ' message box, and EnabledChanged binds the grid again, which puts the current row back on the first.
+            intCurRow = .CurrentRow.Index
+            If MsgBoxResult.Yes = MsgBox(.Rows(intCurRow).Cells("ListNam").FormattedValue & MsgBoxType.sMSGTEXT, MsgBoxType.sMSGSTYLE, MsgBoxType.sMSGTITLE) Then
 
-                intCurRow = .CurrentRow.Index
                 intLisNo = CType(.Rows(intCurRow).Cells("ListNo").Value, Integer)
 
                 ' This removes the marker row and all entries of the list in one statement.
                 PD_SQLWORK = "Delete From SHFDropList Where ListNo = " & intLisNo
                 PF_EXECUTENONQUERY(PD_SQLWORK, 2, False)
                 ' The grid row is removed directly instead of reloading the grid, so the count and
-                ' order shown stay as they were.
-                .Rows.RemoveAt(intCurRow)
+                ' order shown stay as they were. Its row goes from the table (Mono's Rows.RemoveAt drops only the grid row).
+                .DataSource.Rows.Remove(CType(.Rows(intCurRow).DataBoundItem, DataRowView).Row)
                 SINTSETROWS = .Rows.Count
             End If
         End With

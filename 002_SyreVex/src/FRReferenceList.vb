@@ -323,18 +323,20 @@ PF_ERROR:
                                                            Me.Name, CONTROLS_TYPE.FUNCTION,
                                                            CONTROLS_ITEM_TYPE.ITEM & PF_XMLSTRING_INDEX("Delete"), CONTROLS_ITEM_TYPE.MSGBOX & PF_XMLSTRING_INDEX("Run"))
 
+        ' The row is taken before the question (Mono re-enables the form after it, which binds the grid again).
+        Dim wk_Row As Integer = wk_Grid.CurrentRow.Index
         If MsgBoxResult.Yes =
-            MsgBox(wk_Grid.Rows(wk_Grid.CurrentRow.Index).Cells("ListNam").FormattedValue & wk_MSGBOX.sMSGTEXT, wk_MSGBOX.sMSGSTYLE, wk_MSGBOX.sMSGTITLE) Then
+            MsgBox(wk_Grid.Rows(wk_Row).Cells("ListNam").FormattedValue & wk_MSGBOX.sMSGTEXT, wk_MSGBOX.sMSGSTYLE, wk_MSGBOX.sMSGTITLE) Then
 
             '行を削除する
-            Dim wk_Row As Integer = wk_Grid.CurrentRow.Index
             Dim wk_Code As Integer = wk_Grid.Rows(wk_Row).Cells("ListNo").Value
 
             ' Deletes by number, so the list row and all its entry rows go together.
             BasConst.PD_SQLWORK = "Delete From SHFDataList Where ListNo = " & CStr(wk_Code)
             PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 2, False)
-            ' The grid row is removed directly, without reloading from the database.
-            wk_Grid.Rows.RemoveAt(wk_Row)
+            ' The grid row is removed directly, without reloading from the database: its row goes from the table
+            ' (Mono's Rows.RemoveAt drops only the grid row).
+            wk_Grid.DataSource.Rows.Remove(CType(wk_Grid.Rows(wk_Row).DataBoundItem, DataRowView).Row)
 
             SINTSETROWS = wk_Grid.Rows.Count
 

@@ -102,6 +102,22 @@ Public Class SupportTests
         Assert.Contains("色", data.Text)
     End Sub
 
+    ' U1/U3: F8 削除 deletes the list its question names, also one below the first (Mono disables and enables the screen
+    ' around the question, which reloads its grid), and the list goes from the grid, whose new row then takes a list.
+    <Fact>
+    Public Sub Lists_DeleteTheListTheQuestionNames()
+        PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo) Values (1, '地域', -999999999), (2, '色', -999999999)", 2, False)
+        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001) Values (1, '取引先', 'A社'), (2, '商品', '茶')", 2, False)
+        For Each fr As Form In {Open(Of FRComboList)("MS6101"), Open(Of FRReferenceList)("MS6201")}
+            Grid(fr).CurrentCell = Grid(fr).Rows(1).Cells(0)
+            Run(fr, "Delete")
+            TypeNewRow(Grid(fr), "5", "形")
+            Run(fr, "Save")
+        Next
+        Assert.Equal({"色削除を実行しますか？", "保存を実行しますか？", "保存が完了しました。", "商品削除を実行しますか？", "保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
+        Assert.Equal("1,5|1,5", Hojyo("Select Group_Concat(Distinct ListNo) From SHFDropList") & "|" & Hojyo("Select Group_Concat(Distinct ListNo) From SHFDataList"))
+    End Sub
+
     ' U2: the entries of a list read from a CSV file (F11 データ入力), saved, and written out again (データ出力).
     <Fact>
     Public Sub ComboData_ImportsSavesAndExportsTheEntries()
