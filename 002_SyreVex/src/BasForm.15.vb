@@ -1,35 +1,53 @@
 Partial Module BasForm
 
-    ''' <summary>UserAddedRow of a grid bound to a DataTable whose first column is the key (FRComboList, FRReferenceList,
-    ''' FRMailNo, FRMemory; the screen saves the table the grid shows).
-    ''' Mono enters the new row twice: the position change of its AddNew enters it again, which leaves the first AddNew
-    ''' in the table as a blank row, and goes on taking the row as being added. Afterwards the pending row is committed,
-    ''' the blank one goes and the grid is bound to a copy of the table (bound again to the same table, Mono's grid takes
-    ''' its last row for the new row still).</summary>
+    ''' <summary>Mono's grid takes the new row as being added while this field is set; .NET's grid has no such field.</summary>
+    Private ReadOnly GRID_NEWROW As Reflection.FieldInfo = GetType(DataGridView).GetField("new_row_editing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
+    ''' <summary>UserAddedRow of a grid bound to a DataTable (FRComboList, FRReferenceList, FRComboData, FRReferenceData,
+    ''' FRMailNo, FRMemory). Mono only (.NET adds the row as the user types into it): Mono adds the row as soon as the new
+    ''' row is entered (click, ↓ or F1), and twice: the position change of its AddNew enters it again, which leaves the
+    ''' first AddNew in the table as a blank row. It loses the pending row when the row is left, goes on taking the new row
+    ''' as being added (no further new row is entered) and raises no DefaultValuesNeeded. Afterwards the pending row is
+    ''' committed, the blank rows go and the grid takes new rows again (PS_GRID_DROPBLANK), the row gets the screen's
+    ''' DefaultValuesNeeded, whose values become the table's defaults (a new row left as it came is blank), and the current
+    ''' cell goes to it.</summary>
     Public Sub PS_GRID_USERADDEDROW(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs)
         Dim DGV As DataGridView = CType(sender, DataGridView)
+        If GRID_NEWROW Is Nothing Then Exit Sub
         DGV.BeginInvoke(New MethodInvoker(Sub()
-                                              Dim TBL As DataTable = CType(DGV.DataSource, DataTable)
-                                              Dim CM As CurrencyManager = CType(DGV.BindingContext(TBL), CurrencyManager)
-                                              Dim BLANK As DataRow() = TBL.Select(TBL.Columns(0).ColumnName & " Is Null", Nothing, DataViewRowState.Added)
-                                              If BLANK.Length = 0 OrElse Not CType(CM.Current, DataRowView).IsNew Then Exit Sub
-                                              Dim COL As Integer = DGV.CurrentCell.ColumnIndex
-                                              CM.EndCurrentEdit() : BLANK(0).Delete()
-                                              DGV.DataSource = TBL.Copy()
-                                              DGV.CurrentCell = DGV.Item(COL, TBL.Rows.Count - 1)
+                                              Dim CM As CurrencyManager = CType(DGV.BindingContext(DGV.DataSource), CurrencyManager)
+                                              If CM.Position < 0 OrElse Not CType(CM.Current, DataRowView).IsNew Then Exit Sub
+                                              Dim COL As Integer = DGV.CurrentCell.ColumnIndex, ROW As DataRow = CType(CM.Current, DataRowView).Row
+                                              PS_GRID_DROPBLANK(DGV, ROW)
+                                              Dim GRIDROW As DataGridViewRow = DGV.Rows.Cast(Of DataGridViewRow).First(Function(R) TryCast(R.DataBoundItem, DataRowView)?.Row Is ROW)
+                                              GetType(DataGridView).GetMethod("OnDefaultValuesNeeded", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(DGV, {New DataGridViewRowEventArgs(GRIDROW)})
+                                              ROW.EndEdit()
+                                              For Each C As DataColumn In ROW.Table.Columns : C.DefaultValue = ROW(C) : Next
+                                              DGV.CurrentCell = GRIDROW.Cells(COL)
                                           End Sub))
     End Sub
 
-    ''' <summary>Before a save from such a grid: leaving the new row, Mono enters it twice more, which leaves blank rows in
-    ''' the table and grid rows bound to none (the save refuses them as rows without a number). The pending row is
-    ''' committed, the blank ones go and the grid is bound to a copy of the table.</summary>
-    Public Sub PS_GRID_DROPBLANK(ByVal DGV As DataGridView)
+    ''' <summary>Before a save from such a grid, and after a row is added: the pending row is committed (a grid without a
+    ''' current cell edits none: the one Mono leaves pending after rows are read into a table bound empty goes) and the
+    ''' blank rows (added rows that hold only the table's defaults, save KEEP) go, since the save refuses them as rows
+    ''' without a number. The grid is bound to a copy of the table (KEEP becomes its row there), as Mono's grid keeps rows
+    ''' bound to none otherwise. Mono only: meanwhile the grid is kept from entering the new row (which would add another),
+    ''' afterwards it takes new rows again, and before a save its new row, which an add leaves as a plain row, is made its
+    ''' own again (else the screen's next binding shows a second, empty row).</summary>
+    Public Sub PS_GRID_DROPBLANK(ByVal DGV As DataGridView, Optional ByRef KEEP As DataRow = Nothing)
         Dim TBL As DataTable = CType(DGV.DataSource, DataTable)
-        DGV.BindingContext(TBL).EndCurrentEdit()
-        For Each ROW As DataRow In TBL.Select(TBL.Columns(0).ColumnName & " Is Null", Nothing, DataViewRowState.Added)
-            ROW.Delete()
+        GRID_NEWROW?.SetValue(DGV, True)
+        If DGV.CurrentCell IsNot Nothing Then DGV.BindingContext(TBL).EndCurrentEdit()
+        Dim IDX As Integer = TBL.Rows.IndexOf(KEEP)
+        TBL = TBL.Copy() : KEEP = If(IDX < 0, Nothing, TBL.Rows(IDX))
+        For Each ROW As DataRow In TBL.Select(Nothing, Nothing, DataViewRowState.Added)
+            If ROW IsNot KEEP AndAlso TBL.Columns.Cast(Of DataColumn).All(Function(C) ROW(C).Equals(C.DefaultValue)) Then ROW.Delete()
         Next
-        DGV.DataSource = TBL.Copy()
+        DGV.DataSource = TBL : If GRID_NEWROW Is Nothing Then Exit Sub
+        GRID_NEWROW.SetValue(DGV, False) : If KEEP IsNot Nothing Then Exit Sub
+        DGV.AllowUserToAddRows = False
+        If DGV.RowCount > 0 AndAlso DGV.Rows(DGV.RowCount - 1).DataBoundItem Is Nothing Then DGV.Rows.RemoveAt(DGV.RowCount - 1)
+        DGV.AllowUserToAddRows = True
     End Sub
 
 End Module

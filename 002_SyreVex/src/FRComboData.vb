@@ -199,13 +199,12 @@ ERR_FUNCTIONRET:
 
             Dim dr As dRProgres = New dRProgres
             dr.CustomSetFileName = dialog.FileName
-            ' Sheet name, list number and title all come from the first grid row, so the grid
-            ' needs at least one row here.
-            dr.CustomSetSheetName = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows(0).Cells("ListNam").FormattedValue        'Excel－シート名追加
+            ' Sheet name, list number and title are the open list's (an empty list's first grid row is the new row).
+            dr.CustomSetSheetName = CustomListName        'Excel－シート名追加
             dr.CustomOwnerForm = Me
             dr.CustomMenuRet = PD_SYORI.sMenuRet
-            dr.CustomBunruiNo = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows(0).Cells("ListNo").Value
-            dr.CustomBunruiTitle = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows(0).Cells("ListNam").FormattedValue
+            dr.CustomBunruiNo = CustomListNo
+            dr.CustomBunruiTitle = CustomListName
             dr.CustomDatatable = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).DataSource
             dr.CS_DGV = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW) 'doubleBuffer 高速化
 
@@ -269,14 +268,14 @@ ERR_FUNCTIONRET:
         If sRet = Windows.Forms.DialogResult.OK Then
             Dim dr As dRProgres = New dRProgres
             dr.CustomSetFileName = dialog.FileName
-            dr.CustomSetSheetName = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows(0).Cells("ListNam").FormattedValue        'Excel－シート名追加
+            dr.CustomSetSheetName = CustomListName        'Excel－シート名追加
             dr.CustomOwnerForm = Me
             dr.CustomMenuRet = PD_SYORI.sMenuRet
-            dr.CustomBunruiNo = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows(0).Cells("ListNo").Value
-            dr.CustomBunruiTitle = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows(0).Cells("ListNam").FormattedValue
+            dr.CustomBunruiNo = CustomListNo
+            dr.CustomBunruiTitle = CustomListName
             ' Import writes straight into the bound table, so the grid shows the rows after
-            ' Refresh without a reload.
-            dr.CustomDatatable = SCOBTABLE
+            ' Refresh without a reload (PS_GRID_USERADDEDROW binds the grid to a copy of SCOBTABLE).
+            dr.CustomDatatable = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).DataSource
 
             Select Case Strings.Right(dialog.FileName, 3)
                 Case "csv"
@@ -316,7 +315,7 @@ ERR_FUNCTIONRET:
         If MsgBoxResult.No = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Save"), "MsgBox" & PF_XMLSTRING_INDEX("Run"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing) Then Exit Sub
 
         Dim cdgvs = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW)
-        cdgvs.EndEdit()
+        cdgvs.EndEdit() : PS_GRID_DROPBLANK(cdgvs) : SCOBTABLE = cdgvs.DataSource
         ' Moving the current cell to row 0 commits the row being edited into the DataTable before
         ' Update.
         cdgvs.CurrentCell = cdgvs(3, 0)
@@ -336,7 +335,7 @@ ERR_FUNCTIONRET:
         If MsgBoxResult.No = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Sort"), "MsgBox" & PF_XMLSTRING_INDEX("Run"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing) Then Exit Sub
 
         Dim cdgvs = DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW)
-        cdgvs.EndEdit()
+        cdgvs.EndEdit() : PS_GRID_DROPBLANK(cdgvs) : SCOBTABLE = cdgvs.DataSource
         cdgvs.CurrentCell = cdgvs(3, 0)
 
         With DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW)
@@ -581,6 +580,10 @@ ERR_FUNCTIONRET:
 
             AddHandler .DefaultValuesNeeded, AddressOf GridView_DefaultValuesNeeded
             AddHandler .EditingControlShowing, AddressOf GridView_EditingControlShowing
+            AddHandler .UserAddedRow, AddressOf PS_GRID_USERADDEDROW
+            ' Mono's editing control (EditOnEnter) starts without the cell's text: the number looks blank, and its "" cannot
+            ' be stored as a number, so the cell cannot be left for the new row (as in FRMemory). It is read again.
+            AddHandler .Enter, Sub() BeginInvoke(New MethodInvoker(AddressOf .RefreshEdit))
 
             ' For example, row headers 40, visible columns 300 and a scrollbar of 17 give a width
             ' of 40*2+300+17 = 397.

@@ -371,9 +371,9 @@ L0:
             dgs.CustomMenuRet = PD_SYORI.sMenuRet
             dgs.CustomBunruiNo = CustomListNo
             dgs.CustomBunruiTitle = CustomListName
-            ' The import writes into the bound table itself. Imported rows stay unsaved until
-            ' Save, Sort or closing.
-            dgs.CustomDatatable = SCOBTABLE
+            ' The import writes into the bound table itself (PS_GRID_USERADDEDROW binds the grid to a copy of
+            ' SCOBTABLE). Imported rows stay unsaved until Save, Sort or closing.
+            dgs.CustomDatatable = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).DataSource
 
             Select Case VB.Right(opf.FileName, 3)
                 Case "csv"
@@ -421,7 +421,7 @@ L0:
         Dgv = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
         ' EndEdit commits the cell being edited. Moving the current cell to row 0 then leaves the
         ' edited row, so the grid pushes that row's values into its DataRow.
-        Dgv.EndEdit()
+        Dgv.EndEdit() : PS_GRID_DROPBLANK(Dgv) : SCOBTABLE = Dgv.DataSource
         Dgv.CurrentCell = Dgv.Item(3, 0)
         Dgv = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
         ' The placeholder row's index equals Rows.Count, so the check skips it and ends edits only
@@ -456,7 +456,7 @@ L0:
 
         ' 編集データを変更データテーブルに取り込む
         Dgv = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
-        Dgv.EndEdit()
+        Dgv.EndEdit() : PS_GRID_DROPBLANK(Dgv) : SCOBTABLE = Dgv.DataSource
         Dgv.CurrentCell = Dgv.Item(3, 0)
         Dgv = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
         If Dgv.CurrentRow.Index < SCOBTABLE.Rows.Count Then
@@ -685,6 +685,7 @@ L0:
         With CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
             .DataSource = SCOBTABLE
             AddHandler .DefaultValuesNeeded, AddressOf GridView_DefaultValuesNeeded
+            AddHandler .UserAddedRow, AddressOf PS_GRID_USERADDEDROW
         End With
 
         ' The initial size is 80% of the main window's client width and 70% of its height.

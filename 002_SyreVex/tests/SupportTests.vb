@@ -8,8 +8,6 @@ Imports SyreVex.basOledb
 ' with their first button, file and folder dialogs with the file or folder the test gives. U10 (contact) and U11 (manual)
 ' run only inside FMMenu.SMenuRet, whose licence check ends a process started without /evs: their tests give the process
 ' the trial switch /evs, as start.sh /evs does.
-' Where rows are added to a screen's table, the table holds a row already: Mono's grid shows no row added to a table
-' that was empty when it was bound.
 Public Class SupportTests
     Implements IDisposable
 
@@ -73,12 +71,18 @@ Public Class SupportTests
         Return System.IO.File.ReadAllLines(file, Encoding.GetEncoding("Shift_JIS"))
     End Function
 
-    ' The grid's new row typed into as a user types it: cell by cell from the first, each cell left for the next.
+    ' The grid's new row entered with a click and typed into as a user types it (TypeRow).
     Private Shared Sub TypeNewRow(g As DataGridView, ParamArray texts As String())
-        g.CurrentCell = g(0, g.NewRowIndex)
+        g.CurrentCell = g(g.Columns.Cast(Of DataGridViewColumn)().First(Function(x) x.Visible).Index, g.NewRowIndex)
         Application.DoEvents()
+        TypeRow(g, texts)
+    End Sub
+
+    ' The current row typed into cell by cell from the first shown, each cell left for the next.
+    Private Shared Sub TypeRow(g As DataGridView, ParamArray texts As String())
+        Dim first As Integer = g.Columns.Cast(Of DataGridViewColumn)().First(Function(x) x.Visible).Index
         For c As Integer = 0 To texts.Length - 1
-            g.CurrentCell = g(c, g.CurrentCell.RowIndex)
+            g.CurrentCell = g(first + c, g.CurrentCell.RowIndex)
             If g.EditingControl Is Nothing Then g.BeginEdit(True)
             Application.DoEvents()
             g.EditingControl.Text = texts(c)
@@ -118,23 +122,46 @@ Public Class SupportTests
         Assert.Equal("1,5|1,5", Hojyo("Select Group_Concat(Distinct ListNo) From SHFDropList") & "|" & Hojyo("Select Group_Concat(Distinct ListNo) From SHFDataList"))
     End Sub
 
-    ' U2: the entries of a list read from a CSV file (F11 データ入力), saved, and written out again (データ出力).
+    ' U1/U3: entries typed into the new rows of 選択データ編集 and 参照データ編集, more than one per opening, entered with a
+    ' click and with F1 新規, are saved under the open list's number and name, without a blank row.
+    <Fact>
+    Public Sub DataScreens_SaveTheRowsTypedIntoNewRowsUnderTheOpenList()
+        PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (3, '色', 1, '赤')", 2, False)
+        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (3, '色', '1', '赤')", 2, False)
+        For Each fr As Form In {New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form},
+                                New FRReferenceData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}}
+            fr.Show()
+            Application.DoEvents()
+            TypeNewRow(Grid(fr), "2", "青")
+            TypeNewRow(Grid(fr), "3", "緑")
+            Run(fr, "NewRecord")
+            Application.DoEvents()
+            TypeRow(Grid(fr), "4", "黄")
+            Run(fr, "Save")
+        Next
+        Assert.Equal("1赤,2青,3緑,4黄|1赤,2青,3緑,4黄", Hojyo("Select Group_Concat(DropNo || DropText) From SHFDropList Where ListNo = 3 And ListNam = '色'") & "|" &
+                     Hojyo("Select Group_Concat(DSF_001 || DSF_002) From SHFDataList Where ListNo = 3 And ListNam = '色'"))
+        Assert.Equal("8", Hojyo("Select (Select Count(*) From SHFDropList) + (Select Count(*) From SHFDataList)"))
+    End Sub
+
+    ' U2: the entries of an empty list read from a CSV file (F11 データ入力) under its number and name, saved, and written
+    ' out again (データ出力) as CSV and as Excel (the list's name for the sheet).
     <Fact>
     Public Sub ComboData_ImportsSavesAndExportsTheEntries()
-        PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (3, '色', 1, '赤')", 2, False)
         BasConst.PD_SYORI.sMenuRet = "MS6101"
         Dim fr As New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}
         fr.Show()
-        System.IO.File.WriteAllLines(Dir & "色.csv", {"番号,選択内容", "2,青", "3,緑"}, Encoding.GetEncoding("Shift_JIS"))
+        System.IO.File.WriteAllLines(Dir & "色.csv", {"番号,選択内容", "1,赤", "2,青", "3,緑"}, Encoding.GetEncoding("Shift_JIS"))
         Picked = Dir & "色.csv"
         Run(fr, "DataInput")
         Run(fr, "Save")
-        Assert.Equal("赤,青,緑", Hojyo("Select DropText From SHFDropList Where ListNo = 3 And DropNo = 1") & "," &
-                     Hojyo("Select DropText From SHFDropList Where ListNo = 3 And DropNo = 2") & "," & Hojyo("Select DropText From SHFDropList Where ListNo = 3 And DropNo = 3"))
+        Assert.Equal("1赤,2青,3緑", Hojyo("Select Group_Concat(DropNo || DropText) From SHFDropList Where ListNo = 3 And ListNam = '色'"))
         Picked = Dir & "出力.csv"
         Run(fr, "DataOutput")
         Assert.Equal({"番号,選択内容", """1"",""赤""", """2"",""青""", """3"",""緑"""}, Csv(Dir & "出力.csv"))
-        Assert.Equal({"データ入力を実行しますか？", "データ入力が完了しました。", "保存を実行しますか？", "データ出力を実行しますか？", "データ出力が完了しました。"}, Boxes.Texts)
+        Picked = Dir & "出力.xlsx"
+        Run(fr, "DataOutput")
+        Assert.Equal({"データ入力を実行しますか？", "データ入力が完了しました。", "保存を実行しますか？", "データ出力を実行しますか？", "データ出力が完了しました。", "データ出力を実行しますか？", "データ出力が完了しました。"}, Boxes.Texts)
     End Sub
 
     ' U3: a list typed into the reference-list screen's new row is saved into SHFDataList (as its marker row), and F2 opens it.
@@ -221,22 +248,14 @@ Public Class SupportTests
         Assert.Equal("試験町", PF_EXECUTESCALAR("Select ADR3 From YBNO_ALL Where YBNO = '9999999'", 3, False))
     End Sub
 
-    ' U7: an inquiry-number range entered in the grid's new row below a saved one as a user types it (cell by cell,
-    ' leaving each cell) and saved into YMT_QNO with its check box unset; a range whose start is above its end is refused.
+    ' U7: inquiry-number ranges entered in the new rows of an empty table as a user types them (番号 to 現在番号, 循環 not
+    ' touched) and saved into YMT_QNO with the check box unset; a range whose start is above its end is refused.
     <Fact>
-    Public Sub MailNo_SavesTheRangeEnteredInTheNewRowAndRefusesAReversedOne()
-        PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '宅配', 100, 199, 100, 0)", 2, False)
+    Public Sub MailNo_SavesTheRangesEnteredInTheNewRowsAndRefusesAReversedOne()
         Dim fr = Open(Of FRMailNo)("MS6501")
         Dim g = Grid(fr)
-        g.CurrentCell = g(1, g.NewRowIndex)
-        Application.DoEvents()
-        ' Typed cell by cell from 番号 to 現在番号, each cell left for the next; 循環 is not touched.
-        For c As Integer = 1 To 5
-            g.CurrentCell = g(c, g.CurrentCell.RowIndex)
-            If g.EditingControl Is Nothing Then g.BeginEdit(True)
-            g.EditingControl.Text = {"2", "メール便", "500", "400", "500"}(c - 1)
-            g.NotifyCurrentCellDirty(True)
-        Next
+        TypeNewRow(g, "1", "宅配", "100", "199", "100")
+        TypeNewRow(g, "2", "メール便", "500", "400", "500")
         Run(fr, "Save")
         Assert.Equal({"保存を実行しますか？", "2行目の範囲が正しくありません。"}, Boxes.Texts)
         g.CurrentCell = g(4, 1)
@@ -245,8 +264,7 @@ Public Class SupportTests
         g.NotifyCurrentCellDirty(True)
         Run(fr, "Save")
         Assert.Equal(3, Boxes.Texts.Count)
-        Assert.Equal("2", Hojyo("Select Count(*) From YMT_QNO"))
-        Assert.Equal("メール便,500.0,599.0,500.0,0", Hojyo("Select YMT_TEXT || ',' || YMT_MIN || ',' || YMT_MAX || ',' || YMT_NO || ',' || LoopOK From YMT_QNO Where YMT_ID = 2"))
+        Assert.Equal("宅配,100.0,199.0,100.0,0|メール便,500.0,599.0,500.0,0", Hojyo("Select Group_Concat(YMT_TEXT || ',' || YMT_MIN || ',' || YMT_MAX || ',' || YMT_NO || ',' || LoopOK, '|') From YMT_QNO"))
     End Sub
 
     ' U8: the backup from its screen (実行) copies the data folder into the chosen folder; the menu refuses the screen
