@@ -630,6 +630,8 @@ ERR_FUNCTIONRET:
         Me.Activate()
         'grid フォーカス
         DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).Focus()
+        ' Mono: the first cell's text is read again also when the grid gets no focus here (its Enter reads it otherwise).
+        BeginInvoke(New MethodInvoker(AddressOf DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).RefreshEdit))
 
     End Sub
 
