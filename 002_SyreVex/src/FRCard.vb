@@ -161,7 +161,9 @@ Partial Friend Class FRCard
                 Exit Sub
             End If
             Select Case PD_SYORI.sMenuRet
-                Case "MM0101" : SRetClose()
+                ' Closed after the window that gave the card back (明細 FRLines) has gone: Mono throws when the card
+                ' disposes inside the closing of the MDI window it owns.
+                Case "MM0101" : BeginInvoke(New MethodInvoker(AddressOf SRetClose))
                 Case "MS0102" : SRetReserve()
             End Select
 

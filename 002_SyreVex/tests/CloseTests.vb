@@ -103,4 +103,22 @@ Public Class CloseTests
         EditCloses(Of FRReferenceData)(New FRReferenceList, "MS6201")
     End Sub
 
+    ' 明細 (F4) of a card found by 検索発行 (MS0101), closed by its F12: the card and the search close too and the
+    ' main menu comes back, as coded.
+    <Fact>
+    Public Sub CardLines_CloseToTheMenu()
+        TestData.LinesField()
+        BasConst.PD_SYORI.sMenuRet = "MS0101"
+        Dim find As New FRFind
+        find.Show()
+        find.Controls("textField3").Text = "山田"
+        TestData.Click("FindRun")
+        Dim card = Application.OpenForms.OfType(Of FRCard)().Single()
+        TestData.Click("Lines")
+        Closes(Application.OpenForms.OfType(Of FRLines)().Single())
+        Assert.True(card.IsDisposed)
+        Assert.True(find.IsDisposed)
+        Assert.True(Forms.FMMenu.Visible)
+    End Sub
+
 End Class

@@ -274,21 +274,11 @@ Public Class SearchTests
         Assert.Equal("東京都千代田区千代田1-1", fr.Controls("textField2").Text)
     End Sub
 
-    ' A detail field 品名 (F005, 明細) of three lines, with the line tables the field setting's job makes for it.
-    Private Shared Sub LinesField()
-        PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_Section, F_Overlap, F_Dnp) Values (5, '品名', '文字列', 20, 'ひらがな', False, False, True)", 0, False)
-        PF_EXECUTENONQUERY("Update SSSetting Set DBLTABLE_LINE = 3", 0, False)
-        For Each t In {"DMDataLines", "DHDataLines"}
-            PF_EXECUTENONQUERY("Create Table " & t & " (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY, " & If(t = "DHDataLines", "W_No INTEGER, ", "") & "D_No INTEGER, L_No INTEGER, F005 NVARCHAR(20) NULL)", 0, False)
-        Next
-        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
-    End Sub
-
     ' M12: 明細 (F9) opens the card's detail lines; a line typed there and saved (F7, after the question) is kept in
     ' DMDataLines under the record; closing the lines window gives the card back.
     <Fact>
     Public Sub Lines_SavesTheDetailLines()
-        LinesField()
+        TestData.LinesField()
         Dim fr = Card("山田")
         Click("Lines")
         Dim ln = Open(Of FRLines)()

@@ -40,6 +40,16 @@ Friend Module TestData
         Return dir
     End Function
 
+    ' A detail field 品名 (F005, 明細) of three lines, with the line tables the field setting's job makes for it.
+    Friend Sub LinesField()
+        basOledb.PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_Section, F_Overlap, F_Dnp) Values (5, '品名', '文字列', 20, 'ひらがな', False, False, True)", 0, False)
+        basOledb.PF_EXECUTENONQUERY("Update SSSetting Set DBLTABLE_LINE = 3", 0, False)
+        For Each t In {"DMDataLines", "DHDataLines"}
+            basOledb.PF_EXECUTENONQUERY("Create Table " & t & " (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY, " & If(t = "DHDataLines", "W_No INTEGER, ", "") & "D_No INTEGER, L_No INTEGER, F005 NVARCHAR(20) NULL)", 0, False)
+        Next
+        Assert.True(basMask.PF_SETMDBCHANGE(MdbName))
+    End Sub
+
     ' The field table dRDropFieldSet hands on for the columns 郵便番号 (kind 2), 住所1 (3) and 氏名 (9).
     Friend Function FieldTable() As DataTable
         Dim tbl As New DataTable()
