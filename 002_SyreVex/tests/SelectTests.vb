@@ -191,10 +191,13 @@ Public Class SelectTests
         Return fr
     End Function
 
-    ' M18: a value edited in the grid of the selection is saved (F7) into the master DMData.
+    ' M18: a value edited in the grid of the selection is saved (F7) into the master DMData; the strip offers no 削除 or
+    ' 全件削除, which the selection's delete jobs do not do for it (only the master's and history's).
     <Fact>
     Public Sub Update_SavesTheEditedRowIntoTheMaster()
         Dim fr = OpenAll("MS0201")
+        Assert.Null(Forms.FMMain.FncMenu.Items("Delete"))
+        Assert.Null(CType(Forms.FMMain.FncMenu.Items("Other"), ToolStripMenuItem).DropDownItems("AllDelete"))
         fr.dgvSelect.CurrentCell = fr.dgvSelect.Rows(1).Cells("F003")
         Type(fr.dgvSelect, "鈴木春子")
         Click("Update")
