@@ -46,9 +46,15 @@ Partial Public Class FRSelectBox
             End If
             ' D_No comes after the dialog's field so rows with equal values keep a fixed order.
             BasConst.PD_SQLWORK += " Order By " & DR.customFLD & ", D_No"
-            BasConst.PD_DATATABLE_DATA = New DataTable
-            BasConst.PD_adapter_WORK = New OleDb.OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_DATA)
-            BasConst.PD_adapter_WORK.Fill(BasConst.PD_DATATABLE_DATA)
+            If BasConst.PD_SYORI.sMenuRet = "MS0201" Then
+                ' 一括発行 shows its work set: the records go into DWData with their work numbers (W_No), as a
+                ' selection puts them there.
+                SDATASELECT()
+            Else
+                BasConst.PD_DATATABLE_DATA = New DataTable
+                BasConst.PD_adapter_WORK = New OleDb.OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_DATA)
+                BasConst.PD_adapter_WORK.Fill(BasConst.PD_DATATABLE_DATA)
+            End If
             Dim cnt検索回数 As Integer
             With CType(Controls(CDGV), CS_DATAGRIDVIEW)
                 .DataSource = BasConst.PD_DATATABLE_DATA

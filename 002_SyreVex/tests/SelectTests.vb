@@ -316,7 +316,7 @@ Public Class SelectTests
     End Sub
 
     ' M21: the duplicate search (dRDaburi, field 郵便番号 double-clicked into the check list) selects the records that
-    ' share a value.
+    ' share a value, into the work set with their work numbers (which data output's 作業連番 writes).
     <Fact>
     Public Sub DuplicateSearch_SelectsTheRecordsSharingAValue()
         PF_EXECUTENONQUERY("Update DMData Set F001 = '100-0001' Where D_No = 3", 0, False)
@@ -329,6 +329,8 @@ Public Class SelectTests
                               End Sub)
         Click("DuplicateSearch")
         Assert.Equal({1, 3}, fr.dgvSelect.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CInt(r.Cells("D_No").Value)))
+        Assert.Equal("2", Work("Select Count(W_No) From DWData"))
+        Assert.True(BasConst.PD_DATATABLE_DATA.Columns.Contains("W_No"))
     End Sub
 
     ' M21: data cleansing (DrDataClean, 郵便番号 put on the duplicate list by its pop-up menu) runs its check
