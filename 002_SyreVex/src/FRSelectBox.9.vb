@@ -327,8 +327,8 @@ Partial Public Class FRSelectBox
             If "YamatoCode" = cb.Columns(H).Name.ToString Then prKbCondition = True
         Next
         cb = Nothing
-        ' Sectioning counts as done only when the grid has a PrintNo column. Without it, the
-        ' combos, status, selection table and read-only state are left unchanged.
+        ' Sectioning counts as done only when the grid has a PrintNo column. Without it (no run, or
+        ' 区分解除) the selection is a plain one again; the combos and selection table are left unchanged.
         If prWordCondition Then
             comboField = CType(Me.Controls("comboField1"), ComboBox)
             For H As Integer = 0 To comboField.Items.Count - 1
@@ -367,6 +367,10 @@ Partial Public Class FRSelectBox
             dgv = Nothing
             '処理後メッセージ等を表示するツールチップを設定
             Call ToolTip1.SetToolTip(CType(Me.Controls(CDGV), DataGridView), "区分け済みデータは編集できません")
+        Else
+            SSECTIONCHECK = False
+            SSTATUSTEXT = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "StatusText" & PF_XMLSTRING_INDEX("Select"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+            Call PS_SETSTATUS(0, SSTATUSTEXT.Replace("_ROWCOUNT_", PD_DATATABLE_DATA.Rows.Count.ToString).Replace("_SELECTCOUNT_", PF_EXECUTESCALAR("Select Max(SELECT_ID) From WSELECTSTRING", 1, False)))
         End If
         Call SFuncEnabled()
         kt = CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)

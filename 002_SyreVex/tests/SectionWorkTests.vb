@@ -154,4 +154,25 @@ Public Class SectionWorkTests
         Assert.Equal({"作業中のデータがあります。閉じますか？", "区分作業のデータを次回のために保存しますか？"}, Boxes.Texts.Where(Function(t) t.Contains("閉じ") OrElse t.Contains("保存")))
     End Sub
 
+    ' M24: a section run released (区分解除) in the dialog opened again gives the plain selection back: 全解除 (F4)
+    ' lists every record again without a message, and the status no longer says 区分済.
+    <Fact>
+    Public Sub SectionRelease_LeavesAPlainSelection()
+        Dim fr = SelectAll()
+        OnDialog(Of DrSection)(Sub(d)
+                                   SectionRun(d)
+                                   d.buttonClose.PerformClick()
+                               End Sub, active:=True)
+        Click("SectionWork")
+        OnDialog(Of DrSection)(Sub(d)
+                                   d.buttonSectionRun.PerformClick()
+                                   d.buttonClose.PerformClick()
+                               End Sub, active:=True)
+        Click("SectionWork")
+        Assert.Equal("全 3 件　選択 1 件", Forms.FMMain.SbStatusBar.Items(0).Text)
+        Click("AllRelease")
+        Assert.Equal({"処理を実行しますか？", "処理が完了しました。"}, Boxes.Texts.Where(Function(t) Not t.StartsWith("区番号")))
+        Assert.Equal(3, fr.dgvSelect.Rows.Count)
+    End Sub
+
 End Class
