@@ -802,6 +802,7 @@ L23:
                                 .StartPosition = FormStartPosition.CenterParent
                             }
                 If dn.ShowDialog = DialogResult.OK Then
+                    .EndEdit() ' Mono writes the open cell's unchanged editor text back over the record put into the row below.
                     Dim ix As Integer = .CurrentRow.Index
                     If dt.Rows(ix).Item("W_No").ToString = "" Then
                         blnNo = True

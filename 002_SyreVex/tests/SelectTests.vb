@@ -272,6 +272,30 @@ Public Class SelectTests
         Assert.Empty(Boxes.Texts)
     End Sub
 
+    ' M31: 検索 (F3) in the list puts the record picked from the hits (dRListSearch, then dRListSelect F5 決定) into the
+    ' current row, also into the cell whose editor was open.
+    <Fact>
+    Public Sub ListSearch_PutsThePickedRecordIntoTheRow()
+        BasConst.PD_SYORI.sMenuRet = "MS0601"
+        Dim fr As New FRList
+        fr.Show()
+        Application.DoEvents()
+        Dim dgv = CType(fr.Controls("DgvData"), DataGridView)
+        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        OnDialog(Of dRListSearch)(Sub(d)
+                                      d.Controls("TxtSearchText").Text = "x"
+                                      CType(d.Controls("BtnRun"), Button).PerformClick()
+                                  End Sub)
+        OnDialog(Of dRListSelect)(Sub(d)
+                                      Dim g = CType(d.Controls("DgvData"), DataGridView)
+                                      If g.Rows.Count < 3 Then Throw New InvalidOperationException()     ' the hits still loading
+                                      g.CurrentCell = g.Rows(1).Cells(g.Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.Visible).Index)
+                                      d.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "DataRet").PerformClick()
+                                  End Sub)
+        Click("Search")
+        Assert.Equal({"2", "530-0001", "鈴木花子"}, {"D_No", "F001", "F003"}.Select(Function(c) CStr(dgv.Rows(0).Cells(c).Value)))
+    End Sub
+
     ' M29: the issue history (MS0301, DHData, here two issued records) is searched and an edited row saved back.
     <Fact>
     Public Sub History_SearchesAndSavesTheIssuedRecords()
