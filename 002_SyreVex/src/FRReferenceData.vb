@@ -114,10 +114,8 @@ L17:
         '   備考      : 
         '**************************************************************
         Dim dgv As CS_DATAGRIDVIEW                  ' データグリッド
-        Dim dtb As DataTable                        ' データテーブル
         Dim drw As DataGridViewRow                  ' 行
         Dim rtn As MsgBoxResult                     ' 復帰値
-        Dim Idx As Integer                          ' Index
 
         ' オンエラー
         On Error GoTo L0
@@ -131,17 +129,19 @@ L17:
             Exit Sub
         End If
 
-        ' The grid row index is used as the table row index, so this relies on the grid showing
-        ' rows in table order. Delete only marks the rows, and they are removed from the database
-        ' on the next save.
-        dtb = CType(dgv.DataSource, DataTable)
-        If dgv.SelectedRows.Count = 0 Then
-            Idx = dgv.CurrentRow.Index
-            dtb.Rows(Idx).Delete()
+        ' Each row is deleted through its bound row (the grid no longer shows a row deleted before, so
+        ' its grid index is not its table index). Delete only marks the rows, and they are removed
+        ' from the database on the next save. Mono only: the current cell is let go first, as in
+        ' FRComboData.RET_DELETE (Mono moves it off a deleted row under the old row number).
+        Dim Sel As DataGridViewSelectedRowCollection = dgv.SelectedRows
+        drw = dgv.CurrentRow
+        dgv.CurrentCell = Nothing
+        If Sel.Count = 0 Then
+            CType(drw.DataBoundItem, DataRowView).Delete()
         Else
-            For Each drw In dgv.SelectedRows
+            For Each drw In Sel
                 If drw.IsNewRow = False Then
-                    dtb.Rows(drw.Index).Delete()
+                    CType(drw.DataBoundItem, DataRowView).Delete()
                 End If
             Next
         End If

@@ -144,6 +144,27 @@ Public Class SupportTests
         Assert.Equal("8", Hojyo("Select (Select Count(*) From SHFDropList) + (Select Count(*) From SHFDataList)"))
     End Sub
 
+    ' U1/U3: F8 削除 on the current entry of 選択データ編集 and 参照データ編集, then on the last entry selected by its row
+    ' header (the grid shows the first no more), then F7: the two entries go from the database, the third stays.
+    <Fact>
+    Public Sub DataScreens_DeleteEntries()
+        PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (3, '色', 1, '赤'), (3, '色', 2, '青'), (3, '色', 3, '緑')", 2, False)
+        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (3, '色', '1', '赤'), (3, '色', '2', '青'), (3, '色', '3', '緑')", 2, False)
+        For Each fr As Form In {New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form},
+                                New FRReferenceData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}}
+            fr.Show()
+            Application.DoEvents()
+            Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(3)
+            Run(fr, "Delete")
+            Grid(fr).CurrentCell = Grid(fr).Rows(1).Cells(3)
+            Grid(fr).Rows(1).Selected = True
+            Run(fr, "Delete")
+            Run(fr, "Save")
+        Next
+        Assert.Equal("2青|2青", Hojyo("Select Group_Concat(DropNo || DropText) From SHFDropList Where ListNo = 3") & "|" &
+                     Hojyo("Select Group_Concat(DSF_001 || DSF_002) From SHFDataList Where ListNo = 3"))
+    End Sub
+
     ' U2: the entries of an empty list read from a CSV file (F11 データ入力) under its number and name, saved, and written
     ' out again (データ出力) as CSV and as Excel (the list's name for the sheet).
     <Fact>
