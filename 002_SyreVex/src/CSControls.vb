@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The program's DataGridView. The screens build its columns and layout themselves
-''' (PS_FORM_GRIDSET, PS_GRIDLOAD), so it adds nothing to the base grid.
+''' (PS_FORM_GRIDSET, PS_GRIDLOAD); it adds only mends of what Mono's grid does otherwise.
 ''' </summary>
 Public Class CS_DATAGRIDVIEW
 	Inherits DataGridView
@@ -14,6 +14,39 @@ Public Class CS_DATAGRIDVIEW
 			Next
 		End If
 		MyBase.OnDataBindingComplete(e)
+	End Sub
+
+	' Mono's grid has this field; .NET's has none.
+	Private Shared ReadOnly GRID_MONO As Boolean = GetType(DataGridView).GetField("is_binding", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) IsNot Nothing
+
+	' Mono only: Mono's grid begins editing the current cell (EditOnEnter) also while its new row is missing: during each
+	' binding of its rows (a DataSource set, its handle or binding context made), and while new_row_editing is set (as
+	' PS_GRID_DROPBLANK sets it around a binding). Meanwhile the last bound row counts as the new row and gives the new
+	' row's empty value, so the editor of a current row that is the last (a one-row table) starts blank, and Mono's EndEdit,
+	' which writes back an editor left unchanged too, stores the blank (a number's blank is refused, and the cell cannot be
+	' left). Once the new row is there again (after a binding, or AllowUserToAddRows set), the editor reads the cell again.
+	Protected Overrides Sub OnDataSourceChanged(e As EventArgs)
+		PS_REFRESHEDIT()
+		MyBase.OnDataSourceChanged(e)
+	End Sub
+
+	Protected Overrides Sub OnBindingContextChanged(e As EventArgs)
+		MyBase.OnBindingContextChanged(e)
+		PS_REFRESHEDIT()
+	End Sub
+
+	Protected Overrides Sub OnHandleCreated(e As EventArgs)
+		MyBase.OnHandleCreated(e)
+		PS_REFRESHEDIT()
+	End Sub
+
+	Protected Overrides Sub OnAllowUserToAddRowsChanged(e As EventArgs)
+		PS_REFRESHEDIT()
+		MyBase.OnAllowUserToAddRowsChanged(e)
+	End Sub
+
+	Private Sub PS_REFRESHEDIT()
+		If GRID_MONO AndAlso EditingControl IsNot Nothing Then RefreshEdit()
 	End Sub
 End Class
 

@@ -585,9 +585,6 @@ ERR_FUNCTIONRET:
             AddHandler .DefaultValuesNeeded, AddressOf GridView_DefaultValuesNeeded
             AddHandler .EditingControlShowing, AddressOf GridView_EditingControlShowing
             AddHandler .UserAddedRow, AddressOf PS_GRID_USERADDEDROW
-            ' Mono's editing control (EditOnEnter) starts without the cell's text: the number looks blank, and its "" cannot
-            ' be stored as a number, so the cell cannot be left for the new row (as in FRMemory). It is read again.
-            AddHandler .Enter, Sub() BeginInvoke(New MethodInvoker(AddressOf .RefreshEdit))
 
             ' For example, row headers 40, visible columns 300 and a scrollbar of 17 give a width
             ' of 40*2+300+17 = 397.
@@ -634,8 +631,6 @@ ERR_FUNCTIONRET:
         Me.Activate()
         'grid フォーカス
         DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).Focus()
-        ' Mono: the first cell's text is read again also when the grid gets no focus here (its Enter reads it otherwise).
-        BeginInvoke(New MethodInvoker(AddressOf DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).RefreshEdit))
 
     End Sub
 

@@ -404,9 +404,6 @@ ERROR_EXIT:
             Next : End With
         ' Editing starts in the current cell only when rows were loaded.
         If Not SCOBTABLE.Rows.Count = 0 Then CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).BeginEdit(True)
-        ' Mono's editing control starts here without the cell's text (the key looks blank, and its "" cannot be stored
-        ' as a number, so the cell cannot be left): the text is read again.
-        If Not SCOBTABLE.Rows.Count = 0 Then CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).RefreshEdit()
         ' FMMenu is closed while this screen is open; FormClosed shows it again.
         FMMenu.Close() : FMMenu.Dispose()
     End Sub

@@ -378,9 +378,6 @@ ErrorProc:
             AddHandler .CellValueChanged, AddressOf GridView_CellValueChanged           'セル編集確定時
             AddHandler .CellMouseDoubleClick, AddressOf GridView_CellMouseDoubleClick   'セルでマウスダブルクリック時
             AddHandler .UserAddedRow, AddressOf PS_GRID_USERADDEDROW
-            ' Mono's editing control (EditOnEnter) starts without the cell's text: the number looks blank, and its "" cannot
-            ' be stored as a number, so the cell cannot be left for the new row (as in FRReferenceList). It is read again.
-            AddHandler .Enter, Sub() BeginInvoke(New MethodInvoker(AddressOf .RefreshEdit))
 
             ' This allows two row-header widths plus the visible columns plus a scrollbar. For
             ' example, 50*2 + 200 + 17 = 317.

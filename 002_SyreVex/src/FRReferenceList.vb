@@ -633,9 +633,6 @@ PF_ERROR:
             AddHandler .CellDoubleClick, AddressOf GridView_CellDoubleClick
             AddHandler .EditingControlShowing, AddressOf GridView_EditingControlShowing
             AddHandler .UserAddedRow, AddressOf PS_GRID_USERADDEDROW
-            ' Mono's editing control (EditOnEnter) starts without the cell's text: the number looks blank, and its "" cannot
-            ' be stored as a number, so the cell cannot be left for the new row (as in FRMailNo). It is read again.
-            AddHandler .Enter, Sub() BeginInvoke(New MethodInvoker(AddressOf DirectCast(Controls(SDGV), CS_DATAGRIDVIEW).RefreshEdit))
 
             ' For example, a row header of 40, visible columns of 60+150+50 and a scrollbar of 17
             ' give 40*2+260+17 = 357.

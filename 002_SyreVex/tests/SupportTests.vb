@@ -165,6 +165,21 @@ Public Class SupportTests
                      Hojyo("Select Group_Concat(DSF_001 || DSF_002) From SHFDataList Where ListNo = 3"))
     End Sub
 
+    ' U3: 参照データ編集 opened on a one-entry list (its first cell is then on the last row), saved with F7 and closed: the
+    ' entry stays as it was, and the close finds nothing to save (under Mono the first cell's editor started blank, and the
+    ' save stored the blank).
+    <Fact>
+    Public Sub ReferenceData_OpenedOnOneEntrySavesItUnchanged()
+        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (9, '部品', 'P1', 'Bolt')", 2, False)
+        Dim fr As New FRReferenceData With {.CustomListNo = 9, .CustomListName = "部品", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}
+        fr.Show()
+        Application.DoEvents()
+        Run(fr, "Save")
+        Run(fr, "Close")
+        Assert.Equal({"保存を実行しますか？"}, Boxes.Texts)
+        Assert.Equal("P1,Bolt", Hojyo("Select DSF_001 || ',' || DSF_002 From SHFDataList Where ListNo = 9"))
+    End Sub
+
     ' U2: the entries of an empty list read from a CSV file (F11 データ入力) under its number and name, saved, and written
     ' out again (データ出力) as CSV and as Excel (the list's name for the sheet).
     <Fact>
