@@ -144,14 +144,16 @@ Public Class SupportTests
         Assert.Equal("8", Hojyo("Select (Select Count(*) From SHFDropList) + (Select Count(*) From SHFDataList)"))
     End Sub
 
-    ' U1/U3: F8 削除 on the current entry of 選択データ編集 and 参照データ編集, then on the last entry selected by its row
-    ' header (the grid shows the first no more), then F7: the two entries go from the database, the third stays.
+    ' U1/U3/U7: F8 削除 on the current entry of 選択データ編集, 参照データ編集 and 問番管理, then on the last entry selected by
+    ' its row header (the grid shows the first no more), then F7: the two entries go from the database, the third stays.
     <Fact>
     Public Sub DataScreens_DeleteEntries()
         PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (3, '色', 1, '赤'), (3, '色', 2, '青'), (3, '色', 3, '緑')", 2, False)
         PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (3, '色', '1', '赤'), (3, '色', '2', '青'), (3, '色', '3', '緑')", 2, False)
+        PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO) Values (1, '赤', 1, 9, 1), (2, '青', 1, 9, 1), (3, '緑', 1, 9, 1)", 2, False)
+        BasConst.PD_SYORI.sMenuRet = "MS6501"
         For Each fr As Form In {New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form},
-                                New FRReferenceData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}}
+                                New FRReferenceData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}, New FRMailNo}
             fr.Show()
             Application.DoEvents()
             Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(3)
@@ -161,8 +163,8 @@ Public Class SupportTests
             Run(fr, "Delete")
             Run(fr, "Save")
         Next
-        Assert.Equal("2青|2青", Hojyo("Select Group_Concat(DropNo || DropText) From SHFDropList Where ListNo = 3") & "|" &
-                     Hojyo("Select Group_Concat(DSF_001 || DSF_002) From SHFDataList Where ListNo = 3"))
+        Assert.Equal("2青|2青|2青", Hojyo("Select Group_Concat(DropNo || DropText) From SHFDropList Where ListNo = 3") & "|" &
+                     Hojyo("Select Group_Concat(DSF_001 || DSF_002) From SHFDataList Where ListNo = 3") & "|" & Hojyo("Select Group_Concat(YMT_ID || YMT_TEXT) From YMT_QNO"))
     End Sub
 
     ' U3: 参照データ編集 opened on a one-entry list (its first cell is then on the last row), saved with F7 and closed: the
