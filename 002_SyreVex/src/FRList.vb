@@ -41,6 +41,9 @@ Public Class FRList
                 Next
             Next
         End With
+        ' FMMenu is closed while this screen is open, as by the other screens; the close shows a new one, whose Shown builds its strip.
+        FMMenu.Close()
+        FMMenu.Dispose()
         Me.Size = New System.Drawing.Size(CType(FMMain.ClientSize, System.Drawing.Point))
 
         If PD_SYSTEM_SETTING.sLinesCheck = False Then

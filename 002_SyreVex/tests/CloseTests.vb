@@ -121,4 +121,15 @@ Public Class CloseTests
         Assert.True(Forms.FMMenu.Visible)
     End Sub
 
+    ' リスト (MS0601) opened from the main menu in its list view (システム設定 → メインメニュー 一覧表示) and closed by its
+    ' F12: the menu comes back with its own strip, リスト included.
+    <Fact>
+    Public Sub List_ClosesToTheMenuStrip()
+        BasConst.PD_SYSTEM_SETTING.sMainMenu = 1
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        Forms.FMMenu.Show()
+        OpenClose(New FRList, "MS0601")
+        Assert.Contains("MS0601", Forms.FMMain.FncMenu.Items.Cast(Of ToolStripItem)().Select(Function(x) CStr(x.Tag)))
+    End Sub
+
 End Class

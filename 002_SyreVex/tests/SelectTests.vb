@@ -16,6 +16,7 @@ Public Class SelectTests
     Public Sub New()
         TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
+        BasConst.PD_DATAFOLDER_CHECK = True          ' as FMMain_Load leaves it on a sound data folder (the menu comes back after リスト)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
