@@ -257,15 +257,21 @@ Public Class SelectTests
         Assert.Equal("山田太朗,鈴木花子,佐藤一朗", Work("Select Group_Concat(F003) From (Select F003 From DWData Order By D_No)"))
     End Sub
 
-    ' M31: a row typed into the list screen (MS0601 FRList) is kept on closing it (F12): DSData of the data file.
-    <Fact>
-    Public Sub List_KeepsTheTypedRowsOnClose()
+    ' The list screen (MS0601 FRList) as FMMenu opens it, the first row's F003 the current cell.
+    Private Shared Function OpenList() As DataGridView
         BasConst.PD_SYORI.sMenuRet = "MS0601"
         Dim fr As New FRList
         fr.Show()
         Application.DoEvents()
         Dim dgv = CType(fr.Controls("DgvData"), DataGridView)
         dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        Return dgv
+    End Function
+
+    ' M31: a row typed into the list screen (MS0601 FRList) is kept on closing it (F12): DSData of the data file.
+    <Fact>
+    Public Sub List_KeepsTheTypedRowsOnClose()
+        Dim dgv = OpenList()
         Type(dgv, "高橋三郎")
         dgv.CurrentCell = dgv.Rows(1).Cells("F003")
         Click("Close")
@@ -277,12 +283,7 @@ Public Class SelectTests
     ' current row, also into the cell whose editor was open.
     <Fact>
     Public Sub ListSearch_PutsThePickedRecordIntoTheRow()
-        BasConst.PD_SYORI.sMenuRet = "MS0601"
-        Dim fr As New FRList
-        fr.Show()
-        Application.DoEvents()
-        Dim dgv = CType(fr.Controls("DgvData"), DataGridView)
-        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        Dim dgv = OpenList()
         OnDialog(Of dRListSearch)(Sub(d)
                                       d.Controls("TxtSearchText").Text = "x"
                                       CType(d.Controls("BtnRun"), Button).PerformClick()

@@ -30,10 +30,11 @@ Public Class StartTests
         Assert.Equal(1, CInt(basMask.PF_SETTING_GET()))
     End Sub
 
-    ' A6: the update check reads the version text at the address of TorbenorRun.xml (a file on this machine)
-    ' and reports an update only for a newer version.
+    ' A6: the update check reads the version text at the address of TorbenorRun.xml (a file on this machine) and reports
+    ' an update only for a newer version; the update dialog (fRUpdate, as FMMain_Shown shows it after the check) then shows
+    ' the version in use and the release text, lets 実行 run, and 1週間は行わない sets the next check a week on (UpdateNext).
     <Fact>
-    Public Sub UpdateCheck_ReadsTheVersionFromTheLocalAddress()
+    Public Sub Update_ReadsTheVersionFromTheLocalAddressAndOffersTheNewerOne()
         Dim dir As String = TestData.OpenNew()
         Dim run As String = BasConst.PD_SYSTEM_SETTING.sRunMessageXML
         Try
@@ -42,24 +43,9 @@ Public Class StartTests
             BasConst.PD_SYSTEM_SETTING.sUpdateCheck = True
             File.WriteAllText(dir & "SystemCheck.txt", "torbenor" & vbTab & "0.0.0.1")
             Assert.False(basWeb.PF_UPDATECHECK())
-            File.WriteAllText(dir & "SystemCheck.txt", "torbenor" & vbTab & "99.0.0.0")
+            File.WriteAllText(dir & "SystemCheck.txt", "torbenor" & vbTab & "99.0.0.0" & vbTab & "2026/12/01" & vbTab & "新しい版です。")
             Assert.True(basWeb.PF_UPDATECHECK())
             Assert.True(basWeb.PF_WEBCHECK())
-        Finally
-            BasConst.PD_SYSTEM_SETTING.sRunMessageXML = run
-        End Try
-    End Sub
-
-    ' A6: the update dialog (fRUpdate, as FMMain_Shown shows it after the check) shows the version in use and the
-    ' release text of the newer version, lets 実行 run, and 1週間は行わない sets the next check a week on (UpdateNext).
-    <Fact>
-    Public Sub UpdateDialog_OffersTheNewerVersionAndPostponesTheCheck()
-        Dim dir As String = TestData.OpenNew()
-        Dim run As String = BasConst.PD_SYSTEM_SETTING.sRunMessageXML
-        Try
-            File.WriteAllText(dir & "Run.xml", File.ReadAllText(run).Replace("file:///root/SyreVexData/_Update/", "file://" & dir))
-            BasConst.PD_SYSTEM_SETTING.sRunMessageXML = dir & "Run.xml"
-            File.WriteAllText(dir & "SystemCheck.txt", "torbenor" & vbTab & "99.0.0.0" & vbTab & "2026/12/01" & vbTab & "新しい版です。")
             Using up As New fRUpdate With {.csSyori = "System"}
                 up.Show()
                 Assert.True(up.buttonRun.Enabled)
