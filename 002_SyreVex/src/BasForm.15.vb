@@ -27,6 +27,19 @@ Partial Module BasForm
                                           End Sub))
     End Sub
 
+    ''' <summary>F8 削除 of such a grid (FRComboData, FRReferenceData, FRMailNo): the rows selected by their headers, else
+    ''' the current row, deleted through their bound rows, which the save then deletes (the new row is skipped; Mono's
+    ''' Rows.Remove and RemoveAt drop only the grid row). Mono only: the current cell is let go first, since Mono moves
+    ''' it off a deleted row under the old row number (its editor then writes that row's text into the next one) or onto
+    ''' the new row, whose add leaves it on no row (the next click or save then fails).</summary>
+    Public Sub PS_GRID_DELETEROWS(ByVal DGV As DataGridView)
+        Dim ROWS As DataGridViewRow() = If(DGV.SelectedRows.Count = 0, {DGV.CurrentRow}, DGV.SelectedRows.Cast(Of DataGridViewRow).ToArray())
+        DGV.CurrentCell = Nothing
+        For Each ROW As DataGridViewRow In ROWS
+            If Not ROW.IsNewRow Then CType(ROW.DataBoundItem, DataRowView).Delete()
+        Next
+    End Sub
+
     ''' <summary>Before a save from such a grid, and after a row is added: the pending row is committed (a grid without a
     ''' current cell edits none: the one Mono leaves pending after rows are read into a table bound empty goes) and the
     ''' blank rows (added rows that hold only the table's defaults, save KEEP) go, since the save refuses them as rows

@@ -130,25 +130,9 @@ ERR_FUNCTIONRET:
         If MsgBoxResult.No = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Delete"), "MsgBox" & PF_XMLSTRING_INDEX("Run"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing) Then Exit Sub
 
         Try
-            Dim selectedRows = cdgvs.SelectedRows
-            Dim currentRow = cdgvs.CurrentRow
-            ' Mono only: the current cell is let go first. Mono moves it off a deleted row onto the next under the old
-            ' row number (its editor then shows and saves the text of the row below), or onto the new row, whose add
-            ' leaves it on no row (the next click or save then fails).
-            cdgvs.CurrentCell = Nothing
             ' With RowHeaderSelect, a cell selection leaves SelectedRows empty, so the current row
-            ' is deleted instead. Rows are deleted through their bound rows (so that the save deletes them;
-            ' Mono's Rows.Remove drops only the grid row).
-            If selectedRows.Count = 0 Then  '1行だけの選択解除に対応
-                CType(currentRow.DataBoundItem, DataRowView).Delete()
-            Else
-                For Each row As DataGridViewRow In selectedRows
-                    ' The new-row placeholder cannot be removed, so it is skipped.
-                    If Not CBool(row.IsNewRow) Then
-                        CType(row.DataBoundItem, DataRowView).Delete()
-                    End If
-                Next
-            End If
+            ' is deleted instead.
+            PS_GRID_DELETEROWS(cdgvs)  '1行だけの選択解除に対応
         Catch ex As Exception
 
         End Try

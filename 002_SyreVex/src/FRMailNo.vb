@@ -38,28 +38,10 @@ PG_ERR:
 
         If MsgBoxResult.Yes = basXML.PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & basXML.PF_XMLSTRING_INDEX("Delete"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("Run"), _
                                                   Nothing, Nothing, Nothing, Nothing, Nothing, Nothing) Then
-            ' Rows are deleted through their bound rows (Mono's Rows.RemoveAt and Remove drop only the grid row). Mono only:
-            ' the current cell is let go first, as in FRReferenceData.RET_DELETE (Mono moves it off a deleted row under the
-            ' old row number, and its editor writes the deleted row's text into the next).
-            Dim SEL As DataGridViewSelectedRowCollection = CDGV.SelectedRows, CUR As DataGridViewRow = CDGV.CurrentRow
-            CDGV.CurrentCell = Nothing
-
-            'クリックでセルが選択されている場合の処理
-            If SEL.Count = 0 Then
-                ' With no whole row selected, the row holding the current cell is removed. Because
-                ' the grid is bound to SCOBTABLE, the row is marked deleted and only leaves the
-                ' database on the next Update.
-                CType(CUR.DataBoundItem, DataRowView).Delete()
-            Else
-                'ドラッグで行選択した際の処理
-                Dim OLDTABLE As DataTable = CType(CDGV.DataSource, DataTable)
-                For Each ROW As DataGridViewRow In SEL
-                    ' The uncommitted new row at the bottom cannot be removed, so it is skipped.
-                    If Not ROW.IsNewRow Then
-                        CType(ROW.DataBoundItem, DataRowView).Delete()
-                    End If
-                Next
-            End If
+            ' With no whole row selected, the row holding the current cell is removed. Because
+            ' the grid is bound to SCOBTABLE, the row is marked deleted and only leaves the
+            ' database on the next Update.
+            PS_GRID_DELETEROWS(CDGV)
         End If
         Exit Sub
 ERROR_EXIT:

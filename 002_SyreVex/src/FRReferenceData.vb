@@ -114,7 +114,6 @@ L17:
         '   備考      : 
         '**************************************************************
         Dim dgv As CS_DATAGRIDVIEW                  ' データグリッド
-        Dim drw As DataGridViewRow                  ' 行
         Dim rtn As MsgBoxResult                     ' 復帰値
 
         ' オンエラー
@@ -129,22 +128,8 @@ L17:
             Exit Sub
         End If
 
-        ' Each row is deleted through its bound row (the grid no longer shows a row deleted before, so
-        ' its grid index is not its table index). Delete only marks the rows, and they are removed
-        ' from the database on the next save. Mono only: the current cell is let go first, as in
-        ' FRComboData.RET_DELETE (Mono moves it off a deleted row under the old row number).
-        Dim Sel As DataGridViewSelectedRowCollection = dgv.SelectedRows
-        drw = dgv.CurrentRow
-        dgv.CurrentCell = Nothing
-        If Sel.Count = 0 Then
-            CType(drw.DataBoundItem, DataRowView).Delete()
-        Else
-            For Each drw In Sel
-                If drw.IsNewRow = False Then
-                    CType(drw.DataBoundItem, DataRowView).Delete()
-                End If
-            Next
-        End If
+        ' Delete only marks the rows, and they are removed from the database on the next save.
+        PS_GRID_DELETEROWS(dgv)
 
         Exit Sub
 L0:
