@@ -415,8 +415,10 @@ PF_ERROR:
     ''' </summary>
     Private Sub FRRefernceList_EnabledChanged(sender As Object, e As EventArgs) Handles Me.EnabledChanged
 
-        ' Mono also disables and enables the form around every message box: rows not saved yet are kept.
-        If Me.Enabled = True AndAlso DirectCast(Controls(SDGV), CS_DATAGRIDVIEW).DataSource.GetChanges() Is Nothing Then
+        ' Mono also disables and enables the form around every message box: rows not saved yet are kept then (the strip is
+        ' still this screen's). After the editor (its strip still shown) the rows are read again in any case: Mono's grid
+        ' marks a row changed that its editor leaves unchanged.
+        If Me.Enabled = True AndAlso (FMMain.FncMenu.Items("EditRun") Is Nothing OrElse DirectCast(Controls(SDGV), CS_DATAGRIDVIEW).DataSource.GetChanges() Is Nothing) Then
 
             'Defaultメニュー表示
             If Not (BasForm.PF_MENUSTRIPSET(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, "", FMMain.FncMenu, True)) Then

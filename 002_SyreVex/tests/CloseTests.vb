@@ -62,14 +62,19 @@ Public Class CloseTests
             First(Function(x) x.Name.ToUpper().EndsWith("FUNCTION_RET") OrElse x.Name.ToUpper() = "SFUNCTIONRET").Invoke(fr, {tag})
     End Sub
 
-    ' The editor of a list's entries, opened from the list screen (shown as SMenuRet shows it) by its F2 (EditRun).
+    ' The editor of the second list's entries, opened from the list screen (shown as SMenuRet shows it) by its F2
+    ' (EditRun) on the list's name: after the close the list screen has its own strip again.
     Private Sub EditCloses(Of T As Form)(list As Form, code As String)
         BasConst.PD_SYORI.sMenuRet = code
         list.MdiParent = Forms.FMMain
         list.Show()
         Application.DoEvents()
+        Dim g = list.Controls.OfType(Of DataGridView)().First()
+        g.CurrentCell = g.Rows(1).Cells("ListNam")
+        Application.DoEvents()
         Run(list, "EditRun")
         Closes(Application.OpenForms.OfType(Of T)().Single())
+        Assert.NotNull(Forms.FMMain.FncMenu.Items("EditRun"))
     End Sub
 
     <Fact>
@@ -93,13 +98,13 @@ Public Class CloseTests
 
     <Fact>
     Public Sub ComboData_ClosesCleanly()
-        basOledb.PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (1, '県名', 1, '東京都')", 2, False)
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (1, '県名', 1, '東京都'), (2, '色', 1, '赤')", 2, False)
         EditCloses(Of FRComboData)(New FRComboList, "MS6101")
     End Sub
 
     <Fact>
     Public Sub ReferenceData_ClosesCleanly()
-        basOledb.PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001) Values (1, '取引先', 'A社')", 2, False)
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001) Values (1, '取引先', 'A社'), (2, '商品', '茶')", 2, False)
         EditCloses(Of FRReferenceData)(New FRReferenceList, "MS6201")
     End Sub
 
