@@ -148,6 +148,7 @@ Friend Class FMMain
                         SAutoRun()
                         If PD_AUTORUN_SETTING.sShutdown = "ON" Then
                             Me.Close()
+                            WindowState = FormWindowState.Normal ' Mono's Show, after this Load, reads the Handle of a closed form that is not Normal (起動時画面最大化, SAutoPre).
                             Exit Sub
                         End If
                     End If

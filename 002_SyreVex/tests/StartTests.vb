@@ -218,20 +218,24 @@ Public Class StartTests
         si.EnvironmentVariables("MONO_IOMAP") = "all"
         Dim workNo = Function() CInt(basOledb.PF_EXECUTESCALAR("Select WorkNo_Count From SSSetting", 0, False))
         Dim n0 As Integer = workNo()
-        Using p = Diagnostics.Process.Start(si)
-            If Not p.WaitForExit(120000) Then p.Kill()
-            Assert.Equal(0, p.ExitCode)
-        End Using
+        ' Also with 起動時画面最大化 on (Mono read the Handle of the maximised main window closed in Load: exit code 1).
+        For Each max In {"OFF", "ON"}
+            File.WriteAllText(dir & "_Torbenor.xml", File.ReadAllText(dir & "_Torbenor.xml").Replace("<WindowMax>OFF", "<WindowMax>" & max))
+            Using p = Diagnostics.Process.Start(si)
+                If Not p.WaitForExit(120000) Then p.Kill()
+                Assert.Equal(0, p.ExitCode)
+            End Using
+        Next
         Assert.Equal("高橋次郎", basOledb.PF_EXECUTESCALAR("Select F003 From DSData Where F001 = '060-0001'", 0, False))
         ' With SHUTDOWN OFF the program stays open on the list, into which the file is read once (the work numbers it
-        ' takes, as many as the first run took).
+        ' takes, as many as each run before took).
         File.WriteAllText(dir & "auto.xml", File.ReadAllText(dir & "auto.xml").Replace("<SHUTDOWN>ON", "<SHUTDOWN>OFF"))
         Dim n1 As Integer = workNo()
         Using p = Diagnostics.Process.Start(si)
             Assert.False(p.WaitForExit(20000))
             p.Kill()
         End Using
-        Assert.Equal(n1 - n0, workNo() - n1)
+        Assert.Equal(n1 - n0, 2 * (workNo() - n1))
     End Sub
 
     ' A5 with PRINT ON: the list shown as SAutoRun shows it for /ap imports the file and its print menu (DrPrintMenuSimp)
