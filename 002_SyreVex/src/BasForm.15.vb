@@ -43,7 +43,8 @@ Partial Module BasForm
     ''' <summary>Before a save from such a grid, and after a row is added: the pending row is committed (a grid without a
     ''' current cell edits none: the one Mono leaves pending after rows are read into a table bound empty goes) and the
     ''' blank rows (added rows that hold only the table's defaults, save KEEP) go, since the save refuses them as rows
-    ''' without a number. The grid is bound to a copy of the table (KEEP becomes its row there), as Mono's grid keeps rows
+    ''' without a number (compared as text: Mono's EndEdit writes an unchanged editor's empty text over a NULL, as on a
+    ''' new row entered by Enter or ↓). The grid is bound to a copy of the table (KEEP becomes its row there), as Mono's grid keeps rows
     ''' bound to none otherwise. Mono only: meanwhile the grid is kept from entering the new row (which would add another),
     ''' afterwards it takes new rows again, and before a save its new row, which an add leaves as a plain row, is made its
     ''' own again (else the screen's next binding shows a second, empty row).</summary>
@@ -54,7 +55,7 @@ Partial Module BasForm
         Dim IDX As Integer = TBL.Rows.IndexOf(KEEP)
         TBL = TBL.Copy() : KEEP = If(IDX < 0, Nothing, TBL.Rows(IDX))
         For Each ROW As DataRow In TBL.Select(Nothing, Nothing, DataViewRowState.Added)
-            If ROW IsNot KEEP AndAlso TBL.Columns.Cast(Of DataColumn).All(Function(C) ROW(C).Equals(C.DefaultValue)) Then ROW.Delete()
+            If ROW IsNot KEEP AndAlso TBL.Columns.Cast(Of DataColumn).All(Function(C) ROW(C).ToString() = C.DefaultValue.ToString()) Then ROW.Delete()
         Next
         DGV.DataSource = TBL : If GRID_NEWROW Is Nothing Then Exit Sub
         GRID_NEWROW.SetValue(DGV, False) : If KEEP IsNot Nothing Then Exit Sub

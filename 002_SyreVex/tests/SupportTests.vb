@@ -123,7 +123,8 @@ Public Class SupportTests
     End Sub
 
     ' U1/U3: entries typed into the new rows of 選択データ編集 and 参照データ編集, more than one per opening, entered with a
-    ' click and with F1 新規, are saved under the open list's number and name, without a blank row.
+    ' click and with F1 新規, are saved under the open list's number and name, without a blank row (also not the new row
+    ' entered by ↓ after the last entry, whose editor Mono's EndEdit wrote back as an empty text).
     <Fact>
     Public Sub DataScreens_SaveTheRowsTypedIntoNewRowsUnderTheOpenList()
         PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (3, '色', 1, '赤')", 2, False)
@@ -137,6 +138,8 @@ Public Class SupportTests
             Run(fr, "NewRecord")
             Application.DoEvents()
             TypeRow(Grid(fr), "4", "黄")
+            Grid(fr).CurrentCell = Grid(fr)(Grid(fr).CurrentCell.ColumnIndex, Grid(fr).NewRowIndex)
+            Application.DoEvents()
             Run(fr, "Save")
         Next
         Assert.Equal("1赤,2青,3緑,4黄|1赤,2青,3緑,4黄", Hojyo("Select Group_Concat(DropNo || DropText) From SHFDropList Where ListNo = 3 And ListNam = '色'") & "|" &
