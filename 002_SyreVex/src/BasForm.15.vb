@@ -64,4 +64,16 @@ Partial Module BasForm
         DGV.AllowUserToAddRows = True
     End Sub
 
+    ''' <summary>At the head of the CellValidating of a grid whose refusal shows a message box (fSFSet, FRComboList,
+    ''' FRReferenceList, FRMailNo). Mono validates the cell again when the box gives the focus back (the MDI window,
+    ''' activated anew, leaves the grid), at times twice, and a refusal shown each time would come back for ever: the cell
+    ''' refused last stays refused, without the message, while it is validated with the same value (True: the handler
+    ''' exits).</summary>
+    Private GRID_REFUSED As DataGridViewCellValidatingEventArgs, GRID_REFUSEDBY As Object
+    Public Function PF_GRID_REFUSEDAGAIN(ByVal sender As Object, ByVal e As DataGridViewCellValidatingEventArgs) As Boolean
+        e.Cancel = sender Is GRID_REFUSEDBY AndAlso GRID_REFUSED.Cancel AndAlso GRID_REFUSED.RowIndex = e.RowIndex AndAlso GRID_REFUSED.ColumnIndex = e.ColumnIndex AndAlso Equals(GRID_REFUSED.FormattedValue, e.FormattedValue)
+        If Not e.Cancel Then GRID_REFUSED = e : GRID_REFUSEDBY = sender
+        Return e.Cancel
+    End Function
+
 End Module

@@ -34,7 +34,6 @@ Public Class fSFset
     ''' Set just before closing so that CellValidating stops checking.
     ''' </summary>
     Dim S_CLOSECHECK As Boolean = False
-    Dim S_REFUSED As DataGridViewCellValidatingEventArgs
     ''' <summary>
     ''' 0, 1 and 2 match the Standard, DNoSet and Specified menu items.
     ''' </summary>
@@ -737,14 +736,7 @@ Public Class fSFset
         If S_CLOSECHECK Then                'クローズの時は処理しない(不要となる)
             Exit Sub
         End If
-        ' Mono validates the cell once more when a message box shown below gives the focus back (the MDI window,
-        ' activated anew, leaves the grid): that pass keeps the cell refused without showing the message again.
-        If S_REFUSED IsNot Nothing AndAlso S_REFUSED.Cancel AndAlso S_REFUSED.RowIndex = e.RowIndex AndAlso S_REFUSED.ColumnIndex = e.ColumnIndex Then
-            S_REFUSED = Nothing
-            e.Cancel = True
-            Exit Sub
-        End If
-        S_REFUSED = e
+        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.15)
         Dim dgv As CS_DATAGRIDVIEW = CType(Me.Controls(S_DGVITEM), CS_DATAGRIDVIEW)
         ' Rows with an empty F_Name are not checked at all.
         If dgv.Rows(e.RowIndex).Cells("F_Name").FormattedValue.ToString = "" Then
