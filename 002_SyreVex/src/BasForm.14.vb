@@ -68,7 +68,7 @@ Partial Module BasForm
             ' DrPrintMenu's page box "textPage".
             setItem = New ToolStripTextBox
         Else
-            setItem = New ToolStripMenuItem
+            setItem = New CS_MENUITEM
         End If
         setItem.Name = sIndex
         setItem.Tag = sIndex
@@ -91,9 +91,21 @@ Partial Module BasForm
     End Function
 
     ''' <summary>
+    ''' A strip item that takes no shortcut key while it is hidden: Mono's own shortcut handling
+    ''' (ToolStripManager, before the form's KeyDown) clicks an enabled item even when it is hidden.
+    ''' </summary>
+    Private Class CS_MENUITEM
+        Inherits ToolStripMenuItem
+        Protected Overrides Function ProcessCmdKey(ByRef m As Message, ByVal keyData As Keys) As Boolean
+            Return Available AndAlso MyBase.ProcessCmdKey(m, keyData)
+        End Function
+    End Class
+
+    ''' <summary>
     ''' The forms' shared key handling. Enter moves to the next control (Shift+Enter back), except on a
     ''' button; Down and Up do the same in a single-line text box. A function key clicks the enabled
-    ''' item with that shortcut on the form's strips, or on FMMain's strip for an MDI child. Other keys,
+    ''' item with that shortcut on the form's strips, or on FMMain's strip for an MDI child, if neither
+    ''' it nor its parent item is hidden (Available; Visible is False in a closed drop-down). Other keys,
     ''' Esc among them, are left to the form (its CancelButton closes a dialog).
     ''' </summary>
     Public Sub PS_FORMKEYDOWN(ByVal e As KeyEventArgs, ByVal actForm As Form)
@@ -130,7 +142,7 @@ Partial Module BasForm
     End Sub
 
     Private Function PF_SHORTCUTCLICK(ByVal itm As ToolStripItem, ByVal keyData As Keys) As Boolean
-        If Not (TypeOf itm Is ToolStripMenuItem AndAlso itm.Enabled) Then Return False
+        If Not (TypeOf itm Is ToolStripMenuItem AndAlso itm.Available AndAlso itm.Enabled) Then Return False
         With DirectCast(itm, ToolStripMenuItem)
             If .ShortcutKeys = keyData Then
                 .PerformClick()

@@ -40,6 +40,12 @@ Public Class SearchTests
         Application.DoEvents()
     End Sub
 
+    ' A function key as Mono's own shortcut handling (ProcessCmdKey) takes it, before the screen's key handler.
+    Private Shared Sub Shortcut(fr As Form, k As Keys)
+        fr.PreProcessMessage(Message.Create(fr.Handle, &H100, New IntPtr(k), IntPtr.Zero))
+        Application.DoEvents()
+    End Sub
+
     Private Shared Function Open(Of T As Form)() As T
         Application.DoEvents()
         Return Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) Not f.IsDisposed)
@@ -138,10 +144,14 @@ Public Class SearchTests
         Assert.NotNull(Open(Of FRFind)())
     End Sub
 
-    ' M6/M7: Reserve puts the card into DRData; the reserve list shows it under its layout, Delete takes one out, the
-    ' layout of its grid is saved into SMGridLayout.
+    ' M6/M7: Reserve puts the card into DRData; the reserve list (F9) shows it under its layout, Delete takes one out,
+    ' the layout of its grid is saved into SMGridLayout. Without a layout field 予約一覧 is hidden and F9 opens nothing.
     <Fact>
     Public Sub ReserveAndReserveList()
+        Dim fr = Find()
+        Shortcut(fr, Keys.F9)
+        Key(fr, Keys.F9)
+        Assert.Null(Open(Of FRReserve)())
         LayoutField()
         Card("山田")
         Click("Reserve")
@@ -149,7 +159,7 @@ Public Class SearchTests
         Open(Of FRFind)().Controls("textField3").Text = "鈴木"
         Click("FindRun")
         Click("Reserve")
-        Click("Reserve")
+        Shortcut(Open(Of FRFind)(), Keys.F9)
         Dim rs = Open(Of FRReserve)()
         Assert.NotNull(rs)
         Click("LayoutSave")
