@@ -76,4 +76,14 @@ Partial Module BasForm
         Return e.Cancel
     End Function
 
+    ''' <summary>Mono draws no list line taller than ItemHeight, which it takes from the Latin font the screens' Japanese
+    ''' fonts fall back to here, so the Japanese items, drawn in a taller font, stayed blank. The ComboBoxes of a control
+    ''' and of what it holds (a form, through PF_FORMCONTROLSET; a card, once its fields are laid out; a grid's combo
+    ''' editor, through CS_DATAGRIDVIEW) take the height of Japanese text; an owner-drawn list keeps its own.</summary>
+    Public Sub PS_COMBOITEMHEIGHT(ByVal CTL As Control)
+        Dim CB As ComboBox = TryCast(CTL, ComboBox)
+        If CB IsNot Nothing AndAlso CB.DrawMode = DrawMode.Normal Then CB.ItemHeight = TextRenderer.MeasureText("あ", CB.Font).Height
+        For Each C As Control In CTL.Controls : PS_COMBOITEMHEIGHT(C) : Next
+    End Sub
+
 End Module

@@ -723,6 +723,7 @@ Partial Module BasForm
 
             End Select
 
+            PS_COMBOITEMHEIGHT(ActFrm)
             PF_FORMDEFAULT_LOAD = True
             ' Only the auxiliary connection is closed. The data connection opened above stays
             ' open.

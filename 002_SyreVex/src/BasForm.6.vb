@@ -796,6 +796,7 @@ Partial Module BasForm
             End If
 
         End With
+        PS_COMBOITEMHEIGHT(ActForm)
 
     End Function
 

@@ -45,6 +45,12 @@ Public Class CS_DATAGRIDVIEW
 		MyBase.OnAllowUserToAddRowsChanged(e)
 	End Sub
 
+	' Its combo editor shows Japanese items (PS_COMBOITEMHEIGHT).
+	Protected Overrides Sub OnEditingControlShowing(e As DataGridViewEditingControlShowingEventArgs)
+		PS_COMBOITEMHEIGHT(e.Control)
+		MyBase.OnEditingControlShowing(e)
+	End Sub
+
 	Private Sub PS_REFRESHEDIT()
 		If GRID_MONO AndAlso EditingControl IsNot Nothing Then RefreshEdit()
 	End Sub

@@ -116,6 +116,7 @@ Partial Module BasForm
                     End With
                 End If
             Next ctl
+            PS_COMBOITEMHEIGHT(frmSet)
 
             ' True only when every control was processed without an exception.
             PF_FORMCONTROLSET = True

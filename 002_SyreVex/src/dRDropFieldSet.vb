@@ -170,8 +170,6 @@ Public Class dRDropFieldSet
         textKeisyo.Enabled = False
         ' Index 0 becomes "Nothing" in the AddressWide value written by buttonOK_Click.
         ComboAddressWide.SelectedIndex = 0
-        ' Mono draws no list line taller than ItemHeight, which it takes from the Latin font; the Japanese items need their own.
-        ComboAddressWide.ItemHeight = TextRenderer.MeasureText(Me.Text, Me.Font).Height
         gridList.Focus()
     End Sub
     ''' <summary>キャンセルボタン</summary>
@@ -524,9 +522,9 @@ Public Class dRDropFieldSet
             Next
         End If
     End Sub
-    ''' <summary>The kind list's Japanese items get the height ComboAddressWide's have.</summary>
+    ''' <summary>The kind list shows its Japanese items (PS_COMBOITEMHEIGHT).</summary>
     Private Sub gridList_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles gridList.EditingControlShowing
-        If TypeOf e.Control Is ComboBox Then DirectCast(e.Control, ComboBox).ItemHeight = ComboAddressWide.ItemHeight
+        PS_COMBOITEMHEIGHT(e.Control)
     End Sub
     ''' <summary>
     ''' Entering a combo cell opens its list straight away, so one click picks a value. BeginEdit

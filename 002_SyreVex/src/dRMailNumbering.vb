@@ -236,8 +236,6 @@ Partial Public Class dRMailNumbering
         Me.Text = PF_GETXMLSTRING(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Text")
         S_DSP = PF_GETXMLSTRING(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Dsp")
         Me.Font = PD_FONT_POPUP
-        ' Mono draws no list line taller than ItemHeight, which it takes from the Latin font; the Japanese names need their own.
-        For Each cb As ComboBox In {comboField, comboSelect, comboSelect2} : cb.ItemHeight = TextRenderer.MeasureText(Me.Text, Me.Font).Height : Next
 
         Try
             PF_FORMCONTROLSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, Me, ToolTip1)

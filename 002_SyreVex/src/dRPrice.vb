@@ -127,10 +127,9 @@ Public Class dRPrice
             For cnt As Integer = 0 To itemDat.Count - 1
                 .Items.Add(itemDat.Item(cnt).InnerText)
             Next
-            ' Mono draws no list line taller than ItemHeight, which it takes from the Latin font; the Japanese types need their own.
-            .ItemHeight = TextRenderer.MeasureText(itemDat.Item(itemDat.Count - 1).InnerText, Me.Font).Height
         End With
         Me.Controls.Add(cmb1)
+        PS_COMBOITEMHEIGHT(cmb1)
         AddHandler cmb1.SelectedIndexChanged, AddressOf Cmb_SelectedIndexChanged
 
         'Weight

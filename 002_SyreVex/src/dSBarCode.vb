@@ -158,8 +158,6 @@ Public Class dSBarCode
         With Me
             Me.Text = PF_GETXMLSTRING(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Form", "Text")
             Me.Font = PD_FONT_POPUP
-            ' Mono draws no list line taller than ItemHeight, which it takes from the Latin font; the Japanese items need their own.
-            For Each cb As ComboBox In Controls.OfType(Of ComboBox)().Concat(FramQR.Controls.OfType(Of ComboBox)()) : cb.ItemHeight = TextRenderer.MeasureText(Me.Text, Me.Font).Height : Next
             'XMLにコントロールへの項目があればXMLを優先として設定
             Try
                 ' Any error here is swallowed, so the designer texts stay in place.

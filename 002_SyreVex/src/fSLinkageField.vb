@@ -155,8 +155,6 @@ Friend Class fSLinkageField
 		
 		ButtonLinkagePath.TabStop = False
 		DgvField.TabStop = False
-		' Mono draws no list line taller than ItemHeight, which it takes from the Latin font; the Japanese items need their own.
-		For Each cb As ComboBox In Controls.OfType(Of ComboBox)() : cb.ItemHeight = TextRenderer.MeasureText(Me.Text, cb.Font).Height : Next
 		
 		' Only fields typed "日付" or "日時" can be used as the timestamp field.
 		For i As Integer = 0 To PD_DATATABLE_MASKBAS.Rows.Count - 1
@@ -503,10 +501,6 @@ Friend Class fSLinkageField
 		AddHandler TextLinkageAlertTime.LostFocus, AddressOf txtBox_LostFocus
 		
 		
-	End Sub
-    ''' <summary>The grid's combo columns (文字種, 全角半角, 種類) give their Japanese items their height too.</summary>
-	Private Sub DgvSetting_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles DgvSetting.EditingControlShowing
-		If TypeOf e.Control Is ComboBox Then DirectCast(e.Control, ComboBox).ItemHeight = TextRenderer.MeasureText(Me.Text, e.Control.Font).Height
 	End Sub
     Private Sub DgvField_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DgvField.CellDoubleClick
 		
