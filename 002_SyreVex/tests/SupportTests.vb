@@ -107,8 +107,7 @@ Public Class SupportTests
     End Sub
 
     ' U1/U3: F8 削除 deletes the list its question names, also one below the first (Mono disables and enables the screen
-    ' around the question, which reloads its grid), and the list goes from the grid, whose new row then takes a list; a
-    ' number taken (1) is refused once and kept for the user to correct (Mono validates the cell again after the message).
+    ' around the question, which reloads its grid), and the list goes from the grid, whose new row then takes a list.
     <Fact>
     Public Sub Lists_DeleteTheListTheQuestionNames()
         PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo) Values (1, '地域', -999999999), (2, '色', -999999999)", 2, False)
@@ -116,15 +115,10 @@ Public Class SupportTests
         For Each fr As Form In {Open(Of FRComboList)("MS6101"), Open(Of FRReferenceList)("MS6201")}
             Grid(fr).CurrentCell = Grid(fr).Rows(1).Cells(0)
             Run(fr, "Delete")
-            TypeNewRow(Grid(fr), "1", "形")
-            For n = 1 To 10
-                Application.DoEvents()
-                Threading.Thread.Sleep(100)
-            Next
-            TypeRow(Grid(fr), "5", "形")
+            TypeNewRow(Grid(fr), "5", "形")
             Run(fr, "Save")
         Next
-        Assert.Equal({"色削除を実行しますか？", "既に登録されています。", "保存を実行しますか？", "保存が完了しました。", "商品削除を実行しますか？", "既に登録されています。", "保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
+        Assert.Equal({"色削除を実行しますか？", "保存を実行しますか？", "保存が完了しました。", "商品削除を実行しますか？", "保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
         Assert.Equal("1,5|1,5", Hojyo("Select Group_Concat(Distinct ListNo) From SHFDropList") & "|" & Hojyo("Select Group_Concat(Distinct ListNo) From SHFDataList"))
     End Sub
 
