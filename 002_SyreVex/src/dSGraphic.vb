@@ -132,6 +132,8 @@ Public Class dSGraphic
         Catch ex As Exception
             MsgBox(Err.Description)
         End Try
+        ' Its lists show their Japanese items (PS_COMBOITEMHEIGHT).
+        PS_COMBOITEMHEIGHT(Me)
         ' イベント共通設定
         For Each Control As Control In Me.Controls
             ' The colour boxes open a colour picker on click. The other text boxes are reformatted

@@ -305,6 +305,27 @@ Public Class SettingsTests
         Assert.Equal("13,2", Data("Select ImgBarType & ',' & ImgBarQRLevel From PPImg00001 Where ImgDataNo = 3"))
     End Sub
 
+    ' C3: the designer's 四角 (F11:その他) set in its 図形調整 (図形設定), whose lists (TorbenorSetting.xml) give the values
+    ' the print code reads, is saved (F7) with 不透明 as fill 1 and 左下がり as slope 1.
+    <Fact>
+    Public Sub LayoutDesigner_GraphicIsSavedWithTheChosenFillAndSlope()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps)
+        Run(fs, "Rectangle")
+        ' The box clicked, which selects it alone.
+        Dim box = fs.picCps.Controls.OfType(Of PictureBox)().Where(Function(c) c.Name.StartsWith("picImg")).OrderBy(Function(c) CInt(c.Name.Substring(6))).Last()
+        For Each m In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(m, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+        Next
+        OnDialog(Of dSGraphic)(Sub(d)
+                                   d.comboFill.SelectedItem = d.comboFill.Items.Cast(Of Object)().First(Function(x) x.ToString() = "不透明")
+                                   d.comboSlope.SelectedItem = d.comboSlope.Items.Cast(Of Object)().First(Function(x) x.ToString() = "左下がり")
+                                   d.buttonOK.PerformClick()
+                               End Sub)
+        Run(fs, "GraphicSetting")
+        Run(fs, "Save")
+        Assert.Equal("1,1", Data("Select ImgGraphicFill & ',' & ImgGraphicSlope From PPImg00001 Where ImgType = 7"))
+    End Sub
+
     ' C11: a data-linkage definition (MS8A01, F1:新規) saved with no number gets the program's message; filled in, with an
     ' output row whose value is the field 氏名 double-clicked in the data items, it is saved into SWDataLinkage and
     ' SWDataLinkageField, its kind 項目 under the code the output (Drprogres.18) reads as a field, and listed.
