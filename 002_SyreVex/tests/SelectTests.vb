@@ -324,18 +324,28 @@ Public Class SelectTests
         Assert.Equal("0", PF_EXECUTESCALAR("Select Count(*) From SMGridLayout Where MenuRet = 'MS0201'", 0, False))
     End Sub
 
-    ' M23: the selection is written to a text file through the import/export dialog (Drdatareadwrite, all fields).
+    ' M23: the selection is written to a text file through the import/export dialog (Drdatareadwrite, all fields) when
+    ' 「実行しますか？」 is answered Yes; No writes nothing.
     <Fact>
     Public Sub DataOutput_WritesTheSelectionToAFile()
         OpenAll("MS0201")
+        Dim declined As Boolean
         OnDialog(Of Drdatareadwrite)(Sub(d)
                                          d.ComboFileType.SelectedIndex = 0
                                          d.textFileSet.Text = Dir & "出力.csv"
                                          d.buttonAllSet.PerformClick()
-                                         d.buttonRun.PerformClick()
-                                         d.buttonClose.PerformClick()
+                                         Boxes.Dispose()
+                                         Using no As New Answerer(last:=True)
+                                             d.buttonRun.PerformClick()
+                                         End Using
+                                         declined = Not File.Exists(Dir & "出力.csv")
+                                         Using yes As New Answerer
+                                             d.buttonRun.PerformClick()
+                                             d.buttonClose.PerformClick()
+                                         End Using
                                      End Sub)
         Click("DataOutput")
+        Assert.True(declined)
         Dim csv = File.ReadAllText(Dir & "出力.csv", System.Text.Encoding.GetEncoding("Shift_JIS"))
         Assert.Contains("530-0001", csv)
         Assert.Contains("佐藤一郎", csv)
