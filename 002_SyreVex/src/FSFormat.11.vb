@@ -21,7 +21,7 @@ Partial Public Class FSFormat
         Dim InsRow() As DataRow
         InsRow = S_DATATABLE_FORMAT.Select("CtlDelete = False And " & _
                                            "ImgLock = False And " & _
-                                           "CtlSelect = True And " & PD_IMAGEDATA_TYPE & " = 7")
+                                           "CtlSelect = True And ImgType = 7")
         If InsRow.Length = 0 Then
             Exit Sub
         End If
@@ -347,7 +347,7 @@ Partial Public Class FSFormat
                 ' and hidden instead of being removed from the table.
                 If S_FORM_RENBAN = "" Then
                     InsRow = S_DATATABLE_FORMAT.Select("CtlDelete = False And " & _
-                                                    PD_IMAGEDATA_TYPE & " = 5 And " & _
+                                                    "ImgType = 5 And " & _
                                                     "(ImgDataNo = 101 Or " & _
                                                      "ImgDataNo = 102)")
                     If InsRow.Length > 0 Then
