@@ -505,7 +505,8 @@ Partial Module BasInsatu
         ' The monitor is started only when no process with that name is running. It gets the work
         ' folder as its argument and runs without a window.
         If psp.Length = 0 Then
-            Dim psi As New ProcessStartInfo(My.Application.Info.DirectoryPath & "\Torbenor-JB.exe", PD_SYSTEM_SETTING.sWorkFolder)
+            ' The folder quoted, its closing \ doubled: Mono splits the arguments as a shell does, where a closing \ is an unfinished escape (Windows reads the same folder).
+            Dim psi As New ProcessStartInfo(My.Application.Info.DirectoryPath & "\Torbenor-JB.exe", """" & PD_SYSTEM_SETTING.sWorkFolder & "\""")
             psi.WindowStyle = ProcessWindowStyle.Hidden         'ウィンドウを表示しない
             Process.Start(psi)
         End If
