@@ -2,6 +2,7 @@ Partial Public Class DrPrintMenuSimp
     Inherits System.Windows.Forms.Form
 
     Private Sub DrPrintMenu_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        If S_CLOSED Then Exit Sub ' Mono raises Shown inside ShowDialog also after a close in Load (CellEnter's, for the list); .NET drops it.
         If PD_SYORI.sMenuRet <> "MS0601" Then
             If 0 < PD_DATATABLE_PRINTMENU.Rows.Count Then
                 textFormNo.Text = PD_DATATABLE_PRINTMENU.Rows(0)("FormNo").ToString
@@ -506,6 +507,7 @@ Partial Public Class DrPrintMenuSimp
     ''' disables an item, and an entry without "=" throws.
     ''' </summary>
     Private Sub DrPrintMenuSimp_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        S_CLOSED = True
         If "FRLines" = customOwnerName Then
             For i As Integer = 0 To SFncEnabled.Length - 1
                 Dim sMENUenabled() As String = SFncEnabled(i).Split(New String() {"="}, StringSplitOptions.None)

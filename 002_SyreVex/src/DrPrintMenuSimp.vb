@@ -7,6 +7,7 @@ Partial Public Class DrPrintMenuSimp
     'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If Not disposing Then Exit Sub ' Mono's form, finalized undisposed (closed in Load), lays out its controls again and fails on their freed fonts.
         ' The Finally makes the base form release its window handle and controls even if disposing
         ' the component container throws.
         Try
@@ -196,6 +197,10 @@ Partial Public Class DrPrintMenuSimp
     ''' 帳票ロード済みフラグ
     ''' </summary>
     Dim S_LOADOUT As Boolean = False
+    ''' <summary>
+    ''' 閉じた (FormClosing ran): Shown skips a dialog closed in its Load
+    ''' </summary>
+    Dim S_CLOSED As Boolean = False
 
     ''' <summary>
     ''' 用紙上端余白サイズ

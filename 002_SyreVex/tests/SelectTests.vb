@@ -279,6 +279,24 @@ Public Class SelectTests
         Assert.Empty(Boxes.Texts)
     End Sub
 
+    ' M31: 単票印刷 (F5) on a list row whose layout field names no form: the print menu (DrPrintMenuSimp) gives its message
+    ' and closes itself, as it does for the list; the list stays, under no menu left open.
+    <Fact>
+    Public Sub ListSinglePrint_ClosesTheMenuOnARowNamingNoForm()
+        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Dim dgv = OpenList()
+        Type(dgv, "高橋三郎")
+        dgv.CurrentCell = dgv.Rows(0).Cells("F004")
+        Type(dgv, "なし")
+        dgv.CurrentCell = dgv.Rows(1).Cells("F003")
+        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        Click("SinglePrint")
+        Assert.Equal({"レイアウトを設定できませんでした。"}, Boxes.Texts.Select(Function(t) t.Trim()))
+        Assert.Empty(Application.OpenForms.OfType(Of DrPrintMenuSimp)().Where(Function(f) f.Visible))
+        Assert.True(dgv.FindForm().Visible)
+    End Sub
+
     ' M31: 検索 (F3) in the list puts the record picked from the hits (dRListSearch, then dRListSelect F5 決定) into the
     ' current row, also into the cell whose editor was open.
     <Fact>
