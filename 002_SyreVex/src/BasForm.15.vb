@@ -82,8 +82,16 @@ Partial Module BasForm
     ''' editor, through CS_DATAGRIDVIEW) take the height of Japanese text; an owner-drawn list keeps its own.</summary>
     Public Sub PS_COMBOITEMHEIGHT(ByVal CTL As Control)
         Dim CB As ComboBox = TryCast(CTL, ComboBox)
-        If CB IsNot Nothing AndAlso CB.DrawMode = DrawMode.Normal Then CB.ItemHeight = TextRenderer.MeasureText("あ", CB.Font).Height
+        If CB IsNot Nothing AndAlso CB.DrawMode = DrawMode.Normal Then CB.ItemHeight = PF_TEXTHEIGHT(CB.Font)
         For Each C As Control In CTL.Controls : PS_COMBOITEMHEIGHT(C) : Next
     End Sub
+
+    ''' <summary>The height of Japanese text in a font. Mono's Font.Height is that of the Latin font the screens' Japanese
+    ''' fonts fall back to here, lower than the Japanese text. Its grid draws no text that a cell, 4 px lower than its
+    ''' row, does not hold whole, and does not grow a row to its text (AutoSizeRowsMode) as .NET does: the rows and
+    ''' headers of fSPset and fSLinkageList, which took Font.Height, were blank.</summary>
+    Public Function PF_TEXTHEIGHT(ByVal F As Font) As Integer
+        Return TextRenderer.MeasureText("あ", F).Height
+    End Function
 
 End Module

@@ -76,13 +76,13 @@ Friend Class fSLinkageList
             .ScrollBars = ScrollBars.Both
             .Font = Me.Font
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
-            ' Header height is 1.2 times the font height, so a font height of 12 gives 14.
-            .ColumnHeadersHeight = CType(.Font.Height * 1.2, Integer)
+            ' Header height is 1.2 times the text height, so a text height of 12 gives 14.
+            .ColumnHeadersHeight = CType(PF_TEXTHEIGHT(.Font) * 1.2, Integer)
             .AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.DisplayedCells
             .AllowUserToAddRows = False
             .AllowUserToDeleteRows = False
             .AlternatingRowsDefaultCellStyle.BackColor = Color.LightGray
-            .RowTemplate.Height = .Font.Height
+            .RowTemplate.Height = PF_TEXTHEIGHT(.Font) + 4
         End With
         BasForm.PS_FORM_GRIDSET(S_DGV, Me.Name, "", Nothing)
 

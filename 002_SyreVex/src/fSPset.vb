@@ -255,14 +255,14 @@ Friend Class fSPset
             .Font = Me.Font
 
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
-            .ColumnHeadersHeight = CInt(.Font.Height * 1.2)
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
             .AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.DisplayedCells
             .AllowUserToAddRows = False
             .AllowUserToDeleteRows = False
             .AlternatingRowsDefaultCellStyle.BackColor = Color.LightGray
 
             'Grid列セット
-            .RowTemplate.Height = .Font.Height
+            .RowTemplate.Height = PF_TEXTHEIGHT(.Font) + 4
 
             'Column Cration
             Dim _xmlColumnList As XmlNodeList = PF_GETXMLNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "DataGridView", "Field")
