@@ -79,10 +79,17 @@ Partial Module BasForm
     ''' <summary>Mono draws no list line taller than ItemHeight, which it takes from the Latin font the screens' Japanese
     ''' fonts fall back to here, so the Japanese items, drawn in a taller font, stayed blank. The ComboBoxes of a control
     ''' and of what it holds (a form, through PF_FORMCONTROLSET; a card, once its fields are laid out; a grid's combo
-    ''' editor, through CS_DATAGRIDVIEW) take the height of Japanese text; an owner-drawn list keeps its own.</summary>
+    ''' editor, through CS_DATAGRIDVIEW) take the height of Japanese text; an owner-drawn list keeps its own. Mono also
+    ''' makes the closed box Font.Height + 8 high whatever its size, and shows its text in Font.Height (an editable box's
+    ''' text box) or Font.Height + 4 (a DropDownList), which cut the Japanese text at the bottom: such a box takes the
+    ''' Japanese font that draws that text here (fonts-noto-cjk) at its size, whose Font.Height holds it (the box grows
+    ''' by 3 to 4 px).</summary>
     Public Sub PS_COMBOITEMHEIGHT(ByVal CTL As Control)
         Dim CB As ComboBox = TryCast(CTL, ComboBox)
-        If CB IsNot Nothing AndAlso CB.DrawMode = DrawMode.Normal Then CB.ItemHeight = PF_TEXTHEIGHT(CB.Font)
+        If CB IsNot Nothing AndAlso CB.DrawMode = DrawMode.Normal Then
+            If CB.Font.Height + If(CB.DropDownStyle = ComboBoxStyle.DropDownList, 4, 0) < PF_TEXTHEIGHT(CB.Font) Then CB.Font = New Font("Noto Sans CJK JP", CB.Font.SizeInPoints, CB.Font.Style)
+            CB.ItemHeight = PF_TEXTHEIGHT(CB.Font)
+        End If
         For Each C As Control In CTL.Controls : PS_COMBOITEMHEIGHT(C) : Next
     End Sub
 
