@@ -220,6 +220,8 @@ ErrorProc:
         PD_SQLWORK = "Select * From SHFMemo Order By mem_no"
         Dim PDADAPTER_SHA As New OleDb.OleDbDataAdapter(PD_SQLWORK, PDCONNECTION_HOJYO)
         PDADAPTER_SHA.Fill(PDDATATABLE_SHA)
+        ' Mono's grid adds a row when its new row is entered (.NET's adds none until typed into): a row left blank goes.
+        DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).EndEdit() : PS_GRID_DROPBLANK(DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW))
 
         With (DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW))
             If PDDATATABLE_SHA.Rows.Count = PDDATATABLE_SHA.Rows.Count Then

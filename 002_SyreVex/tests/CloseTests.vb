@@ -108,6 +108,20 @@ Public Class CloseTests
         EditCloses(Of FRReferenceData)(New FRReferenceList, "MS6201")
     End Sub
 
+    ' 印刷メモリ (MS6301) without memos, closed after a click into its new row, which Mono's grid adds as a row: nothing
+    ' was typed, so the close asks nothing and saves no blank memo.
+    <Fact>
+    Public Sub Memory_ClickedButEmptyClosesWithoutSaving()
+        BasConst.PD_SYORI.sMenuRet = "MS6301"
+        Dim fr As New FRMemory With {.MdiParent = Forms.FMMain}
+        fr.Show()
+        Dim g = fr.Controls.OfType(Of DataGridView)().First()
+        g.CurrentCell = g(2, g.NewRowIndex)
+        Closes(fr)
+        Assert.Empty(Boxes.Texts)
+        Assert.Equal("0", basOledb.PF_EXECUTESCALAR("Select Count(*) From SHFMemo", 2, False))
+    End Sub
+
     ' 明細 (F4) of a card found by 検索発行 (MS0101), closed by its F12: the card and the search close too and the
     ' main menu comes back, as coded.
     <Fact>
