@@ -101,4 +101,18 @@ Partial Module BasForm
         Return TextRenderer.MeasureText("あ", F).Height
     End Function
 
+    ''' <summary>The list screen made Normal again when its entry editor closes (FRComboData, FRReferenceData). Mono only:
+    ''' Mono keeps a minimised MDI child's normal bounds as its Bounds, takes them as unchanged when it is made Normal and
+    ''' leaves it where it lay minimised: they are set again (.NET's Form, which has no window_manager, gives the minimised
+    ''' ones). And the editor takes the focus with it while the screen is still disabled, so keys went nowhere till a
+    ''' click: once the screen is enabled, its control takes the focus again.</summary>
+    Private ReadOnly FORM_MDIWINDOW As Reflection.FieldInfo = GetType(Form).GetField("window_manager", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+    Public Sub PS_MDINORMAL(ByVal FRM As Form)
+        Dim B As Rectangle = FRM.Bounds
+        FRM.WindowState = FormWindowState.Normal
+        If FORM_MDIWINDOW Is Nothing Then Exit Sub
+        FRM.Bounds = B
+        FMMain.BeginInvoke(New MethodInvoker(Sub() FRM.ActiveControl?.Focus()))
+    End Sub
+
 End Module

@@ -365,7 +365,7 @@ ERR_FUNCTIONRET:
         PDADAPTER_HOJYO.Dispose()
 
         '親画面
-        Me.CustomOwnerForm.WindowState = FormWindowState.Normal
+        PS_MDINORMAL(Me.CustomOwnerForm)   ' Mono leaves it minimised otherwise (BasForm.15)
         ' Closing re-enables the owner form and restores its window state.
         Me.CustomOwnerForm.Enabled = True
 

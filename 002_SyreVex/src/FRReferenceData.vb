@@ -489,7 +489,7 @@ L0:
         SCOBTABLE.Dispose()                                     ' テーブル開放
         SCMDBLD.Dispose()
         PDADAPTER_HOJYO.Dispose()
-        CustomOwnerForm.WindowState = FormWindowState.Normal    ' オーナーフォームの状態を元に戻す
+        PS_MDINORMAL(CustomOwnerForm)                           ' オーナーフォームの状態を元に戻す (Mono: BasForm.15)
         CustomOwnerForm.Enabled = True                          ' オーナーをアクティブに設定
     End Sub
 

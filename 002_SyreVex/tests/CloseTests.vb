@@ -63,18 +63,21 @@ Public Class CloseTests
     End Sub
 
     ' The editor of the second list's entries, opened from the list screen (shown as SMenuRet shows it) by its F2
-    ' (EditRun) on the list's name: after the close the list screen has its own strip again.
+    ' (EditRun) on the list's name: after the close the list screen has its own strip again and is back as it was, not
+    ' left minimised.
     Private Sub EditCloses(Of T As Form)(list As Form, code As String)
         BasConst.PD_SYORI.sMenuRet = code
         list.MdiParent = Forms.FMMain
         list.Show()
         Application.DoEvents()
+        Dim bounds = list.Bounds
         Dim g = list.Controls.OfType(Of DataGridView)().First()
         g.CurrentCell = g.Rows(1).Cells("ListNam")
         Application.DoEvents()
         Run(list, "EditRun")
         Closes(Application.OpenForms.OfType(Of T)().Single())
         Assert.NotNull(Forms.FMMain.FncMenu.Items("EditRun"))
+        Assert.Equal(bounds, list.Bounds)
     End Sub
 
     <Fact>
