@@ -101,7 +101,7 @@ Partial Module BasForm
         Return TextRenderer.MeasureText("あ", F).Height
     End Function
 
-    ''' <summary>The list screen made Normal again when its entry editor closes (FRComboData, FRReferenceData). Mono only:
+    ''' <summary>The list screen made Normal again when its entry editor closes (FRComboData, FRReferenceData, FSFormat). Mono only:
     ''' Mono keeps a minimised MDI child's normal bounds as its Bounds, takes them as unchanged when it is made Normal and
     ''' leaves it where it lay minimised: they are set again (.NET's Form, which has no window_manager, gives the minimised
     ''' ones). And the editor takes the focus with it while the screen is still disabled, so keys went nowhere till a
