@@ -1328,7 +1328,7 @@ L0:
                                     "WHERE D_No=" & intDNo & " Order By L_No"
                         Call PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
                     End If
-                Else
+                ElseIf PD_SYSTEM_SETTING.sLinesCheck = True Then
                     'SQLで
                     PD_SQLWORK = "DELETE W_No FROM DSDataLines WHERE W_No = " & intWNo & ";"
                     Call PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)

@@ -279,6 +279,20 @@ Public Class SelectTests
         Assert.Empty(Boxes.Texts)
     End Sub
 
+    ' M31: a 登録番号 typed over a row that has its work number fills the row with that record; in a database without
+    ' detail fields no detail lines are copied.
+    <Fact>
+    Public Sub List_NumberTypedAgainFillsTheRow()
+        Dim dgv = OpenList()
+        For Each no In {"1", "2"}
+            dgv.CurrentCell = dgv.Rows(0).Cells("D_No")
+            Type(dgv, no)
+            dgv.CurrentCell = dgv.Rows(1).Cells("F003")
+        Next
+        Assert.Equal({"2", "鈴木花子"}, {"D_No", "F003"}.Select(Function(c) CStr(dgv.Rows(0).Cells(c).Value)))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
     ' M31: 単票印刷 (F5) on a list row whose layout field names no form: the print menu (DrPrintMenuSimp) gives its message
     ' and closes itself, as it does for the list; the list stays, under no menu left open.
     <Fact>
