@@ -54,6 +54,15 @@ Public Class CS_DATAGRIDVIEW
 	Private Sub PS_REFRESHEDIT()
 		If GRID_MONO AndAlso EditingControl IsNot Nothing Then RefreshEdit()
 	End Sub
+
+	' Esc cancelling an edit gives the grid the focus, as .NET and Mono's EndEdit do: Mono's CancelEdit drops the editing
+	' control that has it, and the keys (F7, F10, ...) then reached no control until a click.
+	Protected Overrides Function ProcessDataGridViewKey(e As KeyEventArgs) As Boolean
+		Dim bolCancel As Boolean = e.KeyCode = Keys.Escape AndAlso IsCurrentCellInEditMode AndAlso ContainsFocus
+		Dim bolRet As Boolean = MyBase.ProcessDataGridViewKey(e)
+		If bolCancel AndAlso Not IsCurrentCellInEditMode Then Focus()
+		Return bolRet
+	End Function
 End Class
 
 ''' <summary>
