@@ -66,6 +66,22 @@ Public Class CS_DATAGRIDVIEW
 End Class
 
 ''' <summary>
+''' The preview of the print menus and of the simple card. Mono draws its pages in OnPaint under its print status
+''' dialog, which takes the focus and, once hidden, keeps it: the screen's keys (F5, F12) then reached no control until
+''' a click. The focus goes back to the screen's active control, or to the screen.
+''' </summary>
+Public Class CS_PRINTPREVIEW
+	Inherits PrintPreviewControl
+
+	Protected Overrides Sub OnPaint(e As PaintEventArgs)
+		Dim ownerForm As Form = FindForm()
+		Dim bolFocus As Boolean = ownerForm IsNot Nothing AndAlso ownerForm.ContainsFocus
+		MyBase.OnPaint(e)
+		If bolFocus AndAlso Not ownerForm.ContainsFocus Then Call If(ownerForm.ActiveControl, ownerForm).Focus()
+	End Sub
+End Class
+
+''' <summary>
 ''' Label with an optional border drawn over it after every WM_PAINT, as CS_PICTUREBOX does, and
 ''' text split into CustomMultiLines lines of CustomMultiDigit bytes when more than one line is set.
 ''' </summary>

@@ -28,7 +28,7 @@ Partial Class DrPrintMenu
 		Me.LabelFormNo = New System.Windows.Forms.Label()
 		Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
 		Me.FncMenu = New System.Windows.Forms.MenuStrip()
-		Me.PrtPreview = New System.Windows.Forms.PrintPreviewControl()
+		Me.PrtPreview = New CS_PRINTPREVIEW()
 		Me.PanelPicture = New System.Windows.Forms.Panel()
 		Me.PicturePrint = New System.Windows.Forms.PictureBox()
 		Me.TextPrinter = New System.Windows.Forms.TextBox()

@@ -28,7 +28,7 @@ Partial Class DrPrintMenuSimp
 		Me.labelFormNo = New System.Windows.Forms.Label()
 		Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
 		Me.fncMenu = New System.Windows.Forms.MenuStrip()
-		Me.prtPreview = New System.Windows.Forms.PrintPreviewControl()
+		Me.prtPreview = New CS_PRINTPREVIEW()
 		Me.panelPicture = New System.Windows.Forms.Panel()
 		Me.picturePrint = New System.Windows.Forms.PictureBox()
 		Me.textPrinter = New System.Windows.Forms.TextBox()

@@ -27,7 +27,7 @@ Partial Friend Class FRCardSimp
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
-        Me.prtPreview = New System.Windows.Forms.PrintPreviewControl()
+        Me.prtPreview = New CS_PRINTPREVIEW()
         Me.SuspendLayout()
         '
         'prtPreview
