@@ -51,6 +51,36 @@ Public Class CS_DATAGRIDVIEW
 		MyBase.OnEditingControlShowing(e)
 	End Sub
 
+	' Mono only: an edit that ends writes its editor back also when it is unchanged; .NET writes back a changed editor
+	' only. Mono refuses a blank for a number there, so a blank number cell (a list row's D_No) could not be left: such
+	' an unchanged blank edit is dropped; and the cell's own value written back raised CellValueChanged (a list row's
+	' D_No, only passed through, reloaded its record): that event is not passed on.
+	Protected Overrides Function SetCurrentCellAddressCore(columnIndex As Integer, rowIndex As Integer, setAnchorCellAddress As Boolean, validateCurrentCell As Boolean, throughMouseClick As Boolean) As Boolean
+		PS_DROPBLANKEDIT()
+		Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+	End Function
+
+	Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+		PS_DROPBLANKEDIT()
+		MyBase.OnMouseDown(e)
+	End Sub
+
+	Protected Overrides Sub OnCellValueChanged(e As DataGridViewCellEventArgs)
+		If PF_EDITUNCHANGED() AndAlso CurrentCell.ColumnIndex = e.ColumnIndex AndAlso CurrentCell.RowIndex = e.RowIndex AndAlso
+			Convert.ToString(CurrentCell.Value) = EditingControl.Text Then Exit Sub
+		MyBase.OnCellValueChanged(e)
+	End Sub
+
+	Private Sub PS_DROPBLANKEDIT()
+		If PF_EDITUNCHANGED() AndAlso EditingControl.Text = "" AndAlso CurrentCell.OwningColumn.ValueType IsNot GetType(String) AndAlso CurrentCell.RowIndex <> NewRowIndex Then CancelEdit()
+	End Sub
+
+	' Mono's text editor marks a change (its combo editor marks none).
+	Private Function PF_EDITUNCHANGED() As Boolean
+		Dim ed As DataGridViewTextBoxEditingControl = TryCast(EditingControl, DataGridViewTextBoxEditingControl)
+		Return GRID_MONO AndAlso IsCurrentCellInEditMode AndAlso ed IsNot Nothing AndAlso Not ed.EditingControlValueChanged
+	End Function
+
 	Private Sub PS_REFRESHEDIT()
 		If GRID_MONO AndAlso EditingControl IsNot Nothing Then RefreshEdit()
 	End Sub

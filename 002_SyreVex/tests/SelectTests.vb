@@ -312,10 +312,11 @@ Public Class SelectTests
     End Sub
 
     ' M31: 検索 (F3) in the list puts the record picked from the hits (dRListSearch, then dRListSelect F5 決定) into the
-    ' current row, also into the cell whose editor was open.
-    <Fact>
-    Public Sub ListSearch_PutsThePickedRecordIntoTheRow()
+    ' current row, also into the cell whose editor was open, a text or the blank number D_No, and shows no message.
+    <Theory, InlineData("F003"), InlineData("D_No")>
+    Public Sub ListSearch_PutsThePickedRecordIntoTheRow(current As String)
         Dim dgv = OpenList()
+        dgv.CurrentCell = dgv.Rows(0).Cells(current)
         OnDialog(Of dRListSearch)(Sub(d)
                                       d.Controls("TxtSearchText").Text = "x"
                                       CType(d.Controls("BtnRun"), Button).PerformClick()
@@ -328,6 +329,7 @@ Public Class SelectTests
                                   End Sub)
         Click("Search")
         Assert.Equal({"2", "530-0001", "鈴木花子"}, {"D_No", "F001", "F003"}.Select(Function(c) CStr(dgv.Rows(0).Cells(c).Value)))
+        Assert.Empty(Boxes.Texts)
     End Sub
 
     ' M29: the issue history (MS0301, DHData, here two issued records) is searched and an edited row saved back.
