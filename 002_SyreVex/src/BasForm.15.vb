@@ -95,8 +95,8 @@ Partial Module BasForm
 
     ''' <summary>The height of Japanese text in a font. Mono's Font.Height is that of the Latin font the screens' Japanese
     ''' fonts fall back to here, lower than the Japanese text. Its grid draws no text that a cell, 4 px lower than its
-    ''' row, does not hold whole, and does not grow a row to its text (AutoSizeRowsMode) as .NET does: the rows and
-    ''' headers of fSPset and fSLinkageList, which took Font.Height, were blank.</summary>
+    ''' row, does not hold whole, and does not grow a row to its text (AutoSizeRowsMode) as .NET does: the grids' rows
+    ''' and headers that took Font.Height were blank.</summary>
     Public Function PF_TEXTHEIGHT(ByVal F As Font) As Integer
         Return TextRenderer.MeasureText("あ", F).Height
     End Function

@@ -55,9 +55,9 @@ Partial Module BasForm
             .Enabled = True
             .ScrollBars = System.Windows.Forms.ScrollBars.Both
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing '高さ固定
-            ' The header height is fixed at 1.2 times the font height; for example, a 15 px font
+            ' The header height is fixed at 1.2 times the text height; for example, a 15 px text
             ' gives 18 px.
-            .ColumnHeadersHeight = PD_FONT_LIST.Height * 1.2 '2023.4.5　高さ1.2倍に変更
+            .ColumnHeadersHeight = PF_TEXTHEIGHT(PD_FONT_LIST) * 1.2 '2023.4.5　高さ1.2倍に変更
             .ColumnHeadersDefaultCellStyle.WrapMode = DataGridViewTriState.[False] '折り返しを行わない（必須）
             LW_HEIGTH = .ColumnHeadersHeight '2023.4.5　追記
             .AllowUserToAddRows = False '追加を行わない

@@ -143,7 +143,7 @@ Friend Class FRReserve
             .ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
             '-- 行 --
             .AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.None
-            .RowTemplate.Height = .Font.Height
+            .RowTemplate.Height = PF_TEXTHEIGHT(.Font) + 4
             '-- 機能 --
             .AllowUserToAddRows = False
             .AllowUserToDeleteRows = False

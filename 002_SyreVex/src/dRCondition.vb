@@ -501,8 +501,8 @@ Public Class dRCondition
             .TabStop = False
             .ReadOnly = True
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-            ' Header height is 1.2 times the font height. For example, a 20 px font gives 24 px.
-            .ColumnHeadersHeight = CType(.Font.Height * 1.2, Integer)
+            ' Header height is 1.2 times the text height. For example, a 20 px text gives 24 px.
+            .ColumnHeadersHeight = CType(PF_TEXTHEIGHT(.Font) * 1.2, Integer)
             .AllowUserToAddRows = False
             .AllowUserToDeleteRows = False
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect

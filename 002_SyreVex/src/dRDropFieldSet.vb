@@ -51,9 +51,9 @@ Public Class dRDropFieldSet
             .ScrollBars = ScrollBars.Both
             '文字高設定
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-            ' Fixed header height of 1.2 times the font height, for example 18 pixels for a
-            ' 15-pixel font.
-            .ColumnHeadersHeight = CInt(.Font.Height * 1.2)
+            ' Fixed header height of 1.2 times the text height, for example 18 pixels for a
+            ' 15-pixel text.
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
             '行ヘッダー幅設定
             .RowHeadersWidth = PF_STRINGWIDTH(.Font, "", 3)
             '行の追加と削除を禁止

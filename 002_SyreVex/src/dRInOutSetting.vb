@@ -721,7 +721,7 @@ Partial Public Class dRInOutSetting
             .ReadOnly = True                        '編集禁止モード
             .AllowUserToAddRows = False             '行追加表示の禁止
             .AllowUserToDeleteRows = False          '行削除の禁止
-            .ColumnHeadersHeight = CInt(.Font.Height * 1.2)   '列ヘッダーの高さの設定
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)   '列ヘッダーの高さの設定
             .RowHeadersWidth = PF_STRINGWIDTH(.Font, "", 3) '選択行幅の設定
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect    '行選択モード
             .ShowCellToolTips = True                '選択行のツールチップ表示

@@ -43,8 +43,8 @@ Public Class dRMailNumberTable
             .ScrollBars = ScrollBars.Both
             .Font = Me.Font
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
-            ' Header is 1.2 times the font height, for example 15 px gives 18 px.
-            .ColumnHeadersHeight = CInt(.Font.Height * 1.2)
+            ' Header is 1.2 times the text height, for example 15 px gives 18 px.
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
             .AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.DisplayedCells
             .Location = New Point(0, 0)
             .AllowUserToAddRows = False
