@@ -49,8 +49,8 @@ Partial Module BasForm
             .Enabled = True
             .ScrollBars = ScrollBars.Both
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-            ' Header height is 1.2 times the font height. For example, a 15 px font gives 18 px.
-            .ColumnHeadersHeight = Convert.ToInt32(PD_FONT_LIST.Height * 1.2)
+            ' Header height is 1.2 times the text height. For example, a 15 px text gives 18 px.
+            .ColumnHeadersHeight = Convert.ToInt32(PF_TEXTHEIGHT(PD_FONT_LIST) * 1.2)
             .ColumnHeadersDefaultCellStyle.WrapMode = DataGridViewTriState.False
             intHeight = .ColumnHeadersHeight
             .AllowUserToAddRows = False

@@ -427,8 +427,8 @@ Partial Public Class DrPrintMenu
             .ScrollBars = ScrollBars.Both
             'ヘッダーﾌｫﾝﾄｻｲｽﾞの変更が可能にする
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-            ' For example, a font height of 15 gives an 18-pixel header.
-            .ColumnHeadersHeight = CInt(PD_FONT_LIST.Height * 1.2)
+            ' For example, a text height of 15 gives an 18-pixel header.
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(PD_FONT_LIST) * 1.2)
             'ヘッダー内の文字数が多いとき折り返しをせず省略し表示する
             .ColumnHeadersDefaultCellStyle.WrapMode = DataGridViewTriState.False
             .AllowUserToAddRows = False
