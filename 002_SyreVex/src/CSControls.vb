@@ -96,9 +96,10 @@ Public Class CS_DATAGRIDVIEW
 End Class
 
 ''' <summary>
-''' The preview of the print menus and of the simple card. Mono draws its pages in OnPaint under its print status
-''' dialog, which takes the focus and, once hidden, keeps it: the screen's keys (F5, F12) then reached no control until
-''' a click. The focus goes back to the screen's active control, or to the screen.
+''' The preview of the print menus, of the simple card, of 区分表/割符 印刷 and of the layout designer's test print. Mono
+''' draws its pages in OnPaint under its print status dialog, which takes the focus and, once hidden, keeps it: the
+''' screen's keys (F5, F12, Alt+Z) then reached no control until a click. The focus goes back to the screen's active
+''' control, or to the screen.
 ''' </summary>
 Public Class CS_PRINTPREVIEW
 	Inherits PrintPreviewControl

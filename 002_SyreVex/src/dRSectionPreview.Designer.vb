@@ -50,7 +50,7 @@ Partial Class dRSectionPreview
         Me.btnSortby = New System.Windows.Forms.ToolStripDropDownButton()
         Me.SortStandard = New System.Windows.Forms.ToolStripMenuItem()
         Me.SortConflict = New System.Windows.Forms.ToolStripMenuItem()
-        Me.prtPreview = New System.Windows.Forms.PrintPreviewControl()
+        Me.prtPreview = New CS_PRINTPREVIEW()
         Me.btnOutput = New System.Windows.Forms.ToolStripButton()
         Me.PrintToolStrip.SuspendLayout()
         Me.SuspendLayout()

@@ -38,7 +38,7 @@ Partial Class dSPreview
         Me.itm100 = New System.Windows.Forms.ToolStripMenuItem()
         Me.itm200 = New System.Windows.Forms.ToolStripMenuItem()
         Me.itm500 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.prtPreview = New System.Windows.Forms.PrintPreviewControl()
+        Me.prtPreview = New CS_PRINTPREVIEW()
         Me.btnDotCount = New System.Windows.Forms.ToolStripButton()
         Me.PrintToolStrip.SuspendLayout()
         Me.SuspendLayout()
