@@ -88,6 +88,7 @@ Public Class dSPreview
         ' through the default controller again.
         Me.prtDocument.PrintController = New PrintControllerWithStatusDialog(New Printing.StandardPrintController)
         Me.prtDocument.Print()
+        Call If(Me.ActiveControl, Me).Focus() ' Mono's print status dialog keeps the focus once hidden: the keys come back here
     End Sub
 
     ''' <summary>
