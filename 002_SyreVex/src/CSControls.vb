@@ -81,6 +81,25 @@ Public Class CS_DATAGRIDVIEW
 		Return GRID_MONO AndAlso IsCurrentCellInEditMode AndAlso ed IsNot Nothing AndAlso Not ed.EditingControlValueChanged
 	End Function
 
+	' Mono only: Mono's check box cell, ticked by a click or Space, does not tell the grid that it is dirty, so the grid
+	' raises no CurrentCellDirtyStateChanged, which .NET raises then, as the button or key is let go (Mono ticks on Space's
+	' key-down, whose key-up would press the button of a message shown meanwhile): 項目設定's commit of a tick (and its
+	' 明細 rules) waited for F7.
+	Protected Overrides Sub OnMouseClick(e As MouseEventArgs)
+		MyBase.OnMouseClick(e)
+		PS_CHECKDIRTY()
+	End Sub
+
+	Protected Overrides Sub OnKeyUp(e As KeyEventArgs)
+		MyBase.OnKeyUp(e)
+		If e.KeyCode = Keys.Space Then PS_CHECKDIRTY()
+	End Sub
+
+	Private Sub PS_CHECKDIRTY()
+		Dim cell As DataGridViewCheckBoxCell = TryCast(CurrentCell, DataGridViewCheckBoxCell)
+		If GRID_MONO AndAlso cell IsNot Nothing AndAlso IsCurrentCellInEditMode AndAlso cell.EditingCellValueChanged Then OnCurrentCellDirtyStateChanged(EventArgs.Empty)
+	End Sub
+
 	Private Sub PS_REFRESHEDIT()
 		If GRID_MONO AndAlso EditingControl IsNot Nothing Then RefreshEdit()
 	End Sub

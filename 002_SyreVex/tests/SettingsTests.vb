@@ -128,6 +128,23 @@ Public Class SettingsTests
         Assert.Equal("F_Type", g.CurrentCell.OwningColumn.Name)
     End Sub
 
+    ' C7: a 明細 tick made by Space on a field that is 区分 (as the drop makes every field) is refused as it is made, with
+    ' the program's message, and the field stays without 明細.
+    <Fact>
+    Public Sub FieldSet_LinesTickOnSectionFieldRefusedAtOnce()
+        Forms.FMMain.Size = New Drawing.Size(700, 700)
+        Forms.fSFset.MdiParent = Forms.FMMain
+        Forms.fSFset.Show()
+        Dim fr = Forms.fSFset, g = Grid(fr)
+        Run(fr, "Edit")
+        g.CurrentCell = g.Rows(0).Cells("F_Dnp")
+        For Each m In {"OnKeyDown", "OnKeyUp"}
+            g.GetType().GetMethod(m, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Space)})
+        Next
+        Assert.Equal({"明細があります。"}, Boxes.Texts)
+        Assert.False(CBool(g.Rows(0).Cells("F_Dnp").Value))
+    End Sub
+
     ' C1: in the slip-form list (MS8101), delete (F8) removes the current form (伝票, the one the drop job copies from
     ' _MailFile.mdb) with its printer settings and item table.
     <Fact>
