@@ -107,8 +107,9 @@ ERROR_EXIT:
 
         '空行の削除
         ' The current cell leaves the rows first: Mono keeps it on a row deleted below (the move at the save then fails),
-        ' and refuses to leave a key cell left empty, whose "" it cannot store as a number.
-        With CType(Me.Controls(SDGV), CS_DATAGRIDVIEW) : .CancelEdit() : .CurrentCell = .Item(1, 0) : End With
+        ' and refuses to leave a key cell left empty, whose "" it cannot store as a number. It goes to no row: Mono adds
+        ' the new row as a row when it is entered (.NET adds none until typed into), as row 0 is when no range is kept.
+        With CType(Me.Controls(SDGV), CS_DATAGRIDVIEW) : .CancelEdit() : .CurrentCell = Nothing : End With
         For Each ROW As DataGridViewRow In CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows.Cast(Of DataGridViewRow).ToArray()
             ' Rows with a blank key are dropped before Update so they are never inserted. Removing
             ' the new row throws, and the Try ignores that. The row's DataRow is deleted (Mono's grid
@@ -126,8 +127,8 @@ ERROR_EXIT:
         '**************************************************
         CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).EndEdit()
         ' Row 0 always exists because AllowUserToAddRows keeps the new row. Moving the current
-        ' cell pushes the edited row's values into SCOBTABLE before Update.
-        CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).CurrentCell = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Item(1, 0)
+        ' cell pushes the edited row's values into SCOBTABLE before Update (not onto the new row, which Mono would add).
+        If Not CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows(0).IsNewRow Then CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).CurrentCell = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Item(1, 0)
         Try
             ' OleDbCommandBuilder builds INSERT, UPDATE and DELETE from the adapter's SELECT. This
             ' needs that SELECT to return a primary or unique key. Any Update failure is swallowed

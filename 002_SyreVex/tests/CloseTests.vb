@@ -125,6 +125,15 @@ Public Class CloseTests
         Assert.Equal("0", basOledb.PF_EXECUTESCALAR("Select Count(*) From SHFMemo", 2, False))
     End Sub
 
+    ' 問番管理 (MS6501) without ranges: its close asks to save, as coded, and Yes saves nothing (under Mono the save's
+    ' move to row 0, the new row, made Mono's grid add rows, and the save read one it had dropped again).
+    <Fact>
+    Public Sub MailNo_EmptyClosesSavingNothing()
+        OpenClose(New FRMailNo, "MS6501")
+        Assert.Equal({"保存を実行しますか？"}, Boxes.Texts)
+        Assert.Equal("0", basOledb.PF_EXECUTESCALAR("Select Count(*) From YMT_QNO", 2, False))
+    End Sub
+
     ' 明細 (F4) of a card found by 検索発行 (MS0101), closed by its F12: the card and the search close too and the
     ' main menu comes back, as coded.
     <Fact>
