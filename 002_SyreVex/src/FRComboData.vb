@@ -383,6 +383,8 @@ ERR_FUNCTIONRET:
         PD_SQLWORK = "Select * From SHFDropList Where ListNo = " & CustomListNo & " And (DropNo Is Null Or Not -999999999 = DropNo) Order By DropNo,ID"
         Dim da = New OleDbDataAdapter(PD_SQLWORK, PDCONNECTION_HOJYO)
         da.Fill(dt)
+        ' Mono's grid adds a row when its new row is entered (.NET's adds none until typed into): a row left blank goes.
+        DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW).EndEdit() : PS_GRID_DROPBLANK(DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW))
         With DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW)
             ' RowCount includes the new-row placeholder. For example, 5 database rows match a grid
             ' RowCount of 6.

@@ -511,6 +511,8 @@ L0:
         SDA = New OleDb.OleDbDataAdapter(PD_SQLWORK, PDCONNECTION_HOJYO)
         SDA.Fill(BTableTmp)
         dgv = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
+        ' Mono's grid adds a row when its new row is entered (.NET's adds none until typed into): a row left blank goes.
+        dgv.EndEdit() : PS_GRID_DROPBLANK(dgv)
         ' Grid RowCount includes the new-row placeholder. For example, 10 database rows shown with
         ' the placeholder give RowCount 11, so a row added or deleted makes the counts differ and
         ' forces a save.

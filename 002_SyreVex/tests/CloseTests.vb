@@ -63,8 +63,8 @@ Public Class CloseTests
     End Sub
 
     ' The editor of the second list's entries, opened from the list screen (shown as SMenuRet shows it) by its F2
-    ' (EditRun) on the list's name: after the close the list screen has its own strip again and is back as it was, not
-    ' left minimised.
+    ' (EditRun) on the list's name, its new row entered (Mono's grid adds it as a row) and nothing typed: the close asks
+    ' nothing, and after it the list screen has its own strip again and is back as it was, not left minimised.
     Private Sub EditCloses(Of T As Form)(list As Form, code As String)
         BasConst.PD_SYORI.sMenuRet = code
         list.MdiParent = Forms.FMMain
@@ -75,7 +75,10 @@ Public Class CloseTests
         g.CurrentCell = g.Rows(1).Cells("ListNam")
         Application.DoEvents()
         Run(list, "EditRun")
-        Closes(Application.OpenForms.OfType(Of T)().Single())
+        Dim ed = Application.OpenForms.OfType(Of T)().Single(), eg = ed.Controls.OfType(Of DataGridView)().First()
+        eg.CurrentCell = eg(3, eg.NewRowIndex)
+        Closes(ed)
+        Assert.Empty(Boxes.Texts)
         Assert.NotNull(Forms.FMMain.FncMenu.Items("EditRun"))
         Assert.Equal(bounds, list.Bounds)
     End Sub
