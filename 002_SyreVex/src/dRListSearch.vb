@@ -57,6 +57,11 @@ Public Class dRListSearch
     Private Sub dRListSearch_Load(Sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = PF_GETXMLSTRING(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Text")
         Call PF_FORMCONTROLSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, Me)
+        ' Mono scales the dialog, laid out for メイリオ (7x18), to the Latin font it falls back to (8x15), so its buttons
+        ' were 19 px high, too low for Mono to draw their text: they take the height of the Japanese one's text.
+        BtnRun.AutoSize = True : BtnCancel.AutoSize = True
+        BtnRun.Height = BtnCancel.PreferredSize.Height : BtnCancel.Height = BtnRun.Height
+        Me.ClientSize = New Size(Me.ClientSize.Width, BtnRun.Bottom + 4)
         Me.KeyPreview = True
     End Sub
 
