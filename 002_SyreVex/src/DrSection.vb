@@ -61,6 +61,9 @@ Public Class DrSection
         Me.Text = PF_GETXMLSTRING(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Text")
         fncMenu.Font = PD_FONT_POPUP
         PF_FORMCONTROLSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, Me, ToolTip1)
+        ' Mono draws no text on a button too low for its line of text, as this one (23 px, its Japanese text 17) was:
+        ' it takes the height of its text, as the dialog's other buttons size themselves to theirs.
+        buttonNumberSet.AutoSize = True : buttonNumberSet.Height = buttonNumberSet.PreferredSize.Height
         ' Only text fields 8 to 20 characters long are offered as the postal code field.
         PD_SQLWORK = "SELECT F_No,F_Name FROM SMMask Where F_Type='文字列' And F_Leng Between 8 and 20 ORDER BY F_NO"
         Dim deader As New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
