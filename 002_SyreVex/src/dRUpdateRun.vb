@@ -8,6 +8,9 @@ Public Class dRUpdateRun
 
         Me.Text = basXML.PF_GETXMLSELECTNODES(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Text").InnerText
         Me.Font = PD_FONT_POPUP
+        ' Mono sizes this fixed dialog without a control box as if it had no caption, but takes its client from the size
+        ' it scales to the font with one, so the client lost the caption's height under the buttons: it holds them again.
+        Me.ClientSize = New Size(Me.ClientSize.Width, buttonOK.Top + buttonOK.PreferredSize.Height + 2)
 
         Dim csHint = basXML.PF_GETXMLSELECTNODES(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX(labelHint.Name), "Text").InnerText
         csHint = csHint.Replace("_DATE_", Date.Today.ToString("yyyy/MM/dd"))
