@@ -63,6 +63,9 @@ Public Class DrDropOpen
         ' The form always opens in the new layout.
         LblOldDsp.Visible = False
         GrpOldSelect.Visible = False
+        ' Mono sizes this fixed dialog without a control box as if it had no caption, but takes its client from the size
+        ' it scales to the font with one, so the client lost the caption's height under the buttons (as dRUpdateRun).
+        Me.ClientSize = New Size(Me.ClientSize.Width, BtnOK.Bottom + 15)
 
         ' Offsets count characters of the designer Text, so editing a caption means recounting.
         ' For example, RichHint4 at 26 skips the line feed and full-width space and colours
