@@ -53,10 +53,12 @@ Public Class CS_DATAGRIDVIEW
 
 	' Mono only: an edit that ends writes its editor back also when it is unchanged; .NET writes back a changed editor
 	' only. Mono refuses a blank for a number there, so a blank number cell (a list row's D_No) could not be left: such
-	' an unchanged blank edit is dropped; and the cell's own value written back raised CellValueChanged (a list row's
-	' D_No, only passed through, reloaded its record): that event is not passed on.
+	' an unchanged blank edit is dropped as the cell is left (not when the current cell is set again, as after a new row's
+	' add: Mono's CancelEdit drops the editor that has the focus, and keys then reached no window until a click); and
+	' the cell's own value written back raised CellValueChanged (a list row's D_No, only passed through, reloaded its
+	' record): that event is not passed on.
 	Protected Overrides Function SetCurrentCellAddressCore(columnIndex As Integer, rowIndex As Integer, setAnchorCellAddress As Boolean, validateCurrentCell As Boolean, throughMouseClick As Boolean) As Boolean
-		PS_DROPBLANKEDIT()
+		If CurrentCellAddress <> New Point(columnIndex, rowIndex) Then PS_DROPBLANKEDIT()
 		Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
 	End Function
 

@@ -308,6 +308,18 @@ Public Class SupportTests
         Assert.Equal("宅配,100.0,199.0,100.0,0|メール便,500.0,599.0,500.0,0", Hojyo("Select Group_Concat(YMT_TEXT || ',' || YMT_MIN || ',' || YMT_MAX || ',' || YMT_NO || ',' || LoopOK, '|') From YMT_QNO"))
     End Sub
 
+    ' U7: a click into the new row of an empty table keeps the keys in the cell's editor: Mono's grid adds the row as it
+    ' is entered, and the editor of the cell set current again after the add was dropped with the focus (typing and F12
+    ' reached no window until a second click).
+    <Fact>
+    Public Sub MailNo_NewRowEnteredKeepsTheKeys()
+        Dim g = Grid(Open(Of FRMailNo)("MS6501"))
+        g.Focus()
+        g.CurrentCell = g(1, g.NewRowIndex)
+        Application.DoEvents()
+        Assert.True(g.EditingControl?.Focused)
+    End Sub
+
     ' U8: the backup from its screen (実行) copies the data folder into the chosen folder; the menu refuses the screen
     ' while a database of the list is in use (its lock file is there).
     <Fact>
