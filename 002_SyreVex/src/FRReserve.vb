@@ -270,6 +270,7 @@ Friend Class FRReserve
 
         rsgridData = CInt(PF_EXECUTESCALAR("Select Count(W_No) As 件数 From DRData", 1, False))
         If rsgridData = 0 Then
+            PD_SYSTEM_SETTING.sReserveCount = 0
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, _
                               "Function", "Item" & PF_XMLSTRING_INDEX("Delete"), _
                               "MsgBox" & PF_XMLSTRING_INDEX("DataNothing"), _
