@@ -346,8 +346,9 @@ PE_ERROR_PROC:
     ' 機能説明: ファンクションキー,ヘッダー内容変更
     '------------------------------------------------------------------------------------------------------------------------------
     Private Sub FRFind_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
-        ' The menu and header are set up again each time the form becomes enabled.
-        If Me.Enabled Then
+        ' The menu and header are set up again each time the form becomes enabled. Mono also disables and enables
+        ' the form around every message box and dialog: the strip is then still this screen's, as Load set it.
+        If Me.Enabled AndAlso Not FMMain.FncMenu.Items.ContainsKey("FindRun") Then
             SFUNCSET()
         End If
     End Sub

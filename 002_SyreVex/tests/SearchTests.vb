@@ -145,7 +145,8 @@ Public Class SearchTests
     End Sub
 
     ' M6/M7: Reserve puts the card into DRData; the reserve list (F9) shows it under its layout, Delete takes one out,
-    ' the layout of its grid is saved into SMGridLayout. Without a layout field 予約一覧 is hidden and F9 opens nothing.
+    ' the layout of its grid is saved into SMGridLayout, the last one out closes the list and 検索発行 then keeps F9 off
+    ' (also after its message box). Without a layout field 予約一覧 is hidden and F9 opens nothing.
     <Fact>
     Public Sub ReserveAndReserveList()
         Dim fr = Find()
@@ -166,6 +167,12 @@ Public Class SearchTests
         Assert.NotEqual("0", Data("Select Count(*) From SMGridLayout"))
         Click("Delete")
         Assert.Equal("1", Work("Select Count(*) From DRData"))
+        BasConst.PD_DATAFOLDER_CHECK = True          ' as FMMain_Load leaves it (the menu comes back after the list)
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        Click("Delete")
+        Assert.Contains("データがありません。", Boxes.Texts)
+        Assert.Null(Card("該当なし"))
+        Assert.False(Forms.FMMain.FncMenu.Items("Reserve").Enabled)
     End Sub
 
     ' M8: ファイル入力 reads a CSV through the input dialog (all fields, header row) into DRData; the reserve list then
