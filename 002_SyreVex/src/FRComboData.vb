@@ -464,7 +464,7 @@ ERR_FUNCTIONRET:
             .ScrollBars = ScrollBars.Both
 
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-            .ColumnHeadersHeight = (PF_FORM_STRINGSIZE(Me, .Font, 1, Nothing).Height * 1.2)
+            .ColumnHeadersHeight = (PF_TEXTHEIGHT(.Font) * 1.2)
 
             .AllowUserToAddRows = True
             .AllowUserToDeleteRows = True

@@ -441,7 +441,7 @@ Err_Renamed:
             '列をサイズ変更不可にする
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
             ' The header is 1.2 times the height of one character in the grid font.
-            .ColumnHeadersHeight = CInt(PF_FORM_STRINGSIZE(Me, .Font, 1, Nothing).Height * 1.2)
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
             '最下行に新しい行を追加する
             .AllowUserToAddRows = True
             '行の削除を許可しない

@@ -294,7 +294,7 @@ ERROR_EXIT:
             .ScrollBars = ScrollBars.Both
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing  ' ヘッダー大きさを変更できない
             ' The header height is 1.2 times the height of one character in the grid font.
-            .ColumnHeadersHeight = CInt(PF_FORM_STRINGSIZE(Me, .Font, 1, Nothing).Height * 1.2R)  ' ヘッダーの高さを調節
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2R)  ' ヘッダーの高さを調節
             .AllowUserToAddRows = True : .AllowUserToDeleteRows = True
             .AlternatingRowsDefaultCellStyle.BackColor = Color.LightGray
             .AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.None

@@ -301,7 +301,7 @@ ErrorProc:
             '行ヘッダー・フィルタ設定
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
             ' This is text height with 20% headroom, for example 20 px giving 24.
-            .ColumnHeadersHeight = PF_FORM_STRINGSIZE(Me, .Font).Height * 1.2
+            .ColumnHeadersHeight = PF_TEXTHEIGHT(.Font) * 1.2
             .AllowUserToAddRows = True
             .AllowUserToDeleteRows = False
             .AlternatingRowsDefaultCellStyle.BackColor = Color.LightGray   '奇数行色

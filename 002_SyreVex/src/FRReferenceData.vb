@@ -593,7 +593,7 @@ L0:
             .ScrollBars = System.Windows.Forms.ScrollBars.Both
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing   ' 行のリサイズ(禁止)
             ' The header is 1.2 times the height of one character in the grid font.
-            .ColumnHeadersHeight = PF_FORM_STRINGSIZE(Me, .Font, 1).Height * 1.2    ' 列項目行高さ
+            .ColumnHeadersHeight = PF_TEXTHEIGHT(.Font) * 1.2    ' 列項目行高さ
 
             .AllowUserToAddRows = True                              ' 行の追加
             .AllowUserToDeleteRows = True                           ' 行の削除

@@ -521,7 +521,7 @@ PF_ERROR:
             '列ヘッダ高さ調節
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
             ' Header height is the height of one character of text times 1.2.
-            .ColumnHeadersHeight = PF_FORM_STRINGSIZE(Me, .Font, 1).Height * 1.2
+            .ColumnHeadersHeight = PF_TEXTHEIGHT(.Font) * 1.2
             '行追加許可
             .AllowUserToAddRows = True
             '行削除許可

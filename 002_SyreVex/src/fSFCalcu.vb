@@ -256,7 +256,7 @@ Friend Class fSFCalcu
             .ScrollBars = ScrollBars.Both
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
             ' The header is 1.2 times the height of one line of text.
-            .ColumnHeadersHeight = CInt(PF_FORM_STRINGSIZE(Me, .Font, 1).Height * 1.2)
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
             .AllowUserToAddRows = False
             .AllowUserToDeleteRows = False
             .AlternatingRowsDefaultCellStyle.BackColor = Color.LightGray
@@ -288,7 +288,7 @@ Friend Class fSFCalcu
         With gridCalcu
             .ScrollBars = ScrollBars.Both
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-            .ColumnHeadersHeight = CInt(PF_FORM_STRINGSIZE(Me, .Font, 1).Height * 1.2)
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
             .AllowUserToAddRows = False
             .AllowUserToDeleteRows = True
             .AlternatingRowsDefaultCellStyle.BackColor = Color.LightGray

@@ -162,7 +162,7 @@ Public Class fSFset
         With dgv
             .ScrollBars = ScrollBars.Both
             .Font = Me.Font
-            .ColumnHeadersHeight = CInt(PF_FORM_STRINGSIZE(Me, .Font, 1).Height * 1.2)
+            .ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
             .AllowUserToAddRows = False                                                 'データの追加
             .AllowUserToDeleteRows = False                                              'データの削除
             .AlternatingRowsDefaultCellStyle.BackColor = Color.LightGray                'データ桁数エラー

@@ -262,7 +262,7 @@ Friend Class fSLinkageField
 		With DgvField
 			.ScrollBars = System.Windows.Forms.ScrollBars.Both
 			.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-			.ColumnHeadersHeight = CInt(PF_FORM_STRINGSIZE(Me, .Font).Height * 1.2)
+			.ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
 			.AllowUserToAddRows = False
 			.AllowUserToDeleteRows = False
 			.AutoGenerateColumns = False
@@ -354,7 +354,7 @@ Friend Class fSLinkageField
 		With DgvSetting
 			.ScrollBars = System.Windows.Forms.ScrollBars.Both
 			.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-			.ColumnHeadersHeight = CInt(PF_FORM_STRINGSIZE(Me, .Font).Height * 1.2)
+			.ColumnHeadersHeight = CInt(PF_TEXTHEIGHT(.Font) * 1.2)
 			.AllowUserToAddRows = False
 			.AllowUserToDeleteRows = True
 			.AlternatingRowsDefaultCellStyle.BackColor = Color.LightGray
