@@ -683,6 +683,7 @@ L23:
 
         Dim DgvData As CS_DATAGRIDVIEW = CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)
         With DgvData
+            .EndEdit() ' Mono writes the open cell's unchanged editor text back over the row blanked below.
             Dim iCount As Integer = .SelectedRows.Count
             If iCount = 0 Then iCount = 1
             For PI As Integer = iCount - 1 To 0 Step -1

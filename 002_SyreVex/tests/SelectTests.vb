@@ -293,6 +293,18 @@ Public Class SelectTests
         Assert.Empty(Boxes.Texts)
     End Sub
 
+    ' M31: 削除 (F8) blanks the current row, also the cell whose editor was open.
+    <Fact>
+    Public Sub ListDelete_BlanksTheCellWhoseEditorWasOpen()
+        Dim dgv = OpenList()
+        Type(dgv, "高橋三郎")
+        dgv.CurrentCell = dgv.Rows(1).Cells("F003")
+        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        Click("Delete")
+        dgv.CurrentCell = dgv.Rows(1).Cells("F003")
+        Assert.Equal("", Convert.ToString(dgv.Rows(0).Cells("F003").Value))
+    End Sub
+
     ' M31: 単票印刷 (F5) on a list row whose layout field names no form: the print menu (DrPrintMenuSimp) gives its message
     ' and closes itself, as it does for the list; the list stays, under no menu left open.
     <Fact>
