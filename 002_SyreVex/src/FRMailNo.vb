@@ -109,7 +109,9 @@ ERROR_EXIT:
         ' The current cell leaves the rows first: Mono keeps it on a row deleted below (the move at the save then fails),
         ' and refuses to leave a key cell left empty, whose "" it cannot store as a number. It goes to no row: Mono adds
         ' the new row as a row when it is entered (.NET adds none until typed into), as row 0 is when no range is kept.
-        With CType(Me.Controls(SDGV), CS_DATAGRIDVIEW) : .CancelEdit() : .CurrentCell = Nothing : End With
+        ' Its row is committed first: Mono's grid commits a row only when another row becomes current, which neither this
+        ' nor the move to row 0 below does for row 0 (a range typed there was saved as NULLs, an edit of it dropped).
+        With CType(Me.Controls(SDGV), CS_DATAGRIDVIEW) : .CancelEdit() : .BindingContext(.DataSource).EndCurrentEdit() : .CurrentCell = Nothing : End With
         For Each ROW As DataGridViewRow In CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows.Cast(Of DataGridViewRow).ToArray()
             ' Rows with a blank key are dropped before Update so they are never inserted. Removing
             ' the new row throws, and the Try ignores that. The row's DataRow is deleted (Mono's grid

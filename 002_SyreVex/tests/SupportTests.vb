@@ -308,6 +308,16 @@ Public Class SupportTests
         Assert.Equal("宅配,100.0,199.0,100.0,0|メール便,500.0,599.0,500.0,0", Hojyo("Select Group_Concat(YMT_TEXT || ',' || YMT_MIN || ',' || YMT_MAX || ',' || YMT_NO || ',' || LoopOK, '|') From YMT_QNO"))
     End Sub
 
+    ' U7: a range typed into the new row of an empty table and saved without leaving its row is saved with its values
+    ' (Mono's grid commits a row only as another becomes current: YMT_QNO got a row of NULLs).
+    <Fact>
+    Public Sub MailNo_SavesTheRangeOfTheRowStillBeingTyped()
+        Dim fr = Open(Of FRMailNo)("MS6501")
+        TypeNewRow(Grid(fr), "1", "宅配", "500", "599", "500")
+        Run(fr, "Save")
+        Assert.Equal("1宅配500.0599.0500.0", Hojyo("Select YMT_ID || YMT_TEXT || YMT_MIN || YMT_MAX || YMT_NO From YMT_QNO"))
+    End Sub
+
     ' U7: a click into the new row of an empty table keeps the keys in the cell's editor: Mono's grid adds the row as it
     ' is entered, and the editor of the cell set current again after the add was dropped with the focus (typing and F12
     ' reached no window until a second click).
