@@ -204,6 +204,9 @@ Partial Public Class DrPrintMenu
 
 
     Private Sub ComboPrinter_Validated(sender As Object, e As EventArgs) Handles ComboPrinter.Validated
+        ' Mono's close validates every control (Form.WmClose → ValidateChildren), .NET the focused one only; Mono
+        ' validates a combo being left while it still has the focus.
+        If Not ComboPrinter.Focused Then Exit Sub
 
         If Nothing = TextFormNo.Text Then Exit Sub
         If IsNumeric(TextFormNo.Text) = False Then Exit Sub
