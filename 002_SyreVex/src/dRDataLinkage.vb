@@ -97,8 +97,8 @@ Public Class dRDataLinkage
 
             'ヘッダー表示フォント
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-            ' For example, a 15 px list font gives an 18 px header.
-            .ColumnHeadersHeight = PD_FONT_LIST.Height * 1.2
+            ' For example, a 15 px list text gives an 18 px header.
+            .ColumnHeadersHeight = PF_TEXTHEIGHT(PD_FONT_LIST) * 1.2
 
             ' ヘッダーの折り返し文字列の設定
             .ColumnHeadersDefaultCellStyle.WrapMode = DataGridViewTriState.False
