@@ -10,14 +10,15 @@ Partial Module BasForm
     ''' as being added (no further new row is entered) and raises no DefaultValuesNeeded. Afterwards the pending row is
     ''' committed, the blank rows go and the grid takes new rows again (PS_GRID_DROPBLANK), the row gets the screen's
     ''' DefaultValuesNeeded, whose values become the table's defaults (a new row left as it came is blank), and the current
-    ''' cell goes to it.</summary>
+    ''' cell goes to it, in the column entered (CS_DATAGRIDVIEW keeps it: in an empty grid Mono's add enters the first).</summary>
     Public Sub PS_GRID_USERADDEDROW(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs)
         Dim DGV As DataGridView = CType(sender, DataGridView)
         If GRID_NEWROW Is Nothing Then Exit Sub
+        Dim COL As Integer = CType(DGV, CS_DATAGRIDVIEW).CustomNewRowColumn
         DGV.BeginInvoke(New MethodInvoker(Sub()
                                               Dim CM As CurrencyManager = CType(DGV.BindingContext(DGV.DataSource), CurrencyManager)
                                               If CM.Position < 0 OrElse Not CType(CM.Current, DataRowView).IsNew Then Exit Sub
-                                              Dim COL As Integer = DGV.CurrentCell.ColumnIndex, ROW As DataRow = CType(CM.Current, DataRowView).Row
+                                              Dim ROW As DataRow = CType(CM.Current, DataRowView).Row
                                               PS_GRID_DROPBLANK(DGV, ROW)
                                               Dim GRIDROW As DataGridViewRow = DGV.Rows.Cast(Of DataGridViewRow).First(Function(R) TryCast(R.DataBoundItem, DataRowView)?.Row Is ROW)
                                               GetType(DataGridView).GetMethod("OnDefaultValuesNeeded", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(DGV, {New DataGridViewRowEventArgs(GRIDROW)})

@@ -45,6 +45,18 @@ Public Class CS_DATAGRIDVIEW
 		MyBase.OnAllowUserToAddRowsChanged(e)
 	End Sub
 
+	' Mono only: Mono adds the new row as it is entered: it takes the grid's row away and adds a row to the bound list,
+	' which enters the row again within the add; in an empty grid the row taken away leaves no current cell, and the row
+	' is entered again in the first visible column. The column first entered is kept for PS_GRID_USERADDEDROW, which sets
+	' the current cell after the add.
+	Public CustomNewRowColumn As Integer = -1
+	Protected Overrides Sub OnUserAddedRow(e As DataGridViewRowEventArgs)
+		Dim bolOuter As Boolean = CustomNewRowColumn < 0
+		If bolOuter Then CustomNewRowColumn = CurrentCellAddress.X
+		MyBase.OnUserAddedRow(e)
+		If bolOuter Then CustomNewRowColumn = -1
+	End Sub
+
 	' Its combo editor shows Japanese items (PS_COMBOITEMHEIGHT).
 	Protected Overrides Sub OnEditingControlShowing(e As DataGridViewEditingControlShowingEventArgs)
 		PS_COMBOITEMHEIGHT(e.Control)

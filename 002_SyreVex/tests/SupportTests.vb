@@ -236,14 +236,20 @@ Public Class SupportTests
         Assert.Equal({"データ入力を実行しますか？", "データ入力が完了しました。", "保存を実行しますか？", "データ出力を実行しますか？", "データ出力が完了しました。"}, Boxes.Texts)
     End Sub
 
-    ' U5: a memo typed into the grid's new row as a user types it, under a number already taken, is refused with the
-    ' database's message; with its number mended and an image (F4 画像) it is saved into SHFMemo (F7 保存). (Mono's grid
-    ' cannot store a number cleared to "", so a memo without a number cannot be typed here.)
+    ' U5: a memo typed into the empty grid's new row after a click into メモ (Mono's add of the row had entered 番号) is
+    ' saved into SHFMemo (F7 保存) under the number the row gets; a memo typed into the grid's new row as a user types it,
+    ' under a number already taken, is refused with the database's message; with its number mended and an image (F4 画像)
+    ' it is saved. (Mono's grid cannot store a number cleared to "", so a memo without a number cannot be typed here.)
     <Fact>
     Public Sub Memory_SavesTheTypedMemoWithItsImageAndRefusesATakenNumber()
-        PF_EXECUTENONQUERY("INSERT INTO SHFMemo (MEM_NO, MEM_TEXT) Values (1, 'いつもありがとうございます')", 2, False)
         Dim fr = Open(Of FRMemory)("MS6301")
         Dim g = Grid(fr)
+        g.CurrentCell = g(1, g.NewRowIndex)
+        Application.DoEvents()
+        g.EditingControl.Text = "いつもありがとうございます"
+        g.NotifyCurrentCellDirty(True)
+        Run(fr, "Save")
+        Assert.Equal("いつもありがとうございます", Hojyo("Select MEM_TEXT From SHFMemo Where MEM_NO = 1"))
         Using bmp As New Drawing.Bitmap(4, 4)
             bmp.Save(Dir & "印.png", Drawing.Imaging.ImageFormat.Png)
         End Using
@@ -258,7 +264,7 @@ Public Class SupportTests
         Run(fr, "Image")
         Run(fr, "Save")
         Assert.Equal("またどうぞ," & Dir & "印.png", Hojyo("Select MEM_TEXT || ',' || MEM_FILE From SHFMemo Where MEM_NO = 2"))
-        Assert.Equal(3, Boxes.Texts.Count)
+        Assert.Equal(4, Boxes.Texts.Count)
     End Sub
 
     ' U6: the postal dictionary from a chosen folder (offline): the zip named in TorbenorRun.xml's URL holds
