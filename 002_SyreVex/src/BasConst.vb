@@ -211,7 +211,7 @@ Partial Module BasConst
         DEC_NO = 3
     End Enum
 
-    ' ImgType of a layout row (7 is a graphic, 21-29 outside-table items).
+    ' ImgType of a layout row (7, LINKTEXT, is a graphic, 21-29 outside-table items).
     Enum IMAGEDATA_TYPE
         TEXT = 0
         IMAGE = 1
@@ -220,8 +220,8 @@ Partial Module BasConst
         MEMO = 4
         [DATE] = 5
         DUMMY = 6
+        LINKTEXT = 7
         LINKFIELD = 8
-        LINKTEXT = 9
         BITMAP = 11
         BITMAPTEXT = 12
     End Enum

@@ -99,12 +99,20 @@ Public Class PrintTests
     Public Sub CardSlip_PrintsToThePdfPrinterAndWritesTheHistory()
         ' The card's record in the work table, printed from its print menu.
         PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002) VALUES (1, 1, '山田 太郎', '東京都千代田区千代田1-1')", 1)
+        ' A box of 図形設定 (ImgType 7, ImgGraphicType 1), filled in its colour (black), 40 mm square at 60 mm, 60 mm.
+        Item("60, 60, 40, 40, 'Noto Sans CJK JP', 12, 7, 0, 100, '', 0")
+        PF_EXECUTENONQUERY("UPDATE PPImg00001 SET ImgGraphicType = 1, ImgGraphicFill = 1 WHERE ImgType = 7", 0)
         Dim page As String = Nothing
         Dim menu As SyreVex.DrPrintMenu = CardPrint(page)
         Assert.NotNull(page)
         Dim text As String = PdfText(page)
         Assert.Contains("お届け先", text)
         Assert.Contains("山田 太郎", text)
+        ' The box is on the page: its middle, rendered at 1 dot a millimetre, is black.
+        Process.Start("pdftoppm", "-r 25.4 -png -singlefile """ & page & """ """ & Work & "/page""").WaitForExit()
+        Using png As New Drawing.Bitmap(Work & "/page.png")
+            Assert.True(png.GetPixel(80, 80).GetBrightness() < 0.5F)
+        End Using
         ' The history row (DHData) and the print date and count of the address (DMData), written once the print ends.
         For i = 1 To 100
             If PF_EXECUTESCALAR("SELECT Count(*) FROM DHData", 0) <> "0" Then Exit For
