@@ -586,6 +586,9 @@ Partial Public Class FSFormat
                 PD_TESTPRINT_RUN = False
 
                 Prev.ShowDialog(Me)
+                ' Mono's Dispose in the preview's FormClosed drops its Owner, so its ShowDialog activates no owner and the
+                ' main window, activated in its place, took the keys.
+                Activate()
 
                 ' The preview is modal, so the document is released only after it closes.
                 .Dispose()

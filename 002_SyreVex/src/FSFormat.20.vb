@@ -14,6 +14,9 @@ Partial Public Class FSFormat
         Dim iType As Integer = 0
         Dim sFont As String
         Dim sImage As String
+        ' Mono shows the designer without activating its window, and the main window, activated once the dialog
+        ' before it (F1 新規) has closed, gave the keys to the list screen beneath.
+        Activate()
         ' With no format table name, nothing is loaded or placed.
         If CS_FormatTable = "" Then Exit Sub
         Dim BITMAP1 As Bitmap = Nothing

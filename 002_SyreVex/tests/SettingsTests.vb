@@ -192,6 +192,12 @@ Public Class SettingsTests
                                         d.buttonOK.PerformClick()
                                     End Sub)
         Run(fr, "AddNew")
+        ' The designer it opens keeps the keys after the main window's activation that follows the dialog.
+        For i = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Next
+        Assert.True(Application.OpenForms.OfType(Of FSFormat)().Single().ContainsFocus)
         Assert.Equal("PDF|A4|0", Data("Select PrinterName & '|' & PaperName & '|' & Landscape From PPPrinter Where PFormNo = 2"))
         Assert.Equal("True", Data("Select OutputPrinter From PPTable Where FormNo = 2"))
         Assert.Equal("0|1234567890", Data("Select LinkageSetting & '|' & Class From PPTable Where FormNo = 2"))
