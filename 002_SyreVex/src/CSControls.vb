@@ -118,6 +118,15 @@ Public Class CS_DATAGRIDVIEW
 		If GRID_MONO AndAlso EditingControl IsNot Nothing Then RefreshEdit()
 	End Sub
 
+	' Mono only: the grid left for another control (a click, Tab) ends its edit, which drops the editor that has the focus;
+	' Mono's ContainerControl then gives the control entered no focus, as the form no longer holds it, and the keys reached
+	' no window until a click. That control takes the focus once it is entered.
+	Protected Overrides Sub OnLeave(e As EventArgs)
+		Dim bolFocus As Boolean = ContainsFocus, frm As Form = FindForm()
+		MyBase.OnLeave(e)
+		If bolFocus AndAlso Not ContainsFocus AndAlso frm IsNot Nothing Then BeginInvoke(New MethodInvoker(Sub() If Not frm.ContainsFocus Then frm.ActiveControl?.Focus()))
+	End Sub
+
 	' Esc cancelling an edit gives the grid the focus, as .NET and Mono's EndEdit do: Mono's CancelEdit drops the editing
 	' control that has it, and the keys (F7, F10, ...) then reached no control until a click.
 	Protected Overrides Function ProcessDataGridViewKey(e As KeyEventArgs) As Boolean

@@ -314,9 +314,13 @@ Partial Public Class Drprogres
     End Sub
     ''' <summary>
     ''' This runs on every close, whatever the job's outcome, so the owner form is always enabled
-    ''' again.
+    ''' again, and its active control takes the focus back: under Mono the cancel button, whose Enter runs the job that
+    ''' closes the dialog, takes the focus after, and ShowDialog destroys the dialog's window with it; unless the window
+    ''' manager had activated the dialog meanwhile, the owner's keys then reached no control until a click (データ連携's
+    ''' F5, F12 after a run).
     ''' </summary>
     Private Sub Drprogres_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         CustomOwnerForm.Enabled = True
+        BeginInvoke(New MethodInvoker(Sub() CustomOwnerForm.ActiveControl?.Focus()))
     End Sub
 End Class
