@@ -316,7 +316,7 @@ Public Class dRDataLinkage
     End Sub
 
     Private Sub dRDataLinkage_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
-
+        S_FIELDID()
     End Sub
 
     Private Async Sub S_FIELDID()

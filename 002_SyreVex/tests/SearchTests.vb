@@ -312,12 +312,15 @@ Public Class SearchTests
     End Sub
 
     ' M13: データ連携 (F10) writes the card's record through the chosen linkage definition (delimited, quoted, with a
-    ' header: 氏名 from field 3, 住所 from field 2) into its text file.
+    ' header: 氏名 from field 3, 住所 from field 2, 宛名 calculated from field 3) into its text file, in a run no print
+    ' has gone before (no column numbers of the print table yet).
     <Fact>
     Public Sub DataLinkage_WritesTheRecordToTheLinkageFile()
         PF_EXECUTENONQUERY("Insert Into SWDataLinkage (LinkageNo, LinkageName, LinkagePath, LinkageType, LinkageHeader) Values (1, '連携', '" & Dir & "連携.txt', 1, 1)", 0, False)
         PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField, LinkageType, LinkageValue) Values (1, 1, '氏名', 2, '[003]')", 0, False)
         PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField, LinkageType, LinkageValue) Values (1, 2, '住所', 2, '[002]')", 0, False)
+        PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField, LinkageType, LinkageValue) Values (1, 3, '宛名', 3, '[003] & ""様""')", 0, False)
+        BasConst.PD_FNO = Nothing
         Card("山田")
         TestData.OnDialog(Of dRDataLinkage)(Sub(d)
                                        Dim g = CType(d.Controls.Find("gridLinkageList", True)(0), DataGridView)
@@ -326,7 +329,7 @@ Public Class SearchTests
                                        Menu(d.fncMenu, "Close")
                                    End Sub)
         Click("DataLinkage")
-        Assert.Equal({"""氏名"",""住所""", """山田太郎"",""東京都千代田区千代田1-1"""}, File.ReadAllLines(Dir & "連携.txt", Text.Encoding.GetEncoding("Shift_JIS")))
+        Assert.Equal({"""氏名"",""住所"",""宛名""", """山田太郎"",""東京都千代田区千代田1-1"",""山田太郎様"""}, File.ReadAllLines(Dir & "連携.txt", Text.Encoding.GetEncoding("Shift_JIS")))
     End Sub
 
     ' M14: with 郵便番号002 on 郵便番号 and 住所001 on 住所1 (the field setting's 機能), a postcode typed into a new card
