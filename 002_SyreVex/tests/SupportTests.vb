@@ -296,22 +296,24 @@ Public Class SupportTests
     End Sub
 
     ' U7: inquiry-number ranges entered in the new rows of an empty table as a user types them (番号 to 現在番号, 循環 not
-    ' touched) and saved into YMT_QNO with the check box unset; a range whose start is above its end is refused.
+    ' touched) and saved into YMT_QNO with the check box unset; a range whose start is above its end is refused, and
+    ' then a 現在番号 outside its range.
     <Fact>
     Public Sub MailNo_SavesTheRangesEnteredInTheNewRowsAndRefusesAReversedOne()
         Dim fr = Open(Of FRMailNo)("MS6501")
         Dim g = Grid(fr)
         TypeNewRow(g, "1", "宅配", "100", "199", "100")
-        TypeNewRow(g, "2", "メール便", "500", "400", "500")
+        TypeNewRow(g, "2", "メール便", "500", "400", "700")
+        For Each c In {4, 5}
+            Run(fr, "Save")
+            g.CurrentCell = g(c, 1)
+            If g.EditingControl Is Nothing Then g.BeginEdit(True)
+            g.EditingControl.Text = If(c = 4, "599", "550")
+            g.NotifyCurrentCellDirty(True)
+        Next
         Run(fr, "Save")
-        Assert.Equal({"保存を実行しますか？", "2行目の範囲が正しくありません。"}, Boxes.Texts)
-        g.CurrentCell = g(4, 1)
-        If g.EditingControl Is Nothing Then g.BeginEdit(True)
-        g.EditingControl.Text = "599"
-        g.NotifyCurrentCellDirty(True)
-        Run(fr, "Save")
-        Assert.Equal(3, Boxes.Texts.Count)
-        Assert.Equal("宅配,100.0,199.0,100.0,0|メール便,500.0,599.0,500.0,0", Hojyo("Select Group_Concat(YMT_TEXT || ',' || YMT_MIN || ',' || YMT_MAX || ',' || YMT_NO || ',' || LoopOK, '|') From YMT_QNO"))
+        Assert.Equal({"保存を実行しますか？", "2行目の範囲が正しくありません。", "保存を実行しますか？", "2行目の現在番号が範囲外です。", "保存を実行しますか？"}, Boxes.Texts)
+        Assert.Equal("宅配,100.0,199.0,100.0,0|メール便,500.0,599.0,550.0,0", Hojyo("Select Group_Concat(YMT_TEXT || ',' || YMT_MIN || ',' || YMT_MAX || ',' || YMT_NO || ',' || LoopOK, '|') From YMT_QNO"))
     End Sub
 
     ' U7: a range typed into the new row of an empty table and saved without leaving its row is saved with its values
