@@ -63,6 +63,10 @@ Public Class dSPoint
         Catch ex As Exception
 
         End Try
+        ' Mono draws no text on a label or button too low for its line of Japanese text, as these were (16 and 23 px, the
+        ' text 17 and 27 with the button's margins): they take the height of their text, the buttons both キャンセル's.
+        For Each C As Control In {labelBeforeTop, labelBeforeLeft, labelAfterTop, labelAfterLeft, labelUnit} : C.Height = C.PreferredSize.Height : Next
+        buttonOK.Height = buttonCancel.PreferredSize.Height : buttonCancel.Height = buttonOK.Height
 
         ' These properties are read here, so the caller must set them before showing the form;
         ' -999 leaves the box blank.

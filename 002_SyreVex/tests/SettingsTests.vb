@@ -349,6 +349,23 @@ Public Class SettingsTests
         Assert.Equal("1,1", Data("Select ImgGraphicFill & ',' & ImgGraphicSlope From PPImg00001 Where ImgType = 7"))
     End Sub
 
+    ' C3: the designer's 位置調整 (F5:位置調整) on the added 氏名, its labels and buttons as high as their text (Mono draws
+    ' none in a lower one), puts it 5 cm from the top and 6 cm from the left, saved (F7) there.
+    <Fact>
+    Public Sub LayoutDesigner_PositionDialogMovesTheItem()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps), high As Boolean
+        OnDialog(Of dSPoint)(Sub(d)
+                                 high = d.Controls.Cast(Of Control)().Where(Function(c) TypeOf c IsNot TextBox).All(Function(c) c.Height >= c.PreferredSize.Height)
+                                 d.textAfterTop.Text = "5" : d.textAfterLeft.Text = "6"
+                                 d.buttonOK.PerformClick()
+                             End Sub)
+        Run(fs, "Positioning")
+        Run(fs, "Save")
+        Assert.True(high)
+        Assert.Equal(50, CDbl(Data("Select ImgTop From PPImg00001 Where ImgDataNo = 3")), 0)
+        Assert.Equal(60, CDbl(Data("Select ImgLeft From PPImg00001 Where ImgDataNo = 3")), 0)
+    End Sub
+
     ' C11: a data-linkage definition (MS8A01, F1:新規) saved with no number gets the program's message; filled in, with an
     ' output row whose value is the field 氏名 double-clicked in the data items, it is saved into SWDataLinkage and
     ' SWDataLinkageField, its kind 項目 under the code the output (Drprogres.18) reads as a field, and listed.
