@@ -1061,6 +1061,7 @@ L0:
         End With
 
         Call NEWLINE()
+        CType(Me.Controls(CDGV), DataGridView).CurrentCell = CType(Me.Controls(CDGV), DataGridView).Rows(0).Cells(0) ' The first row current, as .NET makes it when rows come into the emptied list (Mono leaves none; F5 and PRINTDATA read it).
     End Sub
 
     ''' <summary>

@@ -305,6 +305,22 @@ Public Class SelectTests
         Assert.Equal("", Convert.ToString(dgv.Rows(0).Cells("F003").Value))
     End Sub
 
+    ' M31: データ入力 (F2, the file read in Drdatareadwrite) puts the file's rows into the list with the first one current,
+    ' which 単票印刷 (F5) and 一括印刷 (F6) read at once.
+    <Fact>
+    Public Sub ListDataInput_LeavesTheFirstImportedRowCurrent()
+        File.WriteAllText(Dir & "追加.csv", "登録番号,郵便番号,住所1,氏名,変換コメント" & vbCrLf & "0,060-0001,北海道札幌市,高橋次郎," & vbCrLf, System.Text.Encoding.GetEncoding("Shift_JIS"))
+        Dim dgv = OpenList()
+        OnDialog(Of Drdatareadwrite)(Sub(d)
+                                         d.textFileSet.Text = Dir & "追加.csv"
+                                         d.buttonAllSet.PerformClick()
+                                         d.buttonRun.PerformClick()
+                                         d.buttonClose.PerformClick()
+                                     End Sub)
+        Click("DataInput")
+        Assert.Equal("高橋次郎", dgv.CurrentRow?.Cells("F003").Value)
+    End Sub
+
     ' M31: 単票印刷 (F5) on a list row whose layout field names no form: the print menu (DrPrintMenuSimp) gives its message
     ' and closes itself, as it does for the list; the list stays, under no menu left open.
     <Fact>
