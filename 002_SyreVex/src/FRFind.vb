@@ -272,7 +272,7 @@ PE_ERROR_PROC:
                             PD_SYSTEM_SETTING.sReserveCount = 0
                             PD_command_WORK.CommandText = "Delete * From DRData"
                             PD_command_WORK.ExecuteNonQuery()
-                            If PF_TABLEEXISTS("DRDataLines", 1, Nothing, False) Then
+                            If PF_TABLEEXISTS("DRDataLines", 1, Nothing, True) Then
                                 PD_command_WORK.CommandText = "Delete * From DRDataLines"
                                 PD_command_WORK.ExecuteNonQuery()
                             End If

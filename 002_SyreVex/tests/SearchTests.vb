@@ -175,6 +175,22 @@ Public Class SearchTests
         Assert.False(Forms.FMMain.FncMenu.Items("Reserve").Enabled)
     End Sub
 
+    ' F12 with a reserve pending asks, and Yes empties DRData and, with a 明細 field, DRDataLines before the menu.
+    <Fact>
+    Public Sub Close_DiscardsThePendingReserve()
+        TestData.LinesField()
+        LayoutField()
+        Card("山田")
+        Click("Reserve")
+        BasConst.PD_DATAFOLDER_CHECK = True          ' as FMMain_Load leaves it (the menu comes back after the close)
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        Click("Close")
+        Assert.True(Forms.FMMenu.Visible)
+        Assert.Contains("保留中のデータがあります。閉じますか？", Boxes.Texts)
+        Assert.Equal("0", Work("Select Count(*) From DRDataLines"))
+        Assert.Equal("0", Work("Select Count(*) From DRData"))
+    End Sub
+
     ' M8: ファイル入力 reads a CSV through the input dialog (all fields, header row) into DRData; the reserve list then
     ' shows it.
     <Fact>
