@@ -621,10 +621,10 @@ LOCAL_EXIT:
                     '最初の文字
                     strGet = strKeka.Substring(0, 1).ToUpper
 
-                    ' A formula may start only with "(", "[", one of the letters listed, or a
-                    ' digit.
+                    ' A formula may start only with "(", "[", one of the letters listed, a
+                    ' digit, or the "文" that 文字列計算 puts in front.
                     Select Case strGet
-                        Case "(", "[", "I", "F", "T", "L", "R", "H", "S", "M", "0", "1", "2", "3", "4", "5", "6", "7", "8", "9", "SMDtCnt"
+                        Case "文", "(", "[", "I", "F", "T", "L", "R", "H", "S", "M", "0", "1", "2", "3", "4", "5", "6", "7", "8", "9", "SMDtCnt"
                         Case Else
                             GoTo LOCAL_EXIT
                     End Select

@@ -235,17 +235,19 @@ Public Class SettingsTests
         Assert.Equal(5, BasConst.PD_SYSTEM_SETTING.sBackupCount)
     End Sub
 
-    ' C6: a formula added in the formula screen (MS8301) and saved becomes an SMKeisan row.
+    ' C6: a formula added in the formula screen (MS8301), made a string formula by 文字列計算 ON, and saved becomes an
+    ' SMKeisan row.
     <Fact>
     Public Sub Formula_SavedIntoSMKeisan()
         Dim fr = Open(Of fSFCalcu)()
         Run(fr, "AddNew")
         fr.gridCalcu.EndEdit()
         Dim row = CType(fr.gridCalcu.DataSource, DataTable).Rows(0)
-        row("Siki") = "[1]+1"
+        row("Siki") = "[1][3]"
         row("Keka") = "[4]"
+        fr.buttonString.PerformClick()
         Run(fr, "Save")
-        Assert.Equal("[1]+1", Data("Select Siki From SMKeisan"))
+        Assert.Equal("文[1][3]", Data("Select Siki From SMKeisan"))
         Assert.Equal("[4]", Data("Select Keka From SMKeisan"))
     End Sub
 
