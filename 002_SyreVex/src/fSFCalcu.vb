@@ -46,10 +46,10 @@ Friend Class fSFCalcu
                 S_RET_SAVE()
             Case "Close"
                 ' Close raises FormClosing, which may show the save prompt before the form is
-                ' disposed.
+                ' disposed; a close it cancels (a formula with a defect) keeps the screen.
                 PD_SYORI.sMenuRet = "MM0101"
                 Me.Close()
-                Me.Dispose()
+                If Not Me.Visible Then Me.Dispose()
         End Select
     End Sub
     Private Sub buttonEnzan_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

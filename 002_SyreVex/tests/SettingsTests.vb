@@ -236,7 +236,7 @@ Public Class SettingsTests
     End Sub
 
     ' C6: a formula added in the formula screen (MS8301), made a string formula by 文字列計算 ON, and saved becomes an
-    ' SMKeisan row.
+    ' SMKeisan row; a formula with a defect keeps the screen at F12.
     <Fact>
     Public Sub Formula_SavedIntoSMKeisan()
         Dim fr = Open(Of fSFCalcu)()
@@ -249,6 +249,13 @@ Public Class SettingsTests
         Run(fr, "Save")
         Assert.Equal("文[1][3]", Data("Select Siki From SMKeisan"))
         Assert.Equal("[4]", Data("Select Keka From SMKeisan"))
+        ' F12 with a formula lacking its ] is refused, and the screen stays with the formula.
+        Run(fr, "AddNew")
+        fr.gridCalcu.EndEdit()
+        CType(fr.gridCalcu.DataSource, DataTable).Rows(1)("Siki") = "[2"
+        Run(fr, "Close")
+        Assert.Equal("設定に不備があります。", Boxes.Texts.Last())
+        Assert.False(fr.IsDisposed)
     End Sub
 
     ' The layout designer (fSPset F3:編集) on the slip form 1 that the drop job copied from _MailFile.mdb, with the field 氏名
