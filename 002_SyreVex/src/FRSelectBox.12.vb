@@ -318,9 +318,9 @@ Partial Public Class FRSelectBox
         Dim drb As New dROrderby
         ' The current order is passed in so the dialog opens showing it.
         drb.customOrderby = SODERBY
-        Call SOrderByDsp()
         If DialogResult.OK = drb.ShowDialog(Me) Then
             SODERBY = drb.customOrderby
+            Call SOrderByDsp()
             ' For strings VB treats Nothing as equal to "", so an empty order also leaves the grid
             ' as it is.
             If Nothing = SODERBY Then

@@ -108,6 +108,7 @@ Public Class SelectTests
                                End Sub)
         Click("Orderby")
         Assert.Equal({"鈴木花子", "佐藤一郎"}, fr.dgvSelect.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("F003").Value)))
+        Assert.Equal("並替指定：氏名 [降順]", fr.labelOrderby.Text)
         Assert.Empty(Boxes.Texts.Skip(1))
     End Sub
 
