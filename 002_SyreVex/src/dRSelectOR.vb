@@ -308,6 +308,10 @@ Public Class dRSelectOR
             PF_FORMCONTROLSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, Me, ToolTip1, Nothing)
         Catch ex As Exception
         End Try
+        ' Mono draws no text on a button too low for its line of Japanese text, as キャンセル (the Designer's 23 px; the
+        ' text needs 27 with the button's margins): both take the height of キャンセル's text, its PreferredSize once it sizes itself.
+        buttonCancel.AutoSize = True
+        buttonOK.Height = buttonCancel.PreferredSize.Height : buttonCancel.Height = buttonOK.Height
         '
 
     End Sub

@@ -90,8 +90,10 @@ Public Class SelectTests
         Assert.Equal(2, fr.dgvSelect.Rows.Count)
         Click("AllRelease")
         Assert.Equal(1, fr.dgvSelect.Rows.Count)
-        ' OR検索: one field, several values (dRSelectOR).
+        ' OR検索: one field, several values (dRSelectOR), its キャンセル as high as its text (Mono draws none in a lower one).
+        Dim high As Boolean
         OnDialog(Of dRSelectOR)(Sub(d)
+                                    high = d.buttonCancel.Height >= New Button With {.Text = d.buttonCancel.Text, .Font = d.buttonCancel.Font, .AutoSize = True}.PreferredSize.Height
                                     d.comboField.SelectedItem = "氏名"
                                     d.comboEnzan.SelectedIndex = 0
                                     d.Controls("textOR1").Text = "佐藤一郎"
@@ -100,6 +102,7 @@ Public Class SelectTests
                                 End Sub)
         Click("OrSearch")
         Assert.Equal("2,3", Work("Select Group_Concat(D_No) From (Select D_No From DWData Order By D_No)"))
+        Assert.True(high)
         ' 並べ替え (dROrderby): 氏名 descending.
         OnDialog(Of dROrderby)(Sub(d)
                                    d.listField.Items(3).Selected = True
