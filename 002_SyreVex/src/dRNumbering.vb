@@ -47,6 +47,7 @@ Public Class dRNumbering
                                 "Control", "Item" & basXML.PF_XMLSTRING_INDEX("buttonRun"),
                                 "MsgBox" & basXML.PF_XMLSTRING_INDEX("NothingField"),
                                 Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+            Exit Sub
         End If
 
         If comboSelect.Text = "" Then
@@ -54,6 +55,7 @@ Public Class dRNumbering
                                 "Control", "Item" & basXML.PF_XMLSTRING_INDEX("buttonRun"),
                                 "MsgBox" & basXML.PF_XMLSTRING_INDEX("NothingSelect"),
                                 Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+            Exit Sub
         End If
 
         ' The last item is always 初期値指定, because Load adds it after every counter item.
@@ -63,6 +65,7 @@ Public Class dRNumbering
                             "Control", "Item" & basXML.PF_XMLSTRING_INDEX("buttonRun"),
                             "MsgBox" & basXML.PF_XMLSTRING_INDEX("NothingStart"),
                             Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                Exit Sub
             End If
         End If
 

@@ -224,6 +224,21 @@ Public Class SelectTests
         Assert.Equal("1,2", PF_EXECUTESCALAR("Select Group_Concat(D_No) From (Select D_No From DMData Order By D_No)", 0, False))
     End Sub
 
+    ' M30: the master's 連番付加 (dRNumbering) run with nothing chosen gives its first message and stays open, running nothing.
+    <Fact>
+    Public Sub Numbering_WantsAFieldBeforeItRuns()
+        OpenAll("MS0401")
+        Dim open As Boolean
+        OnDialog(Of dRNumbering)(Sub(d)
+                                     d.buttonRun.PerformClick()
+                                     open = d.Visible
+                                     d.buttonCancel.PerformClick()
+                                 End Sub)
+        Click("Numbering")
+        Assert.Equal({"項目を選択してください。"}, Boxes.Texts)
+        Assert.True(open)
+    End Sub
+
     ' M17: batch print from the selection opens the print menu (slip layouts, PPTable) on every selected row.
     <Fact>
     Public Sub AllPrint_OpensThePrintMenuOnTheSelection()
