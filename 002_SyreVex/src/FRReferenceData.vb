@@ -162,6 +162,10 @@ L0:
             SortitemData = ""
             dgv = Me.Controls(SDGV)
             CurIdx = dgv.CurrentRow.Index
+            ' Mono: a filter that leaves no row moves the current cell onto the new row, which Mono adds to the view, and the
+            ' rows shown again then stay behind it; the open editor takes the filtered row's text and writes it over the row
+            ' it stands on unfiltered. The typed edit goes into its row first, and the new row is off while the filter runs.
+            dgv.EndEdit() : dgv.AllowUserToAddRows = False
             dtb = New DataTable
             dvw = New DataView
             dtb = dgv.DataSource                                ' テーブル接続
@@ -197,7 +201,9 @@ L0:
                     End If
                 End If
             End If
+            dgv.EndEdit()
             dvw.RowFilter = ""                                      ' フィルター解除
+            dgv.AllowUserToAddRows = True
 
             ' データが存在する
             If SortitemData <> vbNullString Then

@@ -185,6 +185,33 @@ Public Class SupportTests
         Assert.Equal("P1,Bolt", Hojyo("Select DSF_001 || ',' || DSF_002 From SHFDataList Where ListNo = 9"))
     End Sub
 
+    ' U3: F3 検索 for the second row's 項目1, asked with the first row's 項目1 open in its editor, makes the second row
+    ' current, and one for a text that nothing matches leaves the rows shown; F7 keeps both rows as they were (under Mono
+    ' the editor put the found text over the first row, and the search without hit left the grid empty).
+    <Fact>
+    Public Sub ReferenceData_SearchFindsTheRowAndLeavesTheOthers()
+        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (9, '部品', 'P1', 'Bolt'), (9, '部品', 'P2', 'Nut')", 2, False)
+        Dim fr As New FRReferenceData With {.CustomListNo = 9, .CustomListName = "部品", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}
+        fr.Show()
+        Application.DoEvents()
+        Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(3)
+        Grid(fr).BeginEdit(True)
+        AddHandler Pick.Tick, Sub()
+                                  For Each d In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Text = "参照データ検索").ToArray()
+                                      d.Controls.OfType(Of TextBox)().Single().Text = Picked
+                                      d.AcceptButton.PerformClick()
+                                  Next
+                              End Sub
+        Picked = "P2"
+        Run(fr, "Search")
+        Assert.Equal(1, Grid(fr).CurrentCell.RowIndex)
+        Picked = "Z"
+        Run(fr, "Search")
+        Assert.Equal({"P1", "P2"}, Grid(fr).Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(3).Value)))
+        Run(fr, "Save")
+        Assert.Equal("P1Bolt,P2Nut", Hojyo("Select Group_Concat(DSF_001 || DSF_002) From SHFDataList Where ListNo = 9"))
+    End Sub
+
     ' U2: the entries of an empty list read from a CSV file (F11 データ入力) under its number and name, saved, and written
     ' out again (データ出力) as CSV and as Excel (the list's name for the sheet).
     <Fact>
