@@ -251,13 +251,14 @@ Public Class fRUpdateSet
     End Sub
 
     ''' <summary>
-    ''' The menu for this form is set up again each time it becomes enabled.
+    ''' The menu for this form is set up again each time it becomes enabled. Mono also disables and enables the form
+    ''' around every message box and dialog: the strip is then still this screen's, as Load and the commands set it.
     ''' </summary>
     Private Sub fRUpdateSet_EnabledChanged(sender As Object, e As System.EventArgs) Handles Me.EnabledChanged
         '画面の表示指定の前に行うこと
         '使用するメニューの設定
         'アクティブになったらメニューをセットする
-        If Me.Enabled = False Then
+        If Me.Enabled = False OrElse FMMain.FncMenu.Items.ContainsKey("CheckSelect") Then
         Else
             PF_MENUSTRIPSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, "", FMMain.FncMenu, False)
             With FMMain.FncMenu

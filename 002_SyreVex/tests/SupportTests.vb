@@ -382,7 +382,9 @@ Public Class SupportTests
         Assert.True(CBool(inUse.Invoke(Forms.FMMenu, Nothing)))
     End Sub
 
-    ' U9: a scheduled update (DYData, as a card saves it) applied to its record in DMData and marked done.
+    ' U9: a scheduled update (DYData, as a card saves it) applied to its record in DMData and marked done; in the list
+    ' of those applied (F2) F5 更新実行 stays off after a message box (under Mono the box's enabling of the screen built
+    ' the strip again from the XML, F5 on).
     <Fact>
     Public Sub UpdateSet_AppliesTheScheduledUpdateToTheRecord()
         PF_EXECUTENONQUERY("INSERT INTO DYData (D_No, F001, F002, F003, Update_No, Update_Date, Update_Text, Update_Check) Select D_No, F001, F002, '山田花子', 1, '2026-01-01 00:00:00', '改姓', 0 From DMData Where F003 = '山田太郎'", 0, False)
@@ -393,6 +395,9 @@ Public Class SupportTests
         Assert.Equal("1", PF_EXECUTESCALAR("Select Count(*) From DMData Where F003 = '山田花子'", 0, False))
         Assert.True(CBool(PF_EXECUTESCALAR("Select Update_Check From DYData Where Update_No = 1", 0, False)))
         Assert.Equal(2, Boxes.Texts.Count)
+        Run(fr, "CheckSelect")
+        Run(fr, "Save")
+        Assert.False(Forms.FMMain.FncMenu.Items("Update").Enabled)
     End Sub
 
     ' The process's command line as Mono hands it to Environment.GetCommandLineArgs (Mono's embedding call).
