@@ -191,6 +191,9 @@ Partial Friend Class FRCard
             Case "MS0201"
 
                 Call PS_SECTIONDATASAVE()
+                ' No to 「作業中のデータがあります。閉じますか？」 keeps the menu code: the card stays open, as the
+                ' selection's own F12 does.
+                If PD_SYORI.sMenuRet <> "MM0101" Then Exit Sub
 
         End Select
 

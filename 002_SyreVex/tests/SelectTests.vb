@@ -210,6 +210,25 @@ Public Class SelectTests
         Assert.Equal({"更新を実行しますか？", "更新が完了しました。"}, Boxes.Texts)
     End Sub
 
+    ' M18: カード表示 (F10) of the selection closed by its F12: No to 「作業中のデータがあります。閉じますか？」 keeps the
+    ' card, Yes goes back to the menu.
+    <Fact>
+    Public Sub CardForm_ClosesToTheMenuWhenAnsweredYes()
+        OpenAll("MS0201")
+        BasConst.PD_SYORI.sPreviousMenu = "MS0201"       ' as FMMenu.SMenuRet sets it
+        Click("CardForm")
+        Dim card = Application.OpenForms.OfType(Of FRCard)().Single()
+        Boxes.Dispose()
+        Using no As New Answerer(last:=True)
+            Click("Close")
+        End Using
+        Assert.False(card.IsDisposed)
+        Using yes As New Answerer
+            Click("Close")
+        End Using
+        Assert.True(card.IsDisposed)
+    End Sub
+
     ' M30: in the master (MS0401) an edited row is saved and a deleted row (F8) leaves DMData.
     <Fact>
     Public Sub Master_SavesAndDeletesRows()
