@@ -551,6 +551,9 @@ Partial Friend Class FRCard
 
         End Try
 
+        ' The selection's rows are released with the selection (its F12 releases them in DrSelectBox_FormClosed, which
+        ' closing it from here does not run), or the next 一括発行 offers its keys on an empty grid.
+        PD_DATATABLE_DATA = Nothing
         Try
             ' Any failure here skips the remaining steps, including disposing the adapter.
             PD_DATATABLE_WORK.Clear()

@@ -211,7 +211,7 @@ Public Class SelectTests
     End Sub
 
     ' M18: カード表示 (F10) of the selection closed by its F12: No to 「作業中のデータがあります。閉じますか？」 keeps the
-    ' card, Yes goes back to the menu.
+    ' card, Yes goes back to the menu, and 一括発行 opened again offers no 単票印刷 on its empty grid.
     <Fact>
     Public Sub CardForm_ClosesToTheMenuWhenAnsweredYes()
         OpenAll("MS0201")
@@ -227,6 +227,8 @@ Public Class SelectTests
             Click("Close")
         End Using
         Assert.True(card.IsDisposed)
+        Open("MS0201")
+        Assert.False(Forms.FMMain.FncMenu.Items("SinglePrint").Enabled)
     End Sub
 
     ' M30: in the master (MS0401) an edited row is saved and a deleted row (F8) leaves DMData.
