@@ -259,6 +259,9 @@ Public Class dRSectionRule
             ' The new-row placeholder is not a bound row and cannot be removed.
             If .CurrentRow IsNot Nothing AndAlso Not .CurrentRow.IsNewRow Then
                 intR = .CurrentRow.Index
+                ' Mono only: the current cell is let go first (F8 comes with a cell's editor open): Mono moves it off the
+                ' deleted row onto the next under the old row number, and the editor's text went into that row.
+                .CurrentCell = Nothing
                 ' The row's DataRow is deleted (Mono's grid ignores RemoveAt on a bound row). The
                 ' database changes only on save or on close.
                 CType(.Rows(intR).DataBoundItem, DataRowView).Delete()

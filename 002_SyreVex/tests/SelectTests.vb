@@ -151,7 +151,7 @@ Public Class SelectTests
 
     ' M24: the section work (区分作業, DrSection) opens on the selection with the postal-code field of the field settings;
     ' a separator position without a separator gives the program's message and runs nothing; a move rule is deleted in
-    ' its rule list. The run itself takes its SQL from DrSection/Source nodes of TorbenorRun.xml, which the first commit
+    ' its rule list by F8 pressed while the rule's cell is typed into. The run itself takes its SQL from DrSection/Source nodes of TorbenorRun.xml, which the first commit
     ' does not have.
     <Fact>
     Public Sub SectionWork_WantsTheSeparatorBeforeItRuns()
@@ -164,7 +164,9 @@ Public Class SelectTests
                                    OnDialog(Of dRSectionRule)(Sub(r)
                                                                   Dim g = CType(r.Controls("dgvRule"), DataGridView)
                                                                   g.CurrentCell = g.Rows(1).Cells("MoveNumber")
-                                                                  r.buttonDelete.PerformClick()
+                                                                  Type(g, "5")
+                                                                  Dim f8 = Message.Create(g.EditingControl.Handle, &H100, CType(Keys.F8, IntPtr), IntPtr.Zero)
+                                                                  GetType(Control).GetMethod("ProcessKeyMessage", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g.EditingControl, {f8})
                                                                   r.buttonSave.PerformClick()
                                                                   r.buttonClose.PerformClick()
                                                                   OnDialog(Of DrSection)(Sub(d2) d2.buttonClose.PerformClick())
@@ -178,6 +180,7 @@ Public Class SelectTests
         Assert.False(PF_TABLEEXISTS("MailData", 1, Nothing, False))
         ' The rule removed from the section rules (ルール確認, dRSectionRule: F8 削除, F7 保存).
         Assert.Equal("0", PF_EXECUTESCALAR("Select Count(*) From MailSectionMove Where MoveNumber = '08'", 2, False))
+        Assert.Equal("1", PF_EXECUTESCALAR("Select Count(*) From MailSectionMove Where MoveNumber = '09'", 2, False))
     End Sub
 
     ' A value typed into the current cell of a grid, as a user types it.
