@@ -57,9 +57,13 @@ Public Class CS_DATAGRIDVIEW
 		If bolOuter Then CustomNewRowColumn = -1
 	End Sub
 
-	' Its combo editor shows Japanese items (PS_COMBOITEMHEIGHT).
+	' Its combo editor shows Japanese items (PS_COMBOITEMHEIGHT). Mono only: Mono's text column keeps its MaxInputLength
+	' to itself (.NET gives it to the column's cells, whose editor takes it), so 区分ルール設定's two-digit rule took
+	' any number of digits: the editor takes the column's.
 	Protected Overrides Sub OnEditingControlShowing(e As DataGridViewEditingControlShowingEventArgs)
 		PS_COMBOITEMHEIGHT(e.Control)
+		Dim col As DataGridViewTextBoxColumn = TryCast(CurrentCell?.OwningColumn, DataGridViewTextBoxColumn)
+		If GRID_MONO AndAlso col IsNot Nothing AndAlso TypeOf e.Control Is TextBox Then CType(e.Control, TextBox).MaxLength = col.MaxInputLength
 		MyBase.OnEditingControlShowing(e)
 	End Sub
 

@@ -165,6 +165,7 @@ Public Class SelectTests
                                                                   Dim g = CType(r.Controls("dgvRule"), DataGridView)
                                                                   g.CurrentCell = g.Rows(1).Cells("MoveNumber")
                                                                   Type(g, "5")
+                                                                  Assert.Equal(2, CType(g.EditingControl, TextBox).MaxLength)     ' the rule's two digits
                                                                   Dim f8 = Message.Create(g.EditingControl.Handle, &H100, CType(Keys.F8, IntPtr), IntPtr.Zero)
                                                                   GetType(Control).GetMethod("ProcessKeyMessage", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g.EditingControl, {f8})
                                                                   r.buttonSave.PerformClick()
