@@ -133,14 +133,14 @@ Public Class CS_DATAGRIDVIEW
 
 	' Mono only: while a cell is edited, Mono's grid keeps from the form's KeyPreview every key its editor takes (a text
 	' editor all but the arrows); .NET passes those the grid does not take on to it: 区分ルール設定's F7:保存, F8:削除 and
-	' F12:閉じる (its KeyDown) did nothing while a cell was typed into. A function key (not F2, the grid's) goes to the
-	' form, not on to the editor, which has no use for it (Mono's grid, once the form's job has ended the edit, would
-	' give it to the form again).
+	' F12:閉じる (its KeyDown) did nothing while a cell was typed into. A function key (not F2, the grid's, nor F4, a
+	' combo editor's drop-down) goes to the form, not on to the editor, which has no use for it (Mono's grid, once the
+	' form's job has ended the edit, would give it to the form again).
 	Protected Overrides Function ProcessKeyPreview(ByRef m As Message) As Boolean
 		Dim key As Keys = CType(m.WParam.ToInt32(), Keys) And Keys.KeyCode
 		Dim ed As IDataGridViewEditingControl = TryCast(EditingControl, IDataGridViewEditingControl)
 		If GRID_MONO AndAlso m.Msg = &H100 AndAlso IsCurrentCellInEditMode AndAlso ed IsNot Nothing AndAlso Parent IsNot Nothing AndAlso
-			key >= Keys.F1 AndAlso key <= Keys.F24 AndAlso key <> Keys.F2 AndAlso ed.EditingControlWantsInputKey(key Or ModifierKeys, False) Then
+			key >= Keys.F1 AndAlso key <= Keys.F24 AndAlso key <> Keys.F2 AndAlso key <> Keys.F4 AndAlso ed.EditingControlWantsInputKey(key Or ModifierKeys, False) Then
 			GetType(Control).GetMethod("ProcessKeyPreview", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Parent, {m})
 			Return True
 		End If
