@@ -161,7 +161,9 @@ Partial Public Class FRSelectBox
             ' On being re-enabled while a return to the main menu is pending, the screen closes.
             ' Otherwise focus goes back to the grid in edit mode.
             If "MM0101" = PD_SYORI.sMenuRet Then
-                RET_CLOSE()
+                ' Closed after the window that gave the screen back (明細 FRLines) has gone: Mono throws when the
+                ' screen disposes inside the closing of the MDI window it owns (as FRCard does).
+                BeginInvoke(New MethodInvoker(AddressOf RET_CLOSE))
             Else
                 With CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)
                     .Enabled = False

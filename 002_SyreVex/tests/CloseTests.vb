@@ -155,6 +155,21 @@ Public Class CloseTests
         Assert.True(Forms.FMMenu.Visible)
     End Sub
 
+    ' 明細 (F9) of the master (MS0401), closed by its F12: the master closes too and the main menu comes back, as coded.
+    <Fact>
+    Public Sub SelectionLines_CloseToTheMenu()
+        TestData.LinesField()
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        BasConst.PD_SYORI.sMenuRet = "MS0401"
+        GetType(FMMenu).GetMethod("SRetSelect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Forms.FMMenu, Nothing)
+        Dim fr = Forms.FRSelectBox
+        fr.buttonRun.PerformClick()
+        Run(fr, "Lines")
+        Closes(Application.OpenForms.OfType(Of FRLines)().Single())
+        Assert.True(fr.IsDisposed)
+        Assert.True(Forms.FMMenu.Visible)
+    End Sub
+
     ' リスト (MS0601) opened from the main menu in its list view (システム設定 → メインメニュー 一覧表示) and closed by its
     ' F12: the menu comes back with its own strip, リスト included.
     <Fact>
