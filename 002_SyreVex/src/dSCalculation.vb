@@ -424,7 +424,7 @@ Public Class dSCalculation
                 End If
                 textSpecial.Enabled = False
                 textSpecial.Text = ""
-            Case "０＝空白"
+            Case "０=空白"
                 textStart.Text = "1"
                 textStart.Enabled = False
                 textTakeout.Enabled = False

@@ -337,6 +337,21 @@ Public Class SettingsTests
         Assert.Equal("13,2", Data("Select ImgBarType & ',' & ImgBarQRLevel From PPImg00001 Where ImgDataNo = 3"))
     End Sub
 
+    ' C3: the designer's 計算式 (right-click) on the added 氏名 lists the formula kinds (dSCalculation, from
+    ' TorbenorSetting.xml); 部分列 from the 1st character, 3 of them, is saved (F7) as the print code (BasInsatu.6) reads it.
+    <Fact>
+    Public Sub LayoutDesigner_CalculationIsSavedWithTheChosenKind()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps)
+        OnDialog(Of dSCalculation)(Sub(d)
+                                       d.comboSelect.SelectedItem = d.comboSelect.Items.Cast(Of Object)().First(Function(x) x.ToString() = "部分列")
+                                       d.textTakeout.Text = "3"
+                                       d.buttonOK.PerformClick()
+                                   End Sub)
+        Run(fs, "Calculation")
+        Run(fs, "Save")
+        Assert.Equal("0001003部分列", Data("Select ImgSiki From PPImg00001 Where ImgDataNo = 3"))
+    End Sub
+
     ' C3: the designer's 四角 (F11:その他) set in its 図形調整 (図形設定), whose lists (TorbenorSetting.xml) give the values
     ' the print code reads, is saved (F7) with 不透明 as fill 1 and 左下がり as slope 1.
     <Fact>
