@@ -152,6 +152,7 @@ Public Class dSLabel
 
         RowADDITEM(PD_IMAGEDATA_TEXT) = strLAEvENTS
         RowADDITEM(PD_IMAGEDATAwDigit) = iLength
+        RowADDITEM(PD_IMAGEDATAwFieldDigit) = iLength
         RowADDITEM(PD_IMAGEDATAwFont) = DrawFONT
         ' The string converts implicitly to Integer. -16777216 is &HFF000000, opaque black.
         RowADDITEM(PD_IMAGEDATAwFontColor) = Color.FromArgb("-16777216")
