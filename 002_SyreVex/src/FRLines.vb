@@ -381,7 +381,7 @@ Public Class FRLines
 
         FncMenu.AllowMerge = False
 
-        MdiParent = FMMain
+        If Not Modal Then MdiParent = FMMain ' Shown by ShowDialog (リスト, 更新予約確認) it stays a top-level dialog: under Mono an MDI child of the main window its modal loop disables stays disabled itself.
         Text = PF_GETXMLSTRING(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Text")
 
         If PD_SYSTEM_SETTING.sOriginalForm AndAlso PD_SYSTEM_SETTING.sOriginalLine = False Then

@@ -349,6 +349,23 @@ Public Class SelectTests
         Assert.Equal("", Convert.ToString(dgv.Rows(0).Cells("F003").Value))
     End Sub
 
+    ' M31: 明細 (F4) opens the row's detail lines (FRLines, shown by ShowDialog) as a dialog that takes input.
+    <Fact>
+    Public Sub ListLines_OpensADialogThatTakesInput()
+        TestData.LinesField()
+        Dim dgv = OpenList()
+        dgv.CurrentCell = dgv.Rows(0).Cells("D_No")
+        Type(dgv, "1")
+        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        Dim enabled As Boolean
+        TestData.OnDialog(Of FRLines)(Sub(d)
+                                          enabled = d.Enabled
+                                          d.DialogResult = DialogResult.Cancel
+                                      End Sub)
+        Click("Lines")
+        Assert.True(enabled)
+    End Sub
+
     ' M31: データ入力 (F2, the file read in Drdatareadwrite) puts the file's rows into the list with the first one current,
     ' which 単票印刷 (F5) and 一括印刷 (F6) read at once.
     <Fact>
