@@ -11,6 +11,8 @@ Friend Class FRReserve
     Public Property CsProSearch As Boolean = False
 
     Dim SADPDATA As OleDbDataAdapter
+    ' RET_CLOSE が実行中か？
+    Dim SBolClose As Boolean
 
     <System.Diagnostics.DebuggerNonUserCode()>
     Public Sub New()
@@ -41,7 +43,8 @@ Friend Class FRReserve
             Else
                 If PD_SYORI.sMenuRet = "MM0101" Then
                     '終了経路から戻りできたら終了
-                    Call RET_CLOSE()
+                    ' After the window that gave the list back (明細 FRLines) has gone, as the card does.
+                    BeginInvoke(New MethodInvoker(AddressOf RET_CLOSE))
                 Else
                     '他画面からの戻りの場合
                     Call PF_MENUSTRIPSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, "", FMMain.FncMenu, True)
@@ -389,6 +392,10 @@ PROC_EXIT:
 PROC_ERR:
     End Sub
     Private Sub RET_CLOSE()
+        ' Under Mono the question raises EnabledChanged again while it is open, which on 明細's way back comes here
+        ' again: the close already under way asks once.
+        If SBolClose Then Exit Sub
+        SBolClose = True
         Dim Cb As New OleDbCommandBuilder(PDADAPTER_RESERVE)
         PDADAPTER_RESERVE.Update(PD_DATATABLE_RESERVE)
         Cb.Dispose()

@@ -191,6 +191,24 @@ Public Class SearchTests
         Assert.Equal("0", Work("Select Count(*) From DRData"))
     End Sub
 
+    ' The reserve list's 明細 (F4) closed by its F12 closes the list to the menu after one question; Yes empties DRData.
+    <Fact>
+    Public Sub ReserveLines_CloseAsksOnce()
+        TestData.LinesField()
+        LayoutField()
+        Card("山田")
+        Click("Reserve")
+        BasConst.PD_DATAFOLDER_CHECK = True          ' as FMMain_Load leaves it (the menu comes back after the close)
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        Shortcut(Open(Of FRFind)(), Keys.F9)
+        Click("Lines")
+        Menu(Open(Of FRLines)().FncMenu, "Close")
+        For i = 1 To 20 : Application.DoEvents() : Threading.Thread.Sleep(50) : Next
+        Assert.Equal({"保留中のデータがあります。閉じますか？"}, Boxes.Texts)
+        Assert.Null(Open(Of FRReserve)())
+        Assert.Equal("0", Work("Select Count(*) From DRData"))
+    End Sub
+
     ' M8: ファイル入力 reads a CSV through the input dialog (all fields, header row) into DRData; the reserve list then
     ' shows it.
     <Fact>
