@@ -178,12 +178,7 @@ Public Class SearchTests
     ' F12 with a reserve pending asks, and Yes empties DRData and, with a 明細 field, DRDataLines before the menu.
     <Fact>
     Public Sub Close_DiscardsThePendingReserve()
-        TestData.LinesField()
-        LayoutField()
-        Card("山田")
-        Click("Reserve")
-        BasConst.PD_DATAFOLDER_CHECK = True          ' as FMMain_Load leaves it (the menu comes back after the close)
-        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        ReserveWithLines()
         Click("Close")
         Assert.True(Forms.FMMenu.Visible)
         Assert.Contains("保留中のデータがあります。閉じますか？", Boxes.Texts)
@@ -191,15 +186,21 @@ Public Class SearchTests
         Assert.Equal("0", Work("Select Count(*) From DRData"))
     End Sub
 
-    ' The reserve list's 明細 (F4) closed by its F12 closes the list to the menu after one question; Yes empties DRData.
-    <Fact>
-    Public Sub ReserveLines_CloseAsksOnce()
+    ' A card reserved (F6) in a database with a 明細 field, the start's settings made as FMMain_Load leaves them (the menu
+    ' comes back after the close).
+    Private Sub ReserveWithLines()
         TestData.LinesField()
         LayoutField()
         Card("山田")
         Click("Reserve")
-        BasConst.PD_DATAFOLDER_CHECK = True          ' as FMMain_Load leaves it (the menu comes back after the close)
+        BasConst.PD_DATAFOLDER_CHECK = True
         BasConst.PD_SYORI.sDispMenu = "MM0101"
+    End Sub
+
+    ' The reserve list's 明細 (F4) closed by its F12 closes the list to the menu after one question; Yes empties DRData.
+    <Fact>
+    Public Sub ReserveLines_CloseAsksOnce()
+        ReserveWithLines()
         Shortcut(Open(Of FRFind)(), Keys.F9)
         Click("Lines")
         Menu(Open(Of FRLines)().FncMenu, "Close")
