@@ -170,15 +170,21 @@ Public Class SupportTests
                      Hojyo("Select Group_Concat(DSF_001 || DSF_002) From SHFDataList Where ListNo = 3") & "|" & Hojyo("Select Group_Concat(YMT_ID || YMT_TEXT) From YMT_QNO"))
     End Sub
 
+    ' 参照データ編集 opened, as an MDI child of the main window, on the list 9 部品 holding the rows given.
+    Private Function OpenParts(rows As String) As FRReferenceData
+        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values " & rows, 2, False)
+        Dim fr As New FRReferenceData With {.CustomListNo = 9, .CustomListName = "部品", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}
+        fr.Show()
+        Application.DoEvents()
+        Return fr
+    End Function
+
     ' U3: 参照データ編集 opened on a one-entry list (its first cell is then on the last row), saved with F7 and closed: the
     ' entry stays as it was, and the close finds nothing to save (under Mono the first cell's editor started blank, and the
     ' save stored the blank).
     <Fact>
     Public Sub ReferenceData_OpenedOnOneEntrySavesItUnchanged()
-        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (9, '部品', 'P1', 'Bolt')", 2, False)
-        Dim fr As New FRReferenceData With {.CustomListNo = 9, .CustomListName = "部品", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}
-        fr.Show()
-        Application.DoEvents()
+        Dim fr = OpenParts("(9, '部品', 'P1', 'Bolt')")
         Run(fr, "Save")
         Run(fr, "Close")
         Assert.Equal({"保存を実行しますか？"}, Boxes.Texts)
@@ -190,10 +196,7 @@ Public Class SupportTests
     ' the editor put the found text over the first row, and the search without hit left the grid empty).
     <Fact>
     Public Sub ReferenceData_SearchFindsTheRowAndLeavesTheOthers()
-        PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (9, '部品', 'P1', 'Bolt'), (9, '部品', 'P2', 'Nut')", 2, False)
-        Dim fr As New FRReferenceData With {.CustomListNo = 9, .CustomListName = "部品", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}
-        fr.Show()
-        Application.DoEvents()
+        Dim fr = OpenParts("(9, '部品', 'P1', 'Bolt'), (9, '部品', 'P2', 'Nut')")
         Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(3)
         Grid(fr).BeginEdit(True)
         AddHandler Pick.Tick, Sub()
