@@ -168,8 +168,7 @@ Public Class SelectTests
                                                                   Assert.Equal(2, CType(g.EditingControl, TextBox).MaxLength)     ' the rule's two digits
                                                                   Dim f8 = Message.Create(g.EditingControl.Handle, &H100, CType(Keys.F8, IntPtr), IntPtr.Zero)
                                                                   GetType(Control).GetMethod("ProcessKeyMessage", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g.EditingControl, {f8})
-                                                                  r.buttonSave.PerformClick()
-                                                                  r.buttonClose.PerformClick()
+                                                                  r.buttonClose.PerformClick()      ' 変更を保存しますか？ → Yes saves
                                                                   OnDialog(Of DrSection)(Sub(d2) d2.buttonClose.PerformClick())
                                                               End Sub)
                                    d.buttonRule.PerformClick()
@@ -177,9 +176,9 @@ Public Class SelectTests
         Click("SectionWork")
         Assert.Equal("郵便番号", field)
         Assert.Equal({"区番号のテーブルがありません。郵便辞書を更新してください。", "区切文字を入力してください。", "F8:削除を実行しますか？",
-                      "F7:保存を実行しますか？", "F7:保存が完了しました。"}, Boxes.Texts)
+                      "変更を保存しますか？"}, Boxes.Texts)
         Assert.False(PF_TABLEEXISTS("MailData", 1, Nothing, False))
-        ' The rule removed from the section rules (ルール確認, dRSectionRule: F8 削除, F7 保存).
+        ' The rule removed from the section rules (ルール確認, dRSectionRule: F8 削除, saved by F12's question).
         Assert.Equal("0", PF_EXECUTESCALAR("Select Count(*) From MailSectionMove Where MoveNumber = '08'", 2, False))
         Assert.Equal("1", PF_EXECUTESCALAR("Select Count(*) From MailSectionMove Where MoveNumber = '09'", 2, False))
     End Sub
