@@ -157,24 +157,24 @@ Partial Friend Class FRCard
 
                 End Try
 
-                If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
+                If PD_connection_WORK.State = ConnectionState.Closed Then PD_connection_WORK.Open()
 
                 Try
 
-                    PD_command_DATA.CommandText = "Select Count(AutoNo) As 件数 From DRData"
+                    PD_command_WORK.CommandText = "Select Count(AutoNo) As 件数 From DRData"
                     ' Any rows left in DRData prompt the user. Only a Yes answer deletes them, and
                     ' their lines too when sLinesCheck is set.
-                    If 0 < DirectCast(PD_command_DATA.ExecuteScalar, Integer) Then
+                    If 0 < DirectCast(PD_command_WORK.ExecuteScalar, Integer) Then
 
                         If MsgBoxResult.Yes = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX("SearchStandard"), "Item" & PF_XMLSTRING_INDEX("Close"), "MsgBox" & PF_XMLSTRING_INDEX("Reserve"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing) Then
 
-                            PD_command_DATA.CommandText = "Delete * From DRData"
-                            PD_command_DATA.ExecuteNonQuery()
+                            PD_command_WORK.CommandText = "Delete * From DRData"
+                            PD_command_WORK.ExecuteNonQuery()
 
                             If PD_SYSTEM_SETTING.sLinesCheck Then
 
-                                PD_command_DATA.CommandText = "Delete * From DRDataLines"
-                                PD_command_DATA.ExecuteNonQuery()
+                                PD_command_WORK.CommandText = "Delete * From DRDataLines"
+                                PD_command_WORK.ExecuteNonQuery()
                             End If
                         End If
                     End If
@@ -184,9 +184,9 @@ Partial Friend Class FRCard
                 End Try
 
                 ' The connection is closed whether or not the count or deletes succeeded.
-                If PD_connection_DATA.State = ConnectionState.Open Then
+                If PD_connection_WORK.State = ConnectionState.Open Then
 
-                    PD_connection_DATA.Close()
+                    PD_connection_WORK.Close()
                 End If
             Case "MS0201"
 

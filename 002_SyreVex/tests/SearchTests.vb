@@ -186,6 +186,17 @@ Public Class SearchTests
         Assert.Equal("0", Work("Select Count(*) From DRData"))
     End Sub
 
+    ' The card's F12 with a reserve pending asks as 検索発行's does, and Yes empties the reserve where it lives (the work file).
+    <Fact>
+    Public Sub CardClose_DiscardsThePendingReserve()
+        ReserveWithLines()
+        Card("鈴木")
+        Click("Close")
+        Assert.Contains("保留中のデータがあります。閉じますか？", Boxes.Texts)
+        Assert.Equal("0", Work("Select Count(*) From DRDataLines"))
+        Assert.Equal("0", Work("Select Count(*) From DRData"))
+    End Sub
+
     ' A card reserved (F6) in a database with a 明細 field, the start's settings made as FMMain_Load leaves them (the menu
     ' comes back after the close).
     Private Sub ReserveWithLines()
