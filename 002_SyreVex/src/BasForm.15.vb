@@ -10,7 +10,9 @@ Partial Module BasForm
     ''' as being added (no further new row is entered) and raises no DefaultValuesNeeded. Afterwards the pending row is
     ''' committed, the blank rows go and the grid takes new rows again (PS_GRID_DROPBLANK), the row gets the screen's
     ''' DefaultValuesNeeded, whose values become the table's defaults (a new row left as it came is blank), and the current
-    ''' cell goes to it, in the column entered (CS_DATAGRIDVIEW keeps it: in an empty grid Mono's add enters the first).</summary>
+    ''' cell goes to it, in the column entered (CS_DATAGRIDVIEW keeps it: in an empty grid Mono's add enters the first);
+    ''' its editor, which in an empty grid stays open from before the defaults, shows the default selected: a typed key
+    ''' replaces it, as on .NET (it went beside it).</summary>
     Public Sub PS_GRID_USERADDEDROW(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs)
         Dim DGV As DataGridView = CType(sender, DataGridView)
         If GRID_NEWROW Is Nothing Then Exit Sub
@@ -25,6 +27,7 @@ Partial Module BasForm
                                               ROW.EndEdit()
                                               For Each C As DataColumn In ROW.Table.Columns : C.DefaultValue = ROW(C) : Next
                                               DGV.CurrentCell = GRIDROW.Cells(COL)
+                                              DGV.RefreshEdit()
                                           End Sub))
     End Sub
 

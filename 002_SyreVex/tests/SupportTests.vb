@@ -78,14 +78,15 @@ Public Class SupportTests
         TypeRow(g, texts)
     End Sub
 
-    ' The current row typed into cell by cell from the first shown, each cell left for the next.
+    ' The current row typed into cell by cell from the first shown, each text over what the cell's editor has selected (as
+    ' keys are typed), each cell left for the next.
     Private Shared Sub TypeRow(g As DataGridView, ParamArray texts As String())
         Dim first As Integer = g.Columns.Cast(Of DataGridViewColumn)().First(Function(x) x.Visible).Index
         For c As Integer = 0 To texts.Length - 1
             g.CurrentCell = g(first + c, g.CurrentCell.RowIndex)
             If g.EditingControl Is Nothing Then g.BeginEdit(True)
             Application.DoEvents()
-            g.EditingControl.Text = texts(c)
+            CType(g.EditingControl, TextBox).SelectedText = texts(c)
             g.NotifyCurrentCellDirty(True)
             Application.DoEvents()
         Next
@@ -295,6 +296,16 @@ Public Class SupportTests
         Run(fr, "Save")
         Assert.Equal("またどうぞ," & Dir & "印.png", Hojyo("Select MEM_TEXT || ',' || MEM_FILE From SHFMemo Where MEM_NO = 2"))
         Assert.Equal(4, Boxes.Texts.Count)
+    End Sub
+
+    ' U5: a number typed into the empty grid's new row after a click into 番号 replaces the number the row gets (under Mono
+    ' the row got it while the cell's editor was open, and the key went beside it: 1 was saved as 11).
+    <Fact>
+    Public Sub Memory_NumberTypedIntoTheNewRowReplacesItsNumber()
+        Dim fr = Open(Of FRMemory)("MS6301")
+        TypeNewRow(Grid(fr), "5", "またどうぞ")
+        Run(fr, "Save")
+        Assert.Equal("5,またどうぞ", Hojyo("Select MEM_NO || ',' || MEM_TEXT From SHFMemo"))
     End Sub
 
     ' U6: the postal dictionary from a chosen folder (offline): the zip named in TorbenorRun.xml's URL holds
