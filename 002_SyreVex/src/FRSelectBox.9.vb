@@ -179,6 +179,10 @@ Partial Public Class FRSelectBox
             Case Else
                 Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("InputCancel"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
         End Select
+        'データセットした場合
+        If PD_DATATABLE_DATA Is Nothing Then
+            Exit Sub
+        End If
         Dim dgv1 As CS_DATAGRIDVIEW
         dgv1 = CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)
         With dgv1
@@ -200,10 +204,6 @@ Partial Public Class FRSelectBox
                     .RowHeadersWidth = PF_STRINGWIDTH(.Font, "", 6)
             End Select
         End With
-        'データセットした場合
-        If PD_DATATABLE_DATA Is Nothing Then
-            Exit Sub
-        End If
         Call SFuncEnabled()
         CType(Me.Controls(CDGV), CS_DATAGRIDVIEW).Focus()
     End Sub

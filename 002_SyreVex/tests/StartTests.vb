@@ -193,8 +193,17 @@ Public Class StartTests
         TestData.ShowMain()
         ' The work table of conditions FMMenu.SRetSelect makes before it opens the screen.
         basOledb.PF_EXECUTENONQUERY("CREATE TABLE WSELECTSTRING (SELECT_ID INTEGER,SELECT_STRING NText)", 1, False)
+        BasConst.PD_SYORI.sMenuRet = "MS0401"
+        ' First a file that does not fit the setting, with nothing read yet (as at start): the import stops and the
+        ' screen stays (the grid's row count was read from the missing table: the program ended).
+        File.WriteAllText(dir & "誤.csv", "郵便番号,住所1" & vbCrLf & "060-0001,北海道" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        BasConst.PD_DATATABLE_DATA = Nothing
         Using boxes As New Answerer
-            BasConst.PD_SYORI.sMenuRet = "MS0401"
+            Call New FRSelectBox With {.CsDropSyori = 1, .CsDropFile = dir & "誤.csv"}.Show()
+            Application.DoEvents()
+            Assert.Equal({"項目数が一致しません。", "データ入力を中止しました。"}, boxes.Texts)
+        End Using
+        Using boxes As New Answerer
             Dim fr As New FRSelectBox With {.CsDropSyori = 1, .CsDropFile = csv}
             fr.Show()
             Application.DoEvents()
