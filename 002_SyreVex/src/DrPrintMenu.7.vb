@@ -9,7 +9,6 @@ Partial Public Class DrPrintMenu
     Private Sub SHistoryRec(sRecString As String, sRecField As String)
 
         Dim iWNO As Integer = 0
-        Dim iCount As Integer = 0
         Dim sFieldName As String = ""
         Dim sMASKDBL As String = ""
         Dim sTableDBL As String = ""
@@ -248,11 +247,6 @@ Partial Public Class DrPrintMenu
                         Next
                     End If
 
-                    ' This counts all history rows loaded for the block, not only this slip's.
-                    ' Detail lines are updated when the block had any rows and inserted only when
-                    ' it had none.
-                    iCount = dataTableDHData.Rows.Count
-
                     If -1 < iRowIndex Then
                         '既存データの更新
                         dataTableDHData.Rows(iRowIndex).BeginEdit()
@@ -303,7 +297,7 @@ Partial Public Class DrPrintMenu
                     oledbDataAdapterDHData.Update(dataTableDHData)
 
                     If bExists_DHDataLines = True Then
-                        If 0 < iCount Then
+                        If -1 < iRowIndex Then
                             sTablenName = PD_MASKLIST_LINE
                             sFieldName = ""
                             ' PD_MASKLIST_LINE is a comma-separated field list. For example,

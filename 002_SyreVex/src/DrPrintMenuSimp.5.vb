@@ -214,7 +214,6 @@ NAMEDSETTING:
     '印刷履歴を作成する
     Private Sub S_HISTORYREC(ByVal sRecString As String, ByVal sRecField As String)
         Dim nWNO As Int32
-        Dim intPrintNo As Int32 = 0
         Dim strNO As String = ""
         Dim strLineTableName As String = ""
         Dim strMaskLineName As String = ""
@@ -421,11 +420,6 @@ NAMEDSETTING:
                         Next
                     End If
 
-                    ' intPrintNo counts every DHData row in the current batch, taken before any
-                    ' new row is added. A nonzero value means the batch already held history, not
-                    ' necessarily for this W_No.
-                    intPrintNo = tbl.Rows.Count
-
                     If -1 < useIndex Then
 
                         tbl.Rows(useIndex).BeginEdit()
@@ -480,7 +474,7 @@ NAMEDSETTING:
                     oleda.Update(tbl)
 
                     If bolDBL Then               '２行ヘッダー存在している?
-                        If 0 < intPrintNo Then          'head
+                        If -1 < useIndex Then          'head
                             strMaskLineName = PD_MASKLIST_LINE
                             strDBLField = ""
                             ' PD_MASKLIST_LINE is a comma list of field names. "F001,F002" becomes

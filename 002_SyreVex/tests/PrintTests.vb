@@ -144,9 +144,34 @@ Public Class PrintTests
         menu.Close()
     End Sub
 
-    ' The card's print menu set up as FRCard.SRetPrintMenu does it for the work table's row, and its F5:印刷; the page
-    ' is the one cups-pdf writes a moment after the job (Nothing if none comes or a message box does).
-    Private Function CardPrint(ByRef page As String) As SyreVex.DrPrintMenu
+    ' 一括印刷 of two slips with 明細 lines (品名, F005) on a form with 履歴 on: DHDataLines holds each slip's lines under
+    ' its W_No, not only the first slip's.
+    <Fact>
+    Public Sub AllPrint_WithHistory_KeepsTheLinesOfEverySlip()
+        TestData.OpenNew()
+        TestData.LinesField()
+        PF_EXECUTENONQUERY("UPDATE PPTable SET FormUpdate = True", 0)
+        For w = 1 To 2
+            PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F003) VALUES (" & w & ", " & w & ", '山田太郎')", 1)
+            PF_EXECUTENONQUERY("INSERT INTO DWDataLines (W_No, D_No, L_No, F005) VALUES (" & w & ", " & w & ", 1, '品" & w & "')", 1)
+        Next
+        Dim page As String = Nothing
+        Dim menu As SyreVex.DrPrintMenu = CardPrint(page, 1)
+        For i = 1 To 100
+            If PF_EXECUTESCALAR("SELECT Count(*) FROM DHData", 0) = "2" Then Exit For
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.True(Boxes.Texts.Count = 0, String.Join(" | ", Boxes.Texts))
+        Assert.Equal("品1", PF_EXECUTESCALAR("SELECT F005 FROM DHDataLines WHERE W_No = 1", 0))
+        Assert.Equal("品2", PF_EXECUTESCALAR("SELECT F005 FROM DHDataLines WHERE W_No = 2", 0))
+        menu.Close()
+    End Sub
+
+    ' The card's print menu set up as FRCard.SRetPrintMenu does it for the work table's row (or, with a last row, as
+    ' 一括印刷 does it for rows 0 to last), and its F5:印刷; the page is the one cups-pdf writes a moment after the job
+    ' (Nothing if none comes or a message box does).
+    Private Function CardPrint(ByRef page As String, Optional last As Integer = 0) As SyreVex.DrPrintMenu
         PD_SYORI.sMenuRet = "MS0101"
         PD_SYORI.sCurrentRow = 0
         PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
@@ -157,8 +182,8 @@ Public Class PrintTests
         PD_ADAPTER_PRINT = PD_adapter_WORK
         PD_DATATABLE_PRINT = PD_DATATABLE_WORK
         PS_PRINTFIELDID()
-        Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = "Single", .CS_OwnerName = "FRCard", .CS_OwnerForm = New Form With {.Name = "FRCard"},
-                                                  .CS_IndexStart = 0, .CS_IndexEnd = 0, .CS_NinusiNo = -1}
+        Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = If(last = 0, "Single", "All"), .CS_OwnerName = "FRCard", .CS_OwnerForm = New Form With {.Name = "FRCard"},
+                                                  .CS_IndexStart = 0, .CS_IndexEnd = last, .CS_NinusiNo = -1}
         Dim before As String() = Pages()
         menu.Show()
         Application.DoEvents()
