@@ -145,7 +145,7 @@ Public Class PrintTests
     End Sub
 
     ' 一括印刷 of two slips with 明細 lines (品名, F005) on a form with 履歴 on: DHDataLines holds each slip's lines under
-    ' its W_No, not only the first slip's.
+    ' its W_No, not only the first slip's; a reprint updates the slip's lines.
     <Fact>
     Public Sub AllPrint_WithHistory_KeepsTheLinesOfEverySlip()
         TestData.OpenNew()
@@ -165,6 +165,16 @@ Public Class PrintTests
         Assert.True(Boxes.Texts.Count = 0, String.Join(" | ", Boxes.Texts))
         Assert.Equal("品1", PF_EXECUTESCALAR("SELECT F005 FROM DHDataLines WHERE W_No = 1", 0))
         Assert.Equal("品2", PF_EXECUTESCALAR("SELECT F005 FROM DHDataLines WHERE W_No = 2", 0))
+        menu.Close()
+        ' The first slip printed again after its line changed: its history line is updated, none added.
+        PF_EXECUTENONQUERY("UPDATE DWDataLines SET F005 = '品9' WHERE W_No = 1", 1)
+        menu = CardPrint(page)
+        For i = 1 To 100
+            If PF_EXECUTESCALAR("SELECT F005 FROM DHDataLines WHERE W_No = 1", 0) = "品9" Then Exit For
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal("品9,品2", PF_EXECUTESCALAR("SELECT Group_Concat(F005) FROM DHDataLines", 0))
         menu.Close()
     End Sub
 

@@ -477,7 +477,7 @@ Namespace Global.System.Data.OleDb
             Done = Exec("INSERT INTO " & Text(tgt).Trim() & " " & sel)
         End Sub
 
-        ' UPDATE a INNER JOIN b ON c SET a.x = … WHERE w → UPDATE a SET x = … FROM b WHERE (c) AND (w)
+        ' UPDATE a INNER JOIN b ON c SET a.x = … WHERE w → UPDATE a SET x = … FROM b WHERE (c) AND (w) (SET b.x: b and a swap)
         Private Shared Function UpdateJoin(ts As List(Of Tok), iJoin As Integer, iSet As Integer) As String
             Dim iOn = Find(ts, "ON", iJoin), iWhere = Find(ts, "WHERE", iSet), tEnd = iJoin
             If iWhere < 0 Then iWhere = ts.Count
@@ -489,9 +489,13 @@ Namespace Global.System.Data.OleDb
                 Dim k = Find(ts, w, iOn)
                 If k > 0 AndAlso k < iNext Then iNext = k
             Next
-            Dim sets = ts.GetRange(iSet + 1, iWhere - iSet - 1)
+            Dim sets = ts.GetRange(iSet + 1, iWhere - iSet - 1), a = Text(ts, 1, tEnd), b = Text(ts, iJoin + 1, iOn)
+            ' Jet updates the table the SET names: UPDATE a INNER JOIN b … SET b.x = … writes b.
+            If sets.Count > 2 AndAlso sets(1).T = "." AndAlso String.Equals(sets(0).B, ts(iOn - 1).B, StringComparison.OrdinalIgnoreCase) Then
+                Dim t = a : a = b : b = t
+            End If
             Unqualify(sets)
-            Return "UPDATE" & Text(ts, 1, tEnd) & " SET" & Text(sets) & " FROM" & Text(ts, iJoin + 1, iOn) & Text(ts, iNext, iSet) &
+            Return "UPDATE" & a & " SET" & Text(sets) & " FROM" & b & Text(ts, iNext, iSet) &
                    " WHERE (" & Text(ts, iOn + 1, iNext) & ")" & If(iWhere < ts.Count, " AND (" & Text(ts, iWhere + 1) & ")", "")
         End Function
 
