@@ -1118,6 +1118,9 @@ Public Class FRLines
         Dim WAddNew As Boolean = False
 
         SRetUpdate()
+        ' The rest is the card's save (its work row PD_DATATABLE_WORK(sCurrentRow)); other owners keep their lines by
+        ' SRetUpdate above, as on close.
+        If Not "FRCard" = CustomOwnerName Then Exit Sub
         '
         '   表画面データ取得
 

@@ -348,21 +348,28 @@ Public Class SelectTests
         Assert.Equal("", Convert.ToString(dgv.Rows(0).Cells("F003").Value))
     End Sub
 
-    ' M31: 明細 (F4) opens the row's detail lines (FRLines, shown by ShowDialog) as a dialog that takes input.
+    ' M31: 明細 (F4) opens the row's detail lines (FRLines, shown by ShowDialog) as a dialog that takes input; its 保存
+    ' (F7) keeps a typed line in DSDataLines without a message.
     <Fact>
-    Public Sub ListLines_OpensADialogThatTakesInput()
+    Public Sub ListLines_OpensADialogThatTakesAndSavesInput()
         TestData.LinesField()
         Dim dgv = OpenList()
         dgv.CurrentCell = dgv.Rows(0).Cells("D_No")
         Type(dgv, "1")
         dgv.CurrentCell = dgv.Rows(0).Cells("F003")
-        Dim enabled As Boolean
+        Dim enabled As Boolean, saved As String = Nothing
         TestData.OnDialog(Of FRLines)(Sub(d)
                                           enabled = d.Enabled
+                                          Dim g = CType(d.Controls("LineGrid"), DataGridView)
+                                          Type(g, "りんご")
+                                          d.FncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "Save").PerformClick()
+                                          saved = Work("Select F005 From DSDataLines Where L_No = 1")
                                           d.DialogResult = DialogResult.Cancel
                                       End Sub)
         Click("Lines")
         Assert.True(enabled)
+        Assert.Equal("りんご", saved)
+        Assert.Empty(Boxes.Texts)
     End Sub
 
     ' M31: データ入力 (F2, the file read in Drdatareadwrite) puts the file's rows into the list with the first one current,
