@@ -766,7 +766,9 @@ Partial Public Class DrPrintMenu
         'フィールド情報を取得
         Dim finfo As System.Reflection.FieldInfo = tp.GetField("position", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.ExactBinding)
         '現在のスクロールバーの値を取得
-        Dim pos As Point = CType(finfo.GetValue(PrtPreview), Point)
+        ' Mono's PrintPreviewControl has neither the field position nor SetPositionNoInvalidate (finfo and _Minfo
+        ' are Nothing): there the click only zooms and the scroll position stays.
+        Dim pos As Point = If(finfo Is Nothing, Point.Empty, CType(finfo.GetValue(PrtPreview), Point))
         Dim dblz1 As Double = PrtPreview.Zoom
         ' A zero or infinite zoom would make the ratio dblz2/dblz1 infinite or meaningless, so 1
         ' is used instead.
@@ -790,6 +792,7 @@ Partial Public Class DrPrintMenu
         Dim dblz2 As Double = PrtPreview.Zoom
         If Double.IsInfinity(dblz2) Then dblz2 = 1
 
+        If _Minfo Is Nothing Then Exit Sub
         'UpdatePreviewを実行して再描画＆倍率・スクロールバーを更新する
         _Minfo.Invoke(PrtPreview, New Object() {New Point(0, 0)})
 

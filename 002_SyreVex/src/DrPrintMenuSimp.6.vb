@@ -545,7 +545,9 @@ Partial Public Class DrPrintMenuSimp
         Dim fi As System.Reflection.FieldInfo = t.GetField("position", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.ExactBinding)
 
         ' 現在のスクロール位置
-        Dim scroll As Point = DirectCast(fi.GetValue(prtPreview), Point)
+        ' Mono's PrintPreviewControl has neither the field position nor SetPositionNoInvalidate (fi and _minfo
+        ' are Nothing): there the click only zooms and the scroll position stays.
+        Dim scroll As Point = If(fi Is Nothing, Point.Empty, DirectCast(fi.GetValue(prtPreview), Point))
 
         ' The zoom is captured before it changes, because the old and new values give the ratio
         ' used to move the scroll position.
@@ -577,6 +579,7 @@ Partial Public Class DrPrintMenuSimp
             newFactor = 1.0
         End If
 
+        If Me._minfo Is Nothing Then Exit Sub
         ' スクロールバーをリセット
         Me._minfo.Invoke(Me.prtPreview, New Object() {New Point(0, 0)})
 

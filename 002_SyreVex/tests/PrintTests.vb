@@ -141,6 +141,10 @@ Public Class PrintTests
         Dim text As String = PdfText(page)
         Assert.Contains("お届け先", text)
         Assert.Contains("東京都千代田区千代田1-1", text)
+        ' A left click on the preview zooms it in by 0.5 (under Mono it threw, which asked 「楽送を終了しますか？」).
+        Dim zoom As Double = menu.PrtPreview.Zoom
+        GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(menu.PrtPreview, {New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0)})
+        Assert.Equal(zoom + 0.5, menu.PrtPreview.Zoom)
         menu.Close()
     End Sub
 
