@@ -271,7 +271,7 @@ Partial Public Class DsPrintFormNew
                     BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "  False, " & vbCrLf
                 End If
                 BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "  " & SqlNum(Me.textGridLine.Text) & ", " & vbCrLf
-                If Me.radioLeftRight.Checked Then
+                If Me.radioTopBottom.Checked Then
                     BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "  1, " & vbCrLf
                 Else
                     BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "  0, " & vbCrLf
@@ -327,7 +327,7 @@ Partial Public Class DsPrintFormNew
                     Me.CS_DataRows.Item("PaperWidht") = CInt(Me.textPaperWidth.Text)
                     Me.CS_DataRows.Item("ImpositionVartical") = Me.textImpositionVartical.Text
                     Me.CS_DataRows.Item("ImpositionHorizontal") = Me.textImpositionHorizontal.Text
-                    If Me.radioLeftRight.Checked Then
+                    If Me.radioTopBottom.Checked Then
                         Me.CS_DataRows.Item("ImpositionCourse") = 1
                     Else
                         Me.CS_DataRows.Item("ImpositionCourse") = 0
@@ -383,7 +383,7 @@ Partial Public Class DsPrintFormNew
                     BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "    PaperWidht = " & SqlNum(Me.textPaperWidth.Text) & ", " & vbCrLf
                     BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "    ImpositionVartical = " & SqlInt(Me.textImpositionVartical.Text) & ", " & vbCrLf
                     BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "    ImpositionHorizontal = " & SqlInt(Me.textImpositionHorizontal.Text) & ", " & vbCrLf
-                    If Me.radioLeftRight.Checked Then
+                    If Me.radioTopBottom.Checked Then
                         BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "    ImpositionCourse = 1," & vbCrLf
                     Else
                         BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & "    ImpositionCourse = 0," & vbCrLf
@@ -477,7 +477,7 @@ Partial Public Class DsPrintFormNew
         Me.CS_DataRows.Item("PaperWidht") = CInt(Me.textPaperWidth.Text)
         Me.CS_DataRows.Item("ImpositionVartical") = Me.textImpositionVartical.Text
         Me.CS_DataRows.Item("ImpositionHorizontal") = Me.textImpositionHorizontal.Text
-        If Me.radioLeftRight.Checked Then
+        If Me.radioTopBottom.Checked Then
             Me.CS_DataRows.Item("ImpositionCourse") = 1
         Else
             Me.CS_DataRows.Item("ImpositionCourse") = 0
@@ -749,14 +749,14 @@ Partial Public Class DsPrintFormNew
                             Me.radioRotation0.Checked = True
                     End Select
 
-                    ' Only "1" selects left to right. Any other value, including null, selects top
-                    ' to bottom. This is the same 1 or 0 that buttonOK_Click writes.
+                    ' Only "1" selects top to bottom. Any other value, including null, selects left
+                    ' to right. This is the same 1 or 0 that buttonOK_Click writes.
                     Dim ImpositionCourse As String = Me.CS_DataRows.Item("ImpositionCourse").ToString
                     Select Case ImpositionCourse
                         Case "1"
-                            Me.radioLeftRight.Checked = True
-                        Case Else
                             Me.radioTopBottom.Checked = True
+                        Case Else
+                            Me.radioLeftRight.Checked = True
                     End Select
 
 

@@ -199,6 +199,8 @@ Public Class SettingsTests
         Next
         Assert.True(Application.OpenForms.OfType(Of FSFormat)().Single().ContainsFocus)
         Assert.Equal("PDF|A4|0", Data("Select PrinterName & '|' & PaperName & '|' & Landscape From PPPrinter Where PFormNo = 2"))
+        ' 面付進行方向 左から右へ (checked by default) is course 0, which the print menus and the designer lay out across first.
+        Assert.Equal("0", Data("Select ImpositionCourse From PPPrinter Where PFormNo = 2"))
         Assert.Equal("True", Data("Select OutputPrinter From PPTable Where FormNo = 2"))
         Assert.Equal("0|1234567890", Data("Select LinkageSetting & '|' & Class From PPTable Where FormNo = 2"))
     End Sub
