@@ -875,6 +875,9 @@ Partial Friend Class FRCardSimp
                         Case Else
                             TableName = "F" & PD_CARD_CONTROL(iCtl).sDATANO.ToString("000")
                     End Select
+                    ' Mono: a Text that names no item keeps the previous record's selection (Windows clears
+                    ' it), and picking that item again then changed nothing.
+                    .SelectedIndex = -1
                     .Text = PD_DATATABLE_WORK.Rows(sCol).Item(TableName).ToString
 
                 End With

@@ -45,4 +45,32 @@ Public Class SimpleCardTests
         Assert.All(Boxes.Texts, Sub(t) Assert.DoesNotContain("Err", t))
     End Sub
 
+    ' F9:次へ onto a record whose layout field names no form, then that form picked in the card's layout box: the box
+    ' takes it (under Mono it kept the earlier record's pick, so picking that form again changed nothing).
+    <Fact>
+    Public Sub PageDown_LayoutPickedInTheBoxTakes()
+        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
+        PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
+        PF_EXECUTENONQUERY("Update DMData Set F004 = 'x' Where D_No = 3", 0, False)
+        PF_EXECUTENONQUERY("Update SMMask Set F_Simplicity = '編集'", 0, False)
+        PF_EXECUTENONQUERY("Update SMMask Set F_Setting = '印刷ＰＦ' Where F_No = 4", 0, False)
+        BasConst.PD_SYSTEM_SETTING.sSyskbn = 3
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        TestData.ShowMain()
+        BasConst.PD_SYORI.sMenuRet = "MS0101"
+        Dim find As New FRFind
+        find.Show()
+        Application.DoEvents()
+        find.Controls("textField1").Text = "%0001"
+        TestData.Click("FindRun")
+        TestData.Click("DataRet")
+        TestData.Click("PageDown")
+        Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
+        Assert.Equal("3", card.Controls("textD_No").Text)
+        Dim box = card.Controls.OfType(Of ComboBox)().Single()
+        Assert.Equal("x", box.Text)
+        box.SelectedIndex = box.FindStringExact("伝票")
+        Assert.Equal("伝票", box.Text)
+    End Sub
+
 End Class
