@@ -20,6 +20,7 @@ Public Class SearchTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Boxes.Dispose()
         BasConst.PD_SYSTEM_SETTING.sSyskbn = 0
+        BasConst.PD_SYSTEM_SETTING.sOriginalForm = False
         For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
             f.Dispose()
         Next
@@ -355,6 +356,26 @@ Public Class SearchTests
         Assert.Equal("りんご", Data("Select F005 From DMDataLines Where D_No = 1 And L_No = 1"))
         ln.Close()
         Assert.True(fr.Enabled)
+    End Sub
+
+    ' M12: on a card laid out in カード画面設計 with the 明細 grid pasted on it (F3 明細設定 → カード画面に貼り付け, F7), a
+    ' line typed into that grid is kept in DMDataLines by the card's F7 (保存).
+    <Fact>
+    Public Sub CardGrid_SavesTheTypedLines()
+        TestData.LinesField()
+        TestData.MeasureScreen()
+        Dim fs As New fSCset
+        fs.Show()
+        TestData.OnDialog(Of dSCMultiple)(Sub(d) d.popMenu.Items("CardSet").PerformClick())
+        Click("GridSet")
+        Click("Save")
+        ' As the designer's close sets it, SMCARDFORM now holding the layout.
+        BasConst.PD_SYSTEM_SETTING.sOriginalForm = True
+        Dim g = CType(Card("山田").Controls(BasConst.CN_CARDGRID), DataGridView)
+        g.CurrentCell = g(g.Columns("F005").Index, 0)
+        g.CurrentCell.Value = "りんご"
+        Click("Save")
+        Assert.Equal("りんご", Data("Select F005 From DMDataLines Where D_No = 1 And L_No = 1"))
     End Sub
 
     ' M13: データ連携 (F10) writes the card's record through the chosen linkage definition (delimited, quoted, with a
