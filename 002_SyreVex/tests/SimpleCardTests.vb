@@ -15,19 +15,26 @@ Public Class SimpleCardTests
         TestData.CloseAll()
     End Sub
 
-    <Fact>
-    Public Sub PrintMenu_PrintsTheRecord()
+    ' Edition 3 on the test database, its layout field F004 naming 伝票 (then the given SQL), and 検索発行 open.
+    Private Shared Function OpenFind(ParamArray sql As String()) As FRFind
         PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
         PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
+        For Each q In sql : PF_EXECUTENONQUERY(q, 0, False) : Next
         BasConst.PD_SYSTEM_SETTING.sSyskbn = 3
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
-        TestData.MeasureScreen()
-        Dim before As String() = TestData.Pages()
         TestData.ShowMain()
         BasConst.PD_SYORI.sMenuRet = "MS0101"
         Dim find As New FRFind
         find.Show()
         Application.DoEvents()
+        Return find
+    End Function
+
+    <Fact>
+    Public Sub PrintMenu_PrintsTheRecord()
+        TestData.MeasureScreen()
+        Dim before As String() = TestData.Pages()
+        Dim find = OpenFind()
         find.Controls("textD_No").Text = "2"
         TestData.Click("FindRun")
         Assert.NotNull(Application.OpenForms.OfType(Of FRCardSimp)().LastOrDefault())
@@ -49,18 +56,8 @@ Public Class SimpleCardTests
     ' takes it (under Mono it kept the earlier record's pick, so picking that form again changed nothing).
     <Fact>
     Public Sub PageDown_LayoutPickedInTheBoxTakes()
-        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
-        PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
-        PF_EXECUTENONQUERY("Update DMData Set F004 = 'x' Where D_No = 3", 0, False)
-        PF_EXECUTENONQUERY("Update SMMask Set F_Simplicity = '編集'", 0, False)
-        PF_EXECUTENONQUERY("Update SMMask Set F_Setting = '印刷ＰＦ' Where F_No = 4", 0, False)
-        BasConst.PD_SYSTEM_SETTING.sSyskbn = 3
-        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
-        TestData.ShowMain()
-        BasConst.PD_SYORI.sMenuRet = "MS0101"
-        Dim find As New FRFind
-        find.Show()
-        Application.DoEvents()
+        Dim find = OpenFind("Update DMData Set F004 = 'x' Where D_No = 3", "Update SMMask Set F_Simplicity = '編集'",
+                            "Update SMMask Set F_Setting = '印刷ＰＦ' Where F_No = 4")
         find.Controls("textField1").Text = "%0001"
         TestData.Click("FindRun")
         TestData.Click("DataRet")
