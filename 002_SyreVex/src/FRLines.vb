@@ -361,8 +361,10 @@ Public Class FRLines
     Private SFncEnabled() As String
     Private SCtlIdx As Integer = 0
     Private Sub FRLines_Load(sender As Object, e As EventArgs) Handles Me.Load
-        ReDim SFncEnabled(FMMain.FncMenu.Items.Count - 1)
-        For IMenu As Integer = 0 To FMMain.FncMenu.Items.Count - 1
+        ' Under Mono ShowDialog (リスト, 更新予約確認) has disabled the main window, whose strip then reads disabled: nothing is
+        ' kept or turned off (kept as off, the close left the owner's strip off for good).
+        ReDim SFncEnabled(If(FMMain.Enabled, FMMain.FncMenu.Items.Count, 0) - 1)
+        For IMenu As Integer = 0 To SFncEnabled.Length - 1
             SFncEnabled(IMenu) = FMMain.FncMenu.Items(IMenu).Name & "=" & FMMain.FncMenu.Items(IMenu).Enabled
             FMMain.FncMenu.Items(IMenu).Enabled = False
         Next

@@ -349,7 +349,7 @@ Public Class SelectTests
     End Sub
 
     ' M31: 明細 (F4) opens the row's detail lines (FRLines, shown by ShowDialog) as a dialog that takes input; its 保存
-    ' (F7) keeps a typed line in DSDataLines without a message.
+    ' (F7) keeps a typed line in DSDataLines without a message; closed (as by the window's X), it leaves the list's strip on.
     <Fact>
     Public Sub ListLines_OpensADialogThatTakesAndSavesInput()
         TestData.LinesField()
@@ -370,6 +370,7 @@ Public Class SelectTests
         Assert.True(enabled)
         Assert.Equal("りんご", saved)
         Assert.Empty(Boxes.Texts)
+        Assert.True(Forms.FMMain.FncMenu.Items("Lines").Enabled)
     End Sub
 
     ' M31: データ入力 (F2, the file read in Drdatareadwrite) puts the file's rows into the list with the first one current,
