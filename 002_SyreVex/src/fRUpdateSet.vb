@@ -814,6 +814,8 @@ Public Class fRUpdateSet
                 frmLines.CustomOwnerName = Me.Name.ToString
                 frmLines.CustomOwnerForm = Me
                 frmLines.ShowDialog(Me)
+                ' 明細's F12 goes back to the menu (MM0101), as from リスト: this screen closes too.
+                If PD_SYORI.sMenuRet = "MM0101" Then S_FUNCTION_RET("Close")
             Catch ex As Exception
                 ' Any failure while opening FRLines is reported with the GridOpen message.
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "FRLines", "Form", "MsgBox" & PF_XMLSTRING_INDEX("GridOpen"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)

@@ -170,6 +170,24 @@ Public Class CloseTests
         Assert.True(Forms.FMMenu.Visible)
     End Sub
 
+    ' 明細 (F4) of 更新予約確認 (MS6701), closed by its F12: the screen closes too and the support menu comes back, as from
+    ' リスト (before, it stayed with its strip off, F12 dead).
+    <Fact>
+    Public Sub UpdateSetLines_CloseToTheMenu()
+        TestData.LinesField()
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO DYData (D_No, F001, F002, F003, Update_No, Update_Date, Update_Text, Update_Check) Select D_No, F001, F002, F003, 1, '2026-01-01 00:00:00', 'memo', 0 From DMData", 0, False)
+        basOledb.PF_EXECUTENONQUERY("Create Table DYDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY, D_No INTEGER, L_No INTEGER, F005 NVARCHAR(20) NULL, Update_No INTEGER)", 0, False)
+        basOledb.PF_EXECUTENONQUERY("Insert Into DYDataLines (D_No, L_No, Update_No) Values (1, 1, 1)", 0, False)
+        BasConst.PD_SYORI.sDispMenu = "MM0201"
+        BasConst.PD_SYORI.sMenuRet = "MS6701"
+        Dim fr As New fRUpdateSet
+        fr.Show()
+        TestData.OnDialog(Of FRLines)(Sub(d) Run(d, "Close"))
+        Run(fr, "Lines")
+        Assert.True(fr.IsDisposed)
+        Assert.True(Forms.FMMenu.Visible)
+    End Sub
+
     ' リスト (MS0601) opened from the main menu in its list view (システム設定 → メインメニュー 一覧表示) and closed by its
     ' F12: the menu comes back with its own strip, リスト included.
     <Fact>
