@@ -970,6 +970,9 @@ L23:
         ' menu only if sMenuRet was already "MM0101", and this method shows it otherwise.
         Me.Close()
         Me.Dispose()
+        ' Under Mono the menu FormClosing showed (from 明細's F12) has built its strip in Shown already; built again here it
+        ' lost リスト and its handlers.
+        If PD_SYORI.sMenuRet = "MM0101" Then Exit Sub
         PD_SYORI.sMenuRet = "MM0101"
         Call PS_FORM_FUNCTIONSET()
         FMMenu.Show()

@@ -199,4 +199,25 @@ Public Class CloseTests
         Assert.Contains("MS0601", Forms.FMMain.FncMenu.Items.Cast(Of ToolStripItem)().Select(Function(x) CStr(x.Tag)))
     End Sub
 
+    ' 明細 (F4) of a row of that リスト, closed by its F12: the list closes too, as coded, and the menu comes back with its
+    ' own strip, リスト included.
+    <Fact>
+    Public Sub ListLines_CloseToTheMenuStrip()
+        BasConst.PD_SYSTEM_SETTING.sMainMenu = 1
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        TestData.LinesField()
+        BasConst.PD_SYORI.sMenuRet = "MS0601"
+        Dim fr As New FRList With {.MdiParent = Forms.FMMain}
+        fr.Show()
+        Application.DoEvents()
+        Dim g = CType(fr.Controls("DgvData"), DataGridView)
+        g.CurrentCell = g.Rows(0).Cells("D_No")
+        g.Focus() : g.BeginEdit(True) : g.EditingControl.Text = "1" : g.NotifyCurrentCellDirty(True)
+        g.CurrentCell = g.Rows(0).Cells("F003")
+        TestData.OnDialog(Of FRLines)(Sub(d) Run(d, "Close"))
+        TestData.Click("Lines")
+        Assert.True(fr.IsDisposed)
+        Assert.Contains("MS0601", Forms.FMMain.FncMenu.Items.Cast(Of ToolStripItem)().Select(Function(x) CStr(x.Tag)))
+    End Sub
+
 End Class
