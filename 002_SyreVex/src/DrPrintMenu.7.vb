@@ -369,7 +369,10 @@ Partial Public Class DrPrintMenu
         'フォントが存在しない場合
         If PD_FONTNOTHING <> "" Then
             Dim MsgData As PD_XML_MSGBOX_TYPE = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("FontNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-            MsgBox(MsgData.sMSGTEXT & vbNewLine & PD_FONTNOTHING, MsgData.sMSGSTYLE, MsgData.sMSGTITLE)
+            ' Mono: shown once the page is made; Mono's preview makes its pages again on each repaint until they are
+            ' made, so a box opened here opened another on every repaint behind it.
+            Dim sFonts As String = PD_FONTNOTHING
+            BeginInvoke(Sub() MsgBox(MsgData.sMSGTEXT & vbNewLine & sFonts, MsgData.sMSGSTYLE, MsgData.sMSGTITLE))
         End If
         '全て印字完了⇒印刷中フラグを終了に書き換え
         SPreview = False
@@ -456,7 +459,10 @@ Partial Public Class DrPrintMenu
         'フォントが存在しない場合
         If PD_FONTNOTHING <> "" Then
             Dim MsgData As PD_XML_MSGBOX_TYPE = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("FontNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-            MsgBox(MsgData.sMSGTEXT & vbNewLine & PD_FONTNOTHING, MsgData.sMSGSTYLE, MsgData.sMSGTITLE)
+            ' Mono: shown once the page is made; Mono's preview makes its pages again on each repaint until they are
+            ' made, so a box opened here opened another on every repaint behind it.
+            Dim sFonts As String = PD_FONTNOTHING
+            BeginInvoke(Sub() MsgBox(MsgData.sMSGTEXT & vbNewLine & sFonts, MsgData.sMSGSTYLE, MsgData.sMSGTITLE))
         End If
         '全て印字完了⇒印刷中フラグを終了に書き換え
         SPreview = False

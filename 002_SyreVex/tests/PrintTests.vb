@@ -148,6 +148,25 @@ Public Class PrintTests
         menu.Close()
     End Sub
 
+    ' A form naming a font this machine lacks (ＭＳ 明朝, as the forms MiteNor converts do), printed with the preview on:
+    ' the font is told once (under Mono the box, opened while the preview made its page, opened one more on every repaint).
+    <Fact>
+    Public Sub CardSlip_WithAMissingFont_TellsItOnce()
+        TestData.OpenNew()
+        PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002, F003) VALUES (1, 1, '100-0001', '東京都千代田区千代田1-1', '山田太郎')", 1)
+        PF_EXECUTENONQUERY("UPDATE PPImg00001 SET ImgFontName = 'ＭＳ 明朝'", 0)
+        ' The box is left open a moment, as a user's is.
+        DirectCast(Boxes.GetType().GetField("Tick", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Boxes), Timer).Interval = 1500
+        Dim page As String = Nothing
+        Dim menu As SyreVex.DrPrintMenu = CardPrint(page)
+        For i = 1 To 30
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.StartsWith("次のフォントがありません。" & vbNewLine & "ＭＳ 明朝", Assert.Single(Boxes.Texts))
+        menu.Close()
+    End Sub
+
     ' 一括印刷 of two slips with 明細 lines (品名, F005) on a form with 履歴 on: DHDataLines holds each slip's lines under
     ' its W_No, not only the first slip's; a reprint updates the slip's lines.
     <Fact>
