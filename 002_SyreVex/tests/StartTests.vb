@@ -203,6 +203,14 @@ Public Class StartTests
             Application.DoEvents()
             Assert.Equal({"項目数が一致しません。", "データ入力を中止しました。"}, boxes.Texts)
         End Using
+        ' A name longer than its 30 bytes: the type question, whose Yes stops the import with nothing read.
+        File.WriteAllText(dir & "長.csv", "郵便番号,住所1,氏名" & vbCrLf & "060-0002,北海道,長谷川由美子様方株式会社東京本社" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+        Using boxes As New Answerer
+            Call New FRSelectBox With {.CsDropSyori = 1, .CsDropFile = dir & "長.csv"}.Show()
+            Application.DoEvents()
+            Assert.Equal({"型が正しくありません。中止しますか？", "データ入力を中止しました。"}, boxes.Texts.Select(Function(t) t.Split("/"c)(0)))
+        End Using
+        Assert.Equal("3", basOledb.PF_EXECUTESCALAR("Select Count(*) From DMData", 0, False))
         Using boxes As New Answerer
             Dim fr As New FRSelectBox With {.CsDropSyori = 1, .CsDropFile = csv}
             fr.Show()
