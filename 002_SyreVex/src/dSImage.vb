@@ -164,7 +164,7 @@ Public Class dSImage
 
     'キープレス
     Private Sub txtBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        e.Handled = PF_KEYPRESS(1, e.KeyChar)
+        e.Handled = PF_KEYPRESS(3, e.KeyChar)
     End Sub
 
     'フォーカスが外れた場合

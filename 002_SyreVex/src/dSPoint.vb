@@ -102,7 +102,7 @@ Public Class dSPoint
     End Sub
 
     Private Sub txtBox_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
-        e.Handled = PF_KEYPRESS(1, e.KeyChar)
+        e.Handled = PF_KEYPRESS(3, e.KeyChar)
     End Sub
 
     Private Sub textAfterTop_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles textAfterTop.Validating

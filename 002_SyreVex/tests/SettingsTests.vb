@@ -376,18 +376,20 @@ Public Class SettingsTests
     End Sub
 
     ' C3: the designer's 位置調整 (F5:位置調整) on the added 氏名, its labels and buttons as high as their text (Mono draws
-    ' none in a lower one), puts it 5 cm from the top and 6 cm from the left, saved (F7) there.
+    ' none in a lower one), refusing a letter, puts it 5 cm from the top and 6 cm from the left, saved (F7) there.
     <Fact>
     Public Sub LayoutDesigner_PositionDialogMovesTheItem()
-        Dim ps As fSPset = Nothing, fs = DesignName(ps), high As Boolean
+        Dim ps As fSPset = Nothing, fs = DesignName(ps), high As Boolean, letter As New KeyPressEventArgs("a"c)
         OnDialog(Of dSPoint)(Sub(d)
                                  high = d.Controls.Cast(Of Control)().Where(Function(c) TypeOf c IsNot TextBox).All(Function(c) c.Height >= c.PreferredSize.Height)
+                                 GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(d.textAfterTop, {letter})
                                  d.textAfterTop.Text = "5" : d.textAfterLeft.Text = "6"
                                  d.buttonOK.PerformClick()
                              End Sub)
         Run(fs, "Positioning")
         Run(fs, "Save")
         Assert.True(high)
+        Assert.True(letter.Handled)
         Assert.Equal(50, CDbl(Data("Select ImgTop From PPImg00001 Where ImgDataNo = 3")), 0)
         Assert.Equal(60, CDbl(Data("Select ImgLeft From PPImg00001 Where ImgDataNo = 3")), 0)
     End Sub
