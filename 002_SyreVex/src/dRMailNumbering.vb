@@ -395,8 +395,10 @@ Partial Public Class dRMailNumbering
             End If
             comboSelect2.DataSource = Ymt_Table
 
-            comboSelect.SelectedValue = F_No1
-            comboSelect2.SelectedValue = F_No2
+            ' As Integer, the type of YMT_ID: Mono's ComboBox finds a SelectedValue by Equals only (.NET's DataView
+            ' converts it), so a String cleared both choices under Mono.
+            comboSelect.SelectedValue = CInt(F_No1)
+            comboSelect2.SelectedValue = CInt(F_No2)
 
             AddHandler comboSelect.SelectedValueChanged, AddressOf comboSelect1_SelectedValueChanged
             AddHandler comboSelect2.SelectedValueChanged, AddressOf comboSelect2_SelectedValueChanged
@@ -445,7 +447,7 @@ Partial Public Class dRMailNumbering
                             RemoveHandler comboSelect.SelectedValueChanged, AddressOf comboSelect1_SelectedValueChanged
                             With comboSelect
                                 .DataSource = Dta1
-                                .SelectedValue = F_No1
+                                .SelectedValue = CInt(F_No1)            ' Integer for Mono, as above
                             End With
                             AddHandler comboSelect.SelectedValueChanged, AddressOf comboSelect1_SelectedValueChanged
                         End If
@@ -587,7 +589,7 @@ Partial Public Class dRMailNumbering
                             RemoveHandler comboSelect.SelectedValueChanged, AddressOf comboSelect1_SelectedValueChanged
                             With comboSelect
                                 .DataSource = Dta1
-                                .SelectedValue = F_No1
+                                .SelectedValue = CInt(F_No1)            ' Integer for Mono, as above
                             End With
                             AddHandler comboSelect.SelectedValueChanged, AddressOf comboSelect1_SelectedValueChanged
                         End If

@@ -108,7 +108,10 @@ Public Class SectionWorkTests
                                          m.comboSelect.SelectedValue = 1
                                          shortRun = m.buttonRun.Enabled
                                          m.comboSelect2.SelectedValue = 2
+                                         OnDialog(Of dRMailNumberTable)(Sub(t) t.Close(), active:=True)
+                                         m.buttonNumber.PerformClick()   ' 連番確認 looked at: both choices stay
                                          m.buttonRun.PerformClick()
+                                         m.Close()                       ' (if 実行 has not)
                                      End Sub, active:=True)
         Click("SectionWork")
         Assert.True(enabled)
