@@ -146,7 +146,7 @@ Public Class SettingsTests
     End Sub
 
     ' C7: the 機能 参照's column step (F6 機能設定 on a field set to list 1) offers the list's data columns (DSF_001, …),
-    ' without the list's ID, number, name and its header row.
+    ' without the list's ID, number, name and its header row, under its own hint.
     <Fact>
     Public Sub FieldSet_ReferenceOffersTheListsColumns()
         PF_EXECUTENONQUERY("Insert Into SHFDataList (ListNo, ListNam, DSF_001) Values (1, '贈答', '-Torbenor-DummyData-Torbenor-DummyData-'), (1, '贈答', 'お中元')", 2, False)
@@ -158,6 +158,7 @@ Public Class SettingsTests
         Dim g = CType(d.Controls("pnl1").Controls("lstSENTAKU"), DataGridView)
         Assert.Equal("項目001", g.Columns(0).HeaderText)
         Assert.Equal({"お中元"}, g.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
+        Assert.Equal("表示する列を選んでください。", d.Controls("lblHint").Text)      ' the step's hint
     End Sub
 
     ' C1: in the slip-form list (MS8101), delete (F8) removes the current form (伝票, the one the drop job copies from
