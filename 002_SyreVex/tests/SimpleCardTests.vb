@@ -61,6 +61,7 @@ Public Class SimpleCardTests
         find.Controls("textField1").Text = "%0001"
         TestData.Click("FindRun")
         TestData.Click("DataRet")
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
         TestData.Click("PageDown")
         Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
         Assert.Equal("3", card.Controls("textD_No").Text)
