@@ -350,6 +350,16 @@ Partial Public Class DrPrintMenu
 
     End Sub
     '一覧プレビュー関連****************************************************************************************[SListPrintPreview]
+    ' The fonts a preview page named and this machine lacks, told once the page is made (Mono: its preview makes its
+    ' pages again on each repaint until they are made, so a box opened while they were made opened another on every
+    ' repaint behind it).
+    Private Sub SFontNothing()
+        If PD_FONTNOTHING = "" Then Exit Sub
+        Dim MsgData As PD_XML_MSGBOX_TYPE = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("FontNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+        Dim sFonts As String = PD_FONTNOTHING
+        BeginInvoke(Sub() MsgBox(MsgData.sMSGTEXT & vbNewLine & sFonts, MsgData.sMSGSTYLE, MsgData.sMSGTITLE))
+    End Sub
+
     Private Sub SListPrintPreview(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
 
         PD_FONTNOTHING = ""
@@ -367,13 +377,7 @@ Partial Public Class DrPrintMenu
             End If
         End If
         'フォントが存在しない場合
-        If PD_FONTNOTHING <> "" Then
-            Dim MsgData As PD_XML_MSGBOX_TYPE = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("FontNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-            ' Mono: shown once the page is made; Mono's preview makes its pages again on each repaint until they are
-            ' made, so a box opened here opened another on every repaint behind it.
-            Dim sFonts As String = PD_FONTNOTHING
-            BeginInvoke(Sub() MsgBox(MsgData.sMSGTEXT & vbNewLine & sFonts, MsgData.sMSGSTYLE, MsgData.sMSGTITLE))
-        End If
+        SFontNothing()
         '全て印字完了⇒印刷中フラグを終了に書き換え
         SPreview = False
 
@@ -457,13 +461,7 @@ Partial Public Class DrPrintMenu
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "DrPrintMenu", "Form", "MsgBox" & PF_XMLSTRING_INDEX("ErrPreviewSet"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
         End Try
         'フォントが存在しない場合
-        If PD_FONTNOTHING <> "" Then
-            Dim MsgData As PD_XML_MSGBOX_TYPE = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("FontNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-            ' Mono: shown once the page is made; Mono's preview makes its pages again on each repaint until they are
-            ' made, so a box opened here opened another on every repaint behind it.
-            Dim sFonts As String = PD_FONTNOTHING
-            BeginInvoke(Sub() MsgBox(MsgData.sMSGTEXT & vbNewLine & sFonts, MsgData.sMSGSTYLE, MsgData.sMSGTITLE))
-        End If
+        SFontNothing()
         '全て印字完了⇒印刷中フラグを終了に書き換え
         SPreview = False
 
