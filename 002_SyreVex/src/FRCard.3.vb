@@ -103,19 +103,7 @@ Partial Friend Class FRCard
                 Else
                     SDataTableUpdate(False)
                 End If
-                Dim showGrid As CS_DATAGRIDVIEW = CType(Controls.Item(CN_CARDGRID), CS_DATAGRIDVIEW)
-                ' Ends the grid's pending cell edit so it is in the lines table before Update.
-                showGrid.EndEdit()
-                showGrid = Nothing
-
-                ' This expects at least one loaded line row. Rows(0) throws when the table is
-                ' empty.
-                PD_DATATABLE_LINES.Rows(0).EndEdit()
-                ' The command builder supplies the insert, update and delete commands Update
-                ' needs, so it must exist until Update finishes.
-                Dim lineBulder As New OleDb.OleDbCommandBuilder(PDADAPTER_LINES)
-                PDADAPTER_LINES.Update(PD_DATATABLE_LINES)
-                lineBulder.Dispose()
+                SCardGridUpdate()
             End If
         End If
 
@@ -194,6 +182,24 @@ Partial Friend Class FRCard
     ''' </summary>
     ''' <remarks>
     ''' </remarks>
+    ' The lines grid of a custom layout (CN_CARDGRID) writes its lines table back (the print menu and the save read the
+    ' lines from the work table).
+    Private Sub SCardGridUpdate()
+        Dim showGrid As CS_DATAGRIDVIEW = CType(Controls.Item(CN_CARDGRID), CS_DATAGRIDVIEW)
+        ' Ends the grid's pending cell edit so it is in the lines table before Update.
+        showGrid.EndEdit()
+        showGrid = Nothing
+
+        ' This expects at least one loaded line row. Rows(0) throws when the table is
+        ' empty.
+        PD_DATATABLE_LINES.Rows(0).EndEdit()
+        ' The command builder supplies the insert, update and delete commands Update
+        ' needs, so it must exist until Update finishes.
+        Dim lineBulder As New OleDb.OleDbCommandBuilder(PDADAPTER_LINES)
+        PDADAPTER_LINES.Update(PD_DATATABLE_LINES)
+        lineBulder.Dispose()
+    End Sub
+
     Private Sub SRetGrid()
         ' Any failure, including in the save, is skipped and the card still closes.
         On Error Resume Next

@@ -91,13 +91,7 @@ Partial Friend Class FRCard
         End If
         ' The lines grid of a custom layout writes its lines table back before the lines are read
         ' below, as the print menu does.
-        If Controls.IndexOfKey(CN_CARDGRID) <> -1 Then
-            CType(Controls.Item(CN_CARDGRID), CS_DATAGRIDVIEW).EndEdit()
-            PD_DATATABLE_LINES.Rows(0).EndEdit()
-            Dim lineBulder As New OleDbCommandBuilder(PDADAPTER_LINES)
-            PDADAPTER_LINES.Update(PD_DATATABLE_LINES)
-            lineBulder.Dispose()
-        End If
+        If Controls.IndexOfKey(CN_CARDGRID) <> -1 Then SCardGridUpdate()
 
 
         strItemName = Nothing
