@@ -156,7 +156,7 @@ Public Class PrintTests
         PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002, F003) VALUES (1, 1, '100-0001', '東京都千代田区千代田1-1', '山田太郎')", 1)
         PF_EXECUTENONQUERY("UPDATE PPImg00001 SET ImgFontName = 'ＭＳ 明朝'", 0)
         ' The box is left open a moment, as a user's is.
-        DirectCast(Boxes.GetType().GetField("Tick", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Boxes), Timer).Interval = 1500
+        Boxes.Tick.Interval = 1500
         Dim page As String = Nothing
         Dim menu As SyreVex.DrPrintMenu = CardPrint(page)
         For i = 1 To 30

@@ -8,7 +8,7 @@ Friend NotInheritable Class Answerer
     Implements IDisposable
 
     Friend ReadOnly Texts As New List(Of String)
-    Private ReadOnly Tick As New Timer With {.Interval = 100}
+    Friend ReadOnly Tick As New Timer With {.Interval = 100}       ' a test may leave its boxes open longer
 
     Friend Sub New(Optional last As Boolean = False)
         AddHandler Tick.Tick, Sub()
