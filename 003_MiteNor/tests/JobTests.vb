@@ -45,6 +45,13 @@ Public Class JobTests
         Return PF_EXECUTESCALAR(sql, 0)
     End Function
 
+    Private Function Columns(table As String) As String()
+        PD_command_DATA.CommandText = "Select * From " & table
+        Using r = PD_command_DATA.ExecuteReader()
+            Return Enumerable.Range(0, r.FieldCount).Select(Function(i) r.GetName(i)).ToArray()
+        End Using
+    End Function
+
     Private Function Csv(folder As String, pattern As String) As String()
         Return File.ReadAllLines(Directory.GetFiles(folder, pattern).Single(), Encoding.GetEncoding("shift_jis"))
     End Function
@@ -79,6 +86,15 @@ Public Class JobTests
             Assert.Equal("0", Saved(l, "Select Landscape From PLPrinter Where SettingNo = 2"))
         Next
         Assert.Equal("登録番号;名前;住所;金額", Saved("得意先", "Select OutsideFields From SMOutsideData Where OutsideName = '仕入先'"))
+        ' SyreVex's version step on opening the list (VERSION_INFO 0) gives its form tables the column order of PPImg/PLImg,
+        ' that a form SyreVex makes copies and リスト's print (DrPrintMenuSimp) reads by position.
+        Use(Path.Combine(Save, "得意先.mdb"))
+        PD_connection_DATA.Open()
+        PS_VERUP()
+        For Each t In {"PPImg", "PLImg"}
+            Assert.Equal(Columns(t), Columns(t & "00001"))
+        Next
+        PD_connection_DATA.Close()
     End Sub
 
     <Fact>
