@@ -882,6 +882,7 @@ Public Class dSFFunction
                         ' Disposing panel 2 removes lists 2 to 4 with it; list 1 becomes editable
                         ' again.
                         Me.Controls(C_PANEL1).Controls(C_LISTYUBIN1).Enabled = True
+                        CType(Me.Controls(C_HINTTEXT), Label).Text = basXML.PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "ListView" & basXML.PF_XMLSTRING_INDEX("Function"), "Item" & basXML.PF_XMLSTRING_INDEX("6"), "Label" & basXML.PF_XMLSTRING_INDEX("1")).InnerText
                         '新規で郵便が登録されている場合
                         If 0 < CType(Me.Controls(C_PANEL1).Controls(C_LISTYUBIN1), ListView).Items.Count Then
                             With CType(Me.Controls(C_PANEL1).Controls(C_LISTFIELD), ListView)
@@ -953,6 +954,7 @@ Public Class dSFFunction
                         '入力してある項目も削除した方が良い
                         Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_PANEL3).Dispose()
                         Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_LISTYUBIN2).Enabled = True
+                        CType(Me.Controls(C_HINTTEXT), Label).Text = basXML.PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "ListView" & basXML.PF_XMLSTRING_INDEX("Function"), "Item" & basXML.PF_XMLSTRING_INDEX("6"), "Label" & basXML.PF_XMLSTRING_INDEX("2")).InnerText
                         '新規で郵便が登録されている場合
                         If 0 < CType(Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_LISTYUBIN2), ListView).Items.Count Then
                             With CType(Me.Controls(C_PANEL1).Controls(C_LISTFIELD), ListView)
@@ -1036,6 +1038,7 @@ Public Class dSFFunction
 
                         Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_PANEL3).Controls(C_PANEL4).Dispose()
                         Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_PANEL3).Controls(C_LISTYUBIN3).Enabled = True
+                        CType(Me.Controls(C_HINTTEXT), Label).Text = basXML.PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "ListView" & basXML.PF_XMLSTRING_INDEX("Function"), "Item" & basXML.PF_XMLSTRING_INDEX("6"), "Label" & basXML.PF_XMLSTRING_INDEX("3")).InnerText
                         '新規で郵便が登録されている場合
                         If 0 < CType(Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_PANEL3).Controls(C_LISTYUBIN3), ListView).Items.Count Then
                             With CType(Me.Controls(C_PANEL1).Controls(C_LISTFIELD), ListView)

@@ -159,6 +159,15 @@ Public Class SettingsTests
         Assert.Equal("項目001", g.Columns(0).HeaderText)
         Assert.Equal({"お中元"}, g.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
         Assert.Equal("表示する列を選んでください。", d.Controls("lblHint").Text)      ' the step's hint
+        ' 7.郵便番号 (a field saved as 住所 item 4): back from the last step, 4/5 asks for the 社名１ item under its own hint.
+        Forms.fSFset.MdiParent = Forms.FMMain                               ' the field list of step 2 is 項目設定's
+        Forms.fSFset.Show()
+        d = New dSFFunction With {.Text = "郵便番号", .Tag = "郵便番号004"}
+        d.Show()
+        For Each b In {"btnNEXT", "btnNEXT", "btnNEXT", "btnNEXT", "btnRETURN"}
+            CType(d.Controls(b), Button).PerformClick()
+        Next
+        Assert.Equal("社名１を入れる項目を選んでください。", d.Controls("lblHint").Text)
     End Sub
 
     ' C1: in the slip-form list (MS8101), delete (F8) removes the current form (伝票, the one the drop job copies from
