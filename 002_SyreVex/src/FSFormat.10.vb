@@ -178,10 +178,11 @@ Partial Public Class FSFormat
         Dim RdSelectRow As DataRow()
         RdSelectRow = S_DATATABLE_FORMAT.Select("CtlDelete = False And CtlSelect = True")
 
-        ' Markers of every selected row are removed, locked ones included, since this filter does
-        ' not test ImgLock.
+        ' Every selected row is deselected and its markers removed, locked ones included, since this
+        ' filter does not test ImgLock; only the new image stays selected.
         If 0 < RdSelectRow.Length Then
             For Each r In RdSelectRow
+                r(PD_IMAGEDATAwCtlSelect) = False
                 CSMarkerPictureBox_Delete(r)
             Next
         End If

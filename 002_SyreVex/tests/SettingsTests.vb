@@ -400,6 +400,40 @@ Public Class SettingsTests
         Assert.Equal("1,1", Data("Select ImgGraphicFill & ',' & ImgGraphicSlope From PPImg00001 Where ImgType = 7"))
     End Sub
 
+    ' C3: an image added (F3:画像追加) while 氏名 is selected, clicked, and set in its 画像設定 (right-click) to stretch over
+    ' 3 × 5 cm: only the image takes the setting, saved (F7); 氏名 keeps its own.
+    <Fact>
+    Public Sub LayoutDesigner_ImageSettingChangesOnlyTheImage()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps), img As String = Dir & "mark.png"
+        Using b As New System.Drawing.Bitmap(100, 50)
+            b.Save(img, System.Drawing.Imaging.ImageFormat.Png)
+        End Using
+        ' The open dialog (Mono's dialog form) given the image and its OK.
+        Dim pick As New Timer With {.Interval = 100}
+        AddHandler pick.Tick, Sub()
+                                  For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "DialogForm").ToArray()
+                                      Dim d As Object = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                                      CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(d), ComboBox).Text = img
+                                      CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(d), Button).PerformClick()
+                                  Next
+                              End Sub
+        pick.Start()
+        Run(fs, "ImageAdd")
+        pick.Dispose()
+        Dim box = fs.picCps.Controls.OfType(Of PictureBox)().Where(Function(c) c.Name.StartsWith("picImg")).OrderBy(Function(c) CInt(c.Name.Substring(6))).Last()
+        For Each m In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(m, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+        Next
+        OnDialog(Of dSImage)(Sub(d)
+                                 d.radioLayout2.Checked = True
+                                 d.textHeight.Text = "3" : d.textWidth.Text = "5"
+                                 d.buttonOK.PerformClick()
+                             End Sub)
+        Run(fs, "ImageSetting")
+        Run(fs, "Save")
+        Assert.Equal("1|11", Data("Select Count(*) & '|' & Min(ImgType) From PPImg00001 Where ImgAlign = 6"))
+    End Sub
+
     ' C3: the designer's 位置調整 (F5:位置調整) on the added 氏名, its labels and buttons as high as their text (Mono draws
     ' none in a lower one), refusing a letter, puts it 5 cm from the top and 6 cm from the left, saved (F7) there.
     <Fact>
