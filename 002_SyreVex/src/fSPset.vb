@@ -766,6 +766,14 @@ Friend Class fSPset
 
                     End If
                     Call PF_EXECUTENONQUERY(PD_SQLWORK)
+                    ' As a new form (DsPrintFormNew), the copy gets the template's defaults that a form table the drop job
+                    ' copied (SELECT INTO) lacks, without which it would not print (OutputPrinter) or would stop (LinkageSetting).
+                    Using wCMD As New OleDb.OleDbCommand("Update " & If(PD_SYORI.sMenuRet = "MS8201", "PLTable", "PPTable") & " Set OutputPrinter = True, LinkageSetting = 0 Where FormNo = ?", PD_connection_DATA)
+                        wCMD.Parameters.AddWithValue("?", dSPCom.customFormNo)
+                        PD_connection_DATA.Open()
+                        wCMD.ExecuteNonQuery()
+                        PD_connection_DATA.Close()
+                    End Using
 
                     '一覧再ロード
                     S_GRIDLIST()

@@ -185,7 +185,8 @@ Public Class SettingsTests
         Assert.Equal(0, Grid(fr).Rows.Count)
     End Sub
 
-    ' C1: copy (F11 その他 → 複写, 複写実行 under number 2) makes form 2 with the printer settings and items of form 1.
+    ' C1: copy (F11 その他 → 複写, 複写実行 under number 2) makes form 2 with the printer settings and items of form 1, and
+    ' the template's defaults that the drop's copy of PPTable lacks, so it prints.
     <Fact>
     Public Sub PrintFormList_CopiesAForm()
         BasConst.PD_SYORI.sMenuRet = "MS8101"
@@ -199,6 +200,8 @@ Public Class SettingsTests
         Assert.Equal("伝票", Data("Select FormName From PPTable Where FormNo = 2"))
         Assert.Equal("PDF", Data("Select PrinterName From PPPrinter Where PFormNo = 2"))
         Assert.Equal(Data("Select Count(*) From PPImg00001"), Data("Select Count(*) From PPImg00002"))
+        Assert.Equal("True", Data("Select OutputPrinter From PPTable Where FormNo = 2"))
+        Assert.Equal("0", Data("Select LinkageSetting From PPTable Where FormNo = 2"))
         Assert.Equal(2, Grid(fr).Rows.Count)
     End Sub
 
