@@ -414,6 +414,11 @@ Partial Friend Class FRCard
 
         ' The shown WORK row becomes the current row that later moves and copies start from.
         PD_SYORI.sCurrentRow = iWORKNO
+        ' The lines grid of a custom layout shows the lines of the shown record, loaded as at Load.
+        If Controls.IndexOfKey(CN_CARDGRID) <> -1 Then
+            SRetLinesDataup()
+            CType(Controls(CN_CARDGRID), CS_DATAGRIDVIEW).DataSource = PD_DATATABLE_LINES
+        End If
 
         ' D_No "0" means an unsaved record. The form gets the NewData colour and the status bar
         ' shows DATANO_COUNT.

@@ -359,7 +359,7 @@ Public Class SearchTests
     End Sub
 
     ' M12: on a card laid out in カード画面設計 with the 明細 grid pasted on it (F3 明細設定 → カード画面に貼り付け, F7), a
-    ' line typed into that grid is kept in DMDataLines by the card's F7 (保存).
+    ' line typed into that grid is kept in DMDataLines by the card's F7 (保存), also under a record made by F1 新規.
     <Fact>
     Public Sub CardGrid_SavesTheTypedLines()
         TestData.LinesField()
@@ -376,6 +376,12 @@ Public Class SearchTests
         g.CurrentCell.Value = "りんご"
         Click("Save")
         Assert.Equal("りんご", Data("Select F005 From DMDataLines Where D_No = 1 And L_No = 1"))
+        Click("AddNew")
+        g.CurrentCell = g(g.Columns("F005").Index, 1)
+        g.BeginEdit(True)
+        g.EditingControl.Text = "みかん"
+        Click("Save")
+        Assert.Equal("みかん", Data("Select F005 From DMDataLines Where D_No = 4 And L_No = 2"))
     End Sub
 
     ' M13: データ連携 (F10) writes the card's record through the chosen linkage definition (delimited, quoted, with a
