@@ -294,10 +294,10 @@ Public Class dSFFunction
                                 Case 2  '漢字は郵便1のみ、カナは郵便２に設定
                                     With CType(Me.Controls(C_PANEL1).Controls(C_LISTYUBIN1), ListView)
                                         If .Items.Count > 0 Then
-                                            ' Compares the ToString texts of the first subitems,
+                                            ' Compares the texts of the first subitems,
                                             ' which carry the displayed names, with the earlier
                                             ' lists' entries.
-                                            If .Items(0).SubItems(0).ToString = objListItem.SubItems(0).ToString Then
+                                            If .Items(0).SubItems(0).Text = objListItem.SubItems(0).Text Then
                                                 bolExist = True
                                                 ' Exit Select leaves the Select Case on intStep with
                                                 ' the target list untouched, and the overlap message
@@ -314,7 +314,7 @@ Public Class dSFFunction
                                 Case 3  '漢字は郵便1のみ、カナは郵便２に設定、郵便番号３は補助郵便番号に設定
                                     With CType(Me.Controls(C_PANEL1).Controls(C_LISTYUBIN1), ListView)
                                         If .Items.Count > 0 Then
-                                            If .Items(0).SubItems(0).ToString = objListItem.SubItems(0).ToString Then
+                                            If .Items(0).SubItems(0).Text = objListItem.SubItems(0).Text Then
                                                 bolExist = True
                                                 Exit Select
                                             End If
@@ -322,7 +322,7 @@ Public Class dSFFunction
                                     End With
                                     With CType(Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_LISTYUBIN2), ListView)
                                         If .Items.Count > 0 Then
-                                            If .Items(0).SubItems(0).ToString = objListItem.SubItems(0).ToString Then
+                                            If .Items(0).SubItems(0).Text = objListItem.SubItems(0).Text Then
                                                 bolExist = True
                                                 Exit Select
                                             End If
@@ -337,7 +337,7 @@ Public Class dSFFunction
                                 Case 4  '漢字は郵便1のみ、カナは郵便２に設定、郵便番号３は補助郵便番号１、４は補助郵便番号２に設定
                                     With CType(Me.Controls(C_PANEL1).Controls(C_LISTYUBIN1), ListView)
                                         If .Items.Count > 0 Then
-                                            If .Items(0).SubItems(0).ToString = objListItem.SubItems(0).ToString Then
+                                            If .Items(0).SubItems(0).Text = objListItem.SubItems(0).Text Then
                                                 bolExist = True
                                                 Exit Select
                                             End If
@@ -345,7 +345,7 @@ Public Class dSFFunction
                                     End With
                                     With CType(Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_LISTYUBIN2), ListView)
                                         If .Items.Count > 0 Then
-                                            If .Items(0).SubItems(0).ToString = objListItem.SubItems(0).ToString Then
+                                            If .Items(0).SubItems(0).Text = objListItem.SubItems(0).Text Then
                                                 bolExist = True
                                                 Exit Select
                                             End If
@@ -353,7 +353,7 @@ Public Class dSFFunction
                                     End With
                                     With CType(Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_PANEL3).Controls(C_LISTYUBIN3), ListView)
                                         If .Items.Count > 0 Then
-                                            If .Items(0).SubItems(0).ToString = objListItem.SubItems(0).ToString Then
+                                            If .Items(0).SubItems(0).Text = objListItem.SubItems(0).Text Then
                                                 bolExist = True
                                                 Exit Select
                                             End If

@@ -168,6 +168,11 @@ Public Class SettingsTests
             CType(d.Controls(b), Button).PerformClick()
         Next
         Assert.Equal("社名１を入れる項目を選んでください。", d.Controls("lblHint").Text)
+        ' A field other than the 住所 item, double-clicked, goes into 社名１ (not 「既に登録されています。」).
+        Dim f = CType(d.Controls.Find("lstFIELD", True)(0), ListView), name = f.Items(0).SubItems(1).Text
+        f.Items(0).Selected = True
+        f.GetType().GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
+        Assert.Equal(name, CType(d.Controls.Find("lstYubin3", True)(0), ListView).Items(0).Text)
     End Sub
 
     ' C1: in the slip-form list (MS8101), delete (F8) removes the current form (伝票, the one the drop job copies from
