@@ -1039,6 +1039,7 @@ Public Class dSFFunction
                         Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_PANEL3).Controls(C_PANEL4).Dispose()
                         Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_PANEL3).Controls(C_LISTYUBIN3).Enabled = True
                         CType(Me.Controls(C_HINTTEXT), Label).Text = basXML.PF_GETXMLSELECTNODES(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "ListView" & basXML.PF_XMLSTRING_INDEX("Function"), "Item" & basXML.PF_XMLSTRING_INDEX("6"), "Label" & basXML.PF_XMLSTRING_INDEX("3")).InnerText
+                        CType(Me.Controls(C_BUTTONCOMPLETION), Button).Enabled = False
                         '新規で郵便が登録されている場合
                         If 0 < CType(Me.Controls(C_PANEL1).Controls(C_PANEL2).Controls(C_PANEL3).Controls(C_LISTYUBIN3), ListView).Items.Count Then
                             With CType(Me.Controls(C_PANEL1).Controls(C_LISTFIELD), ListView)

@@ -168,6 +168,7 @@ Public Class SettingsTests
             CType(d.Controls(b), Button).PerformClick()
         Next
         Assert.Equal("社名１を入れる項目を選んでください。", d.Controls("lblHint").Text)
+        Assert.False(d.Controls("btnCOMPLETION").Enabled)                  ' 完了 belongs to 5/5 only
         ' A field other than the 住所 item, double-clicked, goes into 社名１ (not 「既に登録されています。」).
         Dim f = CType(d.Controls.Find("lstFIELD", True)(0), ListView), name = f.Items(0).SubItems(1).Text
         f.Items(0).Selected = True
