@@ -575,7 +575,10 @@ NAMEDSETTING:
         If PD_FONTNOTHING <> "" Then
             Dim ploXML As PD_XML_MSGBOX_TYPE = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form",
                          "MsgBox" & PF_XMLSTRING_INDEX("FontNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-            MsgBox(ploXML.sMSGTEXT & vbCrLf & PD_FONTNOTHING, ploXML.sMSGSTYLE, ploXML.sMSGTITLE)
+            ' Mono: shown once the page is made; Mono's preview makes its pages again on each repaint until they are
+            ' made, so a box opened here opened another on every repaint behind it.
+            Dim sFonts As String = PD_FONTNOTHING
+            BeginInvoke(Sub() MsgBox(ploXML.sMSGTEXT & vbCrLf & sFonts, ploXML.sMSGSTYLE, ploXML.sMSGTITLE))
         End If
     End Sub
 End Class

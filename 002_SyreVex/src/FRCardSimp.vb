@@ -2551,7 +2551,10 @@ Partial Friend Class FRCardSimp
         If Not PD_FONTNOTHING = "" Then
             Dim msg As PD_XML_MSGBOX_TYPE
             msg = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dROrintMenu", "Form", "MsgBox" & PF_XMLSTRING_INDEX("FontNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-            MsgBox(msg.sMSGTEXT & vbNewLine & PD_FONTNOTHING, msg.sMSGSTYLE, msg.sMSGTITLE)
+            ' Mono: shown once the page is made; Mono's preview makes its pages again on each repaint until they are
+            ' made, so a box opened here opened another on every repaint behind it.
+            Dim sFonts As String = PD_FONTNOTHING
+            BeginInvoke(Sub() MsgBox(msg.sMSGTEXT & vbNewLine & sFonts, msg.sMSGSTYLE, msg.sMSGTITLE))
 
         End If
 

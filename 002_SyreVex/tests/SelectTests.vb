@@ -407,6 +407,30 @@ Public Class SelectTests
         Assert.True(dgv.FindForm().Visible)
     End Sub
 
+    ' M31: 単票印刷 (F5) on a list row whose form names a font this machine lacks (ＭＳ 明朝, as the forms MiteNor converts
+    ' do), the preview on: the font is told once (under Mono the box, opened while the preview made its page, opened one
+    ' more on every repaint).
+    <Fact>
+    Public Sub ListSinglePrint_WithAMissingFont_TellsItOnce()
+        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
+        PF_EXECUTENONQUERY("Update PPImg00001 Set ImgFontName = 'ＭＳ 明朝'", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        TestData.MeasureScreen()
+        Dim dgv = OpenList()
+        Type(dgv, "高橋三郎")
+        dgv.CurrentCell = dgv.Rows(0).Cells("F004")
+        Type(dgv, "伝票")
+        dgv.CurrentCell = dgv.Rows(1).Cells("F003")
+        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        Boxes.Tick.Interval = 1500          ' the box left open a moment, as a user's is
+        TestData.OnDialog(Of DrPrintMenuSimp)(Sub(m)
+                                                  For i = 1 To 30 : Application.DoEvents() : Threading.Thread.Sleep(100) : Next
+                                                  m.Close()
+                                              End Sub)
+        Click("SinglePrint")
+        Assert.StartsWith("次のフォントがありません。" & vbCrLf & "ＭＳ 明朝", Assert.Single(Boxes.Texts))
+    End Sub
+
     ' M31: 検索 (F3) in the list puts the record picked from the hits (dRListSearch, then dRListSelect F5 決定) into the
     ' current row, also into the cell whose editor was open, a text or the blank number D_No, and shows no message.
     <Theory, InlineData("F003"), InlineData("D_No")>

@@ -52,6 +52,20 @@ Public Class SimpleCardTests
         Assert.All(Boxes.Texts, Sub(t) Assert.DoesNotContain("Err", t))
     End Sub
 
+    ' The card of a record whose form names a font this machine lacks (ＭＳ 明朝, as the forms MiteNor converts do): its
+    ' preview tells the font once (under Mono the box, opened while the preview made its page, opened one more on every
+    ' repaint).
+    <Fact>
+    Public Sub Find_WithAMissingFont_TellsItOnce()
+        TestData.MeasureScreen()
+        Boxes.Tick.Interval = 1500          ' the boxes left open a moment, as a user's are
+        Dim find = OpenFind("Update PPImg00001 Set ImgFontName = 'ＭＳ 明朝'")
+        find.Controls("textD_No").Text = "2"
+        TestData.Click("FindRun")
+        For i = 1 To 40 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        Assert.Single(Boxes.Texts, Function(t) t.StartsWith("次のフォントがありません。"))
+    End Sub
+
     ' F9:次へ onto a record whose layout field names no form, then that form picked in the card's layout box: the box
     ' takes it (under Mono it kept the earlier record's pick, so picking that form again changed nothing).
     <Fact>
