@@ -367,7 +367,7 @@ Partial Public Class FRSelectBox
             dgv = Nothing
             '処理後メッセージ等を表示するツールチップを設定
             Call ToolTip1.SetToolTip(CType(Me.Controls(CDGV), DataGridView), "区分け済みデータは編集できません")
-        Else
+        ElseIf PD_DATATABLE_DATA IsNot Nothing Then
             SSECTIONCHECK = False
             SSTATUSTEXT = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "StatusText" & PF_XMLSTRING_INDEX("Select"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             Call PS_SETSTATUS(0, SSTATUSTEXT.Replace("_ROWCOUNT_", PD_DATATABLE_DATA.Rows.Count.ToString).Replace("_SELECTCOUNT_", PF_EXECUTESCALAR("Select Max(SELECT_ID) From WSELECTSTRING", 1, False)))

@@ -203,6 +203,15 @@ Public Class StartTests
             Application.DoEvents()
             Assert.Equal({"項目数が一致しません。", "データ入力を中止しました。"}, boxes.Texts)
         End Using
+        ' The same with ⑤ (opened as 一括発行, 区分作業 after the import): closing 区分作業 read the missing table's row count.
+        BasConst.PD_SYORI.sMenuRet = "MS0201"
+        Using boxes As New Answerer
+            TestData.OnDialog(Of DrSection)(Sub(d) d.buttonClose.PerformClick(), active:=True)
+            Call New FRSelectBox With {.CsDropSyori = 2, .CsDropFile = dir & "誤.csv"}.Show()
+            Application.DoEvents()
+            Assert.Equal({"項目数が一致しません。", "データ入力を中止しました。"}, boxes.Texts.Where(Function(t) Not t.StartsWith("区番号")))
+        End Using
+        BasConst.PD_SYORI.sMenuRet = "MS0401"
         ' A name longer than its 30 bytes: the type question, whose Yes stops the import with nothing read.
         File.WriteAllText(dir & "長.csv", "郵便番号,住所1,氏名" & vbCrLf & "060-0002,北海道,長谷川由美子様方株式会社東京本社" & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
         Using boxes As New Answerer
