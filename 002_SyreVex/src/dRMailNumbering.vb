@@ -473,9 +473,11 @@ Partial Public Class dRMailNumbering
                 comboSelect2.SelectedIndex = 0
                 comboSelect2.Enabled = False
                 buttonRun.Enabled = False
+                RemoveHandler comboSelect.SelectedValueChanged, AddressOf comboSelect1_SelectedValueChanged
                 With comboSelect
                     .DataSource = S_TBL.Copy
                 End With
+                AddHandler comboSelect.SelectedValueChanged, AddressOf comboSelect1_SelectedValueChanged
 
                 Exit Sub
             End If

@@ -89,13 +89,14 @@ Public Class SectionWorkTests
 
     ' M26: after a Yamato section run 問い番号付番 (dRMailNumbering) offers the ranges of YMT_QNO; a range with fewer
     ' free numbers than records gives the program's message and keeps 実行 off until a 予備 range takes the rest: the
-    ' records get the numbers in print order (with their check digit, modulus 7) and each range's next number moves on.
+    ' records get the numbers in print order (with their check digit, modulus 7) and each range's next number moves on;
+    ' the blank entry of the first range clears the 予備 range and turns 実行 off.
     <Fact>
     Public Sub MailNumbering_NumbersTheRecordsFromTheChosenRange()
         PF_EXECUTENONQUERY("Insert Into YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '残少', 1000, 1001, 1000, 0)", 2, False)
         PF_EXECUTENONQUERY("Insert Into YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (2, '通常', 5000, 5999, 5010, 0)", 2, False)
         SelectAll()
-        Dim enabled As Boolean, shortRun As Boolean = True, itemFits As Boolean
+        Dim enabled As Boolean, shortRun As Boolean = True, itemFits As Boolean, cleared As Boolean
         OnDialog(Of DrSection)(Sub(d)
                                    SectionRun(d, Sub(x) x.radioMailYamato.Checked = True)
                                    enabled = d.buttonNumberSet.Enabled
@@ -108,6 +109,10 @@ Public Class SectionWorkTests
                                          m.comboSelect.SelectedValue = 1
                                          shortRun = m.buttonRun.Enabled
                                          m.comboSelect2.SelectedValue = 2
+                                         m.comboSelect.SelectedIndex = 0         ' the blank entry (under Mono it rebound itself without end)
+                                         cleared = m.comboSelect2.SelectedIndex = 0 AndAlso Not m.comboSelect2.Enabled AndAlso Not m.buttonRun.Enabled
+                                         m.comboSelect.SelectedValue = 1
+                                         m.comboSelect2.SelectedValue = 2
                                          OnDialog(Of dRMailNumberTable)(Sub(t) t.Close(), active:=True)
                                          m.buttonNumber.PerformClick()   ' 連番確認 looked at: both choices stay
                                          m.buttonRun.PerformClick()
@@ -117,6 +122,7 @@ Public Class SectionWorkTests
         Assert.True(enabled)
         Assert.True(itemFits)
         Assert.False(shortRun)
+        Assert.True(cleared)
         Assert.Contains("範囲外です。", Boxes.Texts)
         Assert.Equal("10006,10010,50105", Work("Select Group_Concat(F002) From (Select F002 From DWData Order By PrintNo)"))
         Assert.Equal("1002", PF_EXECUTESCALAR("Select YMT_NO From YMT_QNO Where YMT_ID = 1", 2, False))
