@@ -327,17 +327,6 @@ Partial Friend Class FRCard
         Me.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Font = PD_FONT_CARD
 
-        Select Case PD_SYORI.sMenuRet
-            Case "MS0101"
-                SGetMenuStrip("SearchStandard")
-            Case "MS0201"
-                SGetMenuStrip("Select")
-            Case "MS0401"
-                SGetMenuStrip("Master")
-            Case "MS0301"
-                SGetMenuStrip("History")
-        End Select
-
         Me.SuspendLayout()
         ' The custom layout is used only when Syskbn is not 3. When it has its own lines, those
         ' are loaded before the layout is built.
@@ -351,6 +340,17 @@ Partial Friend Class FRCard
             BasForm.PF_FORMDEFAULT_LOAD(Me, True)
         End If
         Me.ResumeLayout()
+        ' The strip is built after the layout, whose grid (PD_CARD_CONTROL(999)) takes 明細 off it.
+        Select Case PD_SYORI.sMenuRet
+            Case "MS0101"
+                SGetMenuStrip("SearchStandard")
+            Case "MS0201"
+                SGetMenuStrip("Select")
+            Case "MS0401"
+                SGetMenuStrip("Master")
+            Case "MS0301"
+                SGetMenuStrip("History")
+        End Select
 
         'カーソルをデフォルト位置へ
         BasForm.PS_CHANGEIMEMODE(Me.Handle, Windows.Forms.ImeMode.Hiragana, True)

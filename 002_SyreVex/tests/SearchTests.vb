@@ -359,7 +359,8 @@ Public Class SearchTests
     End Sub
 
     ' M12: on a card laid out in カード画面設計 with the 明細 grid pasted on it (F3 明細設定 → カード画面に貼り付け, F7), a
-    ' line typed into that grid is kept in DMDataLines by the card's F7 (保存), also under a record made by F1 新規.
+    ' line typed into that grid is kept in DMDataLines by the card's F7 (保存), also under a record made by F1 新規; the
+    ' card's strip has no 明細 (F4) from its opening on.
     <Fact>
     Public Sub CardGrid_SavesTheTypedLines()
         TestData.LinesField()
@@ -371,7 +372,11 @@ Public Class SearchTests
         Click("Save")
         ' As the designer's close sets it, SMCARDFORM now holding the layout.
         BasConst.PD_SYSTEM_SETTING.sOriginalForm = True
-        Dim g = CType(Card("山田").Controls(BasConst.CN_CARDGRID), DataGridView)
+        Find().Controls("textField1").Text = "%0001"                        ' 山田 from the list of all three
+        Click("FindRun")
+        Click("DataRet")
+        Dim g = CType(Open(Of FRCard)().Controls(BasConst.CN_CARDGRID), DataGridView)
+        Assert.Null(Forms.FMMain.FncMenu.Items("Lines"))                   ' the grid stands for 明細 (F4) from the start
         g.CurrentCell = g(g.Columns("F005").Index, 0)
         g.CurrentCell.Value = "りんご"
         Click("Save")
