@@ -1256,6 +1256,7 @@ Partial Friend Class FRCardSimp
                         End If
                     End If
                 Next
+                frmLines.ShowDialog()
                 If PD_SYORI.sMenuRet = "MM0101" Then Call RET_CLOSE()
             Catch ex As Exception
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "FRLines", "Form", "MsgBox" & PF_XMLSTRING_INDEX("GridOpen"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)

@@ -85,4 +85,24 @@ Public Class SimpleCardTests
         Assert.Equal("伝票", box.Text)
     End Sub
 
+    ' F4:明細 on the card of a record with a 明細 field (品名): the lines window opens, and a line typed there and kept by its
+    ' F7 (保存) is in the record's work lines (before, the window was made but never shown).
+    <Fact>
+    Public Sub Lines_KeepsTheTypedLine()
+        TestData.LinesField()
+        Dim find = OpenFind()
+        find.Controls("textD_No").Text = "2"
+        TestData.Click("FindRun")
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        TestData.OnDialog(Of FRLines)(Sub(d)
+                                          Dim g = CType(d.Controls("LineGrid"), DataGridView)
+                                          g.CurrentCell = g(g.Columns("F005").Index, 0)
+                                          g.BeginEdit(True) : g.EditingControl.Text = "りんご" : g.NotifyCurrentCellDirty(True)
+                                          d.FncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "Save").PerformClick()
+                                          d.Close()
+                                      End Sub)
+        TestData.Click("Lines")
+        Assert.Equal("りんご", PF_EXECUTESCALAR("Select F005 From DWDataLines Where D_No = 2 And L_No = 1", 1))
+    End Sub
+
 End Class
