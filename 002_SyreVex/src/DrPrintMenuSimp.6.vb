@@ -705,6 +705,8 @@ Partial Public Class DrPrintMenuSimp
 
             Form.CS_Syori = 1
             Form.CS_Menu = 1
+            Form.CS_FormNo = CInt(PD_DATATABLE_PRINTMENU.Rows(curIdx).Item("FormNo"))
+            Form.CS_FormName = PD_DATATABLE_PRINTMENU.Rows(curIdx).Item("FormName").ToString
             Form.CS_DataRows = PD_DATATABLE_PRINTMENU.Rows(curIdx)
             Form.CS_SettingNo = intSettingNo
 

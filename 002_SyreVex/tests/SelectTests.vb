@@ -431,6 +431,36 @@ Public Class SelectTests
         Assert.StartsWith("次のフォントがありません。" & vbCrLf & "ＭＳ 明朝", Assert.Single(Boxes.Texts))
     End Sub
 
+    ' M31: 単票印刷 (F5) on a list row naming the form 伝票, and the menu's プリンタ設定 with a new top margin: the form's
+    ' setting is saved (the menu handed the dialog no form number, whose Load then found no row).
+    <Fact>
+    Public Sub ListSinglePrint_PrinterSettingIsSaved()
+        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Dim dgv = OpenList()
+        Type(dgv, "高橋三郎")
+        dgv.CurrentCell = dgv.Rows(0).Cells("F004")
+        Type(dgv, "伝票")
+        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        ' An error is kept (without a handler Mono ends the program), and a dialog that refuses OK is cancelled.
+        Dim errors As New List(Of Exception)
+        Dim caught As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
+        AddHandler Application.ThreadException, caught
+        OnDialog(Of DsPrintFormNew)(Sub(d)
+                                        d.textMarginTop.Text = "5.00"
+                                        d.buttonOK.PerformClick()
+                                        If d.DialogResult = DialogResult.None Then d.buttonCancel.PerformClick()
+                                    End Sub)
+        OnDialog(Of DrPrintMenuSimp)(Sub(m)
+                                         m.buttonPrinter.PerformClick()
+                                         m.Close()
+                                     End Sub)
+        Click("SinglePrint")
+        RemoveHandler Application.ThreadException, caught
+        Assert.Empty(errors)
+        Assert.Equal("PDF|5", PF_EXECUTESCALAR("Select PrinterName & '|' & MarginTop From PPPrinter Where PFormNo = 1", 0, False))
+    End Sub
+
     ' M31: 検索 (F3) in the list puts the record picked from the hits (dRListSearch, then dRListSelect F5 決定) into the
     ' current row, also into the cell whose editor was open, a text or the blank number D_No, and shows no message.
     <Theory, InlineData("F003"), InlineData("D_No")>
