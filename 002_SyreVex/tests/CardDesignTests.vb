@@ -26,7 +26,7 @@ Public Class CardDesignTests
     ' MS8501 as FMMenu.SMenuRet opens it; the shape container a user clicks (the front one of the sheet) and its
     ' input field 氏名.
     Private Shared Function Open(ByRef cont As ShapeContainer) As RectangleShape
-        Dim fr As New fSCset
+        Dim fr As New fSCset With {.MdiParent = Forms.FMMain}
         fr.Show()
         Application.DoEvents()
         cont = fr.picBox.Controls(0).Controls.OfType(Of ShapeContainer)().First()

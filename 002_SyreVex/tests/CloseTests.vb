@@ -180,7 +180,7 @@ Public Class CloseTests
         basOledb.PF_EXECUTENONQUERY("Insert Into DYDataLines (D_No, L_No, Update_No) Values (1, 1, 1)", 0, False)
         BasConst.PD_SYORI.sDispMenu = "MM0201"
         BasConst.PD_SYORI.sMenuRet = "MS6701"
-        Dim fr As New fRUpdateSet
+        Dim fr As New fRUpdateSet With {.MdiParent = Forms.FMMain}
         fr.Show()
         TestData.OnDialog(Of FRLines)(Sub(d) Run(d, "Close"))
         Run(fr, "Lines")

@@ -365,7 +365,7 @@ Public Class SearchTests
     Public Sub CardGrid_SavesTheTypedLines()
         TestData.LinesField()
         TestData.MeasureScreen()
-        Dim fs As New fSCset
+        Dim fs As New fSCset With {.MdiParent = Forms.FMMain}
         fs.Show()
         TestData.OnDialog(Of dSCMultiple)(Sub(d) d.popMenu.Items("CardSet").PerformClick())
         Click("GridSet")

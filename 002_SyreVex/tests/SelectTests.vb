@@ -303,7 +303,7 @@ Public Class SelectTests
     ' The list screen (MS0601 FRList) as FMMenu opens it, the first row's F003 the current cell.
     Private Shared Function OpenList() As DataGridView
         BasConst.PD_SYORI.sMenuRet = "MS0601"
-        Dim fr As New FRList
+        Dim fr As New FRList With {.MdiParent = Forms.FMMain}
         fr.Show()
         Application.DoEvents()
         Dim dgv = CType(fr.Controls("DgvData"), DataGridView)

@@ -83,6 +83,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub FieldSet_SavedFieldBecomesAColumn()
         Forms.FMMain.Size = New Drawing.Size(700, 700) ' the size FMMain_Load gives a first start (MainWidth/MainHeight default 700)
+        Forms.fSFset.MdiParent = Forms.FMMain
         Forms.fSFset.Show()
         Dim fr = Forms.fSFset
         Assert.Equal(1, fr.Controls.OfType(Of DataGridView)().Count())

@@ -294,6 +294,7 @@ Public Class StartTests
         Try
             BasConst.PD_AUTORUN_SETTING = New BasConst.T_AUTORUN_SETTING With {.sAutoRun = "AUTORUN", .sAutoMode = "AUTO", .sReadSet = "1", .sReadFile = csv, .sPrint = "ON", .sShutdown = "OFF"}
             BasConst.PD_SYORI.sMenuRet = "MS0601"
+            SyreVex.My.MyProject.Forms.FRList.MdiParent = SyreVex.My.MyProject.Forms.FMMain
             SyreVex.My.MyProject.Forms.FRList.Show()
         Finally
             BasConst.PD_AUTORUN_SETTING = Nothing

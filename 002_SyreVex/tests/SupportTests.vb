@@ -62,6 +62,7 @@ Public Class SupportTests
     Private Shared Function Open(Of T As {Form, New})(menu As String) As T
         BasConst.PD_SYORI.sMenuRet = menu
         Dim fr As New T
+        If menu <> "MS6401" AndAlso menu <> "MS6601" Then fr.MdiParent = Forms.FMMain ' the two it shows by ShowDialog left out
         fr.Show()
         Application.DoEvents()
         Return fr
@@ -130,8 +131,8 @@ Public Class SupportTests
     Public Sub DataScreens_SaveTheRowsTypedIntoNewRowsUnderTheOpenList()
         PF_EXECUTENONQUERY("INSERT INTO SHFDropList (ListNo, ListNam, DropNo, DropText) Values (3, '色', 1, '赤')", 2, False)
         PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (3, '色', '1', '赤')", 2, False)
-        For Each fr As Form In {New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form},
-                                New FRReferenceData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}}
+        For Each fr As Form In {New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain},
+                                New FRReferenceData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}}
             fr.Show()
             Application.DoEvents()
             TypeNewRow(Grid(fr), "2", "青")
@@ -156,8 +157,8 @@ Public Class SupportTests
         PF_EXECUTENONQUERY("INSERT INTO SHFDataList (ListNo, ListNam, DSF_001, DSF_002) Values (3, '色', '1', '赤'), (3, '色', '2', '青'), (3, '色', '3', '緑')", 2, False)
         PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO) Values (1, '赤', 1, 9, 1), (2, '青', 1, 9, 1), (3, '緑', 1, 9, 1)", 2, False)
         BasConst.PD_SYORI.sMenuRet = "MS6501"
-        For Each fr As Form In {New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form},
-                                New FRReferenceData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}, New FRMailNo}
+        For Each fr As Form In {New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain},
+                                New FRReferenceData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}, New FRMailNo With {.MdiParent = Forms.FMMain}}
             fr.Show()
             Application.DoEvents()
             Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(3)
@@ -221,7 +222,7 @@ Public Class SupportTests
     <Fact>
     Public Sub ComboData_ImportsSavesAndExportsTheEntries()
         BasConst.PD_SYORI.sMenuRet = "MS6101"
-        Dim fr As New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form}
+        Dim fr As New FRComboData With {.CustomListNo = 3, .CustomListName = "色", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}
         fr.Show()
         System.IO.File.WriteAllLines(Dir & "色.csv", {"番号,選択内容", "1,赤", "2,青", "3,緑"}, Encoding.GetEncoding("Shift_JIS"))
         Picked = Dir & "色.csv"
@@ -254,7 +255,7 @@ Public Class SupportTests
     <Fact>
     Public Sub ReferenceData_ImportsSavesAndExportsTheRows()
         BasConst.PD_SYORI.sMenuRet = "MS6201"
-        Dim fr As New FRReferenceData With {.CustomListNo = 2, .CustomListName = "取引先", .CustomOwnerForm = New Form}
+        Dim fr As New FRReferenceData With {.CustomListNo = 2, .CustomListName = "取引先", .CustomOwnerForm = New Form, .MdiParent = Forms.FMMain}
         fr.Show()
         System.IO.File.WriteAllLines(Dir & "取引先.csv", {"項目1,項目2", "B社,大阪"}, Encoding.GetEncoding("Shift_JIS"))
         Picked = Dir & "取引先.csv"
