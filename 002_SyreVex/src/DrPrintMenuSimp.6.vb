@@ -715,6 +715,12 @@ Partial Public Class DrPrintMenuSimp
                 If (Form.CS_SettingNo = DirectCast(PD_DATATABLE_PRINTMENU.Rows(curIdx).Item("SettingNo"), Integer)) Then
                     PD_DATATABLE_PRINTMENU.Rows(curIdx).Item("PropatyCheck") = True 'プリンタ変更チェック
                 End If
+                ' 更新した設定を読み直す
+                S_PRINTERTABLE = New DataTable
+                S_ADP = New OleDb.OleDbDataAdapter("SELECT * FROM PPPrinter Where PFormNo=? And SettingNo = ?", PD_connection_DATA)
+                S_ADP.SelectCommand.Parameters.AddWithValue("@PFormNo", S_FORMNO)
+                S_ADP.SelectCommand.Parameters.AddWithValue("@SettingNo", intSettingNo)
+                S_ADP.Fill(S_PRINTERTABLE)
             End If
             Form.Dispose()
 

@@ -431,8 +431,9 @@ Public Class SelectTests
         Assert.StartsWith("次のフォントがありません。" & vbCrLf & "ＭＳ 明朝", Assert.Single(Boxes.Texts))
     End Sub
 
-    ' M31: 単票印刷 (F5) on a list row naming the form 伝票, and the menu's プリンタ設定 with a new top margin: the form's
-    ' setting is saved (the menu handed the dialog no form number, whose Load then found no row).
+    ' M31: 単票印刷 (F5) on a list row naming the form 伝票, and the menu's プリンタ設定 with another printer and a new top
+    ' margin: the form's setting is saved (the menu handed the dialog no form number, whose Load then found no row), and
+    ' the menu shows and uses it (it kept the setting read at its opening).
     <Fact>
     Public Sub ListSinglePrint_PrinterSettingIsSaved()
         PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
@@ -447,18 +448,22 @@ Public Class SelectTests
         Dim caught As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
         AddHandler Application.ThreadException, caught
         OnDialog(Of DsPrintFormNew)(Sub(d)
+                                        d.comboPrinter.SelectedItem = "PDF2"
                                         d.textMarginTop.Text = "5.00"
                                         d.buttonOK.PerformClick()
                                         If d.DialogResult = DialogResult.None Then d.buttonCancel.PerformClick()
                                     End Sub)
+        Dim shown As String = Nothing
         OnDialog(Of DrPrintMenuSimp)(Sub(m)
                                          m.buttonPrinter.PerformClick()
+                                         shown = m.textPrinter.Text     ' the setting the next print uses
                                          m.Close()
                                      End Sub)
         Click("SinglePrint")
         RemoveHandler Application.ThreadException, caught
         Assert.Empty(errors)
-        Assert.Equal("PDF|5", PF_EXECUTESCALAR("Select PrinterName & '|' & MarginTop From PPPrinter Where PFormNo = 1", 0, False))
+        Assert.StartsWith("PDF2(", shown)
+        Assert.Equal("PDF2|5", PF_EXECUTESCALAR("Select PrinterName & '|' & MarginTop From PPPrinter Where PFormNo = 1", 0, False))
     End Sub
 
     ' M31: 検索 (F3) in the list puts the record picked from the hits (dRListSearch, then dRListSelect F5 決定) into the
