@@ -22,7 +22,7 @@ Public Class SelectTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Boxes.Dispose()
         ' Dialogs that the program closes without disposing them are disposed here, not by the finalizer thread.
-        For Each f In Application.OpenForms.Cast(Of Form)().Concat(Handled).ToArray()
+        For Each f In Application.OpenForms.Cast(Of Form)().Concat(Handled).Concat(TestData.Handled).ToArray()
             f.Dispose()
         Next
     End Sub
