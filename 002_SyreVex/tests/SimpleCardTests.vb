@@ -12,11 +12,15 @@ Public Class SimpleCardTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Boxes.Dispose()
         BasConst.PD_SYSTEM_SETTING.sSyskbn = 0
+        ' The dialogs the program closes without disposing them (FRLines) are disposed here, not by the finalizer thread.
+        For Each f In TestData.Handled.ToArray() : f.Dispose() : Next
         TestData.CloseAll()
     End Sub
 
-    ' Edition 3 on the test database, its layout field F004 naming 伝票 (then the given SQL), and 検索発行 open.
+    ' Edition 3 on the test database, its layout field F004 naming 伝票 (then the given SQL), and 検索発行 open, the screen
+    ' measured as FMMain_Load does (unmeasured, every card's preview failed with an overflow box, shown again on each repaint).
     Private Shared Function OpenFind(ParamArray sql As String()) As FRFind
+        TestData.MeasureScreen()
         PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
         PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
         For Each q In sql : PF_EXECUTENONQUERY(q, 0, False) : Next
@@ -32,7 +36,6 @@ Public Class SimpleCardTests
 
     <Fact>
     Public Sub PrintMenu_PrintsTheRecord()
-        TestData.MeasureScreen()
         Dim before As String() = TestData.Pages()
         Dim find = OpenFind()
         find.Controls("textD_No").Text = "2"
@@ -57,7 +60,6 @@ Public Class SimpleCardTests
     ' repaint).
     <Fact>
     Public Sub Find_WithAMissingFont_TellsItOnce()
-        TestData.MeasureScreen()
         Boxes.Tick.Interval = 1500          ' the boxes left open a moment, as a user's are
         Dim find = OpenFind("Update PPImg00001 Set ImgFontName = 'ＭＳ 明朝'")
         find.Controls("textD_No").Text = "2"
