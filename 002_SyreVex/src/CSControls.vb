@@ -48,11 +48,15 @@ Public Class CS_DATAGRIDVIEW
 	' Mono only: Mono adds the new row as it is entered: it takes the grid's row away and adds a row to the bound list,
 	' which enters the row again within the add; in an empty grid the row taken away leaves no current cell, and the row
 	' is entered again in the first visible column. The column first entered is kept for PS_GRID_USERADDEDROW, which sets
-	' the current cell after the add.
+	' the current cell after the add. Taking the row away also cancels the pending edit of the row left when that row is
+	' the last bound one (Mono takes it for the new row meanwhile): a one-row table lost what was typed into its row, whose
+	' edit Mono's binding begins (a name typed after a refused save, or into a one-row list, then Enter). The row left is
+	' committed first, as the add commits it.
 	Public CustomNewRowColumn As Integer = -1
 	Protected Overrides Sub OnUserAddedRow(e As DataGridViewRowEventArgs)
 		Dim bolOuter As Boolean = CustomNewRowColumn < 0
 		If bolOuter Then CustomNewRowColumn = CurrentCellAddress.X
+		If bolOuter AndAlso GRID_MONO AndAlso DataSource IsNot Nothing Then BindingContext(DataSource, DataMember).EndCurrentEdit()
 		MyBase.OnUserAddedRow(e)
 		If bolOuter Then CustomNewRowColumn = -1
 	End Sub

@@ -124,6 +124,26 @@ Public Class SupportTests
         Assert.Equal("1,5|1,5", Hojyo("Select Group_Concat(Distinct ListNo) From SHFDropList") & "|" & Hojyo("Select Group_Concat(Distinct ListNo) From SHFDataList"))
     End Sub
 
+    ' U1/U3: a list refused by F7 for its empty name, the only row, is saved with the name typed afterwards and left by
+    ' Enter for the new row (under Mono the add of the new row cancelled the name, still pending in the first row).
+    <Fact>
+    Public Sub Lists_SaveTheNameTypedAfterTheRefusal()
+        For Each fr As Form In {Open(Of FRComboList)("MS6101"), Open(Of FRReferenceList)("MS6201")}
+            Dim g = Grid(fr)
+            TypeNewRow(g, "3", "")
+            Run(fr, "Save")
+            g.CurrentCell = g(1, 0)
+            Application.DoEvents()
+            If g.EditingControl Is Nothing Then g.BeginEdit(True)
+            CType(g.EditingControl, TextBox).SelectedText = "Colors"
+            g.NotifyCurrentCellDirty(True)
+            g.CurrentCell = g(1, g.NewRowIndex)
+            Application.DoEvents()
+            Run(fr, "Save")
+        Next
+        Assert.Equal("Colors|Colors", Hojyo("Select ListNam From SHFDropList Where ListNo = 3") & "|" & Hojyo("Select ListNam From SHFDataList Where ListNo = 3"))
+    End Sub
+
     ' U1/U3: entries typed into the new rows of 選択データ編集 and 参照データ編集, more than one per opening, entered with a
     ' click and with F1 新規, are saved under the open list's number and name, without a blank row (also not the new row
     ' entered by ↓ after the last entry, whose editor Mono's EndEdit wrote back as an empty text).
