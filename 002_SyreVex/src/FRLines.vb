@@ -321,7 +321,7 @@ Public Class FRLines
 
     End Sub
     Private Sub FRLines_EnabledChanged(sender As Object, e As EventArgs) Handles Me.EnabledChanged
-        If Enabled Then
+        If Enabled AndAlso Controls.ContainsKey(SDGV) Then ' Under Mono also when the box Load shows (no lines) closes, before the grid is made.
             With CType(Controls(SDGV), CS_DATAGRIDVIEW)
                 .Enabled = False
                 .Enabled = True
@@ -1058,6 +1058,7 @@ Public Class FRLines
         '
     End Sub
     Private Sub FRLines_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        If PD_DATATABLE_LINES.Rows.Count = 0 Then Exit Sub ' Load has closed it (no lines): Mono shows it all the same.
         Dim ICrow As Integer
         Dim ICCol As Integer
         Select Case PD_SYORI.sMenuRet

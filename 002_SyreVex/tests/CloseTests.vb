@@ -188,6 +188,23 @@ Public Class CloseTests
         Assert.True(Forms.FMMenu.Visible)
     End Sub
 
+    ' 明細 (F4) of 更新予約確認 on a reservation made before the 明細 field (no lines): 「データがありません。」, then back to
+    ' the screen, without error (under Mono the box's close ran EnabledChanged before the grid was made, and Shown ran on
+    ' the window Load had closed).
+    <Fact>
+    Public Sub UpdateSetLines_NoLinesBackToTheScreen()
+        TestData.LinesField()
+        basOledb.PF_EXECUTENONQUERY("INSERT INTO DYData (D_No, F001, F002, F003, Update_No, Update_Date, Update_Text, Update_Check) Select D_No, F001, F002, F003, 1, '2026-01-01 00:00:00', 'memo', 0 From DMData", 0, False)
+        basOledb.PF_EXECUTENONQUERY("Create Table DYDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY, D_No INTEGER, L_No INTEGER, F005 NVARCHAR(20) NULL, Update_No INTEGER)", 0, False)
+        BasConst.PD_SYORI.sMenuRet = "MS6701"
+        Dim fr As New fRUpdateSet With {.MdiParent = Forms.FMMain}
+        fr.Show()
+        Run(fr, "Lines")
+        Assert.Equal({"データがありません。"}, Boxes.Texts)
+        Assert.Empty(Application.OpenForms.OfType(Of FRLines)())
+        Closes(fr)
+    End Sub
+
     ' リスト (MS0601) opened from the main menu in its list view (システム設定 → メインメニュー 一覧表示) and closed by its
     ' F12: the menu comes back with its own strip, リスト included.
     <Fact>
