@@ -438,6 +438,7 @@ Public Class SelectTests
     Public Sub ListSinglePrint_PrinterSettingIsSaved()
         PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        TestData.MeasureScreen()            ' as the program's start does; without it the preview's zoom fails, and its boxes disabled the menu under the hand
         Dim dgv = OpenList()
         Type(dgv, "高橋三郎")
         dgv.CurrentCell = dgv.Rows(0).Cells("F004")
@@ -462,6 +463,7 @@ Public Class SelectTests
         Click("SinglePrint")
         RemoveHandler Application.ThreadException, caught
         Assert.Empty(errors)
+        Assert.Empty(Boxes.Texts)
         Assert.StartsWith("PDF2(", shown)
         Assert.Equal("PDF2|5", PF_EXECUTESCALAR("Select PrinterName & '|' & MarginTop From PPPrinter Where PFormNo = 1", 0, False))
     End Sub
