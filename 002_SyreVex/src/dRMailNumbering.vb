@@ -418,8 +418,8 @@ Partial Public Class dRMailNumbering
                     Exit For
                 End If
             Next
-            ' A looping second range covers any count, so Run is enabled without summing.
-            If CBool(S_TBL.Rows(F_SEQ2)("LoopOK").ToString) Then
+            ' A looping range, first or second, covers any count, so Run is enabled without summing.
+            If CBool(S_TBL.Rows(F_SEQ1)("LoopOK").ToString) OrElse CBool(S_TBL.Rows(F_SEQ2)("LoopOK").ToString) Then
                 buttonRun.Enabled = True
             Else
                 ' When no second range is chosen, F_SEQ2 points at row 0 with Zansu 0, so only the

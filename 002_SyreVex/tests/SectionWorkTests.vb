@@ -129,6 +129,28 @@ Public Class SectionWorkTests
         Assert.Equal("5011", PF_EXECUTESCALAR("Select YMT_NO From YMT_QNO Where YMT_ID = 2", 2, False))
     End Sub
 
+    ' M26: a looping range covers any count: after 連番確認 実行 stays on and numbers the records round the range.
+    <Fact>
+    Public Sub MailNumbering_LoopingRangeRunsAfterTheRangeList()
+        PF_EXECUTENONQUERY("Insert Into YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '循環', 500, 501, 500, -1)", 2, False)
+        SelectAll()
+        OnDialog(Of DrSection)(Sub(d)
+                                   SectionRun(d, Sub(x) x.radioMailYamato.Checked = True)
+                                   d.buttonNumberSet.PerformClick()
+                                   d.buttonClose.PerformClick()
+                               End Sub, active:=True)
+        OnDialog(Of dRMailNumbering)(Sub(m)
+                                         m.comboField.SelectedItem = "住所1"
+                                         m.comboSelect.SelectedValue = 1
+                                         OnDialog(Of dRMailNumberTable)(Sub(t) t.Close(), active:=True)
+                                         m.buttonNumber.PerformClick()
+                                         m.buttonRun.PerformClick()
+                                         m.Close()                       ' (if 実行 has not)
+                                     End Sub, active:=True)
+        Click("SectionWork")
+        Assert.Equal("5003,5014,5003", Work("Select Group_Concat(F002) From (Select F002 From DWData Order By PrintNo)"))
+    End Sub
+
     ' M27: leaving the selection (F12) without a section run only asks to close and keeps nothing; after a run the
     ' work is kept on leaving (Save_ tables of the data file), the menu marks 一括発行 as 作業中, and the selection opened
     ' again resumes it: the records in print order with their sections, the totals, and the dialog in its run state.
