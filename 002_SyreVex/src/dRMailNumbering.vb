@@ -164,9 +164,9 @@ Partial Public Class dRMailNumbering
             If CBool(Ymt_Table.Rows(F_SEQ1)("LoopOK").ToString) Then
                 D_NO += F_Count
                 ' A loop range wraps back to YMT_Min after YMT_Max. Example: No 95, Max 100, Min 1
-                ' and 10 records gives 105 - 100 + 1 - 1 = 5, so numbers 95 to 100 and 1 to 4 are
+                ' and 10 records gives (105 - 1) Mod 100 + 1 = 5, so numbers 95 to 100 and 1 to 4 are
                 ' used and 5 is stored as the next number.
-                If D_NO > D_MAX Then D_NO = D_NO - D_MAX + D_MIN - 1
+                If D_NO > D_MAX Then D_NO = (D_NO - D_MIN) Mod (D_MAX - D_MIN + 1) + D_MIN
                 Ymt_Table.Rows(F_SEQ1)("YMT_NO") = D_NO
                 ' A loop range takes every record. F_Count 0 then leaves the second range's
                 ' counter where it was.
@@ -193,7 +193,7 @@ Partial Public Class dRMailNumbering
             cs2Lop = CBool(Ymt_Table.Rows(F_SEQ2)("LoopOK").ToString)
             If CBool(Ymt_Table.Rows(F_SEQ2)("LoopOK").ToString) Then
                 D_NO += F_Count
-                If D_NO > D_MAX Then D_NO = D_NO - D_MAX + D_MIN - 1
+                If D_NO > D_MAX Then D_NO = (D_NO - D_MIN) Mod (D_MAX - D_MIN + 1) + D_MIN
                 Ymt_Table.Rows(F_SEQ2)("YMT_NO") = D_NO
                 F_Count = 0
             Else

@@ -129,10 +129,11 @@ Public Class SectionWorkTests
         Assert.Equal("5011", PF_EXECUTESCALAR("Select YMT_NO From YMT_QNO Where YMT_ID = 2", 2, False))
     End Sub
 
-    ' M26: a looping range covers any count: after 連番確認 実行 stays on and numbers the records round the range.
+    ' M26: a looping range covers any count: after 連番確認 実行 stays on and numbers the records round the range, as
+    ' often as it takes, and the range's next number stays in it.
     <Fact>
     Public Sub MailNumbering_LoopingRangeRunsAfterTheRangeList()
-        PF_EXECUTENONQUERY("Insert Into YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '循環', 500, 501, 500, -1)", 2, False)
+        PF_EXECUTENONQUERY("Insert Into YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO, LoopOK) Values (1, '循環', 500, 500, 500, -1)", 2, False)
         SelectAll()
         OnDialog(Of DrSection)(Sub(d)
                                    SectionRun(d, Sub(x) x.radioMailYamato.Checked = True)
@@ -148,7 +149,8 @@ Public Class SectionWorkTests
                                          m.Close()                       ' (if 実行 has not)
                                      End Sub, active:=True)
         Click("SectionWork")
-        Assert.Equal("5003,5014,5003", Work("Select Group_Concat(F002) From (Select F002 From DWData Order By PrintNo)"))
+        Assert.Equal("5003,5003,5003", Work("Select Group_Concat(F002) From (Select F002 From DWData Order By PrintNo)"))
+        Assert.Equal("500", PF_EXECUTESCALAR("Select YMT_NO From YMT_QNO Where YMT_ID = 1", 2, False))
     End Sub
 
     ' M27: leaving the selection (F12) without a section run only asks to close and keeps nothing; after a run the
