@@ -736,6 +736,7 @@ Partial Friend Class FMMenu
             Case "MS8701" : '** ファイル設定
                 Dim FR As New fSFile
                 FR.ShowDialog()
+                ListMenu.Focus() ' As after the switch's dialog: Mono leaves the focus nowhere once a name dialog of this screen has closed (Enter on the menu did nothing).
             Case "MS8801" : '** システム設定
                 Dim FR As New fSSystem
                 FR.ShowDialog()
