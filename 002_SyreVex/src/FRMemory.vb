@@ -222,6 +222,8 @@ ErrorProc:
         PDADAPTER_SHA.Fill(PDDATATABLE_SHA)
         ' Mono's grid adds a row when its new row is entered (.NET's adds none until typed into): a row left blank goes.
         DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).EndEdit() : PS_GRID_DROPBLANK(DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW))
+        ' The memos 項目追加 and the print read are the ones shown, without the blank rows Mono's grid added.
+        PD_DATATABLE_MEMO = DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW).DataSource
 
         With (DirectCast(Me.Controls.Item(SDGV), CS_DATAGRIDVIEW))
             If PDDATATABLE_SHA.Rows.Count = PDDATATABLE_SHA.Rows.Count Then

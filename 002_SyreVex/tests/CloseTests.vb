@@ -115,7 +115,8 @@ Public Class CloseTests
     End Sub
 
     ' 印刷メモリ (MS6301) without memos, closed after a click into its new row, which Mono's grid adds as a row: nothing
-    ' was typed, so the close asks nothing and saves no blank memo.
+    ' was typed, so the close asks nothing and saves no blank memo, and 項目追加 and the print find no memo (they found
+    ' the blank row).
     <Fact>
     Public Sub Memory_ClickedButEmptyClosesWithoutSaving()
         BasConst.PD_SYORI.sMenuRet = "MS6301"
@@ -126,6 +127,7 @@ Public Class CloseTests
         Closes(fr)
         Assert.Empty(Boxes.Texts)
         Assert.Equal("0", basOledb.PF_EXECUTESCALAR("Select Count(*) From SHFMemo", 2, False))
+        Assert.Empty(BasConst.PD_DATATABLE_MEMO.Rows)
     End Sub
 
     ' 問番管理 (MS6501) without ranges: its close asks to save, as coded, and Yes saves nothing (under Mono the save's
