@@ -15,7 +15,6 @@ Public Class CardDesignTests
     Public Sub New()
         ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
         TestData.ShowMain()
-        TestData.MeasureScreen()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

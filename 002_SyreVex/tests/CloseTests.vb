@@ -17,7 +17,6 @@ Public Class CloseTests
     Public Sub New()
         ' The main window as after the start, without its start and exit handlers (TestData's setup did the start).
         TestData.ShowMain()
-        TestData.MeasureScreen()
         BasConst.PD_SYORI.sDispMenu = "MM0301"
         BasConst.PD_DATAFOLDER_CHECK = True
         AddHandler Application.ThreadException, AddressOf Caught

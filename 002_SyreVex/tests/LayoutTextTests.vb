@@ -12,7 +12,6 @@ Public Class LayoutTextTests
 
     Public Sub New()
         TestData.ShowMain()
-        TestData.MeasureScreen()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

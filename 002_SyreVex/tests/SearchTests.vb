@@ -364,7 +364,6 @@ Public Class SearchTests
     <Fact>
     Public Sub CardGrid_SavesTheTypedLines()
         TestData.LinesField()
-        TestData.MeasureScreen()
         Dim fs As New fSCset With {.MdiParent = Forms.FMMain}
         fs.Show()
         TestData.OnDialog(Of dSCMultiple)(Sub(d) d.popMenu.Items("CardSet").PerformClick())

@@ -21,7 +21,6 @@ Public Class SectionListTests
     Public Sub New()
         TestData.ShowMain(menuStart:=False)
         BasConst.PD_SYORI.sDispMenu = "MM0101"
-        TestData.MeasureScreen()
         If Directory.Exists(Pdf) Then Before.AddRange(Directory.GetFiles(Pdf))
     End Sub
 

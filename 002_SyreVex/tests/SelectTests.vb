@@ -415,7 +415,6 @@ Public Class SelectTests
         PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
         PF_EXECUTENONQUERY("Update PPImg00001 Set ImgFontName = 'ＭＳ 明朝'", 0, False)
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
-        TestData.MeasureScreen()
         Dim dgv = OpenList()
         Type(dgv, "高橋三郎")
         dgv.CurrentCell = dgv.Rows(0).Cells("F004")
@@ -438,7 +437,6 @@ Public Class SelectTests
     Public Sub ListSinglePrint_PrinterSettingIsSaved()
         PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
-        TestData.MeasureScreen()            ' as the program's start does; without it the preview's zoom fails, and its boxes disabled the menu under the hand
         Dim dgv = OpenList()
         Type(dgv, "高橋三郎")
         dgv.CurrentCell = dgv.Rows(0).Cells("F004")

@@ -216,7 +216,6 @@ Public Class SettingsTests
     ' upright as the printer gives it, and the template's defaults that the drop's copy of PPTable lacks, so it prints.
     <Fact>
     Public Sub PrintFormList_NewFormTakesPickedPrinter()
-        TestData.MeasureScreen() ' the layout designer the new form opens in
         BasConst.PD_SYORI.sMenuRet = "MS8101"
         Dim fr = Open(Of fSPset)()
         OnDialog(Of DsPrintFormNew)(Sub(d)
@@ -298,7 +297,6 @@ Public Class SettingsTests
     ' The layout designer (fSPset F3:編集) on the slip form 1 that the drop job copied from _MailFile.mdb, with the field 氏名
     ' added from 項目追加 (the added item selected).
     Private Shared Function DesignName(ByRef ps As fSPset) As FSFormat
-        TestData.MeasureScreen()
         ' The support memos (a tab of 項目追加) as FMMain_Shown reads them.
         BasConst.PD_DATATABLE_MEMO = New DataTable
         CType(Activator.CreateInstance(BasConst.PDCONNECTION_HOJYO.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"),

@@ -17,10 +17,8 @@ Public Class SimpleCardTests
         TestData.CloseAll()
     End Sub
 
-    ' Edition 3 on the test database, its layout field F004 naming 伝票 (then the given SQL), and 検索発行 open, the screen
-    ' measured as FMMain_Load does (unmeasured, every card's preview failed with an overflow box, shown again on each repaint).
+    ' Edition 3 on the test database, its layout field F004 naming 伝票 (then the given SQL), and 検索発行 open.
     Private Shared Function OpenFind(ParamArray sql As String()) As FRFind
-        TestData.MeasureScreen()
         PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
         PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
         For Each q In sql : PF_EXECUTENONQUERY(q, 0, False) : Next

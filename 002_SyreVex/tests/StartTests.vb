@@ -277,7 +277,6 @@ Public Class StartTests
         basOledb.PF_EXECUTENONQUERY("INSERT INTO SWInOutList (MenuRet, InOutNo, InOutOrder, InOutDsp, InOutName, InOutType, InOutLines, InOutLeng) Values ('MS0601', 1, 4, '様式', 'F004', 'String', 0, 30)", 0, False)
         basOledb.PF_EXECUTENONQUERY("UPDATE SSSetting SET LAYOUT_FIELD = 'F004'", 0, False)
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
-        TestData.MeasureScreen()
         Dim before As String() = TestData.Pages()
         TestData.ShowMain()
         Dim boxes As New Answerer(True)

@@ -76,6 +76,7 @@ Friend Module TestData
     Friend Sub ShowMain(Optional menuStart As Boolean = True)
         Dim main As Form = SyreVex.My.MyProject.Forms.FMMain
         Detach(main, "Load:FMMain_Load", "FormClosing:FMMain_FormClosing", "Shown:FMMain_Shown")
+        MeasureScreen()     ' as FMMain_Shown does (the print previews failed unmeasured, their boxes shown on each repaint)
         If Not menuStart Then Detach(SyreVex.My.MyProject.Forms.FMMenu, "Load:FMMenu_Load", "Shown:FMMain_Shown", "Activated:FMMenu_Activated")
         main.Show()
     End Sub
@@ -120,7 +121,7 @@ Friend Module TestData
         Return fr
     End Function
 
-    ' The screen's pixel size as FMMain_Load measures it (the designers and print previews size their pages with it).
+    ' The screen's pixel size as FMMain_Shown measures it (the designers and print previews size their pages with it).
     Friend Sub MeasureScreen()
         BasConst.PD_SIZE_DPIX = 96 : BasConst.PD_SIZE_DPIY = 96
         BasConst.PD_PIXELSMM_X = 25.4F / 96 : BasConst.PD_PIXELSMM_Y = 25.4F / 96
