@@ -152,10 +152,14 @@ Public Class Form1
             ' name, so such keys never match. Only this exact Japanese 2010 entry counts as
             ' installed.
             If "Microsoft Access database engine 2010 (Japanese)" = ObjReg3.GetValue("DisplayName", ObjReg3.GetValueNames).ToString Then
+                ObjReg3.Close()
+                ObjReg2.Close()
                 Return True
             End If
+            ObjReg3.Close()
         Next
 
+        ObjReg2.Close()
         Return False
     End Function
 #End Region
@@ -193,24 +197,26 @@ Public Class Form1
         Try
             ' An empty machine name opens the local registry. A missing key gives Nothing, and the
             ' resulting exception is caught as not installed.
-            Using ndpKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full\")
+            Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, ""), ndpKey As RegistryKey = baseKey.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full\")
                 For Each versionKeyName As String In ndpKey.GetSubKeyNames()
-                    Dim versionKey As RegistryKey = ndpKey.OpenSubKey(versionKeyName)
-                    Dim Release As Integer = DirectCast(versionKey.GetValue("Release", ""), Integer)
-                    ' Release values of 378389 or more are 4.5 or later.
-                    If Release >= 378389 Then         ' 4.5.0
-                        Return True
-                    End If
+                    Using versionKey As RegistryKey = ndpKey.OpenSubKey(versionKeyName)
+                        Dim Release As Integer = CInt(versionKey.GetValue("Release", 0))
+                        ' Release values of 378389 or more are 4.5 or later.
+                        If Release >= 378389 Then         ' 4.5.0
+                            Return True
+                        End If
+                    End Using
                 Next
             End Using
             ' The Client key is checked only when the Full key gave no qualifying release.
-            Using ndpKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Client\")
+            Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, ""), ndpKey As RegistryKey = baseKey.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Client\")
                 For Each versionKeyName As String In ndpKey.GetSubKeyNames()
-                    Dim versionKey As RegistryKey = ndpKey.OpenSubKey(versionKeyName)
-                    Dim Release As Integer = DirectCast(versionKey.GetValue("Release", ""), Integer)
-                    If Release >= 378389 Then         ' 4.5.0
-                        Return True
-                    End If
+                    Using versionKey As RegistryKey = ndpKey.OpenSubKey(versionKeyName)
+                        Dim Release As Integer = CInt(versionKey.GetValue("Release", 0))
+                        If Release >= 378389 Then         ' 4.5.0
+                            Return True
+                        End If
+                    End Using
                 Next
             End Using
             Return False
@@ -497,6 +503,10 @@ Public Class Form1
         shortcut.TargetPath = PF_PathTorbenor()
         ' When the product is not found, nothing is saved and no file is left on the desktop.
         If "" = shortcut.TargetPath Then
+            If Marshal.IsComObject(WshShell) Then
+                Marshal.FinalReleaseComObject(shortcut)
+                Marshal.FinalReleaseComObject(WshShell)
+            End If
             MsgBox("楽送がインストールされていません。")
         Else
             'アイコンファイル
