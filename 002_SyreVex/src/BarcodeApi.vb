@@ -593,7 +593,7 @@ Module BarcodeApi
             bmp = barit.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf)
             ' DrawImage stretches the EMF to SngWIDTH × SngHEIGHT, so the size on the page comes
             ' from these arguments. The control's own sizes only shape the image being stretched.
-            Grpwrk.DrawImage(bmp, SngLEFT, SngTOP, SngWIDTH, SngHEIGHT)
+            Grpwrk.DrawImage(bmp, sngPutLeft, sngPutTop, SngWIDTH, SngHEIGHT)
             bmp.Dispose()
         Catch ex As Exception
             ' Any exception, not only memory exhaustion, ends up here with this message and the
@@ -992,17 +992,23 @@ Module BarcodeApi
         Try
             ' Each use calls GetBarCodeImage again, so the screen image, the clipboard bitmap and
             ' the overlap image are separate renderings of the same settings.
-            Grpwrk.DrawImage(barit.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf, True), SngLEFT, SngTOP, SngWIDTH, SngHEIGHT)
+            Using imgScreen As Image = barit.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf, True)
+                Grpwrk.DrawImage(imgScreen, sngPutLeft, sngPutTop, SngWIDTH, SngHEIGHT)
+            End Using
             ' Clipboard.SetImage needs an STA thread and replaces whatever the clipboard held. If
             ' it throws, the empty Catch swallows it and the overlap drawing below is skipped as
             ' well.
-            Clipboard.SetImage(barit.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Bmp))   ' XJ_2021　カレンダー対応（バーコードタイトル出力対応）
+            Using imgClip As Image = barit.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Bmp)
+                Clipboard.SetImage(imgClip)   ' XJ_2021　カレンダー対応（バーコードタイトル出力対応）
+            End Using
             ' Overlap drawing happens only when BolDotChk is True and GrpDot is supplied. It uses
             ' the same rectangle as the screen copy.
             If BolDotChk = True Then
                 ' レイアウトプレビューでのバーコード重なりチェック
                 If GrpDot IsNot Nothing Then
-                    GrpDot.DrawImage(barit.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf, True), SngLEFT, SngTOP, SngWIDTH, SngHEIGHT)
+                    Using imgDot As Image = barit.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf, True)
+                        GrpDot.DrawImage(imgDot, sngPutLeft, sngPutTop, SngWIDTH, SngHEIGHT)
+                    End Using
                 End If
 
             End If
