@@ -349,7 +349,7 @@ Partial Module BasForm
 			IEnd_ii = rowLines.Length - 1
 
 			For I = 0 To basMask.Pb_MaskLinRow
-				With PD_DATATABLE_MASKBAS
+				With PD_DATATABLE_MASKDBL
 					If Nothing = .Rows(I).Item("F_Def").ToString Then
 						Continue For
 					End If
@@ -476,22 +476,22 @@ Partial Module BasForm
 						If strManji.IndexOf("DATE()", StringComparison.OrdinalIgnoreCase) > -1 Then
 							Dim dt As Date
 							dt = Date.Today
-							dt = dt.AddDays(CInt(strManji.Substring(strManji.IndexOf("+") + 1)))
+							dt = dt.AddDays(CInt(strManji.Substring(strManji.IndexOf("+") + 1).TrimEnd("'"c, """"c)))
 							work = dt.ToString("yyyy/MM/dd")
 						ElseIf strManji.IndexOf("DAY()", StringComparison.OrdinalIgnoreCase) > -1 Then
 							Dim dt As Date
 							dt = Date.Today
-							dt = dt.AddDays(CInt(strManji.Substring(strManji.IndexOf("+") + 1)))
+							dt = dt.AddDays(CInt(strManji.Substring(strManji.IndexOf("+") + 1).TrimEnd("'"c, """"c)))
 							work = dt.ToString("dd")
 						ElseIf strManji.IndexOf("MONTH()", StringComparison.OrdinalIgnoreCase) > -1 Then
 							Dim dt As Date
 							dt = Date.Today
-							dt = dt.AddMonths(strManji.Substring(strManji.IndexOf("+") + 1))
+							dt = dt.AddMonths(strManji.Substring(strManji.IndexOf("+") + 1).TrimEnd("'"c, """"c))
 							work = dt.ToString("MM")
 						ElseIf strManji.IndexOf("YEAR()", StringComparison.OrdinalIgnoreCase) > -1 Then
 							Dim dt As Date
 							dt = Date.Today
-							dt = dt.AddYears(strManji.Substring(strManji.IndexOf("+") + 1))
+							dt = dt.AddYears(strManji.Substring(strManji.IndexOf("+") + 1).TrimEnd("'"c, """"c))
 							work = dt.ToString("yyyy")
 						Else
 							' Formulas with an operator but no date token are left to
