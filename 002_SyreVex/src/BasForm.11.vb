@@ -70,19 +70,19 @@ Module BasForm
                             ' Everything after the '+' must parse as an Integer; "DATE()+3" gives
                             ' today plus 3 days as yyyy/MM/dd. A non-integer suffix throws here,
                             ' outside the Try below.
-                            dteVal = dteVal.AddDays(CType(strDef.Substring(strDef.IndexOf("+") + 1), Integer))
+                            dteVal = dteVal.AddDays(CType(strDef.Substring(strDef.IndexOf("+") + 1).TrimEnd("'"c, """"c), Integer))
                             strDefSet = dteVal.ToString("yyyy/MM/dd")
                         ElseIf strDef.IndexOf("DAY()", StringComparison.OrdinalIgnoreCase) > -1 Then
                             dteVal = Date.Today
-                            dteVal = dteVal.AddDays(CType(strDef.Substring(strDef.IndexOf("+") + 1), Integer))
+                            dteVal = dteVal.AddDays(CType(strDef.Substring(strDef.IndexOf("+") + 1).TrimEnd("'"c, """"c), Integer))
                             strDefSet = dteVal.ToString("dd")
                         ElseIf strDef.IndexOf("MONTH()", StringComparison.OrdinalIgnoreCase) > -1 Then
                             dteVal = Date.Today
-                            dteVal = dteVal.AddMonths(CType(strDef.Substring(strDef.IndexOf("+") + 1), Integer))
+                            dteVal = dteVal.AddMonths(CType(strDef.Substring(strDef.IndexOf("+") + 1).TrimEnd("'"c, """"c), Integer))
                             strDefSet = dteVal.ToString("MM")
                         ElseIf strDef.IndexOf("YEAR()", StringComparison.OrdinalIgnoreCase) > -1 Then
                             dteVal = Date.Today
-                            dteVal = dteVal.AddYears(CType(strDef.Substring(strDef.IndexOf("+") + 1), Integer))
+                            dteVal = dteVal.AddYears(CType(strDef.Substring(strDef.IndexOf("+") + 1).TrimEnd("'"c, """"c), Integer))
                             strDefSet = dteVal.ToString("yyyy")
                         Else
                             strDefSet = PF_ORIGINALKANSU(strDef, bytKankyo)
@@ -524,7 +524,7 @@ NEXT_CARD:
                 Case "MS0601"   '見積単価設定
                     ' Only the row whose W_No equals intWorkNo is updated.
                     PD_SQLWORK = "Update DSDataLines Set " & strSQLLines & " Where W_No = " & intWorkNo
-                    dblCnt = Double.Parse(PF_EXECUTESCALAR("Select count(W_No) From DSDataLines", 1, True))
+                    dblCnt = Double.Parse(PF_EXECUTESCALAR("Select count(W_No) From DSDataLines Where W_No = " & intWorkNo, 1, True))
                     ' Skips the DWDataLines assignment, so this menu only updates DSDataLines.
                     GoTo DEFAULTCHECK
                 Case Else
@@ -532,8 +532,8 @@ NEXT_CARD:
             End Select
 
             PD_SQLWORK = "Update DWDataLines Set " & strSQLLines & " Where W_No = " & intWorkNo
-            ' The count covers the whole table, not only the row with this W_No.
-            dblCnt = Double.Parse(PF_EXECUTESCALAR("Select count(W_No) From DWDataLines", 1, True))
+            ' The count covers only the rows with this W_No.
+            dblCnt = Double.Parse(PF_EXECUTESCALAR("Select count(W_No) From DWDataLines Where W_No = " & intWorkNo, 1, True))
 
 DEFAULTCHECK:
             If dblCnt > 0.0 Then
@@ -549,11 +549,13 @@ DEFAULTCHECK:
     ''' <remarks>GETしたサイズは、MainコントロールのPD_SYSTEM_SETTINGグローバルリュームに入る</remarks>
     Public Sub PS_DSPFONTSIZE(ByVal prmSetFrm As Form)
         ' The bitmap takes the form's size, so a form with zero width or height throws here.
-        Dim bmpWork As New Bitmap(prmSetFrm.Width, prmSetFrm.Height)
-        Dim grpText As Graphics = Graphics.FromImage(bmpWork)
-        TextRenderer.DrawText(grpText, "12345 6789", prmSetFrm.Font, New Point(0, 0), Color.Black)
-        Dim sizeText As Size = TextRenderer.MeasureText(grpText, "12345 6789", prmSetFrm.Font)
-        grpText.Dispose()
+        Dim sizeText As Size
+        Using bmpWork As New Bitmap(prmSetFrm.Width, prmSetFrm.Height)
+            Using grpText As Graphics = Graphics.FromImage(bmpWork)
+                TextRenderer.DrawText(grpText, "12345 6789", prmSetFrm.Font, New Point(0, 0), Color.Black)
+                sizeText = TextRenderer.MeasureText(grpText, "12345 6789", prmSetFrm.Font)
+            End Using
+        End Using
 
         '１文字のサイズ
         With PD_SYSTEM_SETTING
