@@ -493,8 +493,9 @@ Partial Module BasForm
         Dim SetSize As Size = lblSamp.Size
         ' Adds one average per-byte width of padding, based on the P_SJis byte count. For example,
         ' a 60-pixel label for "000" (3 bytes) gives 60 + 60/3 = 80. An empty text gives a zero
-        ' byte count, and CInt then throws an OverflowException.
-        SetSize.Width = SetSize.Width + CInt(SetSize.Width / P_SJis.GetByteCount(strCut))
+        ' byte count and gets no padding.
+        Dim intBytes As Integer = P_SJis.GetByteCount(strCut)
+        If intBytes > 0 Then SetSize.Width = SetSize.Width + CInt(SetSize.Width / intBytes)
         FMMain.Controls.Remove(lblSamp)
         lblSamp.Dispose()
         ' bytType 1 takes the height of a Fixed3D text box and 2 takes the height of a flat
