@@ -184,7 +184,7 @@ Partial Module BasForm
                     CA_NEWTEXT = New System.Windows.Forms.DataGridViewTextBoxColumn
                     .Columns.Add(CA_NEWTEXT) 'コントロール追加
                     With .Columns(.Columns.Count - 1)
-                        .Name = "Update_Text"
+                        .Name = "Set_Date"
                         .DisplayIndex = LW_DisplayIndex '表示順位置
                         .HeaderText = "登録日"
                         .DataPropertyName = "Set_Date"
@@ -543,7 +543,7 @@ Partial Module BasForm
                             Case 2, 5
                                 PDADAPTER_HOJYO.Dispose()
                             Case 3
-                                PDADAPTER_DATA.Dispose()
+                                PDADAPTER_HOJYO.Dispose()
                         End Select
                         CA_NEWCOMBO.Items.AddRange(LW_CMBHEADER)
                         CA_NEWCOMBO.FlatStyle = FlatStyle.Flat
@@ -658,7 +658,7 @@ Partial Module BasForm
                                 ' The last ｶｽﾀﾏ field read sets this shared value: F_No as 2
                                 ' digits followed by the rest of the setting. For example, F_No 5
                                 ' with "ｶｽﾀﾏ3" gives "053".
-                                PD_SYSTEM_SETTING.sYbCdCk = LW_MASKNO.ToString("00") & LW_BIKOU.Replace("ｶｽﾀﾏ", Nothing)
+                                PD_SYSTEM_SETTING.sYbCdCk = LW_MASKNO.ToString("00") & LW_BIKOU.Replace("ｶｽﾀﾏ", Nothing).Replace("カスタマ", Nothing)
                             Case Else
                                 Dim LW_WORKSET As String
                                 LW_WORKSET = LW_BIKOU.PadRight(2).Substring(0, 2)
