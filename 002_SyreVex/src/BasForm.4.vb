@@ -595,7 +595,7 @@ Partial Module BasForm
                                     ' The value is the three-digit F_No plus the setting without
                                     ' ｶｽﾀﾏ. For example, field 12 with "ｶｽﾀﾏ5" gives "0125". A
                                     ' later matching row overwrites an earlier one.
-                                    PD_SYSTEM_SETTING.sYbCdCk = DirectCast(PD_DATATABLE_MASKBAS.Rows(I).Item("F_No"), Integer).ToString("000") & F_Setting.Replace("ｶｽﾀﾏ", Nothing)
+                                    PD_SYSTEM_SETTING.sYbCdCk = DirectCast(PD_DATATABLE_MASKBAS.Rows(I).Item("F_No"), Integer).ToString("000") & F_Setting.Replace("ｶｽﾀﾏ", Nothing).Replace("カスタマ", Nothing)
                                 Case Else
 
                                     Select Case F_Setting.PadRight(2).Substring(0, 2)
@@ -732,6 +732,7 @@ Partial Module BasForm
         Catch ex As Exception
             MsgBox(Err.Description, , "PF_FORMDEFAULT_LOAD")
             If PDCONNECTION_HOJYO.State = ConnectionState.Open Then PDCONNECTION_HOJYO.Close()
+            PF_FORMDEFAULT_LOAD = False
             Exit Function
         End Try
     End Function
