@@ -110,6 +110,7 @@ Partial Module BasForm
                         labelTit.SendToBack()
                         Continue For
                     Case 100 'グループボックス
+                        Continue For
 
                     Case 110 'グリッド
                         'マスタ取込、カード入力データ入力、カード連結画面在籍変更ではグリッドは作成対象外
@@ -372,7 +373,7 @@ Partial Module BasForm
                             Next
                             PD_DATATABLE_HOJYO.Dispose()
 
-                            Select Case ValueSelectNo
+                            Select Case PD_CARD_CONTROL(FieldNo).sTYPE
                                 Case 2, 5
                                     PDADAPTER_HOJYO.Dispose()
                                 Case 3
@@ -749,7 +750,7 @@ Partial Module BasForm
                                     ' three-digit F_No of the first PD_DATATABLE_MASKBAS row.
                                     ' sYbCdCk is shared, so the last such field read wins; it is
                                     ' cleared at the start of each load.
-                                    PD_SYSTEM_SETTING.sYbCdCk = DirectCast(PD_DATATABLE_MASKBAS.Rows(YbcdNo).Item("F_No"), Integer).ToString("000") & Setting_Buffer.Replace("ｶｽﾀﾏ", Nothing)
+                                    PD_SYSTEM_SETTING.sYbCdCk = DirectCast(PD_DATATABLE_MASKBAS.Rows(YbcdNo).Item("F_No"), Integer).ToString("000") & Setting_Buffer.Replace("ｶｽﾀﾏ", Nothing).Replace("カスタマ", Nothing)
 
                                 Case Else
                                     '先頭２文字で判定
