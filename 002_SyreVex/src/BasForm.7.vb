@@ -360,8 +360,9 @@ Partial Module BasForm
                         ' after it.
                         If BasConst.PDCONNECTION_POST.State = ConnectionState.Closed Then BasConst.PDCONNECTION_POST.Open()
                         sRET = basKeisan.PF_YBCODERET(sC1, sC2)
-                        If BasConst.PDCONNECTION_POST.State = ConnectionState.Open Then BasConst.PDCONNECTION_POST.Close()
                     Catch ex As Exception
+                    Finally
+                        If BasConst.PDCONNECTION_POST.State = ConnectionState.Open Then BasConst.PDCONNECTION_POST.Close()
                     End Try
                 End If
                 Try
@@ -409,8 +410,9 @@ Partial Module BasForm
                     Try
                         If BasConst.PDCONNECTION_POST.State = ConnectionState.Closed Then BasConst.PDCONNECTION_POST.Open()
                         sYCode = basKeisan.PF_YBCODERET(sC1, sC2)
-                        If BasConst.PDCONNECTION_POST.State = ConnectionState.Open Then BasConst.PDCONNECTION_POST.Close()
                     Catch ex As Exception
+                    Finally
+                        If BasConst.PDCONNECTION_POST.State = ConnectionState.Open Then BasConst.PDCONNECTION_POST.Close()
                     End Try
                 End If
                 Try
