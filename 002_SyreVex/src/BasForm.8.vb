@@ -125,12 +125,12 @@ Partial Module BasForm
 			' Hyphens are removed so "100-0001" and "1000001" look up the same key.
 			wStr = wStr.Replace("-", "")
 
+			Try
 			If wStr <> Nothing Then
-				' This is outside the Try. Input with fewer than three characters left after
+				' This is inside the Try. Input with fewer than three characters left after
 				' hyphen removal throws here.
 				setGrid.Rows(wRec).Cells(wCol).Value = wStr.Substring(0, 3) + "-" + wStr.Substring(3)
 			End If
-			Try
 				'***** 郵便辞書引き／住所項目取得 *****
 				PD_SQLWORK = "SELECT * FROM YBNO_ALL WHERE YBNO='" & wStr.Replace("'", "''") & "'"
 				PDCOMMAND_POST.CommandText = PD_SQLWORK
@@ -246,7 +246,7 @@ Partial Module BasForm
 						PL_RET = False
 						Exit Select
 					Case Else									'***** 該当データ複数あり *****
-						Dim frmPostalSelect As New dRPostalAddressSelect
+						Using frmPostalSelect As New dRPostalAddressSelect
 						' The dialog gets a copy, but the selected index is read back against
 						' PD_DATATABLE_POST, so both must keep the same row order.
 						frmPostalSelect.CS_TBL = PD_DATATABLE_POST.Copy
@@ -356,6 +356,7 @@ Partial Module BasForm
 						Else
 							PL_RET = True
 						End If
+						End Using
 				End Select
 			Catch ex As Exception
 				PL_MSG = basXML.PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sErrMessageXML, "ErrMessage", "MsgBox" & basXML.PF_XMLSTRING_INDEX("PostalSupportErrCode"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
