@@ -34,8 +34,12 @@ Module BasFunction
                 }
                 MyParser.SetDelimiters(strDELIMITER)
                 ' Only the first line is read; it is treated as the header row.
-                asString = MyParser.ReadFields
-                MyParser.Close()
+                Try
+                    asString = MyParser.ReadFields
+                Finally
+                    MyParser.Close()
+                End Try
+                If asString Is Nothing Then asString = New String() {""}
                 ' Files with more than 200 columns are rejected.
                 If 200 < asString.Length Then
                     If MsgBoxResult.No = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "FMMain", "MsgBox" & PF_XMLSTRING_INDEX("DropFieldOver")) Then
@@ -243,7 +247,7 @@ PSEXIT:
                     ' character counts as 1 if it lies in the private use area U+E000 to U+F8FF,
                     ' and as 2 otherwise.
                     Case "3F"
-
+                        If "?" = StrIn.Substring(iCal, 1) Then Continue For
                         If 57344 <= AscW(StrIn.Substring(iCal, 1)) And AscW(StrIn.Substring(iCal, 1)) <= 63743 Then
                             Return 1
                         End If
@@ -411,6 +415,7 @@ PERR:   MsgBox("外字確認処理エラー(PF_isGaiji)" & vbCrLf & Err.Number &
                 For YBINDEX = ShiCT To 1 Step -1
                     ' Single quotes are doubled to keep the text inside the SQL literal.
                     PDCOMMAND_POST.CommandText = OptCommand & StrADDRESS1.Substring(0, YBINDEX).Replace("'", "''") & "'"
+                    PD_DATATABLE_POST.Clear()
                     PDADAPTER_POST.Fill(PD_DATATABLE_POST)
                     If 0 < PD_DATATABLE_POST.Rows.Count Then
                         ' With one row, or with getOpt = 1, the first row is taken without asking.
@@ -544,9 +549,9 @@ PERR:   MsgBox("外字確認処理エラー(PF_isGaiji)" & vbCrLf & Err.Number &
                             Do While RESULTYBNOtble.Read()
                                 YBNO = YBNO & "/" & RESULTYBNOtble.GetString(0).Substring(0, 3) & "-" & RESULTYBNOtble.GetString(0).Substring(3)
                                 ' Each entry "/NNN-NNNN" adds nine characters, so the fifth entry
-                                ' makes 45 and the list stops at five codes followed by 他.
+                                ' makes 45 and the list stops at five codes, followed by 他 if more remain.
                                 If 40 < YBNO.Length Then
-                                    YBNO = YBNO & "他"
+                                    If RESULTYBNOtble.Read() Then YBNO = YBNO & "他"
                                     Exit Do
                                 End If
                             Loop
