@@ -243,12 +243,12 @@ Partial Module BasInsatu
                         End Try
                     Else
 
-                        For i As Integer = S_COUNTLINES To PD_SYSTEM_SETTING.sLinesCount
+                        For i As Integer = Math.Max(S_COUNTLINES, 1) To PD_SYSTEM_SETTING.sLinesCount
 
                             If S_COUNTLINES > PD_SYSTEM_SETTING.sLinesCount Then Exit For
                             If S_COUNTLINES > PD_DATALINE_PRINT.Rows.Count Then Exit For
                             ' i indexes Rows(i - 1), so i acts as a one-based line number.
-                            If i > (PD_DATALINE_PRINT.Rows.Count - 1) Then Exit For
+                            If i > PD_DATALINE_PRINT.Rows.Count Then Exit For
 
                             ' Only a non-empty field is printed. Returning here leaves
                             ' S_COUNTLINES unchanged.
