@@ -355,7 +355,7 @@ Partial Module BasInsatu
                             If sngpaperheight > (sngMgn + sngTop + S_SECTION_HEIGHT(3) + S_SECTION_HEIGHT(13)) Then
                                 S_SECTION = 3
                             Else
-                                S_SECTION_SAVE = 11
+                                S_SECTION_SAVE = 3
                                 S_SECTION = 13
 
                             End If
@@ -726,7 +726,7 @@ Partial Module BasInsatu
                         Case 5, 9
                             S_IROWGROUP(3) += 1
                             'データある場合
-                            If S_TABLEGROUP(3).Rows.Count - 1 > S_IROWGROUP(3) Then
+                            If S_TABLEGROUP(3).Rows.Count > S_IROWGROUP(3) Then
 
                                 If sngpaperheight > (sngMgn + sngTop + S_SECTION_HEIGHT(S_SECTION) + S_SECTION_HEIGHT(13)) Then
                                     Return True
@@ -750,7 +750,7 @@ Partial Module BasInsatu
                         Case 6, 8
                             S_IROWGROUP(4) += 1
                             'データある場合
-                            If S_TABLEGROUP(4).Rows.Count - 1 > S_IROWGROUP(4) Then
+                            If S_TABLEGROUP(4).Rows.Count > S_IROWGROUP(4) Then
 
                                 If sngpaperheight > (sngMgn + sngTop + S_SECTION_HEIGHT(S_SECTION) + S_SECTION_HEIGHT(13)) Then
                                     Return True
@@ -772,12 +772,12 @@ Partial Module BasInsatu
                     End Select
 
                     ' A section 14 with height is checked without the page-break reserve. When it
-                    ' fits, this returns True at section 12; otherwise it returns False at section
+                    ' fits, this returns True at section 14; otherwise it returns False at section
                     ' 1.
                     If S_SECTION_HEIGHT(14) > 0 Then
 
                         If sngpaperheight > (sngMgn + sngTop + S_SECTION_HEIGHT(14)) Then
-                            S_SECTION = 12
+                            S_SECTION = 14
                             Return True
 
                         Else
