@@ -151,26 +151,44 @@ Partial Module BasInsatu
         Dim SngStrWidth As Single
         Dim sngIchixxx As Single
 
+        Dim OldFont As Font
+        Dim OldFont2 As Font
         'フォントスタイル
         If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTBOLD), Boolean) Then
             ' The four style fields are not guarded, so each must be a Boolean. gstring is
             ' replaced first, so gstring.Style already holds every flag applied so far, and
             ' gstring2 takes that combined style. After the first flag the two are separate Font
             ' objects, even for a horizontal face.
+            OldFont = gstring
+            OldFont2 = gstring2
             gstring = New Font(gstring, gstring.Style Or FontStyle.Bold)
             gstring2 = New Font(gstring2, gstring.Style Or FontStyle.Bold)
+            OldFont.Dispose()
+            OldFont2.Dispose()
         End If
         If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTITALIC), Boolean) Then
+            OldFont = gstring
+            OldFont2 = gstring2
             gstring = New Font(gstring, gstring.Style Or FontStyle.Italic)
             gstring2 = New Font(gstring2, gstring.Style Or FontStyle.Italic)
+            OldFont.Dispose()
+            OldFont2.Dispose()
         End If
         If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTUNDERLINE), Boolean) Then
+            OldFont = gstring
+            OldFont2 = gstring2
             gstring = New Font(gstring, gstring.Style Or FontStyle.Underline)
             gstring2 = New Font(gstring2, gstring.Style Or FontStyle.Underline)
+            OldFont.Dispose()
+            OldFont2.Dispose()
         End If
         If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTSTRIKE), Boolean) Then
+            OldFont = gstring
+            OldFont2 = gstring2
             gstring = New Font(gstring, gstring.Style Or FontStyle.Strikeout)
             gstring2 = New Font(gstring2, gstring.Style Or FontStyle.Strikeout)
+            OldFont.Dispose()
+            OldFont2.Dispose()
         End If
 
         Dim kugiri As String
@@ -374,9 +392,7 @@ Partial Module BasInsatu
             ' string, and the formatted number goes through PF_NUMERICFRAMING.
             If FormatSform.PadRight(4).Substring(0, 4) = "数値枠入" Then '数値枠入
                 ByteFormat = BasConst.P_SJis.GetByteCount(PF_NUMERICFRAMING(FormatSform.Substring(4)))
-                If ByteFormat = 0 Then
-                    ByteFormat = ByteFormat - S_FLeng
-                End If
+                ByteFormat = ByteFormat - S_FLeng
                 If Double.TryParse(S_MojiS, DBnum) Then
                     S_MojiS = PF_NUMERICFRAMING(DBnum.ToString(FormatSform.Substring(4)))
                 End If
@@ -1646,10 +1662,13 @@ JumpKansen1:
                             ' Each pass draws the leading piece returned by
                             ' PF_GETAUTOWIDTH_STRING, with CR and LF removed, then moves down one
                             ' line pitch. The rest goes on the next line behind the AUTOBEGIN
-                            ' prefix. The loop ends only if each piece is longer than that prefix;
-                            ' otherwise S_MojiS never gets shorter.
+                            ' prefix. A piece no longer than that prefix is widened to one
+                            ' character past it, so S_MojiS always gets shorter.
                             Do While S_MojiS <> ""
                                 HajimeStr = PF_GETAUTOWIDTH_STRING(gstring, S_MojiS, TmpKaigyo, SngAutoSet, GrpW)
+                                If HajimeStr.Length <= TmpKaistr.Length Then
+                                    HajimeStr = S_MojiS.Substring(0, Math.Min(S_MojiS.Length, TmpKaistr.Length + 1))
+                                End If
                                 GrpW.DrawString(HajimeStr.Replace(vbCr, "").Replace(vbLf, ""), gstring, cBrush, 0, 0, strFormat)
                                 GrpW.TranslateTransform(0, SngBreath)
                                 If S_MojiS.Length > HajimeStr.Length Then
@@ -1734,7 +1753,7 @@ JumpKansen1:
                                                             Case Else
                                                                 GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
                                                                 GrpW.TranslateTransform(0, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + SngFontYmm
+                                                                SngTuika = SngTuika + sngIchixxx * 2
                                                         End Select
                                                     Next P_ii
                                                     s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
