@@ -49,12 +49,14 @@ Partial Module BasInsatu
         If layoutRow(PD_IMAGEDATA_GRAPHICCOLOR).ToString <> "" Then
             ' The stored integer is read as packed ARGB, so a value whose top byte is 0 is fully
             ' transparent.
+            goPen.Dispose()
             goPen = New Pen(Color.FromArgb(layoutRow(PD_IMAGEDATA_GRAPHICCOLOR)), sngPenWidth)
         End If
 
         '線色
         goBlush = New SolidBrush(Color.Black)
         If layoutRow(PD_IMAGEDATA_COLOR).ToString <> "" Then
+            goBlush.Dispose()
             goBlush = New SolidBrush(Color.FromArgb(layoutRow(PD_IMAGEDATA_COLOR)))
         End If
 
@@ -71,6 +73,7 @@ Partial Module BasInsatu
             ' black.
             Case "6"    '文字スリット
 
+                goBlush.Dispose()
                 goBlush = New SolidBrush(Color.Black)
                 grpwrk.FillRectangle(goBlush, sngLEFT, sngTOP, sngWIDTH, sngHEIGHT)
 
@@ -254,7 +257,7 @@ Partial Module BasInsatu
                     Case 90
                         ' Types 11 and 12 also subtract the page margins from the translation; the
                         ' other types place the image at sngLEFT/sngTOP as given.
-                        grpwrk.TranslateTransform(sngLEFT - sngimgWidthR - sngMarginLeft, sngTOP - sngMarginTop)                    '座標移動
+                        grpwrk.TranslateTransform(sngLEFT + sngimgWidthR - sngMarginLeft, sngTOP - sngMarginTop)                    '座標移動
                     Case 180
                         grpwrk.TranslateTransform(sngLEFT + sngimgWidthR - sngMarginLeft, sngTOP + sngimgHeightR - sngMarginTop)    '座標移動
                     Case 270
@@ -295,10 +298,10 @@ Partial Module BasInsatu
                 ' Draws at the native size (pixel count times PD_PIXELSMM), ignoring the box size.
                 Case 4  '拡大・縮小（サイズ指定）
                     Select Case iReudIndex
-                        ' In the rotated frame the box's width and height trade places, so the
-                        ' size arguments are swapped.
+                        ' The rotation already turns the image, so the size arguments keep
+                        ' their order.
                         Case 90, 270
-                            grpwrk.DrawImage(cpBmp, 0, 0, sngimgHeightP, sngimgWidthP)
+                            grpwrk.DrawImage(cpBmp, 0, 0, sngimgWidthP, sngimgHeightP)
                         Case Else
                             grpwrk.DrawImage(cpBmp, 0, 0, sngimgWidthP, sngimgHeightP)
                     End Select
@@ -329,7 +332,7 @@ Partial Module BasInsatu
                         Case 90, 270
                             ' Centres the scaled image in the box, measured in the rotated frame.
                             ' In the example above the offset is (0, 5) mm.
-                            grpwrk.TranslateTransform((sngimgHeightR - sngSize2) * 0.5, (sngimgWidthR - sngSize1) * 0.5)                    '座標移動
+                            grpwrk.TranslateTransform((sngimgHeightR - sngSize1) * 0.5, (sngimgWidthR - sngSize2) * 0.5)                    '座標移動
                         Case Else
                             grpwrk.TranslateTransform((sngimgWidthR - sngSize1) * 0.5, (sngimgHeightR - sngSize2) * 0.5)                    '座標移動
                     End Select
@@ -561,8 +564,8 @@ Err_:
                     Return (iNo)
 
                 Catch ex As Exception
-                    If PD_connection_DATA.State = ConnectionState.Open Then
-                        PD_connection_DATA.Close()
+                    If PDCONNECTION_HOJYO.State = ConnectionState.Open Then
+                        PDCONNECTION_HOJYO.Close()
                     End If
                     Return ("0")
                 End Try
