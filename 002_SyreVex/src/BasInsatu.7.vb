@@ -61,17 +61,17 @@ Partial Module BasInsatu
                             ' The ii += 9 below plus the loop step moves past all ten characters.
                             If "]{" = strinpSiki.PadRight(ii + 6).Substring(ii + 4, 2) Then   '得意先データの場合
                                 w_int_Fno = Integer.Parse(strinpSiki.PadRight(ii + 4).Substring(ii + 1, 3))
-                                ' The line number from the token overwrites sLineNo for the rest
-                                ' of the expression. Later plain [nnn] tokens with intSyub 2
-                                ' therefore read this line instead of the one passed in.
-                                sLineNo = Integer.Parse(strinpSiki.PadRight(ii + 10).Substring(ii + 6, 3))
+                                ' The line number from the token applies to this token only.
+                                ' Later plain [nnn] tokens with intSyub 2 still read the line
+                                ' passed in as sLineNo.
+                                Dim wTokenLineNo As Integer = Integer.Parse(strinpSiki.PadRight(ii + 10).Substring(ii + 6, 3))
                                 wstrValue = ""
 
                                 wIninField = "F" & w_int_Fno.ToString("000")    '該当 Input フィールド
-                                If sLineNo > PD_DATALINE_PRINT.Rows.Count Then
+                                If wTokenLineNo > PD_DATALINE_PRINT.Rows.Count Then
                                     wstrValue = Nothing
                                 Else
-                                    wstrValue = PD_DATALINE_PRINT.Rows(sLineNo - 1).Item(PD_FNO(w_int_Fno)).ToString  'データ項目
+                                    wstrValue = PD_DATALINE_PRINT.Rows(wTokenLineNo - 1).Item(PD_FNO(w_int_Fno)).ToString  'データ項目
                                 End If
 
                                 Select Case w_int_Fno
@@ -378,7 +378,7 @@ Partial Module BasInsatu
 
                     ' A CR/LF pair moves the cut one character further, so the first of the two
                     ' break characters stays in the result.
-                    If strRet.Substring(intMoji2 + 1, 1) = vbCr OrElse strRet.Substring(intMoji2 + 1, 1) = vbLf Then
+                    If intMoji2 + 1 < strRet.Length AndAlso (strRet.Substring(intMoji2 + 1, 1) = vbCr OrElse strRet.Substring(intMoji2 + 1, 1) = vbLf) Then
                         intMoji2 += 1
                     End If
                     Exit For
@@ -387,10 +387,10 @@ Partial Module BasInsatu
 
             Next
 
-            ' The text is cut only when the break lies after index 1 and before the last
-            ' character. For example, "AB" & vbCr & "CD" is cut at index 2 to "AB".
+            ' The text is cut only when the break lies after index 1 and within the text.
+            ' For example, "AB" & vbCr & "CD" is cut at index 2 to "AB".
             If 1 < intMoji2 Then
-                If intMoji2 < strRet.Length - 1 Then
+                If intMoji2 < strRet.Length Then
                     strRet = strRet.Substring(0, intMoji2)
                 End If
             End If
@@ -526,6 +526,8 @@ Partial Module BasInsatu
 
         End If
 
+        srs.Dispose()
+        sf.Dispose()
         Return RetSize
     End Function
     ''' <summary>
@@ -609,16 +611,21 @@ Partial Module BasInsatu
                 PD_DATATABLE_MEMO = New DataTable
                 Dim w_StrSQL As String = "Select Mem_No,Mem_Text,Mem_File From SHFMemo Order By Mem_No"
                 PDADAPTER_HOJYO = New OleDb.OleDbDataAdapter(w_StrSQL, PDCONNECTION_HOJYO)
-                If PDCONNECTION_HOJYO.State = ConnectionState.Closed Then
-                    PDCONNECTION_HOJYO.Open()
-                End If
-                PDADAPTER_HOJYO.Fill(PD_DATATABLE_MEMO)
-                ' After this, PDADAPTER_HOJYO refers to a disposed adapter.
-                PDADAPTER_HOJYO.Dispose()
-                ' The shared connection is closed here even if it was already open on entry.
-                If PDCONNECTION_HOJYO.State = ConnectionState.Open Then
-                    PDCONNECTION_HOJYO.Close()
-                End If
+                Try
+                    If PDCONNECTION_HOJYO.State = ConnectionState.Closed Then
+                        PDCONNECTION_HOJYO.Open()
+                    End If
+                    PDADAPTER_HOJYO.Fill(PD_DATATABLE_MEMO)
+                Catch ex As Exception
+                    ' When the load fails, the memo table stays empty.
+                Finally
+                    ' After this, PDADAPTER_HOJYO refers to a disposed adapter.
+                    PDADAPTER_HOJYO.Dispose()
+                    ' The shared connection is closed here even if it was already open on entry.
+                    If PDCONNECTION_HOJYO.State = ConnectionState.Open Then
+                        PDCONNECTION_HOJYO.Close()
+                    End If
+                End Try
             End Sub
         )
 
