@@ -42,9 +42,6 @@ Partial Module BasInsatu
         ' reads the bitmap.
         g2.Dispose()
 
-        'クリップボードにコピー
-        Clipboard.SetImage(bmp)
-
         '描画されている範囲を計測
         Dim r As Rectangle
         r = MeasureForegroundArea(bmp, backColor)
@@ -74,7 +71,6 @@ Partial Module BasInsatu
             End If
         Next x
 
-        Clipboard.SetImage(bmp)
         ' If no column differs from the background, the text drew nothing and the result is empty.
         If minX < 0 Then
             Return Rectangle.Empty
@@ -132,7 +128,6 @@ Partial Module BasInsatu
             If 0 <= maxY Then
                 Exit For
             End If
-            y -= 1
         Next y
         If maxY < 0 Then
             maxY = minY
@@ -204,6 +199,7 @@ Partial Module BasInsatu
         Next objPaperSize
         If bolExists Then
             objPrintDoc.Dispose()
+            ClosePrinter(hprinter)
             Return -1
         End If
         '登録''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -232,6 +228,10 @@ Partial Module BasInsatu
         Catch ex As Exception
             objPrintDoc.Dispose()
             Return -4
+        Finally
+            Marshal.DestroyStructure(pForm, GetType(FORM_INFO_1))
+            Marshal.FreeHGlobal(pForm)
+            ClosePrinter(hprinter)
         End Try
 
     End Function
