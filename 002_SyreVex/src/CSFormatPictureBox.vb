@@ -63,6 +63,7 @@ Public Class CSFormatPictureBox
 			g.DrawRectangle(pen, rec.X, rec.Y, rec.Width - 1, rec.Height - 1)
 		Finally
 			pen.Dispose()
+			g.Dispose()
 		End Try
 	End Sub
 
@@ -348,6 +349,7 @@ Public Class CS_PICTUREBOX
 				If mCustomBorderColor <> System.Drawing.Color.Transparent Then
 					Dim myPen As System.Drawing.Pen = New System.Drawing.Pen(mCustomBorderColor, mCustomBorderWidth)
 					g.DrawRectangle(myPen, 0, 0, Me.Width - 1, Me.Height - 1)
+					myPen.Dispose()
 				Else
 
 				End If
@@ -383,6 +385,7 @@ Public Class CS_PICTUREBOX
 
 		' The background is filled first because the text is drawn on top without clearing.
 		e.Graphics.FillRectangle(sb, 0, 0, Me.Width, Me.Height)
+		sb.Dispose()
 		sb = New SolidBrush(Me.ForeColor)
 
 		If mCustomMultiLines > 1 Then
@@ -496,7 +499,7 @@ Public Class CS_PANEL
 			End If
 		End Set
 	End Property
-	Dim mCustomType As Integer = 0
+	Dim mCustomType As String = "0"
 
 	Public Property CustomText() As String
 		Get
@@ -595,10 +598,12 @@ Public Class CS_PANEL
 					Dim myPen As System.Drawing.Pen = New System.Drawing.Pen(mCustomBorderColor, _CustomborderWidth)
 					' 0.2 mm is taken off so the right and bottom edges stay inside the panel.
 					g.DrawRectangle(myPen, 0, 0, Me.Width * PD_PIXELSMM_X - 0.2F, Me.Height * PD_PIXELSMM_Y - 0.2F)
+					myPen.Dispose()
 				Else
 
 				End If
 
+				sb.Dispose()
 				sb = New SolidBrush(Me.ForeColor)
 				g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
 
