@@ -221,9 +221,9 @@ Public Class DSPrinterAddPaper
                 Exit For
             End If
         Next
+        objPage.Dispose()
 
         If blFlg Then
-            objPage.Dispose()
             MessageBox.Show("同名の用紙が存在します。" & vbNewLine & "用氏名を変更してください。", BasConst.PD_APPTITLE, MessageBoxButtons.OK)
             ' Cancelling validation keeps focus in the paper name box until the name differs from
             ' every existing size.
