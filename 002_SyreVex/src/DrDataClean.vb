@@ -228,7 +228,7 @@ Friend Class DrDataClean
     Me.Font = PD_FONT_POPUP
 
     If Not BasForm.PF_FORMCONTROLSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, Me, ToolTip1) Then
-      basXML.PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sErrMessageXML, "ErrMessage", String.Concat("MsgBox", basXML.PF_XMLSTRING_INDEX("FormControlSetErr")))
+      sMsg = basXML.PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sErrMessageXML, "ErrMessage", String.Concat("MsgBox", basXML.PF_XMLSTRING_INDEX("FormControlSetErr")))
       MsgBox(sMsg.sMSGTEXT, sMsg.sMSGSTYLE, String.Concat(sMsg.sMSGTITLE, "(" & Me.Name & ")"))
     End If
 
@@ -309,19 +309,19 @@ Friend Class DrDataClean
     End If
   End Sub
   Private Sub GridCheck_CellMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles GridCheck.CellMouseDoubleClick
-    If GridCheck.Rows.Count = 0 Then Exit Sub
+    If GridCheck.Rows.Count = 0 OrElse e.RowIndex < 0 Then Exit Sub
     GridCheck.Rows.RemoveAt(e.RowIndex)
   End Sub
   Private Sub GridCheck2_CellMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles GridCheck2.CellMouseDoubleClick
-    If GridCheck2.Rows.Count = 0 Then Exit Sub
+    If GridCheck2.Rows.Count = 0 OrElse e.RowIndex < 0 Then Exit Sub
     GridCheck2.Rows.RemoveAt(e.RowIndex)
   End Sub
   Private Sub GridCheck3_CellMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles GridCheck3.CellMouseDoubleClick
-    If GridCheck3.Rows.Count = 0 Then Exit Sub
+    If GridCheck3.Rows.Count = 0 OrElse e.RowIndex < 0 Then Exit Sub
     GridCheck3.Rows.RemoveAt(e.RowIndex)
   End Sub
   Private Sub GridCheck4_CellMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles GridCheck4.CellMouseDoubleClick
-    If GridCheck4.Rows.Count = 0 Then Exit Sub
+    If GridCheck4.Rows.Count = 0 OrElse e.RowIndex < 0 Then Exit Sub
     GridCheck4.Rows.RemoveAt(e.RowIndex)
   End Sub
   Private Sub GridCheck_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles GridCheck.DragDrop, GridCheck2.DragDrop, GridCheck3.DragDrop, GridCheck4.DragDrop
@@ -521,7 +521,7 @@ Friend Class DrDataClean
   Private Sub GridField_MouseMove(ByVal sender As Object,
                               ByVal e As System.Windows.Forms.MouseEventArgs) Handles GridField.MouseMove
     ' dragBox is reset to empty, so one mouse press starts at most one drag.
-    If (e.Button = Windows.Forms.MouseButtons.Left) AndAlso (Not dragBox.IsEmpty) AndAlso dragBox.Contains(e.X, e.Y) Then
+    If (e.Button = Windows.Forms.MouseButtons.Left) AndAlso (Not dragBox.IsEmpty) AndAlso Not dragBox.Contains(e.X, e.Y) Then
       dragBox = Rectangle.Empty
 
     Else
