@@ -241,7 +241,7 @@ Public Class DrDataCleanResult
     End Sub
     Private Sub S_FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
 
-        ' Any error raised by a menu action is silently ignored.
+        ' Any error raised by a menu action is reported to the user.
         On Error GoTo L2
         Select Case strRetSyori
             Case "DataOutput"
@@ -253,6 +253,7 @@ Public Class DrDataCleanResult
 
         Exit Sub
 L2:
+        MsgBox(Err.Description)
     End Sub
     ' 終了処理
     Private Sub S_RET_CLOSE()
@@ -282,6 +283,7 @@ L2:
                     IO.File.Move(saveFileDialog1.FileName, PD_SYSTEM_SETTING.sWorkFolder & "___temp")
                 Catch ex As Exception
                     MsgBox(Err.Description, , "Text データ出力エラー")
+                    Exit Sub
                 End Try
             End If
 
@@ -337,15 +339,21 @@ L2:
 
         PD_DATATABLE_DATACLEAN = New DataTable
         Dim CustomDAtaAdapter As New OleDb.OleDbDataAdapter(S_SELECTSQL, PD_connection_WORK)
-        ' Fill runs on a worker thread and any error is swallowed, so a failed query leaves an
-        ' empty table and the status shows 0 rows.
+        ' Fill runs on a worker thread; any error is reported after it returns and nothing is
+        ' shown.
+        Dim fillErr As Exception = Nothing
         Await Task.Run(Sub()
                            Try
                                CustomDAtaAdapter.Fill(PD_DATATABLE_DATACLEAN)
                            Catch ex As Exception
-
+                               fillErr = ex
                            End Try
                        End Sub)
+        If fillErr IsNot Nothing Then
+            Cursor = Cursors.Default
+            MsgBox(fillErr.Message)
+            Exit Sub
+        End If
 
         With Me.sbStatusBar
 
