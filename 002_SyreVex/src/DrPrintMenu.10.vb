@@ -74,7 +74,7 @@ Partial Public Class DrPrintMenu
                         SSetIndex = I
                         If iTargetPage < iPageTotal Then Exit For
                     Next I
-                    SPrintPages = iPageTotal + (SPageCount - 1) * SImpositionH * SImpositionV
+                    SPrintPages = iPageTotal - (SPageCount - 1) * SImpositionH * SImpositionV
                 End If
             End If
             '
@@ -136,7 +136,9 @@ Partial Public Class DrPrintMenu
             End Try
 
             '描画されるPictureBoxコントロール1とピクチャーブクラス
+            Dim oldImage As Image = PicturePrint.Image
             PicturePrint.Image = New Bitmap(CInt(SPaperSizeWidth * 0.254F / BasConst.PD_PIXELSMM_X), CInt(SPaperSizeHeight * 0.254F / BasConst.PD_PIXELSMM_X))
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             SFileCheck = True
             'ここで描画
             Dim g As Graphics = Graphics.FromImage(PicturePrint.Image)
@@ -146,6 +148,7 @@ Partial Public Class DrPrintMenu
             Else
                 SPrintPage(g)
             End If
+            g.Dispose()
         Else
             PrtPreview.InvalidatePreview()
         End If
@@ -174,32 +177,33 @@ Partial Public Class DrPrintMenu
         '書き込むファイルが既に存在している場合は、追記する
         Dim enc As Encoding = GetEncoding("Shift_JIS")
         ' Appends to the file and writes one Shift_JIS line per layout row for every data row.
-        Dim sw As New StreamWriter(strFilePath, True, enc)
+        Using sw As New StreamWriter(strFilePath, True, enc)
 
-        Dim sNO As String
-        Dim sNo_Bef As Integer = -1
-        Dim sLine As String
+            Dim sNO As String
+            Dim sNo_Bef As Integer = -1
+            Dim sLine As String
 
-        For I = 0 To BasConst.PD_DATATABLE_PRINT.Rows.Count - 1
-            BasConst.PD_DATAROW_PRINT = BasConst.PD_DATATABLE_PRINT.Rows(I)
-            'レイアウト分繰り返し
-            For II = 0 To SLayoutTable.Rows.Count - 1
-                '空のイメージが無く、前のNoのものを逐次印刷する場合(同じイメージの間で)
-                sNO = SLayoutTable.Rows(II).Item("ImgDataNo").ToString
-                ' An empty ImgDataNo counts as Nothing here, so the last image number carries
-                ' over. It is not reset between data rows and stays -1 until one is found.
-                If Nothing = sNO Then
-                Else
-                    ' DirectCast requires the column to hold an Integer.
-                    sNo_Bef = DirectCast(SLayoutTable.Rows(II).Item("ImgDataNo"), Integer)
-                End If
-                sLine = PF_PRINTDATAGET(SLayoutTable.Rows(II), sNo_Bef, 0, SPrintRenban, SRenbanStart, SPrintOrPreview, 0, Nothing, Nothing, SPageNumber, 0, II, SLayoutTable, SFileCheck, 1, 1)
+            For I = 0 To BasConst.PD_DATATABLE_PRINT.Rows.Count - 1
+                BasConst.PD_DATAROW_PRINT = BasConst.PD_DATATABLE_PRINT.Rows(I)
+                'レイアウト分繰り返し
+                For II = 0 To SLayoutTable.Rows.Count - 1
+                    '空のイメージが無く、前のNoのものを逐次印刷する場合(同じイメージの間で)
+                    sNO = SLayoutTable.Rows(II).Item("ImgDataNo").ToString
+                    ' An empty ImgDataNo counts as Nothing here, so the last image number carries
+                    ' over. It is not reset between data rows and stays -1 until one is found.
+                    If Nothing = sNO Then
+                    Else
+                        ' DirectCast requires the column to hold an Integer.
+                        sNo_Bef = DirectCast(SLayoutTable.Rows(II).Item("ImgDataNo"), Integer)
+                    End If
+                    sLine = PF_PRINTDATAGET(SLayoutTable.Rows(II), sNo_Bef, 0, SPrintRenban, SRenbanStart, SPrintOrPreview, 0, Nothing, Nothing, SPageNumber, 0, II, SLayoutTable, SFileCheck, 1, 1)
 
-                sw.WriteLine(sLine)
-            Next II
-        Next I
-        '閉じる
-        sw.Close()
+                    sw.WriteLine(sLine)
+                Next II
+            Next I
+            '閉じる
+            sw.Close()
+        End Using
     End Sub
 
 
@@ -292,7 +296,8 @@ Partial Public Class DrPrintMenu
         Try
             Preparetion(False)
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            Exit Sub
         End Try
 
 
