@@ -119,7 +119,7 @@ Partial Public Class DrPrintMenu
             End If
             For cno As Integer = 0 To SFncEnabled.Length - 1
                 STmp = SFncEnabled(cno).Split("="c)
-                If STmp(1) = "false" Then
+                If String.Equals(STmp(1), "false", StringComparison.OrdinalIgnoreCase) Then
                     BEnabled = False
                 Else
                     BEnabled = True
@@ -129,7 +129,7 @@ Partial Public Class DrPrintMenu
         Else
             For cno As Integer = 0 To SFncEnabled.Length - 1
                 STmp = SFncEnabled(cno).Split("="c)
-                If STmp(1) = "false" Then
+                If String.Equals(STmp(1), "false", StringComparison.OrdinalIgnoreCase) Then
                     BEnabled = False
                 Else
                     BEnabled = True
@@ -308,8 +308,8 @@ Partial Public Class DrPrintMenu
                         Continue For
                     End If
                     AddHandler mnuitem1.Click, AddressOf FncMenu_Click
-                    For Each mnuitem2 As ToolStripDropDownItem In CType(mnuitem1, ToolStripMenuItem).DropDownItems
-                        AddHandler mnuitem2.Click, AddressOf FncMenu_Click
+                    For Each mnuitem2 As ToolStripItem In CType(mnuitem1, ToolStripMenuItem).DropDownItems
+                        If TypeOf mnuitem2 Is ToolStripMenuItem Then AddHandler mnuitem2.Click, AddressOf FncMenu_Click
                     Next
                 Next
             End With
