@@ -9,7 +9,7 @@ Partial Public Class DrPrintMenu
     '　戻り値： なし
     '------------------------------------------------------------------------------------------------
     Private Sub FunctionRet(Optional ByVal strRetSyori As String = Nothing)
-        ' Exceptions from every branch are caught here and nothing is shown to the user.
+        ' Exceptions from every branch are caught here and their message is shown to the user.
         Try
             '処理名
             Select Case strRetSyori
@@ -62,7 +62,7 @@ Partial Public Class DrPrintMenu
             End Select
 
         Catch ex As Exception
-
+            MessageBox.Show(Me, ex.Message)
         End Try
     End Sub
 
@@ -89,6 +89,7 @@ Partial Public Class DrPrintMenu
         }
         '表示
         fDotSize.ShowDialog(Me)
+        fDotSize.Dispose()
 
         'ドット計測モードOFF
         SDotCheck = False
@@ -118,7 +119,7 @@ Partial Public Class DrPrintMenu
         '書式No/設定NOを保持
         SFormNo = Integer.Parse(TextFormNo.Text)
         ' Integer.Parse throws on non-numeric text. When reached through FunctionRet, that
-        ' exception ends the edit with no message.
+        ' exception ends the edit with an error message.
         SSettingNo = Integer.Parse(ComboPrinter.Text)
 
         '書式NO,書式名取得
@@ -137,51 +138,54 @@ Partial Public Class DrPrintMenu
 
         'FO設定　----------------------------------------------------------------
         cds = New DataTable
-        ' SListCheck picks PLPrinter or PPPrinter, and the same flag picks PLImg or PPImg below,
-        ' so both stay on the same form type.
-        Dim dCmd As New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
-        dCmd.Fill(cds)
-        '設定有無チェック
-        If cds.Rows.Count = 0 Then
-            'ありえない？
-            PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("ErrPrinterSettingGet"))
-            Exit Sub
-        Else
-            'データ待避
-            Try
-                ' Only the first DefaultCheck row is used. A DBNull DriverData gives "" from
-                ' ToString, which VB treats as equal to Nothing, so a missing driver blob stops
-                ' here.
-                iPSettingNo = CInt(cds.Rows(0).Item("SettingNo"))
-                'プリンタ存在チェック
-                If cds.Rows(0).Item("DriverData").ToString = Nothing Then
+        Using cds
+            ' SListCheck picks PLPrinter or PPPrinter, and the same flag picks PLImg or PPImg below,
+            ' so both stay on the same form type.
+            Using dCmd As New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
+                dCmd.Fill(cds)
+                '設定有無チェック
+                If cds.Rows.Count = 0 Then
                     'ありえない？
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("ErrPrinterSettingGet"))
                     Exit Sub
-                End If
-                wPrinterName = cds.Rows(0).Item("PrinterName").ToString
-                ' The printer named in the stored row must be installed before its driver data is
-                ' checked against it.
-                If PF_PRINTERCHECK(wPrinterName) = False Then
-                    'プリンタが無い
-                    PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("PrinterNot"))
-                    Exit Sub
-                End If
-                wBuff = cds.Rows(0).Item("DriverData")
-                'プロパティサイズチェック　マシン毎用紙サイズはランダム
-                If FPropetySize(wBuff, wPrinterName) = False Then
-                    'プロパティサイズが不正
-                    PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("PropetySize"))
-                    Exit Sub
-                End If
+                Else
+                    'データ待避
+                    Try
+                        ' Only the first DefaultCheck row is used. A DBNull DriverData gives "" from
+                        ' ToString, which VB treats as equal to Nothing, so a missing driver blob stops
+                        ' here.
+                        iPSettingNo = CInt(cds.Rows(0).Item("SettingNo"))
+                        'プリンタ存在チェック
+                        If cds.Rows(0).Item("DriverData").ToString = Nothing Then
+                            'ありえない？
+                            PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("ErrPrinterSettingGet"))
+                            Exit Sub
+                        End If
+                        wPrinterName = cds.Rows(0).Item("PrinterName").ToString
+                        ' The printer named in the stored row must be installed before its driver data is
+                        ' checked against it.
+                        If PF_PRINTERCHECK(wPrinterName) = False Then
+                            'プリンタが無い
+                            PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("PrinterNot"))
+                            Exit Sub
+                        End If
+                        wBuff = cds.Rows(0).Item("DriverData")
+                        'プロパティサイズチェック　マシン毎用紙サイズはランダム
+                        If FPropetySize(wBuff, wPrinterName) = False Then
+                            'プロパティサイズが不正
+                            PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("PropetySize"))
+                            Exit Sub
+                        End If
 
-            Catch ex As Exception
-                PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("ErrPrinterSettingGet"))
-                Exit Sub
-            End Try
-            cds.Dispose()
-            dCmd.Dispose()
-        End If
+                    Catch ex As Exception
+                        PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("ErrPrinterSettingGet"))
+                        Exit Sub
+                    End Try
+                    cds.Dispose()
+                    dCmd.Dispose()
+                End If
+            End Using
+        End Using
 
         sTitle &= "[" & iPFormNo.ToString & "] " & sPFormName
 
