@@ -316,6 +316,7 @@ Partial Public Class DrPrintMenu
                     W = Math.Max(W, SZ.Width)
                 Next
                 .DropDownWidth = CInt(W + 10)
+                G.Dispose()
             End With
 
             If SListCheck Then
