@@ -122,17 +122,19 @@ Partial Public Class DrPrintMenu
                     End If
                 End If
 
+                Dim IntNnsRowIndex As Integer = SSetIndex
+                If SKushizashi = True Then IntNnsRowIndex = SSetIndex + ((I - 1) * SKumisu)
                 'NNS署名、罫線印刷情報
-                If SCheckIndex <> SSetIndex Then
-                    SCheckIndex = SSetIndex
+                If SCheckIndex <> IntNnsRowIndex Then
+                    SCheckIndex = IntNnsRowIndex
                     'NNS印刷データ設定
                     If SNnsPrint = True Then
                         If SNnsCode <> "" Then
                             PS_PRINTNNSGET(SNnsCode)
                         Else
                             If PD_SYSTEM_SETTING.sNinusiNoField <> "" Then '担当者NO項目定義があるなら
-                                If PD_DATATABLE_PRINT.Rows(SSetIndex).Item(PD_SYSTEM_SETTING.sNinusiNoField).ToString <> "" Then '担当者NOがNULLじゃないならNNS取得
-                                    PS_PRINTNNSGET(PD_DATATABLE_PRINT.Rows(SSetIndex).Item(PD_SYSTEM_SETTING.sNinusiNoField).ToString)
+                                If PD_DATATABLE_PRINT.Rows(IntNnsRowIndex).Item(PD_SYSTEM_SETTING.sNinusiNoField).ToString <> "" Then '担当者NOがNULLじゃないならNNS取得
+                                    PS_PRINTNNSGET(PD_DATATABLE_PRINT.Rows(IntNnsRowIndex).Item(PD_SYSTEM_SETTING.sNinusiNoField).ToString)
                                 Else '担当者NoがNULLならNULLクリア（連続使用対策
                                     ' Clearing the stamp table stops the previous record's stamp
                                     ' from printing on this one.
@@ -327,7 +329,7 @@ Partial Public Class DrPrintMenu
                     SglPrintLeft += SSpaceH
                 Else
                     If SPrintOrPreview = True Then
-                        SglPrintLeft = SPaperMarginLeft - SHardMarginX
+                        SglPrintLeft = Math.Max(0.0F, SPaperMarginLeft - SHardMarginX)
                     Else
                         SglPrintLeft = SPaperMarginLeft
                     End If
@@ -339,7 +341,7 @@ Partial Public Class DrPrintMenu
                     SglPrintTop += SSpaceV
                 Else
                     If SPrintOrPreview = True Then
-                        SglPrintTop = SPaperMarginTop - SHardMarginY
+                        SglPrintTop = Math.Max(0.0F, SPaperMarginTop - SHardMarginY)
                     Else
                         SglPrintTop = SPaperMarginTop
                     End If
@@ -378,7 +380,7 @@ Partial Public Class DrPrintMenu
                             If SSetIndex < SIndexEnd Then
                                 '単一印刷の場合
                                 SSetIndex += 1
-                                SPrintPages = Integer.Parse(TextPages.Text)
+                                SPrintPages = If("" = TextPages.Text, 1, Integer.Parse(TextPages.Text))
                             Else
                                 SPrintPages = 0
                             End If
@@ -386,7 +388,7 @@ Partial Public Class DrPrintMenu
                             If SIndexStart < SIndexEnd Then
                                 SIndexStart += 1
                                 SSetIndex = SArrayID(SIndexStart)
-                                SPrintPages = Integer.Parse(TextPages.Text)
+                                SPrintPages = If("" = TextPages.Text, 1, Integer.Parse(TextPages.Text))
                             Else
                                 SPrintPages = 0
                             End If
