@@ -505,10 +505,10 @@ Partial Public Class DrPrintMenu
         'Brushを決定する
         If (e.State And DrawItemState.Selected) <> 0 Then
             '選択されている時
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Highlight), bounds)
+            e.Graphics.FillRectangle(SystemBrushes.Highlight, bounds)
         Else
             '選択されていない時
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), bounds)
+            e.Graphics.FillRectangle(SystemBrushes.Window, bounds)
         End If
         e.Graphics.DrawString(Convert.ToString(cbdt.Rows(e.Index)("SettingNo")), e.Font, brush, e.Bounds.X, e.Bounds.Y)
         ' 項目文字列
@@ -520,6 +520,8 @@ Partial Public Class DrPrintMenu
         Dim iBorder As Single = size.Width
         e.Graphics.DrawLine(pen, iBorder, e.Bounds.Top, iBorder, e.Bounds.Bottom)
         e.Graphics.DrawString(Convert.ToString(cbdt.Rows(e.Index)("Display")), e.Font, brush, iBorder, e.Bounds.Y)
+        pen.Dispose()
+        brush.Dispose()
     End Sub
 
     ''' <summary>
