@@ -177,7 +177,10 @@ Public Class DrPrintMenuPointing
                 Else
                     ' Typed entries without a hyphen hold only digits, because KeyPress rejects
                     ' other characters.
-                    sBefor = CInt(sAryPointing(i))
+                    If Not Integer.TryParse(sAryPointing(i), sBefor) Then
+                        bRet = True
+                        Continue For
+                    End If
                     If sBefor < 1 Then
                         bRet = True
                         Continue For
@@ -190,8 +193,8 @@ Public Class DrPrintMenuPointing
                 End If
                 ' Example: "3-5" and "5-3" both add 3, 4 and 5.
                 If IsNumeric(sAryBefor) And IsNumeric(sArryAfter) Then
-                    sBefor = CInt(sAryBefor)
-                    sAfter = CInt(sArryAfter)
+                    sBefor = CInt(Math.Min(Math.Max(CDbl(sAryBefor), 0), CDbl(iDTable) + 1))
+                    sAfter = CInt(Math.Min(Math.Max(CDbl(sArryAfter), 0), CDbl(iDTable) + 1))
                     If sBefor <= sAfter Then
                         For j As Integer = sBefor To sAfter
                             ' Values below 1 (only 0 can occur) are skipped, and the loop goes on
