@@ -177,7 +177,10 @@ Partial Public Class DrPrintMenuSimp
                 End If
                 AddHandler setMenu.Click,
                     AddressOf fncMenu_Click
-                For Each setMenuItem As ToolStripDropDownItem In DirectCast(setMenu, System.Windows.Forms.ToolStripMenuItem).DropDownItems
+                For Each setMenuItem As ToolStripItem In DirectCast(setMenu, System.Windows.Forms.ToolStripMenuItem).DropDownItems
+                    If (TypeOf setMenuItem Is ToolStripMenuItem) = False Then
+                        Continue For
+                    End If
                     AddHandler setMenuItem.Click,
                         AddressOf fncMenu_Click
                 Next
@@ -433,7 +436,7 @@ Partial Public Class DrPrintMenuSimp
         S_FUNCTION_RET(DirectCast(Sender, ToolStripMenuItem).Tag.ToString)
     End Sub
     Private Sub S_FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
-        ' Exceptions from either action are swallowed by the empty Catch below.
+        ' Exceptions from either action are reported to the user by the Catch below.
         Try
 
             Select Case strRetSyori
@@ -481,6 +484,7 @@ Partial Public Class DrPrintMenuSimp
             End Select
         Catch ex As Exception
             '例外が発生した時の処理
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         End Try
     End Sub
 End Class
