@@ -34,6 +34,9 @@ Partial Public Class DrPrintMenuSimp
 
         ' The first row with a matching FormNo wins if numbers repeat.
         For lIdxRow As Integer = 0 To PD_DATATABLE_PRINTMENU.Rows.Count - 1
+            If Nothing = PD_DATATABLE_PRINTMENU.Rows(lIdxRow).Item("FormNo").ToString Then
+                Continue For
+            End If
             If FORM_NO = CShort(PD_DATATABLE_PRINTMENU.Rows(lIdxRow).Item("FormNo")) Then
                 intIndex = lIdxRow
                 Exit For
