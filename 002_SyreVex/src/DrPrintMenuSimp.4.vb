@@ -259,6 +259,7 @@ Partial Public Class DrPrintMenuSimp
                     ' not clipped in the drop-down.
                     w = Math.Max(w, g.MeasureString(d.Rows(i)("Display").ToString + "999", f).Width)
                 Next i
+                g.Dispose()
                 .DropDownWidth = CInt(w + 10)
             End With
 
@@ -311,10 +312,13 @@ Partial Public Class DrPrintMenuSimp
 
                 End If
             Else
-                ' This branch only changes the combo and text. S_PRINTERTABLE stays empty, and d
+                ' This branch loads the settings into S_PRINTERTABLE, the first one in row 0, and d
                 ' must have at least one row or Rows(0) throws.
                 comboPrinter.SelectedValue = d.Rows(0)("SettingNo").ToString
                 textPrinter.Text = d.Rows(0)("Display").ToString
+                S_ADP = New OleDb.OleDbDataAdapter("SELECT * FROM PPPrinter Where PFormNo=? ORDER BY SettingNo", PD_connection_DATA)
+                S_ADP.SelectCommand.Parameters.AddWithValue("@PFormNo", S_FORMNO)
+                S_ADP.Fill(S_PRINTERTABLE)
             End If
 
             'アダプター解除
@@ -583,10 +587,11 @@ Partial Public Class DrPrintMenuSimp
             End If
 
         Catch ex As Exception
-            ' After a layout error, the print/preview block below still runs with this new
-            ' PrintDocument. It may then have no PrintPage handler attached.
+            ' After a layout error, the print/preview block below is skipped, since this new
+            ' PrintDocument may then have no PrintPage handler attached.
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML,
                 "DspMessage", "DrPrintMenu", "Form", "MsgBox" + PF_XMLSTRING_INDEX("ErrLayoutSet"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+            Exit Sub
         End Try
 
 
@@ -626,10 +631,12 @@ Partial Public Class DrPrintMenuSimp
                             Case 1
                             Case 2
                                 'ピクチャーボックスへ画像プレビュー
+                                Dim w_bmpOld As Image = S_BMP
                                 S_BMP = New Bitmap(CInt(S_PAPERSIZE_WIDTH / PD_PIXELSMM_X), CInt(S_PAPERSIZE_HEIGHT / PD_PIXELSMM_X))
                                 S_FILECHECK = True
                                 Dim w_grpPicture As Graphics = Graphics.FromImage(S_BMP)
                                 S_PRINTPAGE(w_grpPicture)
+                                w_grpPicture.Dispose()
 
                                 '表示倍率の算出
                                 If panelPicture.ClientSize.Width - (S_PRERIGHT - S_PRELEFT) < panelPicture.ClientSize.Height - (S_PREBOTTOM - S_PRETOP) Then
@@ -639,6 +646,7 @@ Partial Public Class DrPrintMenuSimp
                                 End If
 
                                 picturePrint.Image = FixedAspectRatioResizing(CInt(S_BMP.Width * w_dblZoom), CInt(S_BMP.Height * w_dblZoom))
+                                If w_bmpOld IsNot Nothing AndAlso w_bmpOld IsNot picturePrint.Image Then w_bmpOld.Dispose()
 
                                 ' S_FILECHECK was set just before S_PRINTPAGE, so this message
                                 ' appears only if drawing cleared it.
