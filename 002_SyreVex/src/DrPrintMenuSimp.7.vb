@@ -206,9 +206,9 @@ Partial Public Class DrPrintMenuSimp
         Dim drawBrush As Brush = New SolidBrush(e.ForeColor)
         Dim rect As Rectangle = New Rectangle(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
         If (e.State And DrawItemState.Selected) = 0 Then
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), rect)
+            e.Graphics.FillRectangle(SystemBrushes.Window, rect)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Highlight), rect)
+            e.Graphics.FillRectangle(SystemBrushes.Highlight, rect)
         End If
         e.Graphics.DrawString(Convert.ToString(dt.Rows(e.Index).Item("SettingNo")), _
                               e.Font, _
@@ -227,6 +227,8 @@ Partial Public Class DrPrintMenuSimp
                               drawBrush, _
                               GyouNoWidth, _
                               e.Bounds.Y)
+        drawPenColor.Dispose()
+        drawBrush.Dispose()
     End Sub
 
     Private Sub comboPrinter_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles comboPrinter.Leave
@@ -316,7 +318,7 @@ Partial Public Class DrPrintMenuSimp
                         Exit For
                     End If
                 Next
-                S_PRINTPAGES = wPage + (S_PAGECOUNT - 1) * S_ImpH * S_ImpV
+                S_PRINTPAGES = wPage - (S_PAGECOUNT - 1) * S_ImpH * S_ImpV
             End If
 
         End If
@@ -345,6 +347,7 @@ Partial Public Class DrPrintMenuSimp
             S_FILECHECK = True
             Dim wGrh As Graphics = Graphics.FromImage(picturePrint.Image)
             S_PRINTPAGE(wGrh)
+            wGrh.Dispose()
         Else
             ' Menu mode 1 redraws through the PrintPreviewControl, which regenerates its pages
             ' from its document.
@@ -358,6 +361,7 @@ Partial Public Class DrPrintMenuSimp
         ' Opens in append mode with Shift_JIS encoding. Each call adds one line per layout item
         ' for every data row.
         Dim wFile As New System.IO.StreamWriter(wFileName, True, wEncode)
+        Try
         Dim objsText As String = Nothing
         Dim objnBaseImgNo As Integer = -1
         Dim wDataOUT As String = Nothing
@@ -377,8 +381,9 @@ Partial Public Class DrPrintMenuSimp
                 wFile.WriteLine(wDataOUT)
             Next
         Next
-
-        wFile.Close()
+        Finally
+            wFile.Close()
+        End Try
     End Sub
 
     Private Sub comboPrinter_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles comboPrinter.Validated
@@ -495,6 +500,7 @@ Partial Public Class DrPrintMenuSimp
         Try
             S_GRID_CURRENTCHANGED(S_FORMIDX)
         Catch ex As Exception
+            MsgBox("gridFormList_CellEnter:" & Err.Description)
         End Try
     End Sub
 
@@ -503,8 +509,8 @@ Partial Public Class DrPrintMenuSimp
     End Sub
 
     ''' <summary>
-    ''' Restores the owner's menu items from "name=value" entries. Only the exact text "false"
-    ''' disables an item, and an entry without "=" throws.
+    ''' Restores the owner's menu items from "name=value" entries. The text "False", as an item's
+    ''' Enabled is written, disables an item, and an entry without "=" throws.
     ''' </summary>
     Private Sub DrPrintMenuSimp_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         S_CLOSED = True
@@ -512,7 +518,7 @@ Partial Public Class DrPrintMenuSimp
             For i As Integer = 0 To SFncEnabled.Length - 1
                 Dim sMENUenabled() As String = SFncEnabled(i).Split(New String() {"="}, StringSplitOptions.None)
                 Dim bMenuEnabled As Boolean
-                If "false" = sMENUenabled(1) Then
+                If String.Equals(sMENUenabled(1), "false", StringComparison.OrdinalIgnoreCase) Then
                     bMenuEnabled = False
                 Else
                     bMenuEnabled = True
@@ -523,7 +529,7 @@ Partial Public Class DrPrintMenuSimp
             For i As Integer = 0 To SFncEnabled.Length - 1
                 Dim sMENUenabled() As String = SFncEnabled(i).Split(New String() {"="}, StringSplitOptions.None)
                 Dim bMenuEnabled As Boolean
-                If "false" = sMENUenabled(1) Then
+                If String.Equals(sMENUenabled(1), "false", StringComparison.OrdinalIgnoreCase) Then
                     bMenuEnabled = False
                 Else
                     bMenuEnabled = True
