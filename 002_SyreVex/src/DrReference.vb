@@ -233,6 +233,12 @@ Public Class DrReference
             CHK = 0
             For I = 0 To StrSAddress.Length - 1
 
+                ' For category 5, the first character of CustomSansyo, only the first field code
+                ' is assigned.
+                If I > 0 AndAlso 5 = IntKubun Then
+                    Exit For
+                End If
+
                 If StrSAddress(I) = "000" Then
                     Continue For
                 End If
@@ -377,14 +383,6 @@ Public Class DrReference
                 Catch ex As Exception
                     MsgBox("参照代入エラー/フィールド番号(" & StrSAddress(I) & ")" & vbCrLf & Err.Description, MsgBoxStyle.Information, PD_APPTITLE)
                 End Try
-
-                ' For category 5, the first character of CustomSansyo, only the first field code
-                ' is assigned.
-                If I = 0 Then
-                    If 5 = IntKubun Then
-                        Exit For
-                    End If
-                End If
 
             Next
 
@@ -533,6 +531,12 @@ Public Class DrReference
                         End Try
                     End If
                 Case Else
+                    If Sendret Then
+                        Try
+                            Senddgv.CurrentCell = Senddgv(Sendcol, Sendrow)
+                        Catch ex As Exception
+                        End Try
+                    End If
                     FMMain.FncMenu.Enabled = True
             End Select
 
@@ -800,6 +804,7 @@ Public Class DrReference
                         With .Columns(0)
                             .HeaderText = "項目１"
                             .Width = CsCtlWidth
+                            C += .Width
                         End With
 
                         For sw = 1 To .ColumnCount - 1
@@ -825,7 +830,7 @@ Public Class DrReference
                                 End If
                                 C += .Width
 
-                                If WidChk = Nothing Then
+                                If Len(WidChk) < 3 Then
                                 Else
                                     WidChk = WidChk.Substring(3)
                                 End If
