@@ -570,7 +570,7 @@ L2:
                     If customField = .Rows(intCount)("F_Name").ToString Then S_MAILNO = "F" & CInt(.Rows(intCount)("F_No")).ToString("000")
                 Next
             End With
-            If S_MAILNO = "" Then Exit Sub
+            If S_MAILNO = "" Then dlg.Dispose() : Exit Sub
 
             Dim S_MAIL1_NUM As Long = dlg.cs1Num
             Dim S_MAIL1_MIN As Long = dlg.cs1Min
@@ -596,7 +596,9 @@ L2:
             Dlg_Comp.CsMail2Max = S_MAIL2_MAX
             Dlg_Comp.CsMail2Lop = S_MAIL2_LOP
             Dlg_Comp.ShowDialog(Me)
+            Dlg_Comp.Dispose()
         End If
+        dlg.Dispose()
     End Sub
     ''' <summary>
     ''' Prints a postage comparison for the current record count, using the mail type and weight
@@ -673,6 +675,7 @@ L2:
                 PrcPreview.Dispose()
             End If
         End With
+        Dlg_List.Dispose()
     End Sub
     Private Sub RET_KUWAKELIST()
         With New dRSectionPreview
@@ -926,9 +929,7 @@ L2:
                     End If
                     .ReadOnly = False
                     If .Columns.Contains("D_No") Then
-                        With New DataGridViewTextBoxColumn
-                            .ReadOnly = True
-                        End With
+                        .Columns("D_No").ReadOnly = True
                     End If
                 End With
             Catch ex As Exception
@@ -1243,6 +1244,7 @@ L2:
         With New dRSectionRule
             .StartPosition = FormStartPosition.CenterParent
             .ShowDialog(Me)
+            .Dispose()
         End With
     End Sub
 
