@@ -169,7 +169,7 @@ Partial Public Class Drprogres
                                         End If
                                     Case "日時"
                                         If IsDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString) Then
-                                            strRow = strRow + strQuotation + Format(CDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString), "yyyy/MM/dd hh:mm:ss") + strQuotation
+                                            strRow = strRow + strQuotation + Format(CDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString), "yyyy/MM/dd HH:mm:ss") + strQuotation
                                         Else
                                             strRow = strRow + strQuotation + BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString + strQuotation
                                         End If
@@ -191,7 +191,7 @@ Partial Public Class Drprogres
                                             End If
                                         Case "日時"
                                             If IsDate(lineRows(FieldNum).Item(strSource).ToString) Then
-                                                strRow = strRow + strQuotation + Format(CDate(lineRows(FieldNum).Item(strSource).ToString), "yyyy/MM/dd hh:mm:ss") + strQuotation
+                                                strRow = strRow + strQuotation + Format(CDate(lineRows(FieldNum).Item(strSource).ToString), "yyyy/MM/dd HH:mm:ss") + strQuotation
                                             Else
                                                 strRow = strRow + strQuotation + lineRows(FieldNum).Item(strSource).ToString + strQuotation
                                             End If
@@ -224,7 +224,7 @@ Partial Public Class Drprogres
                                     End If
                                 Case "日時"
                                     If IsDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString) Then
-                                        strRow = strRow + strQuotation + Format(CDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString), "yyyy/MM/dd hh:mm:ss") + strQuotation
+                                        strRow = strRow + strQuotation + Format(CDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString), "yyyy/MM/dd HH:mm:ss") + strQuotation
                                     Else
                                         strRow = strRow + strQuotation + BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString + strQuotation
                                     End If
@@ -401,9 +401,8 @@ Partial Public Class Drprogres
                     ' Marks each detail line number in use. bolLineChk must have an index up to
                     ' the largest FLine.
                     bolLineChk(iRow(iCnt).Item("FLine")) = True
-                    ' The same field mapped on several lines gets one column. This is a substring
-                    ' test, so a name contained in an earlier name is also skipped.
-                    If Not strCreateTemp.Contains(iRow(iCnt).Item("FName").ToString) Then
+                    ' The same field mapped on several lines gets one column.
+                    If Not strCreateTemp.Contains(", " & iRow(iCnt).Item("FName").ToString & " ") Then
                         strCreateTemp = strCreateTemp + ", " + iRow(iCnt).Item("FName").ToString
 
                         Select Case CStr(iRow(iCnt).Item("FType").ToString)
