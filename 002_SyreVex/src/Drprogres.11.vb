@@ -26,7 +26,7 @@ Partial Public Class Drprogres
         Dim strGETFile As String = CustomSetFileName
 
         Dim FilePath As String '出力パス
-        FilePath = PD_SYSTEM_SETTING.sDataFolder & "_ErrCheck" & Now().ToString("yyyyMMddhhmmss") & Path.GetFileName(strGETFile).Substring(0, Path.GetFileName(strGETFile).IndexOf(".")) & ".csv"
+        FilePath = PD_SYSTEM_SETTING.sDataFolder & "_ErrCheck" & Now().ToString("yyyyMMddHHmmss") & Path.GetFileName(strGETFile).Substring(0, Path.GetFileName(strGETFile).IndexOf(".")) & ".csv"
 
         Dim delimiter_Moji As String = "" '区切り文字
         Dim Quotation As String = "" 'テキスト区切り
@@ -126,7 +126,7 @@ Partial Public Class Drprogres
         OBJCSVReader.Close()
 
         If CustomHeaderCheck = True Then
-            lines = 0
+            lines = 1
             If objRData.Count < 2 Then
                 Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("RecordNothing"))
                 CustomSet = 1
@@ -210,7 +210,7 @@ Partial Public Class Drprogres
         datarow = datatableRec.Select("FLine <> 0", "OrderNo")
         For Each drRow As DataRow In datarow
             If "Skip" = drRow(2).ToString Then Continue For
-            If -1 = strImpLines.IndexOf(drRow(2).ToString) Then strImpLines = strImpLines & ", " & drRow(2).ToString
+            If -1 = (strImpLines & ",").IndexOf(", " & drRow(2).ToString & ",") Then strImpLines = strImpLines & ", " & drRow(2).ToString
         Next
         If "" <> strImpLines Then strImpLines = strImpLines.Substring(1)
 
@@ -457,7 +457,7 @@ Partial Public Class Drprogres
                                             Case "数値"
                                                 '数値なチェック
                                                 If IsNumeric(StrGetMaster) = True Then
-                                                    kStrDataA(strDataField) = kStrDataA(strDataField) & ", " & StrGetMaster
+                                                    kStrDataA(strDataField) = kStrDataA(strDataField) & ", " & StrGetMaster.Replace(",", "")
                                                 Else
                                                     If sCnt <> intBeforeGyo Then
                                                         Stextrec(FilePath, (sCnt + lines).ToString & StrLine & "," & lineDataCSV)
@@ -599,7 +599,7 @@ Partial Public Class Drprogres
                                             Case "数値"
                                                 '数値なチェック
                                                 If IsNumeric(StrGetMaster) Then
-                                                    StrData = StrData & ", " & StrGetMaster
+                                                    StrData = StrData & ", " & StrGetMaster.Replace(",", "")
                                                 Else
                                                     If sCnt <> intBeforeGyo Then
                                                         Stextrec(FilePath, (sCnt + lines).ToString & StrLine & "," & lineDataCSV)
@@ -652,7 +652,16 @@ Partial Public Class Drprogres
 
                 If "" <> StrData Then
                     PD_command_WORK.CommandText = strImpHead & " values ( " & StrData & " ) "
-                    PD_command_WORK.ExecuteNonQueryAsync()
+                    Try
+                        PD_command_WORK.ExecuteNonQuery()
+                    Catch exExec As Exception
+                        If sCnt <> intBeforeGyo Then
+                            Stextrec(FilePath, (sCnt + 1).ToString & StrLine & "," & lineDataCSV)
+                            intBeforeGyo = sCnt
+                            StrErrCount += 1
+                        End If
+                        Stextrec(FilePath, (sCnt + 1).ToString & StrLine & ",," & exExec.Message)
+                    End Try
                 End If
 
                 'データ数分の行書込処理
@@ -660,7 +669,16 @@ Partial Public Class Drprogres
                     For i = 0 To TDataColumnsId
                         If "" <> kStrDataA(i) Then
                             PD_command_WORK.CommandText = strImpLines & " values ( " & kStrDataA(i) & " ) "
-                            PD_command_WORK.ExecuteNonQueryAsync()
+                            Try
+                                PD_command_WORK.ExecuteNonQuery()
+                            Catch exExec As Exception
+                                If sCnt <> intBeforeGyo Then
+                                    Stextrec(FilePath, (sCnt + 1).ToString & StrLine & "," & lineDataCSV)
+                                    intBeforeGyo = sCnt
+                                    StrErrCount += 1
+                                End If
+                                Stextrec(FilePath, (sCnt + 1).ToString & StrLine & ",," & exExec.Message)
+                            End Try
                         End If
                     Next
                 End If
@@ -837,7 +855,7 @@ Partial Public Class Drprogres
                                             Case "数値"
                                                 '数値なチェック
                                                 If IsNumeric(StrGetMaster) = True Then
-                                                    kStrDataA(strDataField) = kStrDataA(strDataField) & ", " & StrGetMaster
+                                                    kStrDataA(strDataField) = kStrDataA(strDataField) & ", " & StrGetMaster.Replace(",", "")
                                                 Else
                                                     If sCnt <> intBeforeGyo Then
                                                         Stextrec(FilePath, (sCnt + lines).ToString & StrLine & "," & lineDataCSV)
@@ -928,7 +946,7 @@ Partial Public Class Drprogres
                                             Case "数値"
                                                 '数値なチェック
                                                 If IsNumeric(StrGetMaster) Then
-                                                    StrData = StrData & ", " & StrGetMaster
+                                                    StrData = StrData & ", " & StrGetMaster.Replace(",", "")
                                                 Else
                                                     If sCnt <> intBeforeGyo Then
                                                         Stextrec(FilePath, (sCnt + lines).ToString & StrLine & "," & lineDataCSV)
@@ -981,7 +999,16 @@ Partial Public Class Drprogres
 
                 If "" <> StrData Then
                     PD_command_WORK.CommandText = strImpHead & " values ( " & StrData & " ) "
-                    PD_command_WORK.ExecuteNonQueryAsync()
+                    Try
+                        PD_command_WORK.ExecuteNonQuery()
+                    Catch exExec As Exception
+                        If sCnt <> intBeforeGyo Then
+                            Stextrec(FilePath, (sCnt + 1).ToString & StrLine & "," & lineDataCSV)
+                            intBeforeGyo = sCnt
+                            StrErrCount += 1
+                        End If
+                        Stextrec(FilePath, (sCnt + 1).ToString & StrLine & ",," & exExec.Message)
+                    End Try
                 End If
 
                 'データ数分の行書込処理
@@ -989,7 +1016,16 @@ Partial Public Class Drprogres
                     For i = 0 To TDataColumnsId
                         If "" <> kStrDataA(i) Then
                             PD_command_WORK.CommandText = strImpLines & " values ( " & kStrDataA(i) & " ) "
-                            PD_command_WORK.ExecuteNonQueryAsync()
+                            Try
+                                PD_command_WORK.ExecuteNonQuery()
+                            Catch exExec As Exception
+                                If sCnt <> intBeforeGyo Then
+                                    Stextrec(FilePath, (sCnt + 1).ToString & StrLine & "," & lineDataCSV)
+                                    intBeforeGyo = sCnt
+                                    StrErrCount += 1
+                                End If
+                                Stextrec(FilePath, (sCnt + 1).ToString & StrLine & ",," & exExec.Message)
+                            End Try
                         End If
                     Next
                 End If
