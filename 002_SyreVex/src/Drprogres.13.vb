@@ -83,8 +83,8 @@ Partial Public Class Drprogres
                     ' Next adds one. For example, "Sum([001]+[002])" with both fields on the lines
                     ' becomes "[F001]+[F002]" and is summed over this record's stored lines. A
                     ' header field is inlined as its value. A formula shorter than three
-                    ' characters throws here and ends the whole batch through the Catch.
-                    If wkf_siki.Substring(0, 3) = "Sum" Then
+                    ' characters takes the non-Sum path.
+                    If wkf_siki.StartsWith("Sum", StringComparison.Ordinal) Then
                         '　その中header合計
                         For idx As Integer = 3 To wkf_siki.Length - 1
                             wkf_stfield = wkf_siki.Substring(idx, 1)
@@ -268,16 +268,17 @@ calc:                   wkf_flgCheck = False
                             wkf_res = PF_ORIGINALKANSU(wkf_res, 1)
                             If wkf_hasu = False Then
                                 ' Exponent notation is expanded into a fixed decimal before CDbl.
-                                ' Only the last exponent character is read, so this holds for
-                                ' one-digit negative exponents. For example, "1.5E-05" gives four
+                                ' The whole exponent is read, and only negative exponents are
+                                ' expanded. For example, "1.5E-05" gives four
                                 ' zeros plus "15", which is "0.000015". Both branches yield 16
                                 ' characters, space-padded, because the "-" prefix takes one of
                                 ' them.
-                                If wkf_res.IndexOf("E") > -1 Then
+                                Dim wkf_exp As Integer = 0
+                                If wkf_res.IndexOf("E") > -1 AndAlso Integer.TryParse(wkf_res.Substring(wkf_res.IndexOf("E") + 1), wkf_exp) AndAlso wkf_exp < 0 Then
                                     If wkf_res.Substring(0, 1) = "-" Then
-                                        wkf_res = "-0." + (New String("0"c, CInt(wkf_res.Substring(wkf_res.Length - 1, 1)) - 1) + wkf_res.Substring(1, wkf_res.IndexOf("E") - 1).Replace(".", "")).PadRight(13).Substring(0, 13)
+                                        wkf_res = "-0." + (New String("0"c, -wkf_exp - 1) + wkf_res.Substring(1, wkf_res.IndexOf("E") - 1).Replace(".", "")).PadRight(13).Substring(0, 13)
                                     Else
-                                        wkf_res = "0." + (New String("0"c, CInt(wkf_res.Substring(wkf_res.Length - 1, 1)) - 1) + wkf_res.Substring(0, wkf_res.IndexOf("E")).Replace(".", "")).PadRight(14).Substring(0, 14)
+                                        wkf_res = "0." + (New String("0"c, -wkf_exp - 1) + wkf_res.Substring(0, wkf_res.IndexOf("E")).Replace(".", "")).PadRight(14).Substring(0, 14)
                                     End If
                                 End If
 
@@ -332,12 +333,12 @@ calc:                   wkf_flgCheck = False
 
                         End If
 
-                        ' A formula that reads or writes a detail-line field runs once per line:
-                        ' it jumps back to calc with the next L_No until the last line is done.
-                        ' wkf_is_MultiRecord is not cleared on the jump. With no lines, the
-                        ' formula runs once with line fields read as empty.
+                        ' A formula other than Sum that reads or writes a detail-line field runs
+                        ' once per line: it jumps back to calc with the next L_No until the last
+                        ' line is done. wkf_is_MultiRecord is not cleared on the jump. With no
+                        ' lines, the formula runs once with line fields read as empty.
                         If PD_SYSTEM_SETTING.sLinesCheck Then
-                            If wkf_is_MultiRecord Then
+                            If wkf_is_MultiRecord AndAlso Not wkf_siki.StartsWith("Sum", StringComparison.Ordinal) Then
                                 If wkf_L_No < wkf_datatable_L_re.Rows.Count - 1 Then
                                     wkf_res = Nothing
                                     wkf_sql_lc = Nothing
