@@ -189,6 +189,10 @@ Partial Public Class Drprogres
                     .Value = 0
                     .Visible = True
                 End With
+                If (basOledb.PF_TABLEEXISTS("DigitDataLines", 0, Nothing, False)) Then
+                    BasConst.PD_SQLWORK = "Drop Table DigitDataLines"
+                    basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                End If
                 'DigitDataLines が無ければ作成する
                 If (basOledb.PF_TABLEEXISTS("DigitDataLines", 0, Nothing, False) = False) Then
                     BasConst.PD_SQLWORK = ""
