@@ -19,6 +19,7 @@ Partial Public Class Drprogres
         Dim WiRecCNT As Integer
         Dim WiColCNT As Integer
         Dim WiXCNT As Integer = 0
+        Dim WiNewFNo As Integer = 0
         Dim WsKeyFData1 As String
         Dim WsKeyFData2 As String
         Dim WsKeyFData3 As String
@@ -93,15 +94,16 @@ Partial Public Class Drprogres
 
             ' 項目設定取得
             WsKeyFData1 = grd.Rows(WiRecCNT).Cells("F_Setting").FormattedValue.ToString
-            ' The new column name follows grid position: row index 4 gives "F005".
-            WsKeyFData2 = "F" & (WiRecCNT + 1).ToString("000")
+            ' The new column name follows the count of named rows: the fifth named row gives "F005".
+            WiNewFNo += 1
+            WsKeyFData2 = "F" & WiNewFNo.ToString("000")
             If Nothing <> WsKeyFData1 Then
                 ' 印刷ＰＦ設定?
                 If -1 < WsKeyFData1.IndexOf("印刷ＰＦ") Then WsSetPrintField = "'" & WsKeyFData2 & "'"
                 If -1 < WsKeyFData1.IndexOf("印刷枚数") Then WsSetPrintCountField = "'" & WsKeyFData2 & "'"
                 If -1 < WsKeyFData1.IndexOf("荷主番号") Then WsSetSCDandoField = "'" & WsKeyFData2 & "'"
                 ' The column name gets a type digit in front: 1 for numeric, 2 for date, 0
-                ' otherwise. A numeric field at row index 2 stores '1F003'.
+                ' otherwise. A numeric field as the third named row stores '1F003'.
                 If -1 < WsKeyFData1.IndexOf("荷主ＣＤ") Then
                     Select Case grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString
                         Case "数値"
@@ -254,63 +256,18 @@ Partial Public Class Drprogres
             If Not DirectCast(grd.Rows(WiRecCNT).Cells("F_Dnp").Value, Boolean) Then
                 ' DMData
                 If WiDMDSU > 0 Then
-                    ' ExecuteScalar returns only the first row, so only the first value in
-                    ' descending order is tested, not every stored row. An empty result passes.
-                    PD_SQLWORK = "SELECT F" & WsKeyDataNO & " FROM DMData ORDER BY F" & WsKeyDataNO & " DESC"
-                    WsKeyFData3 = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
-                    If WsKeyFData3 <> "" Then
-                        Select Case grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString
-                            Case "数値"
-                                If Double.TryParse(WsKeyFData3, dTestDouble) = False Then GoTo Goto_FDataTypeMsgOUT
-                            Case "日付", "日時"
-                                If DateTime.TryParse(WsKeyFData3, dtTestDate) = False Then GoTo Goto_FDataTypeMsgOUT
-                            Case "チェック"
-                                If Boolean.TryParse(WsKeyFData3, bTestBool) = False Then GoTo Goto_FDataTypeMsgOUT
-                        End Select
-                    End If
+                    ' Every stored non-empty value is tested against the new type.
+                    If Not SretFieldValuesOK("DMData", "F" & WsKeyDataNO, grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString) Then GoTo Goto_FDataTypeMsgOUT
                 End If
                 If WiDHDSU > 0 Then
-                    PD_SQLWORK = "SELECT F" & WsKeyDataNO & " FROM DHData ORDER BY F" & WsKeyDataNO & " DESC"
-                    WsKeyFData3 = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
-                    If WsKeyFData3 <> "" Then
-                        Select Case grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString
-                            Case "数値"
-                                If Double.TryParse(WsKeyFData3, dTestDouble) = False Then GoTo Goto_FDataTypeMsgOUT
-                            Case "日付", "日時"
-                                If DateTime.TryParse(WsKeyFData3, dtTestDate) = False Then GoTo Goto_FDataTypeMsgOUT
-                            Case "チェック"
-                                If Boolean.TryParse(WsKeyFData3, bTestBool) = False Then GoTo Goto_FDataTypeMsgOUT
-                        End Select
-                    End If
+                    If Not SretFieldValuesOK("DHData", "F" & WsKeyDataNO, grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString) Then GoTo Goto_FDataTypeMsgOUT
                 End If
             Else
                 If WiDMDLine > 0 Then
-                    PD_SQLWORK = "SELECT F" & WsKeyDataNO & " FROM DMDataLines ORDER BY F" & WsKeyDataNO & " DESC"
-                    WsKeyFData3 = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
-                    If WsKeyFData3 <> "" Then
-                        Select Case grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString
-                            Case "数値"
-                                If Double.TryParse(WsKeyFData3, dTestDouble) = False Then GoTo Goto_FDataTypeMsgOUT
-                            Case "日付", "日時"
-                                If DateTime.TryParse(WsKeyFData3, dtTestDate) = False Then GoTo Goto_FDataTypeMsgOUT
-                            Case "チェック"
-                                If Boolean.TryParse(WsKeyFData3, bTestBool) = False Then GoTo Goto_FDataTypeMsgOUT
-                        End Select
-                    End If
+                    If Not SretFieldValuesOK("DMDataLines", "F" & WsKeyDataNO, grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString) Then GoTo Goto_FDataTypeMsgOUT
                 End If
                 If WiDHDLine > 0 Then
-                    PD_SQLWORK = "SELECT F" & WsKeyDataNO & " FROM DHDataLines ORDER BY F" & WsKeyDataNO & " DESC"
-                    WsKeyFData3 = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
-                    If WsKeyFData3 <> "" Then
-                        Select Case grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString
-                            Case "数値"
-                                If Double.TryParse(WsKeyFData3, dTestDouble) = False Then GoTo Goto_FDataTypeMsgOUT
-                            Case "日付", "日時"
-                                If DateTime.TryParse(WsKeyFData3, dtTestDate) = False Then GoTo Goto_FDataTypeMsgOUT
-                            Case "チェック"
-                                If Boolean.TryParse(WsKeyFData3, bTestBool) = False Then GoTo Goto_FDataTypeMsgOUT
-                        End Select
-                    End If
+                    If Not SretFieldValuesOK("DHDataLines", "F" & WsKeyDataNO, grd.Rows(WiRecCNT).Cells("F_Type").FormattedValue.ToString) Then GoTo Goto_FDataTypeMsgOUT
                 End If
 
             End If
@@ -614,7 +571,7 @@ Goto_FDataContinue:
         PF_EXECUTENONQUERY(WsIndexSql, 0, True)
 
         ' History rows are copied in W_No order with the same column pairing.
-        PD_SQLWORK = "INSERT INTO DHData (W_No,D_No" & WsOldFields & ") Select W_No,D_No" & WsSelectOldFields & " From Old_DHData ORDER BY W_No"
+        PD_SQLWORK = "INSERT INTO DHData (Print_Date,W_No,D_No" & WsOldFields & ") Select Print_Date,W_No,D_No" & WsSelectOldFields & " From Old_DHData ORDER BY W_No"
         PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
         '==============================================================================
         ' DHData(履歴データ)の再作成
@@ -1681,7 +1638,7 @@ Goto_FDataContinue:
                                 dsSWInOut.Rows(WiKeyXCNT)("InOutMatch") = "F" & Format(Int32.Parse(dvWork(0)("F_No").ToString), "000")
                             Else
                                 ' A removed field clears InOutMatch.
-                                dsSWInOut.Rows(WiKeyXCNT)("InOutMatch") = Nothing
+                                dsSWInOut.Rows(WiKeyXCNT)("InOutMatch") = System.DBNull.Value
                             End If
                         End If
                     Next
@@ -1740,5 +1697,28 @@ Goto_FieldSaveEnd:
             ' エラー時は何もせず終了
         End Try
 
+    End Function
+
+    Private Function SretFieldValuesOK(ByVal sTable As String, ByVal sField As String, ByVal sType As String) As Boolean
+        Dim dTest As Double
+        Dim dtTest As DateTime
+        Dim bTest As Boolean
+        Dim dtValues As New DataTable
+        Using daValues As New OleDbDataAdapter("SELECT " & sField & " FROM " & sTable & " WHERE " & sField & " Is Not Null", PD_connection_DATA)
+            daValues.Fill(dtValues)
+        End Using
+        For Each drValue As DataRow In dtValues.Rows
+            Dim sValue As String = drValue(0).ToString
+            If sValue = "" Then Continue For
+            Select Case sType
+                Case "数値"
+                    If Not Double.TryParse(sValue, dTest) Then Return False
+                Case "日付", "日時"
+                    If Not DateTime.TryParse(sValue, dtTest) Then Return False
+                Case "チェック"
+                    If Not Boolean.TryParse(sValue, bTest) Then Return False
+            End Select
+        Next
+        Return True
     End Function
 End Class
