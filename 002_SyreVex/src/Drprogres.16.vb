@@ -36,10 +36,10 @@ Partial Public Class Drprogres
                         ' A DBNull cell also gives "", so this input can set values but never
                         ' clear a field.
                         Select Case Me.AllInputLine.Columns(nC).DataType.ToString
-                            Case "Boolean", "Double"
+                            Case "System.Boolean", "System.Double"
                                 If sSQL <> "" Then sSQL &= ","
                                 sSQL &= Me.AllInputLine.Columns(nC).ColumnName & "=" & Me.AllInputLine.Rows(nL)(nC).ToString
-                            Case "Datetime"
+                            Case "System.DateTime"
                                 If sSQL <> "" Then sSQL &= ","
                                 sSQL &= Me.AllInputLine.Columns(nC).ColumnName & "=#" & Me.AllInputLine.Rows(nL)(nC).ToString & "#"
                             Case Else
@@ -481,6 +481,8 @@ Partial Public Class Drprogres
                 conSORTING.Open()
                 Dim COMSORTEND As OleDbCommand = conSORTING.CreateCommand
                 adaptSQL = New OleDbDataAdapter("Select " & CustomSortingPost & " As YB_CODE," & CustomSortingSort & " As SIWAKE_CODE From DMData", conSORTING)
+                COMSORTEND.Dispose()
+                conSORTING.Close()
             Else
                 If "ZIPSIWAKE" = tableNAME Then
                     adaptSQL = New OleDbDataAdapter("Select PostCode As YB_CODE,SiwakeCode As SIWAKE_CODE From " & tableNAME, PDCONNECTION_POST)
@@ -643,6 +645,7 @@ Partial Public Class Drprogres
             If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
         Catch ex As Exception
             Me.CustomSet = 1
+            If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
         End Try
         Me.DialogResult = DialogResult.OK
         Me.Close()
