@@ -60,7 +60,7 @@ Partial Public Class Drprogres
 
                             'DHDataLines
                             'データベースないの情報を書き換え
-                            sSQL = "Update DHDataLines Set W_No=" & w_no + 1 & " Where W_No=" & llwrkno
+                            sSQL = "Update DHDataLines Set W_No=" & -(w_no + 1) & " Where W_No=" & llwrkno
                             PF_EXECUTENONQUERY(sSQL, giNM, True)
                         End If
                         dtData.Rows(w_no)("W_No") = w_no + 1
@@ -73,6 +73,11 @@ Partial Public Class Drprogres
                         End If
                         Me.progressBar1.Value += 1
                     Next
+
+                    ' Lines were moved to negated numbers in the loop so that no line is matched
+                    ' twice; they are turned back to the new positive numbers here.
+                    sSQL = "Update DHDataLines Set W_No=-W_No Where W_No<0"
+                    PF_EXECUTENONQUERY(sSQL, giNM, True)
 
                     ' CustomSet is cleared only here, after the loop, so a failure in the final
                     ' writes below still sets it to 1 in the Catch.
@@ -92,6 +97,9 @@ Partial Public Class Drprogres
                 End If
         Catch ex As Exception
             Me.CustomSet = 1
+            If BasConst.PD_connection_DATA.State = System.Data.ConnectionState.Open Then
+                BasConst.PD_connection_DATA.Close()
+            End If
         End Try
         ' The dialog returns OK and closes whether or not the run failed, so callers must read
         ' CustomSet to tell success (0) from failure (1).
