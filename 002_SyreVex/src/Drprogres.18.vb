@@ -483,6 +483,8 @@ EndSeq:
             End If
             ' Checked once for the table, since every row has the same columns.
             Dim Kuwake As Boolean = PD_DATATABLE_PRINT.Columns.Contains("KuwakeNo")
+            ' File names already written in this run.
+            Dim hWritten As New System.Collections.Generic.HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             ' One line per print record, written in table order. An empty table writes no file.
             For Each PD_DATAROW_PRINT In PD_DATATABLE_PRINT.Rows
                 With PD_DATAROW_PRINT
@@ -672,24 +674,26 @@ EndSeq:
                         Case 2
                             sFilename = Path.GetDirectoryName(sFilename) & "\" & sfSWDataLinkage_TimeStamp.ToString("yyyyMMddHHmmss") & Path.GetFileName(sFilename)
                     End Select
-                    ' Clearing the header flag here lasts for the rest of the loop. After the
-                    ' first row creates the file, no later row writes a header, even if its
-                    ' timestamp gives a new file name.
+                    ' The header is skipped only for the row whose file already exists. A row
+                    ' whose timestamp gives a new file name writes a header to that file.
                     If bSWDataLinkage_Writing = 0 Then
+                        Dim bHeader As Byte = bSWDataLinkage_Header
                         If File.Exists(sFilename) Then
-                            bSWDataLinkage_Header = 0
+                            bHeader = 0
                         End If
-                        If bSWDataLinkage_Header = 0 Then
+                        If bHeader = 0 Then
                             File.AppendAllText(sFilename, sLine_Body & vbCrLf, Sencode)
                         Else
                             File.AppendAllText(sFilename, sLine_Header & vbCrLf, Sencode)
                             File.AppendAllText(sFilename, sLine_Body & vbCrLf, Sencode)
                         End If
                     Else
-                        ' In overwrite mode each row replaces the file's contents, header
-                        ' included. A file name that several rows share ends up holding only the
-                        ' last of them.
-                        If bSWDataLinkage_Header = 0 Then
+                        ' In overwrite mode the first row for a file name replaces the file's
+                        ' contents, header included. Later rows for the same file name are
+                        ' appended after it.
+                        If Not hWritten.Add(sFilename) Then
+                            File.AppendAllText(sFilename, sLine_Body & vbCrLf, Sencode)
+                        ElseIf bSWDataLinkage_Header = 0 Then
                             File.WriteAllText(sFilename, sLine_Body & vbCrLf, Sencode)
                         Else
                             File.WriteAllText(sFilename, sLine_Header & vbCrLf, Sencode)
