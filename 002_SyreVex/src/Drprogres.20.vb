@@ -328,6 +328,8 @@ Partial Public Class Drprogres
                 dgvView = Nothing
             Catch ex As Exception
                 Console.WriteLine("Table:" & ex.Message.ToString)
+                Me.DialogResult = DialogResult.Cancel
+                GoTo dpEND
             End Try
         End If
         Me.Cursor = Cursors.Default
