@@ -5,8 +5,8 @@ Partial Public Class Drprogres
     Private Function Srecdroptext() As Integer
 
 
-        ' Returns the largest Shift_JIS byte length over all mapping columns, or 0 after a cancel
-        ' or an overlong value.
+        ' Returns the largest Shift_JIS byte length over all mapping columns, or 0 after a cancel,
+        ' an overlong value or an empty file.
         Dim DataNoIndex As Integer = 1
 
         ' Adding to existing data continues numbering from DATANO_COUNT instead of starting at 1.
@@ -111,6 +111,7 @@ Partial Public Class Drprogres
         PF_EXECUTENONQUERY(String.Format(sSQL_Create, "WInport"), 1, False)
         PF_EXECUTENONQUERY(String.Format(sSQL_Create, "WInportMAXDIGIT"), 1, False)
 
+        If sArrayList.Count = 0 Then Return 0
         progressBar1.Minimum = 1
         progressBar1.Maximum = sArrayList.Count
         progressBar1.Value = 1
@@ -261,9 +262,9 @@ Partial Public Class Drprogres
         Dim arr_Jyusyo() As String
         arr_Jyusyo = DirectCast(sArrayList(0), String())
         Dim CC As Integer
-        ' The header row's field count sets how many fields are read from every data row. A field
-        ' index is used directly as the mapping row index, so header columns must line up by
-        ' position with the CustomDatatable rows.
+        ' The header row's field count sets how many fields are read from a data row; a shorter
+        ' row's missing fields are stored empty. A field index is used directly as the mapping row
+        ' index, so header columns must line up by position with the CustomDatatable rows.
         CC = arr_Jyusyo.Length - 1
         ' The work connection is opened if needed and left open, while the postal connection is
         ' closed after the row loop.
@@ -305,7 +306,7 @@ Partial Public Class Drprogres
 
                 ''すべて空（ヌル）の場合は次へ
                 Dim bNull As Boolean = True
-                For ia As Integer = 0 To CC
+                For ia As Integer = 0 To Math.Min(CC, arr_Jyusyo.Length - 1)
                     ' In VB an empty string equals Nothing, so this tests for an empty field.
                     If Nothing <> arr_Jyusyo(ia).ToString Then
                         bNull = False
@@ -325,7 +326,7 @@ Partial Public Class Drprogres
             Dim sBusyo As String = ""
             Dim sYaku As String = ""
 
-            For ia As Integer = 0 To CC
+            For ia As Integer = 0 To Math.Min(CC, arr_Jyusyo.Length - 1)
                 Select Case ia
                     Case IPst ''郵便番号
                         '--郵便番号入力チェック
@@ -471,7 +472,7 @@ Partial Public Class Drprogres
                 ' falls past them. Nothing is added when the field already ends with the
                 ' honorific.
                 If "" <> Trim(sYaku) Then
-                    If sKeisyoDefault = sYaku.Substring(sYaku.Length - lngKEISYO_Default) Then
+                    If sYaku.Length >= lngKEISYO_Default AndAlso sKeisyoDefault = sYaku.Substring(sYaku.Length - lngKEISYO_Default) Then
 
                     Else
                         sYaku = sYaku & "  " & sKeisyoDefault
@@ -483,7 +484,7 @@ Partial Public Class Drprogres
                     End If
                 Else
                     If "" <> Trim(sBusyo) Then
-                        If sKeisyoDefault = sBusyo.Substring(sBusyo.Length - lngKEISYO_Default) Then
+                        If sBusyo.Length >= lngKEISYO_Default AndAlso sKeisyoDefault = sBusyo.Substring(sBusyo.Length - lngKEISYO_Default) Then
 
                         Else
                             sBusyo = sBusyo & "  " & sKeisyoDefault
@@ -495,7 +496,7 @@ Partial Public Class Drprogres
                         End If
                     Else
                         If "" <> Trim(sHonsya4) Then
-                            If sKeisyoDefault = sHonsya4.Substring(sHonsya4.Length - lngKEISYO_Default) Then
+                            If sHonsya4.Length >= lngKEISYO_Default AndAlso sKeisyoDefault = sHonsya4.Substring(sHonsya4.Length - lngKEISYO_Default) Then
 
                             Else
                                 sHonsya4 = sHonsya4 & "  " & sKeisyoDefault
@@ -509,7 +510,7 @@ Partial Public Class Drprogres
                             If "" <> Trim(sHonsya3) Then
                                 ' Hnm1 to Hnm3 take the title read from the message XML, while
                                 ' title, department and Hnm4 take KeisyoString from the settings.
-                                If sKeisyo = sHonsya3.Substring(sHonsya3.Length - lngKEISYO) Then
+                                If sHonsya3.Length >= lngKEISYO AndAlso sKeisyo = sHonsya3.Substring(sHonsya3.Length - lngKEISYO) Then
 
                                 Else
                                     sHonsya3 = sHonsya3 & "  " & sKeisyo
@@ -521,7 +522,7 @@ Partial Public Class Drprogres
                                 End If
                             Else
                                 If "" <> Trim(sHonsya2) Then
-                                    If sKeisyo = sHonsya2.Substring(sHonsya2.Length - lngKEISYO) Then
+                                    If sHonsya2.Length >= lngKEISYO AndAlso sKeisyo = sHonsya2.Substring(sHonsya2.Length - lngKEISYO) Then
 
                                     Else
                                         sHonsya2 = sHonsya2 & "  " & sKeisyo
@@ -532,7 +533,7 @@ Partial Public Class Drprogres
                                     End If
                                 Else
                                     If "" <> Trim(sHonsya1) Then
-                                        If sKeisyo = sHonsya1.Substring(sHonsya1.Length - lngKEISYO) Then
+                                        If sHonsya1.Length >= lngKEISYO AndAlso sKeisyo = sHonsya1.Substring(sHonsya1.Length - lngKEISYO) Then
 
                                         Else
                                             sHonsya1 = sHonsya1 & "  " & sKeisyo
