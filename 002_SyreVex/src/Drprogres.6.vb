@@ -50,6 +50,7 @@ Partial Public Class Drprogres
             Fcon = New OleDb.OleDbConnection("PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & PD_SYSTEM_SETTING.sDataFolder & CustomMDBNAME & ".mdb")
             Fcon.Open()
             Dim Fcmd As OleDbCommand = Fcon.CreateCommand
+            Try
             Dim inpDigit As String = ""
             Dim inpDigitInt As Integer = 1
 
@@ -438,7 +439,7 @@ Partial Public Class Drprogres
                         If i = 0 Then
                             DigitDT.Rows(0)(SWKDT.Columns(j).ColumnName) = SWKDT.Rows(i)(j)
                         Else
-                            If DigitDT.Rows(0)(j).ToString <> "" Then
+                            If DigitDT.Rows(0)(SWKDT.Columns(j).ColumnName).ToString <> "" Then
                                 If P_SJis.GetByteCount(DigitDT.Rows(0)(SWKDT.Columns(j).ColumnName).ToString) < P_SJis.GetByteCount(SWKDT.Rows(i)(j).ToString) Then '大きいほうへセット
                                     DigitDT.Rows(0)(SWKDT.Columns(j).ColumnName) = SWKDT.Rows(i)(j)
                                 End If
@@ -498,6 +499,9 @@ Partial Public Class Drprogres
                 SWKDA.Fill(SWKDT)
                 iRecCnt = SWKDT.Rows.Count - 1
                 sSql = "Alter Table {0} Alter Column F{1} NVARCHAR({2}) "
+                Dim bDHData As Boolean = PF_TABLEEXISTS("DHData", 3, Fcon, True)
+                Dim bDYData As Boolean = PF_TABLEEXISTS("DYData", 3, Fcon, True)
+                If Fcon.State = ConnectionState.Closed Then Fcon.Open()
                 For i = 0 To iRecCnt
                     ' sDigitNo holds unpadded numbers such as "4", which match F_No.ToString. Only
                     ' the split columns are altered, in every data table and in Save_DWData.
@@ -506,20 +510,26 @@ Partial Public Class Drprogres
                         HLEN = SWKDT.Rows(i)("F_Leng").ToString
                         Fcmd.CommandText = String.Format(sSql, "DMData", HFF, HLEN)
                         Fcmd.ExecuteNonQuery()
-                        Fcmd.CommandText = String.Format(sSql, "DHData", HFF, HLEN)
-                        Fcmd.ExecuteNonQuery()
+                        If bDHData Then
+                            Fcmd.CommandText = String.Format(sSql, "DHData", HFF, HLEN)
+                            Fcmd.ExecuteNonQuery()
+                        End If
                         Fcmd.CommandText = String.Format(sSql, "DWData", HFF, HLEN)
                         Fcmd.ExecuteNonQuery()
-                        Fcmd.CommandText = String.Format(sSql, "DYData", HFF, HLEN)
-                        Fcmd.ExecuteNonQuery()
+                        If bDYData Then
+                            Fcmd.CommandText = String.Format(sSql, "DYData", HFF, HLEN)
+                            Fcmd.ExecuteNonQuery()
+                        End If
                         Fcmd.CommandText = String.Format(sSql, "Save_DWData", HFF, HLEN)
                         Fcmd.ExecuteNonQuery()
                     End If
                 Next
             End If
 
+            Finally
             Fcon.Close()
             Fcmd.Dispose()
+            End Try
 
             ' Recorded only after a successful run, so the Cancel path leaves the current database
             ' name unchanged.
