@@ -60,6 +60,7 @@ Partial Public Class Drprogres
         IDbConnection = New OleDb.OleDbConnection(CustomSetToMDB)
         IDbConnection.Open()
         ICommand = IDbConnection.CreateCommand()
+        Try
         Dim ISpACS As String = Nothing
         Dim ISpAC As Integer = 1
 
@@ -217,7 +218,7 @@ Partial Public Class Drprogres
         Application.DoEvents()
 
         '連番と処理区分を追加
-        Sql_Wf = Sql_Wf & ",F" & ((iCol + 1).ToString("000"))
+        Sql_Wf = Sql_Wf & ",F" & ((DiaCol + 2).ToString("000"))
         ' The extra target column is the next free field after all dropped columns.
         SQL_Df = SQL_Df & ",F" & ISpAC.ToString("000")
 
@@ -535,12 +536,18 @@ Partial Public Class Drprogres
                 Else
                     ICommand.CommandText = String.Format(UpdateSQL1, "DMData", DF_No, DF_Len)
                     ICommand.ExecuteNonQuery()
-                    ICommand.CommandText = String.Format(UpdateSQL1, "DHData", DF_No, DF_Len)
-                    ICommand.ExecuteNonQuery()
+                    If PF_TABLEEXISTS("DHData", 3, IDbConnection, True) = True Then
+                        If IDbConnection.State = ConnectionState.Closed Then IDbConnection.Open()
+                        ICommand.CommandText = String.Format(UpdateSQL1, "DHData", DF_No, DF_Len)
+                        ICommand.ExecuteNonQuery()
+                    End If
                     ICommand.CommandText = String.Format(UpdateSQL1, "DWData", DF_No, DF_Len)
                     ICommand.ExecuteNonQuery()
-                    ICommand.CommandText = String.Format(UpdateSQL1, "DYData", DF_No, DF_Len)
-                    ICommand.ExecuteNonQuery()
+                    If PF_TABLEEXISTS("DYData", 3, IDbConnection, True) = True Then
+                        If IDbConnection.State = ConnectionState.Closed Then IDbConnection.Open()
+                        ICommand.CommandText = String.Format(UpdateSQL1, "DYData", DF_No, DF_Len)
+                        ICommand.ExecuteNonQuery()
+                    End If
                 End If
             Next
         End If
@@ -552,7 +559,9 @@ Partial Public Class Drprogres
         ICommand.CommandText = "Delete * From DWData"
         ICommand.ExecuteNonQuery()
 
+        Finally
         IDbConnection.Close()
+        End Try
         ICommand.Dispose()
 
         ' Makes the imported database the current one for the rest of the program.
