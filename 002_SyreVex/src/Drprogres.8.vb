@@ -1105,6 +1105,12 @@ Partial Public Class Drprogres
                     ' Any failure while copying layouts cancels the dialog. The settings table and
                     ' the _MaskList.Ap entry are then not written.
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDropFieldSet", "MsgBox" & PF_XMLSTRING_INDEX("FormCopyErr"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                    cmd.Dispose()
+                    cnn.Close()
+                    Try
+                        System.IO.File.Delete(PD_SYSTEM_SETTING.sDataFolder & CustomMDBNAME & ".mdb")
+                    Catch
+                    End Try
                     DialogResult = Windows.Forms.DialogResult.Cancel
                     GoTo SretEnd
 
