@@ -58,6 +58,7 @@ Friend Class FMMain
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sAppFolder + "TorbenorErr.xml", "ErrMessage", "MsgBox" + PF_XMLSTRING_INDEX("Overlap"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             BolDbl = True
             Me.Close()
+            Exit Sub
         End If
 
         'フォームのタイトル設定＆定数の設定
@@ -146,6 +147,11 @@ Friend Class FMMain
                         ' backup or position write happens.
                         SAutoPre()
                         SAutoRun()
+                        ' SAutoRun closes the window when it cannot open the data; the rest of Load is not for it.
+                        If IsDisposed Then
+                            WindowState = FormWindowState.Normal ' as below
+                            Exit Sub
+                        End If
                         If PD_AUTORUN_SETTING.sShutdown = "ON" Then
                             Me.Close()
                             WindowState = FormWindowState.Normal ' Mono's Show, after this Load, reads the Handle of a closed form that is not Normal (起動時画面最大化, SAutoPre).
@@ -419,7 +425,7 @@ ExitFor:
         PD_APSET = False
 
         'Windowsのバージョン取得
-        If System.Environment.OSVersion.ToString.IndexOf("NT") = -1 Then
+        If System.Environment.OSVersion.ToString.IndexOf("NT") <> -1 Then
             PD_WINDOWS_VER = "NT"
         Else
             PD_WINDOWS_VER = "98"
@@ -658,7 +664,7 @@ AppSet:
         PD_APSET = False
 
         'Windowsのバージョン取得
-        If System.Environment.OSVersion.ToString.IndexOf("NT") = -1 Then
+        If System.Environment.OSVersion.ToString.IndexOf("NT") <> -1 Then
             PD_WINDOWS_VER = "NT"
         Else
             PD_WINDOWS_VER = "98"
@@ -760,6 +766,7 @@ AppSet:
                     'MDB名称が設定されていない場合はCloseする
                     PD_MSGTITLE = PD_APPTITLE + "( " + PD_FILEVERSION + " )   "
                     Me.Close()
+                    Exit Sub
                 Else
                     PD_MSGTITLE = PD_APPTITLE + "( " + PD_FILEVERSION + " )   " + PD_SYSTEM_SETTING.sMdbName + " "
                     Me.Text = PD_MSGTITLE
