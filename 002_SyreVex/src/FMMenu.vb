@@ -323,6 +323,7 @@ Partial Friend Class FMMenu
                                 CsDropFile = Nothing
                                 SDropSyori = 0
                         End Select
+                        .Dispose()
                     End With
                 ' Kinds 4 and 5 already have their field table, so no field dialog is shown.
                 Case 4, 5
@@ -605,7 +606,7 @@ Partial Friend Class FMMenu
         End Try
         '** 戻り値を設定
         PD_SYORI.sMenuRet = StrRetSyori
-        PD_SYORI.sPreviousMenu = StrRetSyori
+        If "MM0101" <> StrRetSyori AndAlso "MM0201" <> StrRetSyori AndAlso "MM0301" <> StrRetSyori Then PD_SYORI.sPreviousMenu = StrRetSyori
         ' With the template database open, only the listed codes go on. Any other code returns
         ' quietly, after the title, sMenuRet and sPreviousMenu have already been updated.
         If "_書式テンプレート" = PD_SYSTEM_SETTING.sMdbName Then
@@ -893,6 +894,7 @@ Partial Friend Class FMMenu
             '** 予約件数
             LabelReserveCount.Text = SReservCount & PF_EXECUTESCALAR("Select Count(*) From DRData", 1, False) & "件"
         End If
+        FRdiag.Dispose()
         TextData.Text = PD_SYSTEM_SETTING.sMdbName
         ListMenu.Focus()
         ListMenu.Items(0).Selected = True
@@ -906,13 +908,12 @@ Partial Friend Class FMMenu
     Private Function SFncWorkFile() As Boolean
         '** 各MDBファイルのチェック処理
         Dim SFile As String = PD_SYSTEM_SETTING.sDataFolder & "_MaskList.Ap"
-        ' The list file is read outside the Try, so a missing or unreadable _MaskList.Ap throws to
-        ' the caller instead of returning True. Each line is taken as a database base name in
-        ' Shift_JIS.
-        Dim Text As String = IO.File.ReadAllText(SFile, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim Lines() As String = IO.File.ReadAllLines(SFile, System.Text.Encoding.GetEncoding("shift_jis"))
         Dim SRet As Boolean
         Try
+            ' The list file is read inside the Try, so a missing or unreadable _MaskList.Ap returns
+            ' True, as in use. Each line is taken as a database base name in Shift_JIS.
+            Dim Text As String = IO.File.ReadAllText(SFile, System.Text.Encoding.GetEncoding("shift_jis"))
+            Dim Lines() As String = IO.File.ReadAllLines(SFile, System.Text.Encoding.GetEncoding("shift_jis"))
             For I = 0 To Lines.Length - 1
                 '** MDBファイルのロックチェック
                 SFile = PD_SYSTEM_SETTING.sDataFolder & Lines(I) & ".ldb"
