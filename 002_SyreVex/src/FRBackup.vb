@@ -68,6 +68,7 @@ Friend Class FRBackup
 					'中止
 					Call basXML.PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Control", "Item" & basXML.PF_XMLSTRING_INDEX("buttonRun"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("Cancel"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
 			End Select
+			frmProgres.Dispose()
 			
 		End If
 		
