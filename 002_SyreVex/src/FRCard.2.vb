@@ -135,10 +135,9 @@ Partial Friend Class FRCard
                     ' Errors while releasing the data table or emptying the work tables are
                     ' swallowed, so closing always continues. DWDataLines is emptied only if it
                     ' exists.
-                    PD_DATATABLE_DATA.Clear()
-                    PD_DATATABLE_DATA.Dispose()
-
                     If PD_DATATABLE_DATA IsNot Nothing Then
+                        PD_DATATABLE_DATA.Clear()
+                        PD_DATATABLE_DATA.Dispose()
                         PD_DATATABLE_DATA = Nothing
                     End If
 
