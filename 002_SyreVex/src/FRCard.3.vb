@@ -61,6 +61,8 @@ Partial Friend Class FRCard
             If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
             If PD_connection_WORK.State = ConnectionState.Open Then PD_connection_WORK.Close()
         Catch ex As Exception
+            If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
+            If PD_connection_WORK.State = ConnectionState.Open Then PD_connection_WORK.Close()
             MsgBox(Err.Description, , "CFRCard_SRetPrintCopy")
         End Try
         ' The display is refreshed even after an error, and sCurrentRow may already point at the
@@ -316,13 +318,14 @@ Partial Friend Class FRCard
                     '段落更新
                     Try
                         ' Pending edits in the previously loaded lines table are written back
-                        ' before it is replaced. Failures are ignored.
+                        ' before it is replaced. Failures are reported.
                         If Not (PDADAPTER_LINES Is Nothing) Then
                             If Not (PD_DATATABLE_LINES Is Nothing) Then
                                 PDADAPTER_LINES.Update(PD_DATATABLE_LINES)
                             End If
                         End If
                     Catch ex As Exception
+                        MsgBox(Err.Description, , "CFRCard_SRetLinesDataup")
                     End Try
 
                     'ワーク段落作成
@@ -439,6 +442,8 @@ Partial Friend Class FRCard
             FrmL.MdiParent = FMMain
             FrmL.Show()
         Catch ex As Exception
+            Enabled = True
+            MsgBox(Err.Description, , "CFRCard_SRetLines")
         End Try
     End Sub
 
