@@ -101,6 +101,7 @@ Partial Class FRCard
                 Next
             Next
         Catch ex As Exception
+            MsgBox("更新エラー" + Err.Description)
         End Try
     End Sub
     '---------------------------------------------------------------------
@@ -156,14 +157,14 @@ Partial Class FRCard
 
                 PD_command_DATA.CommandText = "Update DHData Set " + PD_SQLWORK.Substring(1) + " Where W_No = " + WorkNo.ToString
                 PD_command_DATA.ExecuteNonQuery()
+                PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name,
+                                      "Function" + PF_XMLSTRING_INDEX("History"),
+                                      "Item" + PF_XMLSTRING_INDEX("HistorySave"),
+                                      "MsgBox" + PF_XMLSTRING_INDEX("EditEnd"))
 
             Catch ex As Exception
                 MsgBox("更新エラー" + Err.Description)
             End Try
-            PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name,
-                                  "Function" + PF_XMLSTRING_INDEX("History"),
-                                  "Item" + PF_XMLSTRING_INDEX("HistorySave"),
-                                  "MsgBox" + PF_XMLSTRING_INDEX("EditEnd"))
         End With
 
         '行がない場合は、終わり
@@ -179,6 +180,7 @@ Partial Class FRCard
                 PD_adapter_WORK = New OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_WORK)
                 PD_adapter_WORK.Fill(dtLines)
             Catch ex As Exception
+                MsgBox("読込エラー" + Err.Description)
             End Try
 
             With dtLines
@@ -224,6 +226,7 @@ Partial Class FRCard
                                 PD_command_DATA.CommandText = "update DHDataLines set " + sListVal.Substring(1) + " where (W_No = " + WorkNo.ToString + ") and (L_No = " + I.ToString + ")"
                                 PD_command_DATA.ExecuteNonQuery()
                             Catch ex As Exception
+                                MsgBox("更新エラー" + Err.Description)
                             End Try
                         Else
                             '履歴コードが無い場合
@@ -257,6 +260,7 @@ Partial Class FRCard
                                 PD_command_DATA.CommandText = "insert into DHDataLines ( " + sList.Substring(1) + ") values ( " + sListVal.Substring(1) + ") "
                                 PD_command_DATA.ExecuteNonQuery()
                             Catch ex As Exception
+                                MsgBox("追加エラー" + Err.Description)
                             End Try
                         End If
                     Next
