@@ -90,7 +90,7 @@ Partial Friend Class FRCard
                             ' column takes its table default, except where the type-name test
                             ' below matches.
                             If "" = .Rows(intRow)(I).ToString Then
-                                If "boolean" = .Columns(I).DataType.Name Then
+                                If "Boolean" = .Columns(I).DataType.Name Then
                                     strFields = strFields & ", " & strFieldname
                                     strValues = strValues & ", false"
                                 End If
@@ -119,9 +119,13 @@ Partial Friend Class FRCard
 
                 PD_command_WORK.ExecuteNonQuery()
             Catch ex As Exception
-                ' Execution continues past this message, so the detail lines are still written and
-                ' the form still closes.
+                ' Processing stops after this message, so no detail lines are written and the
+                ' form stays open.
                 MsgBox("追加エラー" & Err.Description)
+                If PD_connection_WORK.State = ConnectionState.Open Then
+                    PD_connection_WORK.Close()
+                End If
+                Exit Sub
             End Try
         End With
 
@@ -395,7 +399,7 @@ Partial Friend Class FRCard
 
         ' 予約呼び出し画面
         '  引数 No
-        Dim frmHistory As New dRHistorySearch
+        Using frmHistory As New dRHistorySearch
         With frmHistory
             .customDNO = PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow).Item("D_No")
             ' 予約呼び出し
@@ -614,6 +618,7 @@ Partial Friend Class FRCard
                 End If
             End If
         End With
+        End Using
     End Sub
 
 End Class
