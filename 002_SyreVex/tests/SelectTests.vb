@@ -300,6 +300,24 @@ Public Class SelectTests
         Assert.Equal("山田太朗,鈴木花子,佐藤一朗", Work("Select Group_Concat(F003) From (Select F003 From DWData Order By D_No)"))
     End Sub
 
+    ' M19: the bulk-input card opens when a field it shows has a date default with an offset written without its
+    ' leading =, DATE()+3 (before, the quote wrapped round such a default went into the offset, whose conversion threw:
+    ' the card never opened, an error box instead).
+    <Fact>
+    Public Sub AllInput_OpensWithADateDefaultWithAnOffset()
+        PF_EXECUTENONQUERY("Update SMMask Set F_Section = False, F_Def = 'DATE()+3' Where F_No = 4", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        OpenAll("MS0201")
+        Dim opened As Boolean = False
+        OnDialog(Of dRSelectAllInput)(Sub(d)
+                                          opened = True
+                                          d.Close()
+                                      End Sub)
+        Click("AllInput")
+        Assert.True(opened)
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
     ' The list screen (MS0601 FRList) as FMMenu opens it, the first row's F003 the current cell.
     Private Shared Function OpenList() As DataGridView
         BasConst.PD_SYORI.sMenuRet = "MS0601"
