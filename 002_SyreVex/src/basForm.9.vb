@@ -256,7 +256,7 @@ Partial Module BasForm
                     Case Else
 
                         '郵便番号サポートSELECT
-                        Dim PL_DIALOG As New dRPostalAddressSelect() With {.CS_TBL = BasConst.PD_DATATABLE_POST.Copy(), .StartPosition = FormStartPosition.CenterParent, .CS_OPT = ""}
+                        Using PL_DIALOG As New dRPostalAddressSelect() With {.CS_TBL = BasConst.PD_DATATABLE_POST.Copy(), .StartPosition = FormStartPosition.CenterParent, .CS_OPT = ""}
 
                         If PL_DIALOG.ShowDialog() = DialogResult.Yes Then
                             Dim PL_ROW As Integer = PL_DIALOG.CS_SELECT_ROWINDEX
@@ -333,6 +333,7 @@ Partial Module BasForm
                         Else
                             Return True
                         End If
+                        End Using
                 End Select
 
             Catch ex As Exception
