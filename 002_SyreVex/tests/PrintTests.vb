@@ -201,6 +201,21 @@ Public Class PrintTests
         menu.Close()
     End Sub
 
+    ' A field printed wrapped (ImgAutoSet 2, 80 mm a line) with a continuation prefix of two spaces: an address
+    ' with a line break in its first line prints whole (the piece after the break was the prefix alone: the print hung).
+    <Fact>
+    Public Sub CardSlip_WrappedFieldWithAPrefix_PrintsTheLinesAfterABreak()
+        PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F001, F002) VALUES (1, 1, '山田 太郎', '東京都" & vbCrLf & "千代田区千代田1-1')", 1)
+        Item("50, 20, 20, 80, 'Noto Sans CJK JP', 12, 1, 2, 100, 'F002', 2")
+        PF_EXECUTENONQUERY("UPDATE PPImg00001 SET ImgAutoSet = 2, ImgAutoWidth = 80, ImgAutoBegin = '　　' WHERE ImgDataNo = 2", 0)
+        Dim page As String = Nothing
+        Dim menu As SyreVex.DrPrintMenu = CardPrint(page)
+        Assert.NotNull(page)
+        ' The lines read one after the other, the spaces between them left out.
+        Assert.Contains("東京都千代田区千代田1-1", String.Concat(PdfText(page).Where(Function(c) Not Char.IsWhiteSpace(c))))
+        menu.Close()
+    End Sub
+
     ' The card's print menu set up as FRCard.SRetPrintMenu does it for the work table's row (or, with a last row, as
     ' 一括印刷 does it for rows 0 to last), and its F5:印刷; the page is the one cups-pdf writes a moment after the job
     ' (Nothing if none comes or a message box does).

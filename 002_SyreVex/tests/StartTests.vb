@@ -160,6 +160,17 @@ Public Class StartTests
         Assert.Equal("山田太郎", basOledb.PF_EXECUTESCALAR("Select F003 From DMData", 0, False))
     End Sub
 
+    ' A11: an empty CSV is refused as one without a header row, with the program's message (it threw).
+    <Fact>
+    Public Sub DropNew_RefusesAnEmptyCsv()
+        Dim csv As String = TestData.OpenNew() & "空.csv"
+        File.WriteAllText(csv, "")
+        Using boxes As New Answerer
+            Assert.Null(BasFunction.PF_DROPFILECHECK(csv, 0))
+            Assert.Equal({"見出し行がありません。続けますか？"}, boxes.Texts)
+        End Using
+    End Sub
+
     ' A11: an Excel file (.xlsx): its sheet picked in dRDropExcelSheet, its rows made into a new database.
     <Fact>
     Public Sub DropNew_ReadsTheExcelSheet()
