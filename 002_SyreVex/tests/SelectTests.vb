@@ -273,6 +273,21 @@ Public Class SelectTests
         Assert.Empty(Boxes.Texts)
     End Sub
 
+    ' The print menu turns the selection's strip off while it is open and, closed, gives it back as it found it: the
+    ' item that was off (自動入力) stays off.
+    <Fact>
+    Public Sub AllPrint_ClosedMenuLeavesTheStripAsItWas()
+        Forms.FMMain.FncMenu.AllowMerge = False      ' as FMMain_Load sets it
+        Dim fr = OpenAll("MS0201")
+        Assert.False(Forms.FMMain.FncMenu.Items("AutoInput").Enabled)
+        Click("AllPrint")
+        Assert.False(Forms.FMMain.FncMenu.Items("AllPrint").Enabled)
+        Application.OpenForms.OfType(Of DrPrintMenu)().Single().Close()
+        Assert.True(Forms.FMMain.FncMenu.Items("AllPrint").Enabled)
+        Assert.False(Forms.FMMain.FncMenu.Items("AutoInput").Enabled)
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
     ' M19: a value given in the bulk-input card (dRSelectAllInput) goes into every selected row, and a mass change
     ' (dRMassChange, 置換) replaces text in one field of them; both reach the work set DWData.
     <Fact>
