@@ -181,6 +181,7 @@ ERR_FUNCTIONRET:
 
                 Catch ex As Exception
                     MsgBox(Err.Description, vbOKOnly, "Text データ出力エラー")
+                    Exit Sub
                 End Try
 
             End If
