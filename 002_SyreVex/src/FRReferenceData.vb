@@ -283,6 +283,7 @@ L0:
                     System.IO.File.Move(sFNam, PD_SYSTEM_SETTING.sWorkFolder & "___temp")
                 Catch ex As Exception
                     MsgBox(Err.Description, , "Text データ出力エラー")
+                    Exit Sub
                 End Try
             End If
 
