@@ -46,13 +46,15 @@ Partial Friend Class Drdatareadwrite
             ' Choosing No returns before anything is backed up or written.
             If MsgBoxResult.No = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("FileUpdateCheck")) Then GoTo EndSub
             ' The existing file is copied to "___temp" in the work folder so a cancelled export
-            ' can restore it. Copy errors are ignored.
+            ' can restore it. A copy error ends the export, as a cancel would then delete the file.
             Try
                 If PF_FILEEXISTS(PD_SYSTEM_SETTING.sWorkFolder & "___temp") = True Then
                     System.IO.File.Delete(PD_SYSTEM_SETTING.sWorkFolder & "___temp")
                 End If
                 System.IO.File.Copy(sFileName, PD_SYSTEM_SETTING.sWorkFolder & "___temp")
             Catch ex As Exception
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Text データ出力エラー")
+                GoTo EndSub
             End Try
         End If
 
@@ -129,6 +131,7 @@ EndSub:
                 File.Move(sFileName, PD_SYSTEM_SETTING.sWorkFolder & "___temp")
             Catch ex As Exception
                 MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Text データ出力エラー")
+                GoTo EndSub
             End Try
         End If
 
