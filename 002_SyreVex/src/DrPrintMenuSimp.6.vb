@@ -426,7 +426,7 @@ Partial Public Class DrPrintMenuSimp
                     sngOPERATIONY_WK += Me.S_SpsH
                 Else
                     If Me.S_PRINTCHECK = True Then
-                        sngOPERATIONY_WK = Me.S_PAPERMARGIN_LEFT - Me.S_HARDMARGINX
+                        sngOPERATIONY_WK = Math.Max(0.0F, Me.S_PAPERMARGIN_LEFT - Me.S_HARDMARGINX)
                     Else
                         sngOPERATIONY_WK = Me.S_PAPERMARGIN_LEFT
                     End If
@@ -441,7 +441,7 @@ Partial Public Class DrPrintMenuSimp
                     sngOPERATIONX_WK += Me.S_SpsV
                 Else
                     If Me.S_PRINTCHECK = True Then
-                        sngOPERATIONX_WK = Me.S_PAPERMARGIN_TOP - Me.S_HARDMARGINY
+                        sngOPERATIONX_WK = Math.Max(0.0F, Me.S_PAPERMARGIN_TOP - Me.S_HARDMARGINY)
                     Else
                         sngOPERATIONX_WK = Me.S_PAPERMARGIN_TOP
                     End If
