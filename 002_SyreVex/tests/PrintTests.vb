@@ -257,4 +257,38 @@ Public Class PrintTests
         End Using
     End Function
 
+    ' 一括印刷 of two slips after the page count box is cleared, which the box takes as one copy a slip: both slips
+    ' print (the count of the second was read from the empty box).
+    <Fact>
+    Public Sub AllPrint_WithThePageCountCleared_PrintsEverySlip()
+        TestData.OpenNew()
+        For w = 1 To 2
+            PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F002) VALUES (" & w & ", " & w & ", '東京都千代田区千代田" & w & "')", 1)
+        Next
+        PD_SYORI.sMenuRet = "MS0101"
+        PD_SYORI.sCurrentRow = 0
+        PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
+        PD_DATATABLE_WORK = New DataTable
+        PD_adapter_WORK.Fill(PD_DATATABLE_WORK)
+        PS_PRINTMENUSET("Single")
+        PS_PRINTMEMORYSET()
+        PD_ADAPTER_PRINT = PD_adapter_WORK
+        PD_DATATABLE_PRINT = PD_DATATABLE_WORK
+        PS_PRINTFIELDID()
+        Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = "All", .CS_OwnerName = "FRCard", .CS_OwnerForm = New Form With {.Name = "FRCard"},
+                                                  .CS_IndexStart = 0, .CS_IndexEnd = 1, .CS_NinusiNo = -1}
+        Dim before As String() = TestData.Pages()
+        menu.Show()
+        Application.DoEvents()
+        menu.TextPages.Text = ""
+        GetType(Control).GetMethod("OnValidated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(menu.TextPages, {EventArgs.Empty})
+        menu.FncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick()
+        Application.DoEvents()
+        Dim text As String = TestData.Printed(before, "東京都千代田区千代田2")
+        Assert.True(Boxes.Texts.Count = 0, String.Join(" | ", Boxes.Texts))
+        Assert.Contains("東京都千代田区千代田1", text)
+        Assert.Contains("東京都千代田区千代田2", text)
+        menu.Close()
+    End Sub
+
 End Class
