@@ -81,7 +81,7 @@ Partial Public Class Drprogres
         ' The error CSV name is the data folder, "_ErrCheck", a timestamp and the part of the
         ' source file name before its first dot, minus the character just before that dot. A file
         ' name without a dot makes Substring throw here.
-        sExcelAllName = sDataFolder & "_ErrCheck" & Now.ToString("yyyyMMddhhmmss") & System.IO.Path.GetFileName(sErrDataName).Substring(0, System.IO.Path.GetFileName(sErrDataName).IndexOf(".") - 1) & ".csv"
+        sExcelAllName = sDataFolder & "_ErrCheck" & Now.ToString("yyyyMMddHHmmss") & System.IO.Path.GetFileName(sErrDataName).Substring(0, System.IO.Path.GetFileName(sErrDataName).IndexOf(".") - 1) & ".csv"
 
         sExt = ""
         ' .xlsx files need the "Excel 12.0 Xml" property of the ACE provider, and every other
@@ -220,7 +220,7 @@ Partial Public Class Drprogres
                     If "Skip" <> row1(2).ToString Then
                         ' Several detail lines share the same columns, so each column name is
                         ' listed once.
-                        If -1 = sAddcdB.IndexOf(row1(2).ToString) Then
+                        If -1 = (sAddcdB & ",").IndexOf("," & row1(2).ToString & ",") Then
                             sAddcdB = sAddcdB & "," & row1(2).ToString
                         End If
                     End If
@@ -784,14 +784,32 @@ PCheck:
 
                         If "" <> sTextG Then
                             BasConst.PD_command_WORK.CommandText = sAddcdF & " values ( " & sTextG & " )"
-                            BasConst.PD_command_WORK.ExecuteNonQueryAsync()
+                            Try
+                                BasConst.PD_command_WORK.ExecuteNonQuery()
+                            Catch exExec As Exception
+                                If gCnt <> iErrCnt Then
+                                    Stextrec(sExcelAllName, gCnt + 1 & sErrLine & "," & sTextL)
+                                    iErrCnt = gCnt
+                                    iFErrLine += 1
+                                End If
+                                Stextrec(sExcelAllName, gCnt + 1 & sErrLine & ",," & exExec.Message)
+                            End Try
                         End If
 
                         If bKOUSINCHECK = True Then
                             For lno As Integer = 0 To iFTBMAX
                                 If "" <> sTexts(lno) Then
                                     BasConst.PD_command_WORK.CommandText = sAddcdB & " values ( " & sTexts(lno) & " ) "
-                                    BasConst.PD_command_WORK.ExecuteNonQueryAsync()
+                                    Try
+                                        BasConst.PD_command_WORK.ExecuteNonQuery()
+                                    Catch exExec As Exception
+                                        If gCnt <> iErrCnt Then
+                                            Stextrec(sExcelAllName, gCnt + 1 & sErrLine & "," & sTextL)
+                                            iErrCnt = gCnt
+                                            iFErrLine += 1
+                                        End If
+                                        Stextrec(sExcelAllName, gCnt + 1 & sErrLine & ",," & exExec.Message)
+                                    End Try
                                 End If
                             Next
                         End If
@@ -1134,14 +1152,32 @@ QQCheck:
 
                         If "" <> sTextG Then
                             BasConst.PD_command_WORK.CommandText = sAddcdF & " values ( " & sTextG & " )"
-                            BasConst.PD_command_WORK.ExecuteNonQueryAsync()
+                            Try
+                                BasConst.PD_command_WORK.ExecuteNonQuery()
+                            Catch exExec As Exception
+                                If gCnt <> iErrCnt Then
+                                    Stextrec(sExcelAllName, gCnt + 1 & sErrLine & "," & sTextL)
+                                    iErrCnt = gCnt
+                                    iFErrLine += 1
+                                End If
+                                Stextrec(sExcelAllName, gCnt + 1 & sErrLine & ",," & exExec.Message)
+                            End Try
                         End If
 
                         If bKOUSINCHECK = True Then
                             For lno As Integer = 0 To iFTBMAX
                                 If "" <> sTexts(lno) Then
                                     BasConst.PD_command_WORK.CommandText = sAddcdB & " values ( " & sTexts(lno) & " ) "
-                                    BasConst.PD_command_WORK.ExecuteNonQueryAsync()
+                                    Try
+                                        BasConst.PD_command_WORK.ExecuteNonQuery()
+                                    Catch exExec As Exception
+                                        If gCnt <> iErrCnt Then
+                                            Stextrec(sExcelAllName, gCnt + 1 & sErrLine & "," & sTextL)
+                                            iErrCnt = gCnt
+                                            iFErrLine += 1
+                                        End If
+                                        Stextrec(sExcelAllName, gCnt + 1 & sErrLine & ",," & exExec.Message)
+                                    End Try
                                 End If
                             Next
                         End If
