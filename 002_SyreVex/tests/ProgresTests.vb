@@ -155,4 +155,35 @@ Public Class ProgresTests
                      File.ReadAllLines(Dir & "結果.csv", Encoding.GetEncoding("Shift_JIS")))
     End Sub
 
+    ' dRDataReadWrite "Run" of a CSV file with a header into the master (MS0401): a number written with a thousands
+    ' separator is stored as that number.
+    <Fact>
+    Public Sub TextInput_StoresANumberWithAThousandsSeparator()
+        BasConst.PD_SYORI.sMenuRet = "MS0401"
+        basOledb.PF_EXECUTENONQUERY("Alter Table DMData Add Column F005 FLOAT NULL", 0, False)
+        File.WriteAllText(Dir & "入力.csv", "氏名,金額" & vbCrLf & "高橋次郎,""1,500""" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
+        Dim fields As New DataTable
+        For Each c In {"OrderNo", "FDsp", "FName", "FType", "FLine", "FLeng"}
+            fields.Columns.Add(c, If(c = "FDsp" OrElse c = "FName" OrElse c = "FType", GetType(String), GetType(Integer)))
+        Next
+        fields.Rows.Add(1, "氏名", "F003", "文字列", 0, 10)
+        fields.Rows.Add(2, "金額", "F005", "数値", 0, 10)
+        Assert.Equal(0, Run(New dRProgres With {.CustomSyori = "TextInput", .CustomHeaderCheck = True, .CustomSetFileName = Dir & "入力.csv",
+                                                .CustomKugiriMoji = ",", .CustomQuotation = """", .CustomEncode = "Shift_JIS",
+                                                .CustomDNoCheck = True, .CustomDatatable = fields}))
+        Assert.Equal("1500", basOledb.PF_EXECUTESCALAR("Select F005 From DMData Where F003 = '高橋次郎'", 0, False).ToString())
+    End Sub
+
+    ' FRReserve "AllSum": a result of 1E+15 or more, which the evaluator writes with an exponent, is stored as that number.
+    <Fact>
+    Public Sub AllSum_StoresALargeResultAsItIs()
+        BasConst.PD_DATATABLE_RESERVE = Table("Select * From DMData Order By D_No", BasConst.PD_connection_DATA)
+        BasConst.PD_DATATABLE_RESERVE.Rows(0)("F002") = "1000000000000000"
+        Dim keisan As New DataTable
+        keisan.Columns.Add("Siki") : keisan.Columns.Add("Keka")
+        keisan.Rows.Add("[002]*1.5", "=[004]")
+        Assert.Equal(0, Run(New dRProgres With {.CustomSyori = "AllSum", .CustomDatatable = keisan}))
+        Assert.Equal(1.5E+15, CDbl(BasConst.PD_DATATABLE_RESERVE.Rows(0)("F004")))
+    End Sub
+
 End Class

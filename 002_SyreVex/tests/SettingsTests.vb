@@ -490,5 +490,17 @@ Public Class SettingsTests
         Assert.Equal(1, Grid(fr).Rows.Count)
     End Sub
 
+    ' C7: saving the field layout keeps each history row's print date (DHData, rebuilt by the save).
+    <Fact>
+    Public Sub FieldSet_SaveKeepsThePrintDatesOfTheHistory()
+        PF_EXECUTENONQUERY("Insert Into DHData (Print_Date, W_No, D_No, F003) Values ('2026-11-01 10:00:00', 7, 1, '山田太郎')", 0, False)
+        Forms.FMMain.Size = New Drawing.Size(700, 700)
+        Forms.fSFset.MdiParent = Forms.FMMain
+        Forms.fSFset.Show()
+        Run(Forms.fSFset, "Edit")
+        Run(Forms.fSFset, "Save")
+        Assert.Equal("保存が完了しました。", Boxes.Texts.Last())
+        Assert.Equal(New DateTime(2026, 11, 1, 10, 0, 0), CDate(PF_EXECUTESCALAR("Select Print_Date From DHData Where W_No = 7", 0, False)))
+    End Sub
 
 End Class
