@@ -186,4 +186,16 @@ Public Class ProgresTests
         Assert.Equal(1.5E+15, CDbl(BasConst.PD_DATATABLE_RESERVE.Rows(0)("F004")))
     End Sub
 
+    ' データ連携 of every record (dRDataLinkage 実行: dRProgres "Linkage", all records) with the output 上書き: the file
+    ' is replaced by this output, the header and then one line for each record.
+    <Fact>
+    Public Sub LinkageAll_OverwritesTheFileWithEveryRecord()
+        File.WriteAllText(Dir & "出荷.csv", "前回" & vbCrLf)
+        basOledb.PF_EXECUTENONQUERY("Insert Into SWDataLinkage (LinkageNo, LinkageName, LinkagePath, LinkageTimeStamp, LinkageType, LinkageFieldDelimiter, LinkageTextDelimiter, LinkageHeader, LinkageWriting, LinkageCode) Values (1, '出荷', '" & Dir & "出荷.csv', 0, 1, 0, 0, 1, 1, 0)", 0, False)
+        basOledb.PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField, LinkageDigit, LinkageType, LinkageValue) Values (1, 1, 'お届け先', 20, 2, '[003]')", 0, False)
+        BasConst.PD_DATATABLE_PRINT = Table("Select * From DMData Order By D_No", BasConst.PD_connection_DATA)
+        Run(New dRProgres With {.CustomSyori = "Linkage", .CsLinkageSetting = 1, .CsLinkageAll = True})
+        Assert.Equal({"""お届け先""", """山田太郎""", """鈴木花子""", """佐藤一郎"""}, File.ReadAllLines(Dir & "出荷.csv", Encoding.GetEncoding("Shift_JIS")))
+    End Sub
+
 End Class

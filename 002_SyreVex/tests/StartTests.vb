@@ -391,4 +391,22 @@ Public Class StartTests
         Return csv
     End Function
 
+    ' A11: a CSV row that ends early (its trailing empty field left out) becomes a record with that field empty, and the
+    ' rows after it are read too.
+    <Fact>
+    Public Sub DropNew_ReadsARowShorterThanTheHeader()
+        Dim dir As String = TestData.OpenNew()
+        Dim csv As String = dir & "短い行.csv"
+        File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & "100-0001,東京都千代田区千代田1-1" & vbCrLf & "530-0001,大阪府大阪市北区梅田1-1,鈴木花子" & vbCrLf,
+                          Text.Encoding.GetEncoding("Shift_JIS"))
+        Using boxes As New Answerer, dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = csv, .CustomMDBNAME = "短い行",
+                                                               .CustomDatatable = TestData.FieldTable(), .CustomSyori = "DropNew"}
+            Assert.Equal(DialogResult.OK, dr.ShowDialog())
+            Assert.Empty(boxes.Texts)
+        End Using
+        Assert.True(basMask.PF_SETMDBCHANGE("短い行"))
+        Assert.Equal("1", basOledb.PF_EXECUTESCALAR("Select Count(*) From DMData Where F002 = '東京都千代田区千代田1-1' And F003 Is Null", 0, False))
+        Assert.Equal("鈴木花子", basOledb.PF_EXECUTESCALAR("Select F003 From DMData Where F001 = '530-0001'", 0, False))
+    End Sub
+
 End Class
