@@ -409,4 +409,23 @@ Public Class StartTests
         Assert.Equal("鈴木花子", basOledb.PF_EXECUTESCALAR("Select F003 From DMData Where F001 = '530-0001'", 0, False))
     End Sub
 
+    ' A12: rows added (dRProgres "DropAddTo") to a database made with the address split (住所1 of kind 16, アドレス分割,
+    ' which takes three fields) go into DMData, their name into the field after the split ones.
+    <Fact>
+    Public Sub DropAddTo_AddsTheRowsToADatabaseWithSplitAddress()
+        Dim dir As String = TestData.OpenNew()
+        Dim csv As String = dir & "分割.csv"
+        Dim fields As DataTable = TestData.FieldTable()
+        fields.Rows(1)("keyNo") = 16
+        For Each job In {"DropNew:100-0001,東京都千代田区千代田1-1,山田太郎", "DropAddTo:530-0001,大阪府大阪市北区梅田1-1,鈴木花子"}
+            File.WriteAllText(csv, "郵便番号,住所1,氏名" & vbCrLf & job.Split(":"c)(1) & vbCrLf, Text.Encoding.GetEncoding("Shift_JIS"))
+            Using dr As New dRProgres With {.CustomOwnerForm = New Form, .CustomSetFileName = csv, .CustomMDBNAME = "分割",
+                                            .CustomDatatable = fields.Copy(), .CustomSyori = job.Split(":"c)(0)}
+                Assert.Equal(DialogResult.OK, dr.ShowDialog())
+            End Using
+        Next
+        Assert.True(basMask.PF_SETMDBCHANGE("分割"))
+        Assert.Equal("鈴木花子", basOledb.PF_EXECUTESCALAR("Select F005 From DMData Where F001 = '530-0001'", 0, False))
+    End Sub
+
 End Class
