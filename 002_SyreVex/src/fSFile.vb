@@ -56,11 +56,16 @@ Friend Class fSFile
     End Sub
 
     ''' <summary>
-    ''' Fills the list from _MaskList.Ap (Shift_JIS, one data name a line) and selects strSelect.
+    ''' Fills the list from _MaskList.Ap (Shift_JIS, one data name a line) and selects strSelect. A
+    ''' missing or unreadable file gives the error message and an empty list.
     ''' </summary>
     Private Sub S_LISTSET(ByVal strSelect As String)
         listData.Items.Clear()
-        listData.Items.AddRange(IO.File.ReadAllLines(PD_SYSTEM_SETTING.sDataFolder & "_MaskList.Ap", System.Text.Encoding.GetEncoding("shift_jis")))
+        Try
+            listData.Items.AddRange(IO.File.ReadAllLines(PD_SYSTEM_SETTING.sDataFolder & "_MaskList.Ap", System.Text.Encoding.GetEncoding("shift_jis")))
+        Catch ex As Exception
+            S_ERRMSG(ex)
+        End Try
         listData.SelectedItem = strSelect
     End Sub
 
