@@ -417,6 +417,33 @@ Public Class SupportTests
         Assert.True(CBool(inUse.Invoke(Forms.FMMenu, Nothing)))
     End Sub
 
+    ' U8 without the list of databases (_MaskList.Ap): the menu's バックアップ refuses the screen with its message, as for
+    ' a database in use.
+    <Fact>
+    Public Sub Backup_IsRefusedWithoutTheListOfDatabases()
+        StartedWithEvs()
+        BasConst.PD_SYORI.sDispMenu = "MM0201"
+        BasConst.PD_DATAFOLDER_CHECK = True   ' the menu on the main window, as FMMain shows it
+        Forms.FMMenu.MdiParent = Forms.FMMain
+        Forms.FMMenu.Show()
+        System.IO.File.Delete(Dir & "_MaskList.Ap")
+        Forms.FMMenu.SMenuRet("MS6601")
+        Assert.Equal({"ファイルが使用中です。他の画面を閉じてから実行してください。"}, Boxes.Texts)
+    End Sub
+
+    ' 戻る of the support menu shows the main menu with 補助機能, the item the support menu was opened by, selected.
+    <Fact>
+    Public Sub SupportMenuReturn_SelectsItsItemInTheMainMenu()
+        StartedWithEvs()
+        BasConst.PD_SYORI.sDispMenu = "MM0101"
+        BasConst.PD_DATAFOLDER_CHECK = True   ' the menu on the main window, as FMMain shows it
+        Forms.FMMenu.MdiParent = Forms.FMMain
+        Forms.FMMenu.Show()
+        Forms.FMMenu.SMenuRet("MM0201")
+        Forms.FMMenu.SMenuRet("MM0101")
+        Assert.Equal("MM0201", Forms.FMMenu.ListMenu.SelectedItems(0).Tag)
+    End Sub
+
     ' U9: a scheduled update (DYData, as a card saves it) applied to its record in DMData and marked done; in the list
     ' of those applied (F2) F5 更新実行 stays off after a message box (under Mono the box's enabling of the screen built
     ' the strip again from the XML, F5 on).
