@@ -652,16 +652,7 @@ Partial Public Class Drprogres
 
                 If "" <> StrData Then
                     PD_command_WORK.CommandText = strImpHead & " values ( " & StrData & " ) "
-                    Try
-                        PD_command_WORK.ExecuteNonQuery()
-                    Catch exExec As Exception
-                        If sCnt <> intBeforeGyo Then
-                            Stextrec(FilePath, (sCnt + 1).ToString & StrLine & "," & lineDataCSV)
-                            intBeforeGyo = sCnt
-                            StrErrCount += 1
-                        End If
-                        Stextrec(FilePath, (sCnt + 1).ToString & StrLine & ",," & exExec.Message)
-                    End Try
+                    SInsertRow(FilePath, sCnt, StrLine, lineDataCSV, intBeforeGyo, StrErrCount)
                 End If
 
                 'データ数分の行書込処理
@@ -669,16 +660,7 @@ Partial Public Class Drprogres
                     For i = 0 To TDataColumnsId
                         If "" <> kStrDataA(i) Then
                             PD_command_WORK.CommandText = strImpLines & " values ( " & kStrDataA(i) & " ) "
-                            Try
-                                PD_command_WORK.ExecuteNonQuery()
-                            Catch exExec As Exception
-                                If sCnt <> intBeforeGyo Then
-                                    Stextrec(FilePath, (sCnt + 1).ToString & StrLine & "," & lineDataCSV)
-                                    intBeforeGyo = sCnt
-                                    StrErrCount += 1
-                                End If
-                                Stextrec(FilePath, (sCnt + 1).ToString & StrLine & ",," & exExec.Message)
-                            End Try
+                            SInsertRow(FilePath, sCnt, StrLine, lineDataCSV, intBeforeGyo, StrErrCount)
                         End If
                     Next
                 End If
@@ -999,16 +981,7 @@ Partial Public Class Drprogres
 
                 If "" <> StrData Then
                     PD_command_WORK.CommandText = strImpHead & " values ( " & StrData & " ) "
-                    Try
-                        PD_command_WORK.ExecuteNonQuery()
-                    Catch exExec As Exception
-                        If sCnt <> intBeforeGyo Then
-                            Stextrec(FilePath, (sCnt + 1).ToString & StrLine & "," & lineDataCSV)
-                            intBeforeGyo = sCnt
-                            StrErrCount += 1
-                        End If
-                        Stextrec(FilePath, (sCnt + 1).ToString & StrLine & ",," & exExec.Message)
-                    End Try
+                    SInsertRow(FilePath, sCnt, StrLine, lineDataCSV, intBeforeGyo, StrErrCount)
                 End If
 
                 'データ数分の行書込処理
@@ -1016,16 +989,7 @@ Partial Public Class Drprogres
                     For i = 0 To TDataColumnsId
                         If "" <> kStrDataA(i) Then
                             PD_command_WORK.CommandText = strImpLines & " values ( " & kStrDataA(i) & " ) "
-                            Try
-                                PD_command_WORK.ExecuteNonQuery()
-                            Catch exExec As Exception
-                                If sCnt <> intBeforeGyo Then
-                                    Stextrec(FilePath, (sCnt + 1).ToString & StrLine & "," & lineDataCSV)
-                                    intBeforeGyo = sCnt
-                                    StrErrCount += 1
-                                End If
-                                Stextrec(FilePath, (sCnt + 1).ToString & StrLine & ",," & exExec.Message)
-                            End Try
+                            SInsertRow(FilePath, sCnt, StrLine, lineDataCSV, intBeforeGyo, StrErrCount)
                         End If
                     Next
                 End If

@@ -9,6 +9,24 @@ Partial Public Class Drprogres
     End Sub
 
     ''' <summary>
+    ''' Runs PD_command_WORK's insert for file row intRow. A failed insert is a row error in the error
+    ''' list sFileName: the row's text once (intErrRow keeps the last row written, intErrCount counts the
+    ''' rows), then the message.
+    ''' </summary>
+    Private Sub SInsertRow(ByVal sFileName As String, ByVal intRow As Integer, ByVal sLine As String, ByVal sRowText As String, ByRef intErrRow As Integer, ByRef intErrCount As Integer)
+        Try
+            PD_command_WORK.ExecuteNonQuery()
+        Catch exExec As Exception
+            If intRow <> intErrRow Then
+                Stextrec(sFileName, (intRow + 1).ToString & sLine & "," & sRowText)
+                intErrRow = intRow
+                intErrCount += 1
+            End If
+            Stextrec(sFileName, (intRow + 1).ToString & sLine & ",," & exExec.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Copies the checked import rows of WInport (sColumns, every column but AutoNo) into the menu's
     ''' table: DRData (MS0101, the reserve list FRFind opens), DWData (MS0201), DSData (MS0601) in the
     ''' work database; DHData (MS0301), DYData (MS6701) or DMData (MS0401) in the data database. With

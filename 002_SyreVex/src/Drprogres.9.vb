@@ -784,32 +784,14 @@ PCheck:
 
                         If "" <> sTextG Then
                             BasConst.PD_command_WORK.CommandText = sAddcdF & " values ( " & sTextG & " )"
-                            Try
-                                BasConst.PD_command_WORK.ExecuteNonQuery()
-                            Catch exExec As Exception
-                                If gCnt <> iErrCnt Then
-                                    Stextrec(sExcelAllName, gCnt + 1 & sErrLine & "," & sTextL)
-                                    iErrCnt = gCnt
-                                    iFErrLine += 1
-                                End If
-                                Stextrec(sExcelAllName, gCnt + 1 & sErrLine & ",," & exExec.Message)
-                            End Try
+                            SInsertRow(sExcelAllName, gCnt, sErrLine, sTextL, iErrCnt, iFErrLine)
                         End If
 
                         If bKOUSINCHECK = True Then
                             For lno As Integer = 0 To iFTBMAX
                                 If "" <> sTexts(lno) Then
                                     BasConst.PD_command_WORK.CommandText = sAddcdB & " values ( " & sTexts(lno) & " ) "
-                                    Try
-                                        BasConst.PD_command_WORK.ExecuteNonQuery()
-                                    Catch exExec As Exception
-                                        If gCnt <> iErrCnt Then
-                                            Stextrec(sExcelAllName, gCnt + 1 & sErrLine & "," & sTextL)
-                                            iErrCnt = gCnt
-                                            iFErrLine += 1
-                                        End If
-                                        Stextrec(sExcelAllName, gCnt + 1 & sErrLine & ",," & exExec.Message)
-                                    End Try
+                                    SInsertRow(sExcelAllName, gCnt, sErrLine, sTextL, iErrCnt, iFErrLine)
                                 End If
                             Next
                         End If
@@ -1152,32 +1134,14 @@ QQCheck:
 
                         If "" <> sTextG Then
                             BasConst.PD_command_WORK.CommandText = sAddcdF & " values ( " & sTextG & " )"
-                            Try
-                                BasConst.PD_command_WORK.ExecuteNonQuery()
-                            Catch exExec As Exception
-                                If gCnt <> iErrCnt Then
-                                    Stextrec(sExcelAllName, gCnt + 1 & sErrLine & "," & sTextL)
-                                    iErrCnt = gCnt
-                                    iFErrLine += 1
-                                End If
-                                Stextrec(sExcelAllName, gCnt + 1 & sErrLine & ",," & exExec.Message)
-                            End Try
+                            SInsertRow(sExcelAllName, gCnt, sErrLine, sTextL, iErrCnt, iFErrLine)
                         End If
 
                         If bKOUSINCHECK = True Then
                             For lno As Integer = 0 To iFTBMAX
                                 If "" <> sTexts(lno) Then
                                     BasConst.PD_command_WORK.CommandText = sAddcdB & " values ( " & sTexts(lno) & " ) "
-                                    Try
-                                        BasConst.PD_command_WORK.ExecuteNonQuery()
-                                    Catch exExec As Exception
-                                        If gCnt <> iErrCnt Then
-                                            Stextrec(sExcelAllName, gCnt + 1 & sErrLine & "," & sTextL)
-                                            iErrCnt = gCnt
-                                            iFErrLine += 1
-                                        End If
-                                        Stextrec(sExcelAllName, gCnt + 1 & sErrLine & ",," & exExec.Message)
-                                    End Try
+                                    SInsertRow(sExcelAllName, gCnt, sErrLine, sTextL, iErrCnt, iFErrLine)
                                 End If
                             Next
                         End If
