@@ -16,7 +16,6 @@ Partial Module BasForm
         PF_FORMORIGINAL_LOAD = True
         PD_SYSTEM_SETTING.sYbCdCk = Nothing
         Dim Setting_Buffer As String = Nothing
-        Dim ValueSelectNo As Integer = 0
         Dim Height_Buffer As Integer = 0
         Dim Width_Buffer As Integer = 0
         Dim InsertCount As Integer = 0  'ｺﾝﾄﾛｰﾙ挿入位置

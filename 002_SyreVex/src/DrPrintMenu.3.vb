@@ -181,8 +181,6 @@ Partial Public Class DrPrintMenu
                         PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" + PF_XMLSTRING_INDEX("ErrPrinterSettingGet"))
                         Exit Sub
                     End Try
-                    cds.Dispose()
-                    dCmd.Dispose()
                 End If
             End Using
         End Using

@@ -501,7 +501,6 @@ Partial Public Class Drprogres
                 sSql = "Alter Table {0} Alter Column F{1} NVARCHAR({2}) "
                 Dim bDHData As Boolean = PF_TABLEEXISTS("DHData", 3, Fcon, True)
                 Dim bDYData As Boolean = PF_TABLEEXISTS("DYData", 3, Fcon, True)
-                If Fcon.State = ConnectionState.Closed Then Fcon.Open()
                 For i = 0 To iRecCnt
                     ' sDigitNo holds unpadded numbers such as "4", which match F_No.ToString. Only
                     ' the split columns are altered, in every data table and in Save_DWData.

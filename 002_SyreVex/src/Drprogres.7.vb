@@ -525,6 +525,8 @@ Partial Public Class Drprogres
             Sql_Wf = ""
             iCol = iMaskDatat2.Rows.Count - 1
             UpdateSQL1 = "Alter Table {0} Alter Column F{1} NVARCHAR({2}) "
+            Dim bDHData As Boolean = PF_TABLEEXISTS("DHData", 3, IDbConnection, True)
+            Dim bDYData As Boolean = PF_TABLEEXISTS("DYData", 3, IDbConnection, True)
             For iRow = 0 To iCol
                 DF_No = DirectCast(iMaskDatat2.Rows(iRow)("F_No"), Integer).ToString("000")
                 DF_Len = iMaskDatat2.Rows(iRow)("F_Leng").ToString
@@ -536,15 +538,13 @@ Partial Public Class Drprogres
                 Else
                     ICommand.CommandText = String.Format(UpdateSQL1, "DMData", DF_No, DF_Len)
                     ICommand.ExecuteNonQuery()
-                    If PF_TABLEEXISTS("DHData", 3, IDbConnection, True) = True Then
-                        If IDbConnection.State = ConnectionState.Closed Then IDbConnection.Open()
+                    If bDHData Then
                         ICommand.CommandText = String.Format(UpdateSQL1, "DHData", DF_No, DF_Len)
                         ICommand.ExecuteNonQuery()
                     End If
                     ICommand.CommandText = String.Format(UpdateSQL1, "DWData", DF_No, DF_Len)
                     ICommand.ExecuteNonQuery()
-                    If PF_TABLEEXISTS("DYData", 3, IDbConnection, True) = True Then
-                        If IDbConnection.State = ConnectionState.Closed Then IDbConnection.Open()
+                    If bDYData Then
                         ICommand.CommandText = String.Format(UpdateSQL1, "DYData", DF_No, DF_Len)
                         ICommand.ExecuteNonQuery()
                     End If
