@@ -521,23 +521,16 @@ Public Class DrReference
                         FMMain.FncMenu.Enabled = True
                     End With
 
-                Case "FRLines"
-                    ' For FRLines, the move to the next owner cell stored by Enter in KeyDown
-                    ' happens only after this form has closed. An invalid cell is ignored.
-                    If Sendret Then
-                        Try
-                            Senddgv.CurrentCell = Senddgv(Sendcol, Sendrow)
-                        Catch ex As Exception
-                        End Try
-                    End If
                 Case Else
+                    ' For FRLines and the grid screens, the move to the next owner cell stored by Enter in
+                    ' KeyDown happens only after this form has closed. An invalid cell is ignored.
                     If Sendret Then
                         Try
                             Senddgv.CurrentCell = Senddgv(Sendcol, Sendrow)
                         Catch ex As Exception
                         End Try
                     End If
-                    FMMain.FncMenu.Enabled = True
+                    If "FRLines" <> tmpOwnerForm.Name Then FMMain.FncMenu.Enabled = True
             End Select
 
         Catch ex As Exception
