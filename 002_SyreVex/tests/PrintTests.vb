@@ -216,22 +216,10 @@ Public Class PrintTests
         menu.Close()
     End Sub
 
-    ' The card's print menu set up as FRCard.SRetPrintMenu does it for the work table's row (or, with a last row, as
-    ' 一括印刷 does it for rows 0 to last), and its F5:印刷; the page is the one cups-pdf writes a moment after the job
+    ' The card's print menu (CardMenu) shown, and its F5:印刷; the page is the one cups-pdf writes a moment after the job
     ' (Nothing if none comes or a message box does).
     Private Function CardPrint(ByRef page As String, Optional last As Integer = 0) As SyreVex.DrPrintMenu
-        PD_SYORI.sMenuRet = "MS0101"
-        PD_SYORI.sCurrentRow = 0
-        PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
-        PD_DATATABLE_WORK = New DataTable
-        PD_adapter_WORK.Fill(PD_DATATABLE_WORK)
-        PS_PRINTMENUSET("Single")
-        PS_PRINTMEMORYSET()
-        PD_ADAPTER_PRINT = PD_adapter_WORK
-        PD_DATATABLE_PRINT = PD_DATATABLE_WORK
-        PS_PRINTFIELDID()
-        Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = If(last = 0, "Single", "All"), .CS_OwnerName = "FRCard", .CS_OwnerForm = New Form With {.Name = "FRCard"},
-                                                  .CS_IndexStart = 0, .CS_IndexEnd = last, .CS_NinusiNo = -1}
+        Dim menu As SyreVex.DrPrintMenu = CardMenu(last)
         Dim before As String() = Pages()
         menu.Show()
         Application.DoEvents()
@@ -245,6 +233,23 @@ Public Class PrintTests
             Threading.Thread.Sleep(100)
         Next
         Return menu
+    End Function
+
+    ' The card's print menu, not yet shown, set up as FRCard.SRetPrintMenu does it for the work table's row (or, with
+    ' a last row, as 一括印刷 does it for rows 0 to last).
+    Private Function CardMenu(last As Integer) As SyreVex.DrPrintMenu
+        PD_SYORI.sMenuRet = "MS0101"
+        PD_SYORI.sCurrentRow = 0
+        PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
+        PD_DATATABLE_WORK = New DataTable
+        PD_adapter_WORK.Fill(PD_DATATABLE_WORK)
+        PS_PRINTMENUSET("Single")
+        PS_PRINTMEMORYSET()
+        PD_ADAPTER_PRINT = PD_adapter_WORK
+        PD_DATATABLE_PRINT = PD_DATATABLE_WORK
+        PS_PRINTFIELDID()
+        Return New SyreVex.DrPrintMenu With {.CS_Syori = If(last = 0, "Single", "All"), .CS_OwnerName = "FRCard", .CS_OwnerForm = New Form With {.Name = "FRCard"},
+                                             .CS_IndexStart = 0, .CS_IndexEnd = last, .CS_NinusiNo = -1}
     End Function
 
     ' The text of a page, read a moment after it appears (cups-pdf may still be writing it).
@@ -265,18 +270,7 @@ Public Class PrintTests
         For w = 1 To 2
             PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F002) VALUES (" & w & ", " & w & ", '東京都千代田区千代田" & w & "')", 1)
         Next
-        PD_SYORI.sMenuRet = "MS0101"
-        PD_SYORI.sCurrentRow = 0
-        PD_adapter_WORK = Activator.CreateInstance(PD_connection_WORK.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From DWData", PD_connection_WORK)
-        PD_DATATABLE_WORK = New DataTable
-        PD_adapter_WORK.Fill(PD_DATATABLE_WORK)
-        PS_PRINTMENUSET("Single")
-        PS_PRINTMEMORYSET()
-        PD_ADAPTER_PRINT = PD_adapter_WORK
-        PD_DATATABLE_PRINT = PD_DATATABLE_WORK
-        PS_PRINTFIELDID()
-        Dim menu As New SyreVex.DrPrintMenu With {.CS_Syori = "All", .CS_OwnerName = "FRCard", .CS_OwnerForm = New Form With {.Name = "FRCard"},
-                                                  .CS_IndexStart = 0, .CS_IndexEnd = 1, .CS_NinusiNo = -1}
+        Dim menu As SyreVex.DrPrintMenu = CardMenu(1)
         Dim before As String() = TestData.Pages()
         menu.Show()
         Application.DoEvents()
