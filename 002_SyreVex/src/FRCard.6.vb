@@ -19,10 +19,10 @@ Partial Friend Class FRCard
         Dim FrmP As dRSaveReserve
         Dim SBaseXmlMsgbox As basXML.PD_XML_MSGBOX_TYPE
 
-        ' A record number of "0" stops here with the NotMaster message, before any table is
+        ' An empty record number or "0" stops here with the NotMaster message, before any table is
         ' changed or saved.
         With CType(Me.Controls("textD_No"), TextBox)
-            If .Text = "0" OrElse .Text = "0" Then
+            If .Text = "" OrElse .Text = "0" Then
                 basXML.PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function",
                     "Item" & basXML.PF_XMLSTRING_INDEX("SaveReserve"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("NotMaster"),
                     Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
@@ -143,6 +143,9 @@ Partial Friend Class FRCard
 
             Catch ex As Exception
                 MsgBox("追加エラー" & Err.Description)
+                FrmP.Dispose()
+                SGetMenuStrip("SearchStandard")
+                Exit Sub
             End Try
             DtWork = Nothing
             'マスターのデータの登録削除
@@ -185,6 +188,7 @@ Partial Friend Class FRCard
             SBaseXmlMsgbox.sMSGTEXT = SBaseXmlMsgbox.sMSGTEXT.Replace("_DATE_", DateCondition.ToString("yyyy/MM/dd"))
             MsgBox(SBaseXmlMsgbox.sMSGTEXT, SBaseXmlMsgbox.sMSGSTYLE, SBaseXmlMsgbox.sMSGTITLE)
         End If
+        FrmP.Dispose()
 
         ' Runs whether the dialog was confirmed or cancelled.
         SGetMenuStrip("SearchStandard")
@@ -212,8 +216,7 @@ Partial Friend Class FRCard
         Dim SIntRowNo As Integer = PD_SYORI.sCurrentRow
         If SBolForm = True Then 'シンプル画面
             ' Types are matched by name, so only these exact classes have their handlers removed.
-            ' Handlers come off before Controls.Clear, which removes the controls from the form
-            ' but does not dispose them.
+            ' Handlers come off before the controls are disposed and cleared from the form.
             For Each C As Control In Controls
                 Dim SStrTypeName As String = C.GetType().Name.ToString
 
@@ -252,6 +255,9 @@ Partial Friend Class FRCard
                 End Select
             Next
 
+            For SIntIdx As Integer = Me.Controls.Count - 1 To 0 Step -1
+                Me.Controls(SIntIdx).Dispose()
+            Next
             Me.Controls.Clear()
             '基本のフォームをこの処理に合わせて配置する
             '合わせて、各コントロールに合わせる
@@ -296,6 +302,9 @@ Partial Friend Class FRCard
                             RemoveHandler GRD.CellValidated, AddressOf GridView_CellValidated
                             GRD = Nothing
                     End Select
+                Next
+                For SIntIdx As Integer = Me.Controls.Count - 1 To 0 Step -1
+                    Me.Controls(SIntIdx).Dispose()
                 Next
                 Me.Controls.Clear()
 
