@@ -61,17 +61,17 @@ Partial Friend Class FRCard
                         IEnd_i = CInt((PD_CARD_CONTROL(IntCC).sYUBINSET.Length - 4) / 3 - 1)
                         ReDim _Obj(IEnd_i)
                         For I = 0 To IEnd_i
-                            Index = CInt(PD_CARD_CONTROL(IntCC).sYUBINSET.Substring(4 + I * 3, 3))
+                            Dim SubIndex As Integer = CInt(PD_CARD_CONTROL(IntCC).sYUBINSET.Substring(4 + I * 3, 3))
                             ' A field number of 0 leaves that slot of _Obj as Nothing, so
                             ' PF_POSTALSUPPOT can receive an array with empty entries.
-                            If Index = 0 Then
+                            If SubIndex = 0 Then
                                 Continue For
                             End If
                             For Each _tbObj As Control In Me.Controls
                                 If TypeOf _tbObj Is CS_MaxByteTextBox = False Then
                                     Continue For
                                 End If
-                                If _tbObj.Name <> "textField" & Index Then
+                                If _tbObj.Name <> "textField" & SubIndex Then
                                     Continue For
                                 End If
                                 _Obj(I) = CType(_tbObj, CS_MaxByteTextBox)
@@ -245,6 +245,7 @@ Partial Friend Class FRCard
                     If FrmR.ShowDialog = Windows.Forms.DialogResult.OK Then
                         SendKeys.Send("{TAB}")
                     End If
+                    FrmR.Dispose()
             End Select
         Catch ex As Exception
         End Try
@@ -338,6 +339,7 @@ Partial Friend Class FRCard
         Select Case e.KeyCode
             Case Keys.Up
                 e.IsInputKey = True
+                RemoveHandler CType(sender, Control).PreviewKeyDown, AddressOf GRIDVIEW_PreviewKeyDown
 
                 ' Shift+Tab moves focus to the previous control on the form.
                 SendKeys.Send("+{TAB}")
@@ -655,6 +657,7 @@ Partial Friend Class FRCard
             .csFileName = strfilename
             }
         DrMi.ShowDialog()
+        DrMi.Dispose()
 
     End Sub
 

@@ -459,13 +459,13 @@ Public Class SearchTests
         Click("AddNew")
         Dim fr = Open(Of FRCard)()
         fr.Controls("comboField4").Text = "1"
-        Dim shown As Drawing.Image = Nothing
+        Dim shown As Integer = 0
         TestData.OnDialog(Of dRMemoImage)(Sub(d)
-                                     shown = d.BackgroundImage
+                                     shown = d.BackgroundImage.Width
                                      d.Close()
                                  End Sub)
         GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr.Controls("labelField4"), {New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0)})
-        Assert.Equal(8, shown.Width)
+        Assert.Equal(8, shown)
     End Sub
 
     ' M14: with 参照001001W100I004 (list 1, one column 100 wide, into field 4) on 変換コメント, entering the field opens
