@@ -171,8 +171,8 @@ Partial Friend Class FRCard
     End Sub
 
     Private Sub FRCard_KeyUp(Sender As Object, e As KeyEventArgs) Handles Me.KeyUp
-        ' Restoring on Ctrl release happens only on the MS0101 screen.
-        If PD_SYORI.sMenuRet <> "MS0101" Then Exit Sub
+        ' Only the Ctrl release is handled here; the menu change applies only on the MS0101 screen.
+        If e.KeyCode <> Keys.ControlKey Then Exit Sub
         Select Case e.KeyCode
             Case Keys.ControlKey
                 e.Handled = True
@@ -421,13 +421,13 @@ Partial Friend Class FRCard
                                                 Try
                                                     Select Case .DataType
                                                         Case "数値"
-                                                            ' DirectCast succeeds only when the stored value is
-                                                            ' really a Double or a Date. Any other numeric or
+                                                            ' Numbers are converted with CDbl. DirectCast succeeds
+                                                            ' only when the stored value is really a Date. Any other
                                                             ' date column type throws, and the Catch below shows
                                                             ' that as a message. A DBNull value gives "" from
                                                             ' ToString and fails the check, so the box keeps
                                                             ' whatever text it had.
-                                                            If IsNumeric(SDataRow(sName).ToString) = True Then .Text = DirectCast(SDataRow(sName), Double).ToString(.Format)
+                                                            If IsNumeric(SDataRow(sName).ToString) = True Then .Text = CDbl(SDataRow(sName)).ToString(.Format)
                                                         Case "日付", "日時"
                                                             If IsDate(SDataRow(sName).ToString) = True Then .Text = DirectCast(SDataRow(sName), Date).ToString(.Format)
                                                         Case Else
