@@ -155,6 +155,8 @@ Partial Friend Class FRCard
                     PD_command_DATA.ExecuteNonQuery()
 
                 Catch ex As Exception
+                    MsgBox("更新エラー" & Err.Description)
+                    Exit Sub
                 End Try
             Else
                 '新規保存の時処理
@@ -206,6 +208,8 @@ Partial Friend Class FRCard
                     PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
                     MsgBox("追加エラー" & Err.Description)
+                    CType(Me.Controls("textD_No"), CS_MaxByteTextBox).Text = "0"
+                    Exit Sub
                 End Try
             End If
             If PF_TABLEEXISTS("DigitData", 0, Nothing, True) = False Then
@@ -254,7 +258,7 @@ Partial Friend Class FRCard
                                     dataSetd.Rows(0).Item(strItemName) = .Rows(iRCount).Item(II)
                                 End If
                             Case "DateTime"
-                                If dataSetd.Rows(0).Item(strItemName).ToString < .Rows(iRCount).Item(II).ToString Then
+                                If CDate(dataSetd.Rows(0).Item(strItemName)) < CDate(.Rows(iRCount).Item(II)) Then
                                     dataSetd.Rows(0).Item(strItemName) = .Rows(iRCount).Item(II)
                                 End If
                             Case "Boolean"
@@ -304,6 +308,8 @@ Partial Friend Class FRCard
                                 PD_adapter_WORK = New OleDbDataAdapter(PD_SQLWORK, PD_connection_WORK)
                                 PD_adapter_WORK.Fill(DataL)
                             Catch ex As Exception
+                                MsgBox("読込エラー" & Err.Description)
+                                Exit Sub
 
                             End Try
 
@@ -418,7 +424,7 @@ Partial Friend Class FRCard
                                                 strInsertValue = strInsertValue & ", " & iDataNo.ToString
                                             Case Else
                                                 If "" = DataL.Rows(I).Item(II).ToString Then
-                                                    If "Boolean" = DataL.Columns(II).GetType.Name Then
+                                                    If "Boolean" = DataL.Columns(II).DataType.Name Then
                                                         strInsertColumns = strInsertColumns & ", " & strItemName
                                                         strInsertValue = strInsertValue & ", False"
                                                     End If
@@ -496,8 +502,8 @@ Partial Friend Class FRCard
                                                 If CDate(dataSetd.Rows(0).Item(strItemName)) < CDate(.Rows(I).Item(II)) Then
                                                     dataSetd.Rows(0).Item(strItemName) = .Rows(I).Item(II)
                                                 End If
-                                            Case "System.Boolean"
-                                            Case "System.Int32"
+                                            Case "Boolean"
+                                            Case "Int32"
                                                 Try
                                                     Dim itemp As Integer = dataSetd.Rows(0).Item(strItemName)
                                                     If itemp < CInt(.Rows(I).Item(II)) Then
