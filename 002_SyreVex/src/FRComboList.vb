@@ -87,13 +87,14 @@ Public Class FRComboList
                         Else
                             ' The list number must be 1 to 999. A value of 0 or below gets the
                             ' same "Over" message as one above 999.
-                            If 999 < CInt(e.FormattedValue.ToString()) Then
+                            Dim INTVAL As Integer
+                            If Not Integer.TryParse(e.FormattedValue.ToString(), INTVAL) OrElse 999 < INTVAL Then
                                 'XMLMSG 2211
                                 'this.Name,"MsgBox","Over"
                                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name, "DataGridView", "Field" & PF_XMLSTRING_INDEX("0"), "MsgBox" & PF_XMLSTRING_INDEX("Over"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                                 '編集中止（EndEdit)
                                 e.Cancel = True
-                            ElseIf 1 > CInt(e.FormattedValue.ToString()) Then
+                            ElseIf 1 > INTVAL Then
                                 'XMLMSG 2211
                                 'this.Name,"MsgBox","Over"
                                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name, "DataGridView", "Field" & PF_XMLSTRING_INDEX("0"), "MsgBox" & PF_XMLSTRING_INDEX("Over"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
@@ -106,7 +107,7 @@ Public Class FRComboList
                                         ' An empty cell (such as the placeholder row) gives
                                         ' CInt(Nothing) = 0. Valid numbers are at least 1, so the
                                         ' placeholder never counts as a duplicate.
-                                        If INTKEY = CInt(.Rows(LOOPCNT).Cells(0).Value) Then
+                                        If Not IsDBNull(.Rows(LOOPCNT).Cells(0).Value) AndAlso INTKEY = CInt(.Rows(LOOPCNT).Cells(0).Value) Then
                                             'XMLMSG 2212
                                             'this.Name,"MsgBox","Overlap"
                                             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name, "DataGridView", "Field" & PF_XMLSTRING_INDEX("0"), "MsgBox" & PF_XMLSTRING_INDEX("Overlap"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
