@@ -21,6 +21,7 @@ Friend Class FRFind
     Private SSTRINGWHERE As String = ""
     Private SSTRINGORDER As String = ""
     Private SPAINTCHECK As Boolean = False '一度だけPaintメソッドを処理するフラグ
+    Private SERRORFLAG As Boolean = False
     '検索フィールドデータ有無抽出
     Private i As Integer = 0
     Private iEndWrk As Integer = 0
@@ -70,6 +71,7 @@ Friend Class FRFind
     '---------------------------------------------------------------------------------
     Private Sub SWHERESTRING()
         On Error GoTo PE_ERROR_PROC
+        SERRORFLAG = False
         Dim WHERESTR As String = Nothing
         Dim ORDERSTR As String = Nothing
         Dim DataType As String = Nothing
@@ -130,7 +132,7 @@ Friend Class FRFind
                         Case "日付"
                             ' Dates are sent as a #yyyy/MM/dd# literal. A text that Date.Parse
                             ' rejects jumps to PE_ERROR_PROC.
-                            WHERESTR += " = #" + Date.Parse(.Text).ToString("yyyy/MM/dd") + "#"
+                            WHERESTR += " = #" + Date.Parse(.Text).ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) + "#"
                         Case Else
                             ' F_Find selects the match style: "1" matches the end, "2" matches
                             ' anywhere, "3" matches exactly, and any other value matches the
@@ -152,13 +154,13 @@ Friend Class FRFind
         SSTRINGWHERE = WHERESTR
         SSTRINGORDER = ORDERSTR
         Exit Sub
-' Any parse or lookup error clears both strings, so RET_SEARCH then runs with no WHERE clause at
-' all.
+' Any parse or lookup error clears both strings and sets SERRORFLAG, so RET_SEARCH stops.
 PE_ERROR_PROC:
         MsgBox(Err.Description)
         MsgBox("検索データ入力を確認してください", MsgBoxStyle.Exclamation)
         SSTRINGWHERE = ""
         SSTRINGORDER = ""
+        SERRORFLAG = True
     End Sub
 
     '------------------------------------------------------------------------------------------------------------------------------
@@ -178,12 +180,17 @@ PE_ERROR_PROC:
         Try
             PD_command_WORK.ExecuteNonQuery()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            Exit Sub
         End Try
         If PD_SYSTEM_SETTING.sLinesCheck = True Then
             PD_command_WORK.CommandText = "Delete From DWDataLines"
             PD_command_WORK.ExecuteNonQuery()
         End If
         SWHERESTRING()
+        If SERRORFLAG Then
+            Exit Sub
+        End If
         PD_SQLWORK = "Select Count(AutoNo) As cc From DMData"
         If SSTRINGWHERE <> Nothing Then
             PD_SQLWORK += " WHERE " + SSTRINGWHERE
@@ -335,8 +342,8 @@ PE_ERROR_PROC:
             If s = "" Then
                 Exit Sub
             End If
-            If vbCrLf = s.Substring(s.Length - 1, 1) Then
-                .Text = s.Substring(0, s.Length - 1)
+            If s.EndsWith(vbCrLf) Then
+                .Text = s.Substring(0, s.Length - 2)
             End If
         End With
 
@@ -510,6 +517,7 @@ PE_ERROR_PROC:
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
     '------------------------------------------------------------------------------------------------------------------------------
