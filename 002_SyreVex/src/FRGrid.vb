@@ -175,7 +175,7 @@ Partial Friend Class FRGrid
 	End Sub
 	Private Sub FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
 
-		' Any error in a menu action ends the handler silently.
+		' Any error in a menu action is shown and ends the handler.
 		On Error GoTo FUNCTION_ERR
 
 		Select Case strRetSyori
@@ -203,6 +203,7 @@ Partial Friend Class FRGrid
 
 		Exit Sub
 FUNCTION_ERR:
+		MsgBox(Err.Description, MsgBoxStyle.Exclamation, Application.ProductName)
 	End Sub
 	Private Sub RET_ADDNEW()
 
@@ -233,7 +234,7 @@ FUNCTION_ERR:
 		Try
 			'行
 			If CType(Me.Controls("dgvRead"), DataGridView).RowCount < 1 Then Exit Sub
-			PD_SYORI.sGridRow = CType(Me.Controls("dgvRead"), DataGridView).CurrentRow.Index
+			PD_SYORI.sGridRow = PD_DATATABLE_DATA.Rows.IndexOf(CType(CType(Me.Controls("dgvRead"), DataGridView).CurrentRow.DataBoundItem, DataRowView).Row)
 		Catch ex As Exception
 			Exit Sub
 		End Try
@@ -282,7 +283,7 @@ FUNCTION_ERR:
 		Catch moe As Exception
 			' On a duplicate key, the method returns here. The card is not opened and this list
 			' stays open. Any other error is shown, and the card still opens.
-			Select Case CType(moe, OleDbException).ErrorCode
+			Select Case If(TypeOf moe Is OleDbException, CType(moe, OleDbException).ErrorCode, 0)
 				'キー項目でいれる
 				Case -2147217833		'Duplicate エントリー書き込み時追加データのキー項目が既存のレコードと重複してる（型ミス）
 					Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name, "Function", "Item" & PF_XMLSTRING_INDEX("DataRet"),
@@ -357,6 +358,7 @@ FUNCTION_ERR:
 				Next
 			Catch ex As Exception
 				MsgBox(Err.Description)
+				Exit Sub
 			End Try
 		End With
 		DgvWork = Nothing
@@ -391,19 +393,24 @@ FUNCTION_ERR:
 
 		' Reload only when no grid row is remembered. When the card returns with a stored row, the
 		' table already in PD_DATATABLE_DATA is shown again and the selection is restored below.
-		' Fill errors are swallowed, so a failed search shows an empty grid.
+		' A fill error is shown after the load, and the grid is then empty.
 		If PD_SYORI.sGridRow < 0 Then
+			Dim loadTable As New DataTable
+			Dim loadAdapter As New OleDbDataAdapter(Me.SSELECTSQL, PD_connection_DATA)
+			Dim loadError As Exception = Nothing
 			loadTask = Task.Run(Sub()
-								PD_DATATABLE_DATA = New DataTable
-								PDADAPTER_DATA = New OleDbDataAdapter(Me.SSELECTSQL, PD_connection_DATA)
 								Try
-									PDADAPTER_DATA.Fill(PD_DATATABLE_DATA)
+									loadAdapter.Fill(loadTable)
 								Catch ex As Exception
+									loadError = ex
 								End Try
 							End Sub)
 			' The fill runs on a worker thread. Await resumes on the UI thread before the grid is
 			' touched.
 			Await loadTask
+			PD_DATATABLE_DATA = loadTable
+			PDADAPTER_DATA = loadAdapter
+			If loadError IsNot Nothing Then MsgBox(loadError.Message, MsgBoxStyle.Exclamation, Application.ProductName)
 		End If
 
 		'------------------------------------------------------------------------------
@@ -442,9 +449,9 @@ FUNCTION_ERR:
 			If PD_SYORI.sMenuRet <> "MM0101" Then
 				Try
 					If PD_SYORI.sGridRow >= 0 Then
-						' Column 1 is the cell selected, so the grid needs at least two columns. A
-						' failure is reported, not raised.
-						Me.DgvRead.CurrentCell = DgvRead(1, PD_SYORI.sGridRow)
+						' Column 1 of the row that shows record sGridRow (the list may be sorted) is the
+						' cell selected, so the grid needs at least two columns. A failure is reported, not raised.
+						Me.DgvRead.CurrentCell = DgvRead.Rows.Cast(Of DataGridViewRow)().First(Function(r) CType(r.DataBoundItem, DataRowView).Row Is PD_DATATABLE_DATA.Rows(PD_SYORI.sGridRow)).Cells(1)
 					End If
 				Catch ex As Exception
 					MsgBox("検索一覧行移動エラー" & Err.Description)
