@@ -119,7 +119,7 @@ Public Class FRLines
                             For WRet = 1 To IListNo
                                 SSQLWORK += ", F" & WRet.ToString("000")
                             Next
-                            SSQLWORK += ",D_No"
+                            SSQLWORK = SSQLWORK.Substring(1) & ",D_No"
                     End Select
                     Dim SSortClm As String
                     If 0 > SSQLWORK.IndexOf(",") Then
@@ -489,10 +489,10 @@ Public Class FRLines
                                     ItemM.ToolTipText = x.ChildNodes(Ii).InnerText
                                 Case "DropDownItem"
                                     Dim itemDropDown As New ToolStripMenuItem
-                                    itemDropDown.Name = Xn.GetAttribute("Index")
-                                    itemDropDown.Tag = ItemD.Name
-                                    ItemD = itemDropDown
                                     Xn = CType(x.ChildNodes(Ii), Xml.XmlElement)
+                                    itemDropDown.Name = Xn.GetAttribute("Index")
+                                    itemDropDown.Tag = itemDropDown.Name
+                                    ItemD = itemDropDown
 
                                     IEnd_Iii = x.ChildNodes(Ii).ChildNodes.Count - 1
                                     For Iii = 0 To IEnd_Iii
@@ -770,7 +770,7 @@ Public Class FRLines
                 For I = 0 To IEnd_I
 
                     With .Columns
-                        Dim IType As Integer
+                        Dim IType As Integer = 0
                         ICtlIndex = DirectCast(DTMask.Rows(I).Item("F_No"), Integer)
                         With PD_CARD_CONTROL(ICtlIndex)
                             .sUSE = True
@@ -946,7 +946,7 @@ Public Class FRLines
                                             .sIMEMODE = "2"
                                             .sINPUTMASK = 4
                                         Case "ｶｽﾀﾏ"
-                                            PD_SYSTEM_SETTING.sYbCdCk = Format(CStr(PD_DATATABLE_MASKBAS.Rows(I).Item("F_No").ToString), "00") & Replace(SWork, "ｶｽﾀﾏ", vbNullString)
+                                            PD_SYSTEM_SETTING.sYbCdCk = Format(CStr(DTMask.Rows(I).Item("F_No").ToString), "00") & Replace(SWork, "ｶｽﾀﾏ", vbNullString)
 
                                         Case Else
                                             Select Case SWork.PadRight(2).Substring(0, 2)
@@ -996,7 +996,7 @@ Public Class FRLines
             If IMinSW < Iwidth Then Iwidth = IMinSW
             Size = New Size(Iwidth, Iheight)
         Catch ex As Exception
-
+            If PD_DATATABLE_LINES.Rows.Count > 0 Then MsgBox("明細表示エラー(" & Me.Name & ") " + Err.Description) ' No lines: Load has closed it, and the sizing by Rows(0) fails quietly.
         End Try
     End Sub
     Private Sub SRetMenuStrip(StrSyori As String)
@@ -1226,7 +1226,9 @@ Public Class FRLines
                         PD_command_DATA.CommandText = "Update SSSetting Set DATANO_COUNT = " & (WDNo + 1).ToString
                         PD_command_DATA.ExecuteNonQuery()
                     Catch ex As Exception
-                        WDNo = 0
+                        MsgBox("追加エラー" + Err.Description)
+                        If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
+                        Exit Sub
                     End Try
 
                     IEnd_I = .Columns.Count - 1
@@ -1835,7 +1837,7 @@ Public Class FRLines
                 PDADAPTER_LINES.Update(PD_DATATABLE_LINES)
                 COMB.Dispose()
             Catch ex As Exception
-
+                MsgBox("明細更新エラー(" & Me.Name & ") " + Err.Description)
             End Try
 
         End If
