@@ -7,7 +7,7 @@ Imports System.Data.OleDb
 Public Class FRList
 
     ''' <summary>
-    ''' Grid row indexes of the rows handed to the print dialog. The array is resized for every
+    ''' List row indexes of the rows handed to the print dialog. The array is resized for every
     ''' print run.
     ''' </summary>
     Public SIDXPRINT(0) As Integer
@@ -194,7 +194,7 @@ L0:
                             .CustomRowIndex = xR,
                             .CustomOwnerForm = Me,
                             .CustomCardCheck = False,
-                            .CsImeMode = .ImeMode,
+                            .CsImeMode = CType(sender, DataGridView).ImeMode,
                             .Owner = Me
                         }
                     ' The reference dialog is modeless, so grid events keep running while it is
@@ -281,13 +281,13 @@ L0:
                 Call SET_MASTER(e.RowIndex)
             End If
 
-            Dim dt As DataTable = CType(.DataSource, DataTable)
+            Dim dRow As DataRow = CType(.Rows(e.RowIndex).DataBoundItem, DataRowView).Row
             ' A row gets a work number the first time any of its cells becomes non-empty. Writing
             ' W_No raises this event again, but W_No is no longer empty by then, so no second
             ' number is drawn. A number that has been given is never replaced here.
-            If dt.Rows(e.RowIndex)("W_No").ToString = "" Then
-                If dt.Rows(e.RowIndex)(.Columns(e.ColumnIndex).Name).ToString <> "" Then
-                    dt.Rows(e.RowIndex)("W_No") = F_WNO()
+            If dRow("W_No").ToString = "" Then
+                If dRow(.Columns(e.ColumnIndex).Name).ToString <> "" Then
+                    dRow("W_No") = F_WNO()
                     Me.Refresh()
                 End If
             End If
@@ -461,7 +461,7 @@ L23:
             ' edited values.
             .EndEdit()
             If 0 <= .CurrentRow.Index Then
-                PD_DATATABLE_LIST.Rows(.CurrentRow.Index).EndEdit()
+                CType(.CurrentRow.DataBoundItem, DataRowView).Row.EndEdit()
             End If
 
         End With
@@ -495,7 +495,7 @@ L23:
         Try
             With CType(Me.Controls(CDGV), DataGridView)
                 PD_DATATABLE_PRINT = CType(.DataSource, DataTable)
-                iRow = .CurrentRow.Index
+                iRow = PD_DATATABLE_LIST.Rows.IndexOf(CType(.CurrentRow.DataBoundItem, DataRowView).Row)
                 PD_SYORI.sCurrentRow = .CurrentRow.Index
             End With
 
@@ -513,7 +513,7 @@ L23:
             If PD_DATATABLE_LIST.Rows(iRow).Item("W_No").ToString <> "" And
                PD_DATATABLE_LIST.Rows(iRow).Item("PrintCheck").ToString = "" Then
                 PD_DATATABLE_PRINT.ImportRow(PD_DATATABLE_LIST.Rows(iRow))
-                ' SIDXPRINT(0) gives the print dialog the grid index of the row being printed.
+                ' SIDXPRINT(0) gives the print dialog the list index of the row being printed.
                 SIDXPRINT(0) = iRow
             End If
             PD_SYORI.sCurrentRow = 0
@@ -574,7 +574,7 @@ L23:
 
             DrPrints.ShowDialog()   '印刷
             ' Recolors the printed row from its PrintCheck value after the dialog closes.
-            Call SFORECOLOR(iRow)
+            Call SFORECOLOR(CType(Me.Controls(CDGV), DataGridView).CurrentRow.Index)
 
         Catch ex As Exception
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "DrPrintMenu", "Form", "MsgBox" & PF_XMLSTRING_INDEX("ErrSinglePrint"))
@@ -632,7 +632,7 @@ L23:
                 ' Total pages: without a pages field each row counts as one page. With the field,
                 ' the row values are summed and an empty value counts as 1, so "", "3" and "2"
                 ' give 6. If the field is missing from the table, the row count is used. A
-                ' non-numeric value throws in CInt, and the empty Catch then skips the dialog.
+                ' non-numeric value throws in CInt, and the Catch then reports it instead of the dialog.
                 If PD_SYSTEM_SETTING.sPrintPagesField = "" Then
                     DrPrints.CS_TOTALPAGE = PD_DATATABLE_PRINT.Rows.Count
                 Else
@@ -662,7 +662,7 @@ L23:
                 Call SFORECOLOR(-1)
 
             Catch ex As Exception
-
+                MsgBox("全件印刷処理エラー(fRList/RET_ALLPRINT)" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, "楽送")
             End Try
         End With
     End Function
@@ -694,6 +694,7 @@ L23:
                 Else
                     IRow = .SelectedRows(PI).Index
                 End If
+                Dim dRow As DataRow = CType(.Rows(IRow).DataBoundItem, DataRowView).Row
                 If lines Then
                     If .Rows(IRow).Cells("W_No").Value.ToString <> "" Then
                         PD_SQLWORK = "Delete * From DSDataLines Where W_No=" & .Rows(IRow).Cells("W_No").Value.ToString
@@ -708,12 +709,12 @@ L23:
                         ' W_No is cleared as well, so the row counts as blank for NEWLINE and for
                         ' print selection.
                         Case "W_No"
-                            dt.Rows(IRow)(i) = DBNull.Value
+                            dRow(i) = DBNull.Value
                         Case Else
-                            dt.Rows(IRow)(i) = DBNull.Value
+                            dRow(i) = DBNull.Value
                     End Select
                 Next
-                dt.Rows(IRow).EndEdit()
+                dRow.EndEdit()
             Next
 
         End With
@@ -807,7 +808,7 @@ L23:
                             }
                 If dn.ShowDialog = DialogResult.OK Then
                     .EndEdit() ' Mono writes the open cell's unchanged editor text back over the record put into the row below.
-                    Dim ix As Integer = .CurrentRow.Index
+                    Dim ix As Integer = dt.Rows.IndexOf(CType(.CurrentRow.DataBoundItem, DataRowView).Row)
                     If dt.Rows(ix).Item("W_No").ToString = "" Then
                         blnNo = True
                     Else
@@ -890,7 +891,7 @@ L23:
                 Dim intDno As Long
                 Dim intWno As Long
                 With CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)
-                    Dim IRow As Integer = .CurrentRow.Index
+                    Dim IRow As Integer = PD_DATATABLE_LIST.Rows.IndexOf(CType(.CurrentRow.DataBoundItem, DataRowView).Row)
                     If PD_DATATABLE_LIST.Rows(IRow).Item("D_No").ToString = "" Then
                         intDno = 0
                     Else
@@ -938,7 +939,7 @@ L23:
             Try
                 Dim intWNO As Long
                 With CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)
-                    Dim IRow As Integer = .CurrentRow.Index
+                    Dim IRow As Integer = PD_DATATABLE_LIST.Rows.IndexOf(CType(.CurrentRow.DataBoundItem, DataRowView).Row)
                     ' DirectCast needs W_No to hold a boxed Integer. DBNull throws into the empty
                     ' Catch.
                     intWNO = DirectCast(PD_DATATABLE_LIST.Rows(IRow)("W_No"), Integer)
@@ -1220,6 +1221,7 @@ L0:
             CType(Me.Controls(CDGV), CS_DATAGRIDVIEW).DataSource = PD_DATATABLE_LIST
         Else
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("InputCancel"))
+            Exit Sub
         End If
 
         If PF_TABLEEXISTS("WInport", 1, Nothing, False) = False Then Exit Sub
@@ -1270,13 +1272,13 @@ L0:
 
 #Region "行挿入"
     ''' <summary>
-    ''' Fills the current row from the DMData master record for its D_No. Long.Parse throws on an
+    ''' Fills row Rowi from the DMData master record for its D_No. Long.Parse throws on an
     ''' empty or non-numeric D_No, and the exception reaches Dgv_CellValueChanged's handler.
     ''' </summary>
     Private Sub SET_MASTER(Rowi As Integer)
         With CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)
             Dim wList As DataTable = CType(.DataSource, DataTable)
-            Dim IRow As Integer = .CurrentRow.Index
+            Dim IRow As Integer = wList.Rows.IndexOf(CType(.Rows(Rowi).DataBoundItem, DataRowView).Row)
             Dim intWNo As Long = 0
             Dim intDNo As Long = Long.Parse(wList.Rows(IRow)("D_No").ToString)
 
@@ -1372,7 +1374,7 @@ L0:
 #Region "行前景色"
     ''' <summary>
     ''' Colors a row by its PrintCheck mark: purple when marked, black when empty. -1 recolors every
-    ''' row. Grid row i is matched with PD_DATATABLE_LIST row i.
+    ''' row. Each grid row is read through the table row bound to it.
     ''' </summary>
     Private Sub SFORECOLOR(ByVal iRow As Integer)
         On Error GoTo L0
@@ -1380,7 +1382,8 @@ L0:
         With CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)
             If -1 = iRow Then
                 For iRow = 0 To .Rows.Count - 1
-                    If PD_DATATABLE_LIST.Rows(iRow).Item("PrintCheck").ToString = "" Then
+                    If .Rows(iRow).IsNewRow Then Continue For
+                    If CType(.Rows(iRow).DataBoundItem, DataRowView).Row.Item("PrintCheck").ToString = "" Then
                         col = Color.Black
                     Else
                         col = Color.Purple
@@ -1390,7 +1393,7 @@ L0:
                     Next
                 Next
             Else
-                If PD_DATATABLE_LIST.Rows(iRow).Item("PrintCheck").ToString = "" Then
+                If CType(.Rows(iRow).DataBoundItem, DataRowView).Row.Item("PrintCheck").ToString = "" Then
                     col = Color.Black
                 Else
                     col = Color.Purple
@@ -1462,7 +1465,7 @@ L0:
 
             DgvData.EndEdit()
             If DgvData.CurrentRow.IsNewRow = False Then
-                PD_DATATABLE_LIST.Rows(iRow).EndEdit()
+                CType(DgvData.Rows(iRow).DataBoundItem, DataRowView).Row.EndEdit()
             End If
 
             If 0 < DgvData.SelectedRows.Count Then
@@ -1471,15 +1474,16 @@ L0:
                 End If
                 PD_DATATABLE_PRINT = New DataTable
                 PD_DATATABLE_PRINT = PD_DATATABLE_LIST.Clone
-                ' SIDXPRINT is sized to the selection and holds grid indexes by selection
+                ' SIDXPRINT is sized to the selection and holds list indexes by selection
                 ' position. Only rows that have a W_No and no PrintCheck mark are copied.
                 Array.Resize(SIDXPRINT, DgvData.SelectedRows.Count)
                 For iy As Integer = DgvData.SelectedRows.Count - 1 To 0 Step -1
                     If DgvData.SelectedRows(iy).IsNewRow = False Then
-                        If PD_DATATABLE_LIST.Rows(DgvData.SelectedRows(iy).Index).Item("W_No").ToString <> "" And
-                            PD_DATATABLE_LIST.Rows(DgvData.SelectedRows(iy).Index).Item("PrintCheck").ToString = "" Then
-                            PD_DATATABLE_PRINT.ImportRow(PD_DATATABLE_LIST.Rows(DgvData.SelectedRows(iy).Index))
-                            SIDXPRINT(iy) = DgvData.SelectedRows(iy).Index
+                        Dim xRow As DataRow = CType(DgvData.SelectedRows(iy).DataBoundItem, DataRowView).Row
+                        If xRow.Item("W_No").ToString <> "" And
+                            xRow.Item("PrintCheck").ToString = "" Then
+                            PD_DATATABLE_PRINT.ImportRow(xRow)
+                            SIDXPRINT(iy) = PD_DATATABLE_LIST.Rows.IndexOf(xRow)
                         End If
                     End If
                 Next
@@ -1500,14 +1504,15 @@ L1:
                         PD_DATATABLE_PRINT = RowSel.CopyToDataTable
                     End If
                 Else
-                    ' On a sorted grid, every list row is taken in the grid's sort order, with no
-                    ' W_No or PrintCheck filter.
+                    ' On a sorted grid, the same rows are taken in the grid's sort order, with the
+                    ' same W_No and PrintCheck filter.
                     DV = New DataView(PD_DATATABLE_LIST)
                     If CType(Me.Controls(CDGV), DataGridView).SortOrder.ToString = "Descending" Then
                         DV.Sort = CType(Me.Controls(CDGV), DataGridView).SortedColumn.Name & " DESC"
                     Else
                         DV.Sort = CType(Me.Controls(CDGV), DataGridView).SortedColumn.Name & " ASC"
                     End If
+                    DV.RowFilter = "NOT W_No IS NULL AND (PrintCheck IS NULL OR ''=PrintCheck)"
                     PD_DATATABLE_PRINT = DV.ToTable
                 End If
             End If
@@ -1531,15 +1536,15 @@ L1:
 
         If "PrintCheck" = DgvData.Columns(DgvData.CurrentCell.ColumnIndex).Name Then
             PD_SYORI.sGridRow = DgvData.CurrentRow.Index
-            With PD_DATATABLE_LIST
-                If DBNull.Value Is .Rows(PD_SYORI.sGridRow).Item("W_No") Then
+            With CType(DgvData.CurrentRow.DataBoundItem, DataRowView).Row
+                If DBNull.Value Is .Item("W_No") Then
                     Exit Sub
                 End If
                 Dim sMsg As String = PF_GETXMLSELECTNODES(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Text" & PF_XMLSTRING_INDEX("PrintCheckText")).InnerText
-                If .Rows(PD_SYORI.sGridRow).Item("PrintCheck").ToString = "" Then
-                    .Rows(PD_SYORI.sGridRow).Item("PrintCheck") = sMsg
+                If .Item("PrintCheck").ToString = "" Then
+                    .Item("PrintCheck") = sMsg
                 Else
-                    .Rows(PD_SYORI.sGridRow).Item("PrintCheck") = ""
+                    .Item("PrintCheck") = ""
                 End If
 
                 Call SFORECOLOR(PD_SYORI.sGridRow)
@@ -1579,25 +1584,39 @@ L0:
         'テーブルがない時作成
         Call PS_GRIDLAYOUT_TABLE()
 
+        Dim dtOld As New DataTable
+        Dim dapOld As New OleDbDataAdapter("Select * From SMGridLayout Where MenuRet=?", PD_connection_DATA) With {
+            .AcceptChangesDuringFill = False
+        }
+        dapOld.SelectCommand.Parameters.AddWithValue("?", PD_SYORI.sMenuRet)
+        dapOld.Fill(dtOld)
+
         PD_SQLWORK = "Delete From SMGridLayout Where MenuRet='" & PD_SYORI.sMenuRet & "'"
         Call PF_EXECUTENONQUERY(PD_SQLWORK, 0, False)
 
         With CType(Me.Controls(CDGV), CS_DATAGRIDVIEW)
             If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
-            ' Insert errors are swallowed, so after the delete above the saved layout can be
-            ' partial or empty.
+            ' PF_EXECUTENONQUERY shows an insert error itself and returns -1. The previous layout
+            ' is then written back and no success message is shown.
             Try
                 PD_SQLWORK = "INSERT INTO SMGridLayout (MenuRet,ColumnID,ColumnName,RowHeight,ColumnWidth,ColumnVew) "
                 PD_SQLWORK = PD_SQLWORK & "VALUES ('" & PD_SYORI.sMenuRet & "',-1,'HeaderHeight'," & .ColumnHeadersHeight & ",0,0)"
-                Call PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                If PF_EXECUTENONQUERY(PD_SQLWORK, 0, True) < 0 Then Throw New DataException(PD_SQLWORK)
 
                 For cnt As Integer = 0 To .Columns.Count - 1
                     PD_SQLWORK = "INSERT INTO SMGridLayout (MenuRet,ColumnID,ColumnName,RowHeight,ColumnWidth,ColumnVew,DspID) "
                     PD_SQLWORK = PD_SQLWORK & "VALUES ('" & PD_SYORI.sMenuRet & "'," & cnt & ",'" & .Columns(cnt).Name & "'," & .Rows(0).Height & "," & .Columns(cnt).Width & "," & .Columns(cnt).Visible & "," & .Columns(cnt).DisplayIndex & ")"
-                    Call PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    If PF_EXECUTENONQUERY(PD_SQLWORK, 0, True) < 0 Then Throw New DataException(PD_SQLWORK)
 
                 Next cnt
             Catch ex As Exception
+                PD_SQLWORK = "Delete From SMGridLayout Where MenuRet='" & PD_SYORI.sMenuRet & "'"
+                Call PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                Dim cbOld As New OleDbCommandBuilder(dapOld) With {.QuotePrefix = "[", .QuoteSuffix = "]"}
+                dapOld.Update(dtOld)
+                If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
+                MsgBox("レイアウト保存処理エラー(fRList/RET_LAYOUTSAVE)" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, "楽送")
+                Exit Sub
             End Try
             If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
         End With
@@ -1609,7 +1628,7 @@ L0:
     ''' <summary>
     ''' Hands out the next work number. It reads WorkNo_Count from SSSetting in the data database,
     ''' stores that value plus one, and returns the value it read. With WorkNo_Count at 120 the row
-    ''' gets 120 and the setting becomes 121. On an error it shows a message and returns 0.
+    ''' gets 120 and the setting becomes 121. On an error it shows a message and raises the error again.
     ''' </summary>
     Private Function F_WNO() As Long
         On Error GoTo L1
@@ -1623,7 +1642,7 @@ L0:
         Call PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
         F_WNO = str_work_file_no
 L0:
-        ' Both the success path and the error path (through GoTo L0) end here. PD_connection_WORK
+        ' The success path ends here, and the error path closes it the same way. PD_connection_WORK
         ' is therefore always left closed, even when the caller had opened it, so callers that
         ' keep working reopen it themselves.
         If PD_connection_WORK.State = ConnectionState.Open Then
@@ -1633,7 +1652,8 @@ L0:
 L1:
         MsgBox("作業番号取得エラー(fRList/F_WNO)" & vbCrLf &
                 Err.Number & ":" & Err.Description, MsgBoxStyle.OkOnly, "楽送")
-        GoTo L0
+        If PD_connection_WORK.State = ConnectionState.Open Then PD_connection_WORK.Close()
+        Err.Raise(Err.Number, Err.Source, Err.Description)
     End Function
 
 End Class
