@@ -92,6 +92,7 @@ Public Class FRPostalcode
                                                                 "Control" & PF_XMLSTRING_INDEX("Local"),
                                                                 "Item" & PF_XMLSTRING_INDEX("buttonRun"),
                                                                 "MsgBox" & PF_XMLSTRING_INDEX("Err"))
+                        Exit Sub
                     Else
                         'ファイル解凍出来たとみなし、ワークフォルダへ移動する
                         System.IO.File.Copy(PD_SYSTEM_SETTING.sWorkFolder & "Torbenor-Post\_MailFile",
@@ -101,6 +102,7 @@ Public Class FRPostalcode
                 Catch ex As Exception
                     ' Inside this Catch, Err.Description holds the caught exception's message.
                     MsgBox(Err.Description)
+                    Exit Sub
                 End Try
                 'ローカルのYB郵便番号のZIPファイルを読み込み処理が完了しました
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML,
@@ -109,8 +111,8 @@ Public Class FRPostalcode
                                                 "Control" & PF_XMLSTRING_INDEX("Local"),
                                                 "Item" & PF_XMLSTRING_INDEX("buttonRun"),
                                                 "MsgBox" & PF_XMLSTRING_INDEX("Complete"))
-                ' Reached after success and after a reported error alike, so the completion
-                ' message and closing follow any archive that was found.
+                ' Reached only after a successful extraction and copy, so the completion
+                ' message and closing follow success alone.
                 Me.Close()
                 Me.Dispose()
             End If
@@ -176,6 +178,9 @@ Public Class FRPostalcode
     '動作終了用
     Private Sub DownloadClient_DownloadFileCompleted(sender As Object, e As AsyncCompletedEventArgs) _
         Handles DownloadClient.DownloadFileCompleted
+        If Me.IsDisposed Then
+            Exit Sub
+        End If
         ' Cancelled is tested before Error so a user cancel shows the cancel message, not the
         ' error one.
         If e.Cancelled = True Then
@@ -217,9 +222,6 @@ Public Class FRPostalcode
                                         True)
 
 
-            Catch ex As Exception
-                MsgBox(Err.Description)
-            End Try
             '   ダウンロードが完了しました。
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML,
                             "DspMessage",
@@ -231,6 +233,9 @@ Public Class FRPostalcode
             Me.Dispose()
             ' The form is already disposed here, so the control reset below must not run.
             Exit Sub
+            Catch ex As Exception
+                MsgBox(Err.Description)
+            End Try
 
         End If
         ' Reached only after a cancel or an error. The controls are reset so the user can run
@@ -370,6 +375,7 @@ ERR_TRAP:
     End Sub
 
     Private Sub ButtonClose_Click(sender As Object, e As EventArgs) Handles buttonClose.Click
+        DownloadClient.CancelAsync()
         Me.Close()
         Me.Dispose()
     End Sub
