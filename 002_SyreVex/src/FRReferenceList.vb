@@ -89,8 +89,8 @@ Public Class FRReferenceList
         '表示されているDataGridViewコントロールを取得する
         Dim wk_Grid As CS_DATAGRIDVIEW = DirectCast(Controls(SDGV), CS_DATAGRIDVIEW)
 
-        '最終行の場合のみ処理を行う
-        If wk_Grid.CurrentRow.Index = wk_Grid.NewRowIndex - 1 Then
+        '最終行、またはListNo未入力行に値を入れた場合のみ処理を行う
+        If wk_Grid.CurrentRow.Index = wk_Grid.NewRowIndex - 1 OrElse ("" = CStr(wk_Grid.Rows(e.RowIndex).Cells(0).FormattedValue) AndAlso "" <> e.FormattedValue.ToString) Then
 
             '1列目のみ
             If e.ColumnIndex = 0 Then
@@ -102,6 +102,12 @@ Public Class FRReferenceList
 
                     e.Cancel = True
 
+                ElseIf Not Integer.TryParse(e.FormattedValue.ToString, Nothing) Then
+
+                    Call PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, CS_MESSAGETYPE.DSPMESSAGE,
+                                        Me.Name, CONTROLS_TYPE.DATAGRIDVIEW, "Field" & PF_XMLSTRING_INDEX(0), "MsgBox" & PF_XMLSTRING_INDEX("Over"))
+
+                    e.Cancel = True
                 ElseIf 999 < CInt(e.FormattedValue.ToString) Then
 
                     Call PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, CS_MESSAGETYPE.DSPMESSAGE,
@@ -122,7 +128,7 @@ Public Class FRReferenceList
                     ' cannot repeat an existing list.
                     For i As Integer = 0 To wk_Grid.Rows.Count - 1
 
-                        If Not (i = e.RowIndex) Then
+                        If Not (i = e.RowIndex) AndAlso "" <> CStr(wk_Grid.Rows(i).Cells(0).FormattedValue) Then
                             If wk_New = CInt(wk_Grid.Rows(i).Cells(0).Value) Then
                                 Call PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, CS_MESSAGETYPE.DSPMESSAGE,
                                         Me.Name, CONTROLS_TYPE.DATAGRIDVIEW, "Field" & PF_XMLSTRING_INDEX(0), "MsgBox" & PF_XMLSTRING_INDEX("Overlap"))
@@ -180,7 +186,7 @@ Public Class FRReferenceList
 
     Private Sub FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
 
-        ' The error label is empty, so any error in an action ends it without a message.
+        ' The error label shows the error, so any error in an action ends it with a message.
         On Error GoTo PF_ERROR
 
         Select Case strRetSyori
@@ -198,6 +204,7 @@ Public Class FRReferenceList
 
         Exit Sub
 PF_ERROR:
+        MsgBox(Err.Description)
     End Sub
 
     ''' <summary>
@@ -307,6 +314,7 @@ PF_ERROR:
 
         Exit Sub
 PF_ERROR:
+        MsgBox(Err.Description)
 
     End Sub
 
@@ -345,6 +353,7 @@ PF_ERROR:
 
         Exit Sub
 PF_ERROR:
+        MsgBox(Err.Description)
 
     End Sub
 
