@@ -340,8 +340,8 @@ Friend Class FRReserve
         Dim cs As CS_DATAGRIDVIEW
         cs = CType(Controls("gridData"), CS_DATAGRIDVIEW)
         cs.EndEdit()
-        If cs.CurrentRow IsNot Nothing Then
-            PD_DATATABLE_RESERVE.Rows(cs.CurrentRow.Index).EndEdit()
+        If cs.CurrentRow IsNot Nothing AndAlso TypeOf cs.CurrentRow.DataBoundItem Is DataRowView Then
+            CType(cs.CurrentRow.DataBoundItem, DataRowView).Row.EndEdit()
         End If
         cs = Nothing
 
@@ -390,6 +390,7 @@ Friend Class FRReserve
 PROC_EXIT:
         Exit Sub
 PROC_ERR:
+        MsgBox(Err.Description)
     End Sub
     Private Sub RET_CLOSE()
         ' Under Mono the question raises EnabledChanged again while it is open, which on 明細's way back comes here
@@ -455,6 +456,8 @@ PROC_ERR:
             PDADAPTER_RESERVE.Update(PD_DATATABLE_RESERVE)
             Cb.Dispose()
         Catch ex As Exception
+            MsgBox(ex.Message)
+            Exit Sub
 
         End Try
 
@@ -678,7 +681,7 @@ PROC_ERR:
         Try
             With CType(Controls("gridData"), DataGridView)
                 PD_DATATABLE_PRINT = CType(.DataSource, DataTable)
-                iCurrentIndex = .CurrentRow.Index
+                iCurrentIndex = PD_DATATABLE_PRINT.Rows.IndexOf(CType(.CurrentRow.DataBoundItem, DataRowView).Row)
                 FRMDATA.CS_IndexStart = iCurrentIndex
                 FRMDATA.CS_IndexEnd = iCurrentIndex
                 FRMDATA.CS_OwnerForm = Me
@@ -959,6 +962,7 @@ PROC_ERR:
         End Try
 
         '開放処理
+        FRMDATA.Dispose()
         dtbDATA.Dispose()
         adaptDATA.Dispose()
     End Sub
