@@ -15,7 +15,7 @@ Partial Public Class FRSelectBox
     ''' <summary>
     ''' When the return menu is MS0201, pending grid edits are written to the database before any
     ''' command runs, so commands that move the position or refill the table start from saved data.
-    ''' If the save fails, the error is dropped and the command still runs.
+    ''' If the save fails, the error is shown and the command does not run.
     ''' </summary>
     Private Sub SFunctionRet(Optional ByVal strRetSyori As String = Nothing)
 
@@ -46,9 +46,9 @@ Partial Public Class FRSelectBox
                             PD_adapter_WORK.Update(PD_DATATABLE_DATA)
                             Temp.Dispose()
                         Catch ex As Exception
-                            ' Leaving the Try here lets the selected command run even after a
-                            ' failed save.
-                            Exit Try
+                            ' A failed save is reported and the selected command does not run.
+                            MsgBox(Err.Description)
+                            Exit Sub
                         End Try
                     End If
                 End If
