@@ -7,7 +7,7 @@ Partial Public Class FRSelectBox
     ''' 重複検索
     ''' </summary>
     Private Sub RET_DUPLICATESEARCH()
-        Dim DR As New dRDaburi
+        Using DR As New dRDaburi
         ' 重複検索ダイアログの表示
         If System.Windows.Forms.DialogResult.OK = DR.ShowDialog() Then
             '選択データの作成
@@ -112,6 +112,7 @@ Partial Public Class FRSelectBox
                 Call CType(Controls(CDGV), CS_DATAGRIDVIEW).Focus()
             End If
         End If
+        End Using
     End Sub
     ''' <summary>
     ''' データクリーンアップ
@@ -191,6 +192,7 @@ Partial Public Class FRSelectBox
             .CustomKuwake = Kuwake
             .ShowDialog()
         End With
+        drw.Dispose()
     End Sub
     ''' <summary>
     ''' データ入力
@@ -202,6 +204,7 @@ Partial Public Class FRSelectBox
             .CustomInOut = True
             .ShowDialog()
         End With
+        drw.Dispose()
         ' Imported data can change what is available, so menus and functions are refreshed
         ' afterwards.
         Call RET_MENUSTRIPSET()
@@ -211,7 +214,7 @@ Partial Public Class FRSelectBox
     ''' 採番
     ''' </summary>
     Private Sub RET_NUMBERING()
-        Dim drn As New dRNumbering
+        Using drn As New dRNumbering
         If DialogResult.OK = drn.ShowDialog(Me) Then
             Dim Field As String = ""
             For cnt As Integer = 0 To BasConst.PD_DATATABLE_MASKBAS.Rows.Count - 1
@@ -309,13 +312,15 @@ Partial Public Class FRSelectBox
                     MsgBox(Err.Description)
                 End Try
             End With
+            drp.Dispose()
         End If
+        End Using
     End Sub
     ''' <summary>
     ''' ソートへの対応
     ''' </summary>
     Private Sub RET_ORDERBY()
-        Dim drb As New dROrderby
+        Using drb As New dROrderby
         ' The current order is passed in so the dialog opens showing it.
         drb.customOrderby = SODERBY
         If DialogResult.OK = drb.ShowDialog(Me) Then
@@ -367,5 +372,6 @@ Partial Public Class FRSelectBox
             End With
             Cursor = Cursors.Default
         End If
+        End Using
     End Sub
 End Class
