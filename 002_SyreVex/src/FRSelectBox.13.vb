@@ -27,7 +27,7 @@ Partial Public Class FRSelectBox
                 End If
             Else
                 If FR.customLin Then
-                    PD_SYORI.sSelectString = "D_No In (Select D_No From DMDataLines Where (" & FR.customSQL & "))"
+                    PD_SYORI.sSelectString = "D_No In (Select D_No From " & LTbl & " Where (" & FR.customSQL & "))"
                 Else
                     PD_SYORI.sSelectString = FR.customSQL
                 End If
@@ -186,7 +186,6 @@ Partial Public Class FRSelectBox
                         Case Else
                             menuItemx1.Enabled = False
                     End Select
-                    menuItemx1.Enabled = True
                     For ii As Integer = 0 To menuItemx1.DropDownItems.Count - 1
                         If menuItemx1.DropDownItems(ii).Name = "DataInput" Then
                             menuItemx1.DropDownItems(ii).Enabled = True
@@ -236,6 +235,14 @@ Partial Public Class FRSelectBox
             Next
 
         Catch ex As Exception
+            MsgBox(ex.Message)
+            If PD_connection_DATA.State = ConnectionState.Open Then
+                PD_connection_DATA.Close()
+            End If
+            PD_SQLWORK = "Delete From SMGridLayout Where MenuRet='" & PD_SYORI.sMenuRet & "'"
+            PF_EXECUTENONQUERY(PD_SQLWORK, 0)
+            DGV = Nothing
+            Exit Sub
         End Try
 
         If PD_connection_DATA.State = ConnectionState.Open Then
