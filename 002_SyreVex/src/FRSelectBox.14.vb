@@ -177,7 +177,7 @@ Partial Public Class FRSelectBox
                 ' The grid fills the main window's client area, with its left offset as a margin
                 ' on both sides and room left for the scroll bars.
                 .Width = FMMain.ClientSize.Width - .Left * 2 - SystemInformation.VerticalScrollBarWidth
-                .Height = FMMain.ClientSize.Height - .Top - 10 - FMMain.FncMenu.Height - SystemInformation.HorizontalScrollBarHeight
+                .Height = FMMain.ClientSize.Height - .Top - 10 - FMMain.FncMenu.Height - FMMain.SbStatusBar.Height - SystemInformation.HorizontalScrollBarHeight
             End With
 
             ' Follow-up processing runs only when SSectionDataRead returns False.
@@ -361,7 +361,7 @@ Partial Public Class FRSelectBox
                     sConName = Me.ActiveControl.Name.ToString
                     If Nothing = sConName Then Return
 
-                    sConType = sConName.Substring(0, sConName.Length - 1)
+                    sConType = sConName.TrimEnd("0123456789".ToCharArray())
                     If sConType <> "comboField" AndAlso
                        sConType <> "textWhere" AndAlso
                        sConType <> "comboWhere" Then Return
@@ -372,8 +372,8 @@ Partial Public Class FRSelectBox
                         If CType(Me.ActiveControl, ComboBox).DroppedDown Then Return
                     End If
 
-                    iConVal = Integer.Parse(sConName.Substring(sConName.Length - 1, 1))
-                    sConName = sConName.Substring(0, sConName.Length - 1)
+                    iConVal = Integer.Parse(sConName.Substring(sConType.Length))
+                    sConName = sConType
                     Dim bMove As Boolean = True
                     '↑が押された場合、繰り上げ(1以下の場合は、やめる)
                     If e.KeyCode = Keys.Up Then
