@@ -342,7 +342,6 @@ Partial Public Class FRSelectBox
                     BasConst.PD_SQLWORK = "Select * From DWData Order By " & SODERBY & "D_No"
                     BasConst.PD_adapter_WORK = New OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_WORK)
                     BasConst.PD_adapter_WORK.Fill(BasConst.PD_DATATABLE_DATA)
-                    SODERBY &= "D_No"
                 Case "MS0301"
                     BasConst.PD_SQLWORK = "SELECT * FROM DHData"
                     If "" <> BasConst.PD_SYORI.sSelectString Then

@@ -165,6 +165,8 @@ Partial Public Class FRSelectBox
                 Next
 
                 SODERBY = oleDt.Rows(0).Item("OrderBy").ToString
+                ' An order saved with the key column added ("...,D_No") is kept as the order alone.
+                If Strings.Right(SODERBY, 5) = ",D_No" Then SODERBY = Strings.Left(SODERBY, Len(SODERBY) - 4)
                 SOrderByDsp()
 
             End If

@@ -203,7 +203,7 @@ Partial Public Class FRSelectBox
                             PD_SQLWORK = "Select * From DWData Order By D_No"
 
                         Else
-                            PD_SQLWORK = "Select * From DWData Order By " & SODERBY & ",D_No"
+                            PD_SQLWORK = "Select * From DWData Order By " & SODERBY & "D_No"
 
                         End If
 
@@ -271,6 +271,7 @@ Partial Public Class FRSelectBox
                                 PD_SQLWORK &= "-" & (wMin - wWorkNo_Count).ToString
                             End If
                         End If
+                        PD_SQLWORK &= " Where W_No Is Null"
                         Call PF_EXECUTENONQUERY(PD_SQLWORK, 1, True)
 
                         Call PS_DEFAULTUPDATESQL()
@@ -391,7 +392,7 @@ Partial Public Class FRSelectBox
 
                         For i As Integer = .SelectedRows.Count - 1 To 0 Step -1
 
-                            PD_DATATABLE_PRINT.ImportRow(PD_DATATABLE_DATA.Rows(.SelectedRows(i).Index))
+                            PD_DATATABLE_PRINT.ImportRow(CType(.SelectedRows(i).DataBoundItem, DataRowView).Row)
 
                         Next
 

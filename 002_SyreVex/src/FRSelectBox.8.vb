@@ -287,7 +287,7 @@ Partial Public Class FRSelectBox
         Dim ObjPrintMenue As New DrPrintMenu
         Dim LSTSET As String = Nothing
         Dim INUM As Integer = 0
-        ObjPrintMenue.CS_LISTORDER = SODERBY
+        ObjPrintMenue.CS_LISTORDER = If(SODERBY = "", SODERBY, SODERBY & "D_No")
         Me.Refresh()
         Try
             Me.Text = "PrintOpen"

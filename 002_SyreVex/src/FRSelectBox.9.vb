@@ -299,7 +299,7 @@ Partial Public Class FRSelectBox
         prDrSection = New DrSection
         prDrSection.CsOwnerForm = Me
         prDrSection.Owner = Me
-        prDrSection.CsOrderby = SODERBY
+        prDrSection.CsOrderby = If(SODERBY = "", SODERBY, SODERBY & "D_No")
         prDrSection.ShowDialog()
         '背景色の設定
         Dim ca As CS_DATAGRIDVIEW
@@ -404,6 +404,7 @@ Partial Public Class FRSelectBox
         prDrCondition.ShowDialog()
         ' The order chosen in the dialog is read back and then shown on the form.
         SODERBY = prDrCondition.customOrderby
+        If Strings.Right(SODERBY, 5) = ",D_No" Then SODERBY = Strings.Left(SODERBY, Len(SODERBY) - 4)
         SOrderByDsp()
     End Sub
     Private Sub RET_CONDITIONEDIT()
