@@ -45,7 +45,7 @@ Partial Public Class FRSelectBox
                         Dim iRow As Integer = .CurrentCell.RowIndex
                         Dim iCol As Integer = .CurrentCell.ColumnIndex
                         FrmR.CustomSansyo = SDATA
-                        FrmR.CustomSearch = dgv.Rows(iRow).Cells(iCol).Value.ToString
+                        FrmR.CustomSearch = Convert.ToString(dgv.Rows(iRow).Cells(iCol).Value)
                         FrmR.CustomRowIndex = iRow
                         FrmR.CustomOwnerForm = Me
                         FrmR.CustomCardCheck = False
@@ -124,7 +124,7 @@ Partial Public Class FRSelectBox
         dgv = CType(sender, DataGridView)
         cN = dgv.Columns(e.ColumnIndex).Tag
         tZip = 0
-        sSTR = dgv.CurrentCell.Value.ToString
+        sSTR = Convert.ToString(dgv.CurrentCell.Value)
         cN = PD_CARD_CONTROL(cN).sDATANO
         If Not SCHANGE Then
             Exit Sub
@@ -136,7 +136,7 @@ Partial Public Class FRSelectBox
             PF_POSTALSUPPOTGRID(CType(sender, CS_DATAGRIDVIEW), sSTR, tZip, PD_CARD_CONTROL(cN).sYUBINSET, PD_CARD_CONTROL(cN).sYUBINSET.Substring(4))
         End If
         '郵便バーコード挿入機能
-        If PD_DATATABLE_POSTBAR.Rows.Count = 0 Then Exit Sub
+        If PD_DATATABLE_POSTBAR.Rows.Count > 0 Then
         sBar = PD_CARD_CONTROL(cN).sDATANO.ToString("000")
         sSTR = Nothing
         For j = 0 To PD_DATATABLE_POSTBAR.Rows.Count - 1
@@ -148,6 +148,7 @@ Partial Public Class FRSelectBox
                 Exit For
             End If
         Next
+        End If
         If PF_CALCUCHECK(cN, False) Then
             PF_FORM_CALCUl(Me, -1, False, Nothing)
         End If
@@ -337,8 +338,9 @@ Partial Public Class FRSelectBox
                         End If
                         PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
                     End If
-                    PD_DATATABLE_DATA.Rows(DRROW).Delete()
-                    PD_DATATABLE_DATA.Rows(DRROW).EndEdit()
+                    Dim wRow As DataRow = CType(dgv.Rows(DRROW).DataBoundItem, DataRowView).Row
+                    wRow.Delete()
+                    wRow.EndEdit()
                 End If
                 PD_adapter_WORK.Update(PD_DATATABLE_DATA)
                 cb.Dispose()
@@ -395,8 +397,9 @@ Partial Public Class FRSelectBox
                         End If
                         PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
                     End If
-                    PD_DATATABLE_DATA.Rows(DRROW).Delete()
-                    PD_DATATABLE_DATA.Rows(DRROW).EndEdit()
+                    Dim wRow As DataRow = CType(dgv.Rows(DRROW).DataBoundItem, DataRowView).Row
+                    wRow.Delete()
+                    wRow.EndEdit()
                 End If
                 '最後のクエリー実行
                 PD_adapter_WORK.Update(PD_DATATABLE_DATA)
