@@ -175,12 +175,12 @@ Partial Public Class FRSelectBox
                                 SWHERECNT &= "DWDataLines" & "." & PD_DATATABLE_LINES.Columns(CLOOP).ColumnName
                         End Select
                     Next
-                    ' The match is on D_No only, so a work line is inserted only when its D_No has
-                    ' no lines in DMDataLines yet.
+                    ' The match is on D_No and L_No, so a work line is inserted only when
+                    ' DMDataLines has no line with the same D_No and L_No yet.
                     SUPDATE = "Insert Into DMDataLines (" & SUPDATE & ")" &
                         " Select " & SWHERECNT &
                         " From DMDataLines Right Join [" & PD_SYSTEM_SETTING.sWorkFolder & "_work.mdb].DWDataLines" &
-                        " On DMDataLines.D_No = DWDataLines.D_No WHERE DMDataLines.AutoNo Is Null"
+                        " On (DMDataLines.D_No = DWDataLines.D_No) And (DMDataLines.L_No = DWDataLines.L_No) WHERE DMDataLines.AutoNo Is Null"
                     PF_EXECUTENONQUERY(SUPDATE, 0, False)
 
                 End If
