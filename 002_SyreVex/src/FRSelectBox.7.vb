@@ -80,6 +80,7 @@ Partial Public Class FRSelectBox
                         basXML.PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name, "Control",
                                                                  "Item" & PF_XMLSTRING_INDEX("buttonRun"),
                                                                  "MsgBox" & PF_XMLSTRING_INDEX("Err"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                        RESTORE_GRIDHANDLERS()
                         Exit Sub
                     End If
                 End If
@@ -153,6 +154,7 @@ Partial Public Class FRSelectBox
                         basXML.PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name, "Control",
                                                                  "Item" & PF_XMLSTRING_INDEX("buttonRun"),
                                                                  "MsgBox" & PF_XMLSTRING_INDEX("Err"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                        RESTORE_GRIDHANDLERS()
                         Exit Sub
                     End If
 
@@ -346,6 +348,29 @@ Partial Public Class FRSelectBox
     End Sub
 
     '**********************************************************************
+    ' 機能　 : グリッドビューのイベントハンドラ再設定
+    '**********************************************************************
+    Private Sub RESTORE_GRIDHANDLERS()
+        Dim DGV As CS_DATAGRIDVIEW = Controls.Item(CDGV)
+        RemoveHandler DGV.DataError, AddressOf GridView_DataError
+        AddHandler DGV.DataError, AddressOf GridView_DataError
+        RemoveHandler DGV.CellPainting, AddressOf DgvSelect_CellPainting
+        AddHandler DGV.CellPainting, AddressOf DgvSelect_CellPainting
+        RemoveHandler DGV.CellEnter, AddressOf DgvSelect_CellEnter
+        AddHandler DGV.CellEnter, AddressOf DgvSelect_CellEnter
+        RemoveHandler DGV.CellValueChanged, AddressOf GridView_CellValueChanged
+        AddHandler DGV.CellValueChanged, AddressOf GridView_CellValueChanged
+        RemoveHandler DGV.CellValidated, AddressOf GridView_CellValidated
+        AddHandler DGV.CellValidated, AddressOf GridView_CellValidated
+        RemoveHandler DGV.CellValidating, AddressOf GridView_CellValidating
+        AddHandler DGV.CellValidating, AddressOf GridView_CellValidating
+        RemoveHandler DGV.EditingControlShowing, AddressOf GridView_EditingControlShowing
+        AddHandler DGV.EditingControlShowing, AddressOf GridView_EditingControlShowing
+        RemoveHandler DGV.RowValidating, AddressOf GridView_RowValidating
+        AddHandler DGV.RowValidating, AddressOf GridView_RowValidating
+    End Sub
+
+    '**********************************************************************
     ' 機能　 : 条件値の確認(数値・日付・年月日指定)
     '**********************************************************************
     Private Shared Function CHK_WHEREVALUE(ByVal sWhere As String, ByVal sFieldType As String,
@@ -368,8 +393,10 @@ Partial Public Class FRSelectBox
             Case "'"
                 Return True
             Case "#"
-                ' A date value containing # is rejected, because # would end the #...# date
-                ' literal early.
+                ' A date is written back in the invariant form the #...# literal reads. A value
+                ' containing # is rejected, because # would end the #...# date literal early.
+                Dim dtValue As Date
+                If Date.TryParse(sValue, dtValue) Then sValue = dtValue.ToString("yyyy/MM/dd HH:mm:ss", CultureInfo.InvariantCulture)
                 Return Not sValue.Contains("#")
             Case Else
                 Dim dValue As Decimal
@@ -399,7 +426,7 @@ Partial Public Class FRSelectBox
             Try
                 ' CurrentRow is Nothing when no row is current. The exception is caught, and the
                 ' lines table stays as it was.
-                Dim IROW As Integer = CType(Controls.Item(CDGV), CS_DATAGRIDVIEW).CurrentRow.Index
+                Dim IROW As Integer = PD_DATATABLE_DATA.Rows.IndexOf(CType(CType(Controls.Item(CDGV), CS_DATAGRIDVIEW).CurrentRow.DataBoundItem, DataRowView).Row)
                 Dim ICOL As Integer = 0
                 Select Case PD_SYORI.sMenuRet
                     Case "MS0401"
