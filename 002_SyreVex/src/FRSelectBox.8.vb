@@ -15,7 +15,7 @@ Partial Public Class FRSelectBox
             Dim LHNO As Long = 0
             Dim IOLD As Boolean = False
             Try
-                Dim IROW As Integer = CType(Me.Controls(CDGV), CS_DATAGRIDVIEW).CurrentRow.Index
+                Dim IROW As Integer = PD_DATATABLE_DATA.Rows.IndexOf(CType(CType(Me.Controls(CDGV), CS_DATAGRIDVIEW).CurrentRow.DataBoundItem, DataRowView).Row)
                 LDNO = CType(PD_DATATABLE_DATA.Rows(IROW).Item("D_No").ToString, Integer)
                 Dim LKENSU As Integer = 0
                 Select Case PD_SYORI.sMenuRet
@@ -98,6 +98,11 @@ Partial Public Class FRSelectBox
                         PintSubCol = 4
                 End Select
             Catch ex As Exception
+                MsgBox("明細更新処理エラー/" & ex.Message)
+            Finally
+                If PD_SYORI.sMenuRet = "MS0201" AndAlso PD_connection_WORK.State = ConnectionState.Open Then
+                    PD_connection_WORK.Close()
+                End If
             End Try
         End If
     End Sub
@@ -115,7 +120,7 @@ Partial Public Class FRSelectBox
                 Dim LINES As New FRLines With {
                     .CustomOwnerName = Me.Name.ToString,
                     .CustomOwnerForm = Me,
-                    .CustomOwnerIndex = CType(Me.Controls(CDGV), CS_DATAGRIDVIEW).CurrentRow.Index,
+                    .CustomOwnerIndex = PD_DATATABLE_DATA.Rows.IndexOf(CType(CType(Me.Controls(CDGV), CS_DATAGRIDVIEW).CurrentRow.DataBoundItem, DataRowView).Row),
                     .Owner = Me
                 }
                 Me.Enabled = False
@@ -146,7 +151,7 @@ Partial Public Class FRSelectBox
             RET_LINETABLEPRINT()
             PD_DATATABLE_PRINT = PD_DATATABLE_DATA
             PS_PRINTFIELDID()
-            INUM = CType(Me.Controls(CDGV), DataGridView).CurrentRow.Index
+            INUM = PD_DATATABLE_DATA.Rows.IndexOf(CType(CType(Me.Controls(CDGV), DataGridView).CurrentRow.DataBoundItem, DataRowView).Row)
             ObjPrintMenue.CS_IndexStart = INUM
             ObjPrintMenue.CS_IndexEnd = INUM
             ObjPrintMenue.CS_OwnerForm = Me
@@ -352,6 +357,9 @@ Partial Public Class FRSelectBox
             ObjPrintMenue.Show()
             Return ObjPrintMenue.CS_Search
         Catch ex As Exception
+            ' An error raised by the print menu once it is shown leaves the menu open; only an
+            ' error that keeps it from opening is reported.
+            If Not ObjPrintMenue.Visible Then MsgBox("全印刷処理エラー/" & ex.Message)
         End Try
     End Function
 #End Region
