@@ -165,7 +165,7 @@ Partial Public Class FRSelectBox
                     Select Case PD_SYORI.sMenuRet
                         Case "MS0201"
                             pbSQLSTRING = "[W_No] >= " & pbSTARTWNO.ToString
-                            PD_SQLWORK = "Select * From DWDataLines Where D_No >= " & pbSTARTWNO.ToString & " Order By W_No"
+                            PD_SQLWORK = "Select * From DWDataLines Where W_No >= " & pbSTARTWNO.ToString & " Order By W_No"
                             PDADAPTER_LINES = New OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_WORK)
                         Case "MS0401"
                             pbSQLSTRING = "[D_No] >= " & pbSTARTDNO.ToString
