@@ -24,16 +24,17 @@ Partial Public Class FRSelectBox
     Private SACT As Boolean = False         '処理指示区分実行制御
     Private SSECTIONCHECK As Boolean = False    '課・コースチェックの実行
     ''' <summary>
-    ''' Field initializers run before the constructor body, so this lookup happens before
-    ''' InitializeComponent assigns the form's properties.
+    ''' Set in the constructor after InitializeComponent has assigned the form's properties,
+    ''' so the lookup uses the form's name.
     ''' </summary>
-    Private SSTATUSTEXT As String = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "StatusText" & PF_XMLSTRING_INDEX("Select"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+    Private SSTATUSTEXT As String = Nothing
 
     ''' <summary>
     ''' The controls exist only after InitializeComponent, so nothing may use them before this call.
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+        SSTATUSTEXT = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "StatusText" & PF_XMLSTRING_INDEX("Select"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
     End Sub
 
     'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
