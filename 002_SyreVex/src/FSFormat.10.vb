@@ -226,7 +226,7 @@ Partial Public Class FSFormat
         End If
 
         prImage.Dispose()
-        rCntrPictureBox.Size = New Size(CInt(CSng(rAddImageRow(PD_IMAGEDATA_HEIGHT)) / PD_PIXELSMM_X * S_RATE), CInt(CSng(rAddImageRow(PD_IMAGEDATA_WIDTH)) / PD_PIXELSMM_Y * S_RATE))
+        rCntrPictureBox.Size = New Size(CInt(CSng(rAddImageRow(PD_IMAGEDATA_WIDTH)) / PD_PIXELSMM_X * S_RATE), CInt(CSng(rAddImageRow(PD_IMAGEDATA_HEIGHT)) / PD_PIXELSMM_Y * S_RATE))
         rAddImageRow(PD_IMAGEDATAwFont) = New Font("メイリオ", 11)
 
         ' Rows.Count includes rows flagged CtlDelete, which stay in the table. The tag therefore
