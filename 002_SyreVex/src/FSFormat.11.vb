@@ -112,11 +112,11 @@ Partial Public Class FSFormat
                     Dim pic As PictureBox = R(PD_IMAGEDATAwCtlObj)
                     ' Converts with the reciprocal of PD_PIXELSMM_Y and PD_PIXELSMM_X, then shifts
                     ' the control one pixel up and left.
-                    pic.Top = CInt(PD_PRINTIMAGE_SET.sRECTTOP * rate1) - 1
-                    pic.Left = CInt(PD_PRINTIMAGE_SET.sRECTLEFT * rate2) - 1
+                    pic.Top = CInt((R(PD_IMAGEDATA_TOP) + S_PAPERMARGIN_TOP) * rate1) - 1
+                    pic.Left = CInt((R(PD_IMAGEDATA_LEFT) + S_PAPERMARGIN_LEFT) * rate2) - 1
 
                     If PD_PRINTIMAGE_SET.sGRAPHICSLOPE <> 2 Then
-                        pic.Height = PD_PRINTIMAGE_SET.sRECTHEIGHT * rate1
+                        pic.Height = R(PD_IMAGEDATA_HEIGHT) * rate1
                     Else
                         ' The control for a horizontal line takes its height from the line width,
                         ' never less than 2. It is moved up by half that height so it is centred
@@ -130,14 +130,14 @@ Partial Public Class FSFormat
                     End If
 
                     If PD_PRINTIMAGE_SET.sGRAPHICSLOPE <> 3 Then
-                        pic.Width = PD_PRINTIMAGE_SET.sRECTWIDTH * rate2
+                        pic.Width = R(PD_IMAGEDATA_WIDTH) * rate2
                     Else
                         If PD_PRINTIMAGE_SET.sGRAPHICLINE < 0.3 Then
                             pic.Width = 2
                         Else
                             pic.Width = CInt(PD_PRINTIMAGE_SET.sGRAPHICLINE * rate2) + 2
                         End If
-                        pic.Left = pic.Left - CInt(PD_PRINTIMAGE_SET.sGRAPHICLINE * rate2)
+                        pic.Left = pic.Left - CInt(pic.Width * 0.5)
                     End If
 
                     ' Resizing and moving the marker can change the control, so its bounds are
@@ -260,6 +260,8 @@ Partial Public Class FSFormat
         dSLabel.strLabelText = PD_PRINTIMAGE_SET.sTEXT
         With dSLabel
             If System.Windows.Forms.DialogResult.OK = .ShowDialog() Then
+                Call SrecUndoRedo()
+
                 For Each R As DataRow In InsRow
                     R(PD_IMAGEDATA_TEXT) = .strLabelText
                     ' Digits are the P_SJis byte count of the text, not its character count.
