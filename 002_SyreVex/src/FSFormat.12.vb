@@ -122,6 +122,8 @@ Partial Public Class FSFormat
                              "Item" & PF_XMLSTRING_INDEX("Test"), "MsgBox" & PF_XMLSTRING_INDEX("ErrMax"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                 ' Leaving here keeps HasMorePages False, so the job ends on a page with nothing
                 ' drawn. CS_TESTPAGE and PD_BMPDOT stay unchanged.
+                graGra.Dispose()
+                doctBMP.Dispose()
                 Exit Sub
             End If
         End If
@@ -166,14 +168,17 @@ Partial Public Class FSFormat
         Dim rowsSET() As DataRow = S_DATATABLE_FORMAT.Select("CtlDelete = False")
         ' With no active items, the page holds only the header, and neither CS_TESTPAGE nor
         ' PD_BMPDOT is touched.
-        If rowsSET.Length = 0 Then Exit Sub
+        If rowsSET.Length = 0 Then
+            graGra.Dispose()
+            doctBMP.Dispose()
+            Exit Sub
+        End If
 
         '取得データよりフィールドオーディナリの読み取り（データベースはヌルチェックなし）
         If S_TEST = True Then
-            ' Test output uses the first data row for every label and page. When S_TEST is set,
-            ' DigitData must exist and hold a row, because Rows(0) raises IndexOutOfRangeException
-            ' on an empty table.
-            PD_DATAROW_PRINT = dttDataTable.Rows(0)
+            ' Test output uses the first data row for every label and page. When DigitData is
+            ' absent, no row is read and the test branches use their fallbacks.
+            If blnDbSet Then PD_DATAROW_PRINT = dttDataTable.Rows(0)
             Dim intID_CNT As Integer = PD_DATATABLE_MASKALL.Rows.Count  '取得データのNo位置（フィールドオーディナリ最大）
             ' ReDim gives indexes 0 through the mask row count, so a field number above that count
             ' cannot be stored.
@@ -326,10 +331,10 @@ Partial Public Class FSFormat
                                     Case 90, 270
                                         ' The leftover space is split evenly. For example, a 40 mm
                                         ' frame with a 30 mm drawn image is shifted 5 mm. At 90
-                                        ' and 270 degrees the height pairs with the first argument
-                                        ' because the local axes are swapped.
-                                        objGra.TranslateTransform((sngImgHeight - sngDrawHeight) * 0.5F, (sngImgWidth - sngDrawWidth) * 0.5F)
-                                        graGra.TranslateTransform((sngImgHeight - sngDrawHeight) * 0.5F, (sngImgWidth - sngDrawWidth) * 0.5F)
+                                        ' and 270 degrees the frame height pairs with the drawn width
+                                        ' in the first argument because the local axes are swapped.
+                                        objGra.TranslateTransform((sngImgHeight - sngDrawWidth) * 0.5F, (sngImgWidth - sngDrawHeight) * 0.5F)
+                                        graGra.TranslateTransform((sngImgHeight - sngDrawWidth) * 0.5F, (sngImgWidth - sngDrawHeight) * 0.5F)
                                     Case Else
                                         objGra.TranslateTransform((sngImgWidth - sngDrawWidth) * 0.5F, (sngImgHeight - sngDrawHeight) * 0.5F)
                                         graGra.TranslateTransform((sngImgWidth - sngDrawWidth) * 0.5F, (sngImgHeight - sngDrawHeight) * 0.5F)
@@ -352,6 +357,7 @@ Partial Public Class FSFormat
                         Dim solSolid As SolidBrush = New SolidBrush(Color.Black)
                         objGra.FillRectangle(solSolid, sngPaperMarginLeft + sngImgVPOS, sngPaperMarginTop + sngImgHPOS, sngImgWidth, sngImgHeight)
                         graGra.FillRectangle(solSolid, sngPaperMarginLeft + sngImgVPOS, sngPaperMarginTop + sngImgHPOS, sngImgWidth, sngImgHeight)
+                        solSolid.Dispose()
                     Case 7    '罫線
 
                         objGra.PageUnit = GraphicsUnit.Millimeter
@@ -412,6 +418,8 @@ Partial Public Class FSFormat
                                     graGra.FillEllipse(solDrawing, sngPaperMarginLeft + sngImgVPOS + sngZebraHalfWidth, sngPaperMarginTop + sngImgHPOS + sngZebraHalfWidth, sngImgWidth - sngZebraHalfWidth * 2, sngImgHeight - sngZebraHalfWidth * 2)
                                 End If
                         End Select
+                        penGraphic.Dispose()
+                        solDrawing.Dispose()
 
                     Case Else   'バーコード・文字
                         Select Case CInt(row(PD_IMAGEDATA_ALIGN))
@@ -470,8 +478,8 @@ Partial Public Class FSFormat
                                         Dim sngBarDrawHeight As Single = doctImg.Height * intFontHeight * PD_PIXELSMM_Y
                                         Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                             Case 90, 270
-                                                objGra.TranslateTransform(((sngImgHeight - sngBarDrawHeight) * 0.5F), ((sngImgWidth - sngBarDrawWidth) * 0.5F))
-                                                graGra.TranslateTransform(((sngImgHeight - sngBarDrawHeight) * 0.5F), ((sngImgWidth - sngBarDrawWidth) * 0.5F))
+                                                objGra.TranslateTransform(((sngImgHeight - sngBarDrawWidth) * 0.5F), ((sngImgWidth - sngBarDrawHeight) * 0.5F))
+                                                graGra.TranslateTransform(((sngImgHeight - sngBarDrawWidth) * 0.5F), ((sngImgWidth - sngBarDrawHeight) * 0.5F))
                                             Case Else
                                                 objGra.TranslateTransform(((sngImgWidth - sngBarDrawWidth) * 0.5F), ((sngImgHeight - sngBarDrawHeight) * 0.5F))
                                                 graGra.TranslateTransform(((sngImgWidth - sngBarDrawWidth) * 0.5F), ((sngImgHeight - sngBarDrawHeight) * 0.5F))
@@ -839,12 +847,16 @@ Partial Public Class FSFormat
                                         End If
                                     End With
                                     '本来は.Getimage  だとブラックの文字が描画されない。
-                                    objGra.DrawImage(doctBarcode.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf, True), sngPaperMarginLeft + sngImgVPOS, sngPaperMarginTop + sngImgHPOS, sngImgWidth, sngImgHeight)
+                                    Using imgBarPage As Image = doctBarcode.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf, True)
+                                        objGra.DrawImage(imgBarPage, sngPaperMarginLeft + sngImgVPOS, sngPaperMarginTop + sngImgHPOS, sngImgWidth, sngImgHeight)
+                                    End Using
                                     ' Each surface gets its own EMF from a separate
                                     ' GetBarCodeImage call. Both are stretched to the frame, so
                                     ' the frame size, not the image's own size, sets the printed
                                     ' size. Rotation comes from .Rotate, not from a transform.
-                                    graGra.DrawImage(doctBarcode.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf, True), sngPaperMarginLeft + sngImgVPOS, sngPaperMarginTop + sngImgHPOS, sngImgWidth, sngImgHeight)
+                                    Using imgBarDot As Image = doctBarcode.GetBarCodeImage(System.Drawing.Imaging.ImageFormat.Emf, True)
+                                        graGra.DrawImage(imgBarDot, sngPaperMarginLeft + sngImgVPOS, sngPaperMarginTop + sngImgHPOS, sngImgWidth, sngImgHeight)
+                                    End Using
                                     ' A new control is created for each barcode item and released
                                     ' here.
                                     doctBarcode.Dispose()
@@ -939,7 +951,7 @@ Partial Public Class FSFormat
                                         ' exactly four characters long or shorter.
                                         If "数値枠入" = row("ImgFormat").ToString().PadRight(4).Substring(0, 4) Then
                                             intFormat = P_SJis.GetByteCount(PF_NUMERICFRAMING(row("ImgFormat").ToString().PadRight(5).Substring(4)))
-                                            If intFormat = 0 Then intFormat = intFormat - CInt(row(PD_IMAGEDATAwDigit))
+                                            If intFormat <> 0 Then intFormat = intFormat - CInt(row(PD_IMAGEDATAwDigit))
                                         Else
                                             intFormat = P_SJis.GetByteCount(row("ImgFormat").ToString())
                                             intFormat = intFormat - CInt(row(PD_IMAGEDATAwDigit))
@@ -999,7 +1011,7 @@ Partial Public Class FSFormat
                                                 ' measured height of "00" in this font. Otherwise
                                                 ' the setting is scaled by PD_PIXELSMM_Y.
                                                 If 0.0F = CSng(row(PD_IMAGEDATA_AUTOLINES)) Then
-                                                    sngLinesMM = TextRenderer.MeasureText(objGra, "00", objfnt, New Size(1000, 1000)).Height
+                                                    sngLinesMM = objGra.MeasureString("00", objfnt).Height
                                                 Else
                                                     sngLinesMM = CSng(row(PD_IMAGEDATA_AUTOLINES)) * PD_PIXELSMM_Y
                                                 End If
@@ -1086,6 +1098,8 @@ Partial Public Class FSFormat
                                     ' the local frame in millimetres, divided by PD_PIXELSMM_X/Y
                                     ' and scaled by the printer DPI over PD_SIZE_DPIX/Y. S_BMP is
                                     ' replaced for every text item.
+                                    If graBmpStr IsNot Nothing Then graBmpStr.Dispose()
+                                    If S_BMP IsNot Nothing Then S_BMP.Dispose()
                                     S_BMP = New Bitmap(CInt(doctImgSize.Width / PD_PIXELSMM_X * (intDpiX / PD_SIZE_DPIX)), CInt(doctImgSize.Height / PD_PIXELSMM_Y * intDpiY / PD_SIZE_DPIY))
                                     ' Graphics.FromImage takes its DPI from the image resolution.
                                     ' Setting the printer DPI here makes point-size fonts render
@@ -1203,15 +1217,6 @@ Partial Public Class FSFormat
                                                                     strPrintWork &= strForAft
                                                                 Else
                                                                     strPrintWork = strPrintWork & StrDup(CInt(row(PD_IMAGEDATAwDigit)) - P_SJis.GetByteCount(strPrintWork), " "c) & strForAft
-                                                                End If
-                                                            End If
-                                                            If strFormat.Substring(0, 1) = "1" Then
-                                                                strPrintWork = strForBef & strPrintWork & strForAft
-                                                            Else
-                                                                If CInt(row(PD_IMAGEDATAwDigit)) > P_SJis.GetByteCount(strPrintWork) Then
-                                                                    strPrintWork = strForBef & StrDup(CInt(row(PD_IMAGEDATAwDigit)) - P_SJis.GetByteCount(strPrintWork), " ") & strPrintWork & strForAft
-                                                                Else
-                                                                    strPrintWork = strForBef & strPrintWork & strForAft
                                                                 End If
                                                             End If
                                                         End If
@@ -1622,6 +1627,7 @@ Partial Public Class FSFormat
                                                 End While
                                             Else
                                                 sngAutoLength = 0.0F
+                                                intLno = 0
                                                 For intX = 0 To strPrintWork.Length - 1
                                                     sngAutoLength += P_SJis.GetByteCount(strPrintWork.Substring(intX, 1)) * sngLinesPixel
                                                     ' The line breaks before drawing the character that
@@ -1682,7 +1688,7 @@ Partial Public Class FSFormat
                 If intRecCount Mod S_ImpH <> 0 Then     '横連続印刷の場合
                     sngPaperMarginLeft = sngPaperMarginLeft + S_SpsH    '1面分横へ移動
                 Else
-                    sngPaperMarginLeft = S_PAPERMARGIN_LEFT - S_PRINTDOC.DefaultPageSettings.HardMarginX * 0.254F
+                    sngPaperMarginLeft = S_PAPERMARGIN_LEFT - If(PD_TESTPRINT_RUN, sngPrintHardMarginLeft, 0.0F)
                     sngPaperMarginTop = sngPaperMarginTop + S_SpsV  '縦連続印刷の場合（タックラベル）
                 End If
             Else
@@ -1691,7 +1697,7 @@ Partial Public Class FSFormat
                 If intRecCount Mod S_ImpV <> 0 Then     '縦連続印刷の場合（タックシール）
                     sngPaperMarginTop = sngPaperMarginTop + S_SpsV  '1面分下へ移動
                 Else
-                    sngPaperMarginTop = S_PAPERMARGIN_TOP - S_PRINTDOC.DefaultPageSettings.HardMarginY * 0.254F
+                    sngPaperMarginTop = S_PAPERMARGIN_TOP - If(PD_TESTPRINT_RUN, sngPrintHardMarginTop, 0.0F)
                     sngPaperMarginLeft = sngPaperMarginLeft + S_SpsH    '横連続印刷の場合（タックラベル）
                 End If
             End If
@@ -1700,8 +1706,11 @@ Partial Public Class FSFormat
         ' A positive remainder asks for another page, and this handler then runs again with a
         ' fresh bitmap and the margins reset. Only the call that exhausts the count stores the
         ' dot-check bitmap.
+        If graBmpStr IsNot Nothing Then graBmpStr.Dispose()
         If CS_TESTPAGE > 0 Then
             e.HasMorePages = True
+            graGra.Dispose()
+            doctBMP.Dispose()
         Else
             ' Only the last page's bitmap reaches PD_BMPDOT. The clone has to be taken before
             ' doctBMP is disposed on the next lines. The header text was drawn on the page
