@@ -88,6 +88,7 @@ Partial Public Class FSFormat
 
             SPaperDisplay()
         End If
+        objSection.Dispose()
 
         ' This marker cleanup runs whether the dialog was accepted or cancelled.
         Dim WSi As Integer = 0
@@ -249,7 +250,7 @@ Partial Public Class FSFormat
         If 0 = iLeft_FL AndAlso 0 = iTop_FL Then
             ObjPoint = New Point(Me.S_PAPERMARGIN_LEFT_P, Me.S_PAPERMARGIN_TOP_P)
         Else
-            ObjPoint = New Point(CInt(iLeft_FL / PD_PIXELSMM_X), CInt(iTop_FL / PD_PIXELSMM_Y))
+            ObjPoint = New Point(CInt(iLeft_FL * Me.S_RATE / PD_PIXELSMM_X), CInt(iTop_FL * Me.S_RATE / PD_PIXELSMM_Y))
         End If
 
 
@@ -258,7 +259,7 @@ Partial Public Class FSFormat
                 With objOBox
                     .Location = ObjPoint
                     ' A line is one pixel tall and is stored with ImgHeight 0.
-                    .Size = New Size(CInt(30 / PD_PIXELSMM_Y), 1)
+                    .Size = New Size(CInt(30 / PD_PIXELSMM_X), 1)
 
                     dr.Item("ImgGraphicType") = 0
                     dr.Item("ImgGraphicSlope") = 2
@@ -302,6 +303,7 @@ Partial Public Class FSFormat
         dr.Item("FontColor") = objPen.Color
         dr.Item("ImgGraphicLine") = 0.2
         dr.Item("ImgGraphicFill") = 0
+        objPen.Dispose()
 
         '初期フォント
         dr.Item("Font") = Me.Font
@@ -405,7 +407,9 @@ Partial Public Class FSFormat
             If CBool(DeleteDataRow.Item("ImgLock")) = True Then
 
                 '罫線ロックのため、マーカーの追加を行う
-                CSMarkerPictureBox_AddNew(DeleteDataRow)
+                If Not msControlFirstMarker Then
+                    CSMarkerPictureBox_AddNew(DeleteDataRow)
+                End If
                 Exit Sub
             End If
             Dim objPictureBox As PictureBox
