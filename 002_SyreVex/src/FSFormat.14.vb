@@ -480,14 +480,14 @@ Partial Public Class FSFormat
                         Me.S_MAINPICTUREBOX.Controls.Item(strNameChain).Dispose()
                     End If
                 Next
-            ' Removes every control whose name contains the item name, except the item's own
-            ' control, which the next check skips.
+            ' Removes every control named as a handle of this item (prefix, position, item name),
+            ' except the item's own control, which the next check skips.
             Case Else
                 Dim strDeleteCtlName As String = Nothing
                 For Each mctl As Control In S_MAINPICTUREBOX.Controls
                     If mctl.Name Is Nothing Then Continue For
                     If mctl.Name.ToString() = strCtlName Then Continue For
-                    If mctl.Name.Contains(strCtlName) Then
+                    If mctl.Name.Length = strCtlName.Length + 6 AndAlso mctl.Name.Substring(6) = strCtlName AndAlso Array.IndexOf(New String() {"PtSt", "PtLn", "PtBx", "PtBc"}, mctl.Name.Substring(0, 4)) >= 0 Then
                         strDeleteCtlName &= "," & mctl.Name.ToString()
                     End If
                 Next
