@@ -160,7 +160,7 @@ Partial Public Class FSFormat
                                                         PsHeight = MousePointMY - .Height
                                                     End If
                                                 Else
-                                                    If .Height > MousePointMY Then
+                                                    If .Height > MousePointMY * -1 Then
                                                         PsLeft = .Left
                                                         PsTop = .Top
                                                         PsWidth = .Width
@@ -427,7 +427,7 @@ Partial Public Class FSFormat
                                                     ' top is what flips the box.
                                                     If .Top < S_MAINPANELEND.Y Then Dr(Op.PD_IMAGEDATA_GRAPHICSLOPE) = 0 Else Dr(Op.PD_IMAGEDATA_GRAPHICSLOPE) = 1
                                                 Case Else
-                                                    If .Top < S_MAINPANELEND.Y Then
+                                                    If .Top > S_MAINPANELEND.Y Then
                                                         If CType(Dr(Op.PD_IMAGEDATA_GRAPHICSLOPE), Byte) = 0 Then Dr(Op.PD_IMAGEDATA_GRAPHICSLOPE) = 1 Else Dr(Op.PD_IMAGEDATA_GRAPHICSLOPE) = 0
                                                     End If
                                             End Select
@@ -563,7 +563,7 @@ Partial Public Class FSFormat
                                                             PsWidth = CType(CType(Dr(Op.PD_IMAGEDATA_GRAPHICLINE), Single) * RateIX + 4, Integer) + 2
                                                         ElseIf .Top + .Height * 0.5 = S_MAINPANELEND.Y Then
                                                             Dr(Op.PD_IMAGEDATA_GRAPHICSLOPE) = 2
-                                                            PsHeight = CType(CType(Dr(Op.PD_IMAGEDATA_GRAPHICLINE), Single) * RateIY * S_RATE + 4, Integer) + 2
+                                                            PsHeight = CType(CType(Dr(Op.PD_IMAGEDATA_GRAPHICLINE), Single) * RateIY + 4, Integer) + 2
                                                         Else
                                                             Dr(Op.PD_IMAGEDATA_GRAPHICSLOPE) = 1
                                                         End If
@@ -650,8 +650,8 @@ Partial Public Class FSFormat
                                                     ' For the right-hand corners the horizontal test
                                                     ' uses the old left edge, because that is the edge a
                                                     ' right handle crosses when it flips.
-                                                    If .Left > S_MAINPANELEND.X AndAlso .Bottom > S_MAINPANELEND.Y _
-                                                        OrElse (.Left < S_MAINPANELEND.X AndAlso .Bottom < S_MAINPANELEND.Y) Then
+                                                    If .Left < S_MAINPANELEND.X AndAlso .Bottom > S_MAINPANELEND.Y _
+                                                        OrElse (.Left > S_MAINPANELEND.X AndAlso .Bottom < S_MAINPANELEND.Y) Then
                                                     Else
                                                         If .Left + .Width * 0.5 = S_MAINPANELEND.X Then
                                                             Dr(Op.PD_IMAGEDATA_GRAPHICSLOPE) = 3
