@@ -391,7 +391,8 @@ Partial Public Class FSFormat
 
                 S_PRINTDOC.PrinterSettings.PrinterName = pdt.Rows(0).Item("PrinterName").ToString
 
-                LoadPrinterSetting(CS_FormNo, S_SETTINGNO)
+                Dim hDevMode As IntPtr = LoadPrinterSetting(CS_FormNo, S_SETTINGNO)
+                If hDevMode <> IntPtr.Zero Then Marshal.FreeHGlobal(hDevMode)
 
                 S_MAINPICTUREBOX = picCps
                 S_PAPERSIZE_HEIGHT = pdt.Rows(0).Item("PaperHeight").ToString
@@ -685,10 +686,23 @@ Partial Public Class FSFormat
             addRow.Item(BasConst.PD_IMAGEDATAwCtlTag) = ct
             addRow.Item("CtlLeft") = AddPicBox.Left
             addRow.Item("CtlTop") = AddPicBox.Top
-            ' Converts the pixel position back to millimetres without the margin; for example, if
+            ' Converts the pixel position back to millimetres, removing the margin for items placed
+            ' with it; for example, if
             ' PD_PIXELSMM_X is 0.25 and S_RATE is 1, Left 200 with margin 10 gives ImgLeft 40.
-            addRow.Item("ImgLeft") = (AddPicBox.Left * BasConst.PD_PIXELSMM_X / S_RATE) - S_PAPERMARGIN_LEFT
-            addRow.Item("ImgTop") = (AddPicBox.Top * BasConst.PD_PIXELSMM_Y / S_RATE) - S_PAPERMARGIN_TOP
+            Dim bolNoMargin As Boolean = False
+            Select Case addRow.Item(BasConst.PD_IMAGEDATA_TYPE)
+                Case ConstItemNo.cnsLine, ConstItemNo.cnsSquare
+                    bolNoMargin = True
+                Case Else
+                    If Not S_LISTSETTING AndAlso addRow.Item(BasConst.PD_IMAGEDATA_SECTION) = ConstPage.Wkb Then bolNoMargin = True
+            End Select
+            If bolNoMargin Then
+                addRow.Item("ImgLeft") = (AddPicBox.Left * BasConst.PD_PIXELSMM_X / S_RATE)
+                addRow.Item("ImgTop") = (AddPicBox.Top * BasConst.PD_PIXELSMM_Y / S_RATE)
+            Else
+                addRow.Item("ImgLeft") = (AddPicBox.Left * BasConst.PD_PIXELSMM_X / S_RATE) - S_PAPERMARGIN_LEFT
+                addRow.Item("ImgTop") = (AddPicBox.Top * BasConst.PD_PIXELSMM_Y / S_RATE) - S_PAPERMARGIN_TOP
+            End If
 
             addRow.Item("CtlObj") = AddPicBox
             S_DATATABLE_FORMAT.Rows.Add(addRow)
