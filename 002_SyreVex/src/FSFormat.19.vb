@@ -68,6 +68,7 @@ Partial Public Class FSFormat
 		'------------------------------------
 		'水平方向ガイドライン印字
 		'------------------------------------
+		FontPaper.Dispose()
 		FontPaper = New System.Drawing.Font("メイリオ", 8)
 		With picGuideX
 			.Image = New Bitmap(.Width, .Height)
@@ -110,7 +111,7 @@ Partial Public Class FSFormat
 		With S_MAINPICTUREBOX
 			Dim OldImage As Image = .BackgroundImage
 			' The image reaches 50 mm past the printable extent in each direction.
-			.BackgroundImage = New Bitmap(CInt(((PUL_X + 50) / BasConst.PD_PIXELSMM_X) * S_RATE), CInt(((PUL_Y + 50) / BasConst.PD_PIXELSMM_X) * S_RATE))
+			.BackgroundImage = New Bitmap(CInt(((PUL_X + 50) / BasConst.PD_PIXELSMM_X) * S_RATE), CInt(((PUL_Y + 50) / BasConst.PD_PIXELSMM_Y) * S_RATE))
 			' The new image is assigned before the old one is disposed, so the control never holds
 			' a disposed bitmap.
 			If Not OldImage Is Nothing Then OldImage.Dispose()
@@ -123,9 +124,11 @@ Partial Public Class FSFormat
 		' The whole sheet is first filled with the non-printable colour; the printable area is
 		' then painted over it.
 		GR.FillRectangle(BrushRed, 0, 0, S_PAPERSIZE_WIDTH * S_RATE, S_PAPERSIZE_HEIGHT * S_RATE)
+		BrushRed.Dispose()
 
 		BrushWhite = New System.Drawing.SolidBrush(BasConst.PD_PRINTIMAGE_COLOR_PAPER)
 		GR.FillRectangle(BrushWhite, PMARGIN_LEFT * S_RATE, PMARGIN_TOP * S_RATE, (PUL_X - PMARGIN_LEFT) * S_RATE, (PUL_Y - PMARGIN_TOP) * S_RATE)
+		BrushWhite.Dispose()
 
 		If S_LISTSETTING Then
 			' The 15 sections are drawn top to bottom in fixed order, so S_LISTSECTION_HEIGHT
@@ -170,6 +173,7 @@ Partial Public Class FSFormat
 					' Each band is a 3 mm strip at the section's top, labelled at left, centre and
 					' right.
 					GR.FillRectangle(BrushRed, 0, PMARGIN_TOP * S_RATE, S_PAPERSIZE_WIDTH * S_RATE, 3)
+					BrushRed.Dispose()
 					SF.Alignment = StringAlignment.Near
 					RectF = New RectangleF(0, PMARGIN_TOP * S_RATE, S_PAPERSIZE_WIDTH * S_RATE, 3)
 					GR.DrawString(CS_SECTIONNAME, FontPaper, Brushes.Black, RectF, SF)
@@ -183,6 +187,7 @@ Partial Public Class FSFormat
 			Next I_LOOP1
 
 		Else
+			FontPaper.Dispose()
 			FontPaper = New Font("メイリオ", 20)
 			BasConst.PD_SQLWORK = "Select * From PPPrinter Where PFormNo=" & CS_FormNo & " And DefaultCheck=True"
 			Dim DtaAdapter As New OleDb.OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_DATA)
@@ -210,6 +215,7 @@ Partial Public Class FSFormat
 							If i > 1 Then
 								BrushRed = New System.Drawing.SolidBrush(BasConst.PD_PRINTIMAGE_COLOR_POSITION)
 								GR.FillRectangle(BrushRed, PMARGIN_LEFT, PMARGIN_TOP, S_IMP_WIDTH, S_IMP_HEIGHT)
+								BrushRed.Dispose()
 
 								SF.Alignment = StringAlignment.Center
 								SF.LineAlignment = StringAlignment.Center
@@ -220,6 +226,7 @@ Partial Public Class FSFormat
 
 							myDrawing1 = New System.Drawing.Pen(BasConst.PD_PRINTIMAGE_COLOR_POSITIONGAID, 0.01)
 							GR.DrawRectangle(myDrawing1, PMARGIN_LEFT, PMARGIN_TOP, S_IMP_WIDTH, S_IMP_HEIGHT)
+							myDrawing1.Dispose()
 
 							' Course 0 fills across then wraps to the next row after I_IMP_COL
 							' labels; any other course fills down then moves right after
@@ -273,6 +280,8 @@ Partial Public Class FSFormat
 			GR.DrawLine(myDrawing, 0, S_LINE, S_PAPERSIZE_WIDTH * S_RATE, S_LINE)
 		Next
 		GR.Dispose()
+		myDrawing.Dispose()
+		FontPaper.Dispose()
 
 		S_MAINPICTUREBOX.SendToBack()
 
