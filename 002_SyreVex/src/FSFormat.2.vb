@@ -55,7 +55,9 @@ Partial Public Class FSFormat
                     Case 501
                         text = "作業連番"
                     Case Else
-                        If PD_DATATABLE_MASKALL.Rows(j)("F_No").ToString = i.ToString Then
+                        If i > PD_DATATABLE_MASKALL.Rows.Count Then
+                            text = Nothing
+                        ElseIf PD_DATATABLE_MASKALL.Rows(j)("F_No").ToString = i.ToString Then
                             text = PD_DATATABLE_MASKALL.Rows(j)("F_Name").ToString
                             FieldNo = PD_DATATABLE_MASKALL.Rows(j)("F_Setting").ToString
                         End If
@@ -129,7 +131,7 @@ Partial Public Class FSFormat
         End If
         Dim iWidth As Single = DirectCast(row(PD_IMAGEDATA_WIDTH), Single) * S_RATE
         Dim iHeight As Single = DirectCast(row(PD_IMAGEDATA_HEIGHT), Single) * S_RATE
-        Dim iAngle As Single = DirectCast(row(PD_IMAGEDATA_KAKUDO), Integer) * S_RATE
+        Dim iAngle As Single = DirectCast(row(PD_IMAGEDATA_KAKUDO), Integer)
 
         ' The origin moves to the corner that becomes top-left after rotation, so the rotated
         ' image stays inside its box, e.g. at 90 that is the top-right corner.
@@ -190,7 +192,7 @@ Partial Public Class FSFormat
                 Dim dSizeH As Single = fbit.Height * rate * PD_PIXELSMM_Y
                 Select Case iAngle
                     Case 90, 270
-                        grpwrk.TranslateTransform((iHeight - dSizeH) * 0.5, (iWidth - dSizeW) * 0.5)
+                        grpwrk.TranslateTransform((iHeight - dSizeW) * 0.5, (iWidth - dSizeH) * 0.5)
                     Case Else
                         grpwrk.TranslateTransform((iWidth - dSizeW) * 0.5, (iHeight - dSizeH) * 0.5)
                 End Select
@@ -248,6 +250,8 @@ Partial Public Class FSFormat
                 End If
         End Select
 
+        pen1.Dispose()
+        sb.Dispose()
         grpwrk.RotateTransform(0)
         grpwrk.ScaleTransform(1, 1)
         grpwrk.ResetTransform()
