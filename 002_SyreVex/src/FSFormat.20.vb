@@ -96,7 +96,8 @@ Partial Public Class FSFormat
                     End Try
                     ' The font is looked up without its "@" prefix. Missing names are collected
                     ' one per line and reported once after the loop.
-                    If BasConst.PD_FONTARRAY.Contains(sFont.Replace("@", "")) = False Then
+                    If BasConst.PD_FONTARRAY.Contains(sFont.Replace("@", "")) = False AndAlso _
+                       (vbNewLine & BasConst.PD_FONTNOTHING & vbNewLine).Contains(vbNewLine & sFont & vbNewLine) = False Then
                         If BasConst.PD_FONTNOTHING <> "" Then BasConst.PD_FONTNOTHING &= vbNewLine
                         BasConst.PD_FONTNOTHING &= sFont
                     End If
@@ -160,6 +161,8 @@ Partial Public Class FSFormat
                     End If
                     gRW(BasConst.PD_IMAGEDATA_BITMAPWIDTH) = BITMAP1.Width * BasConst.PD_PIXELSMM_X
                     gRW(BasConst.PD_IMAGEDATA_BITMAPHEIGHT) = BITMAP1.Height * BasConst.PD_PIXELSMM_Y
+                    BITMAP1.Dispose()
+                    BITMAP1 = Nothing
                 End If
                 Select Case iType
                     Case 1 To 3, 6                              '文字列/データ項目/固定文字列/合計
