@@ -55,6 +55,10 @@ Partial Public Class FSFormat
                     Dim sAryDataRow() As DataRow
                     sAryDataRow = S_DATATABLE_FORMAT.Select("CtlDelete = False And ImgLock = False And CtlSelect = True")
                     If sAryDataRow.Length = 0 Then
+                        S_ORIGINALPOINT = Nothing
+                        Cursor.Clip = Nothing
+                        RemoveHandler SclickPipctureBox.MouseMove, AddressOf CSFormatPictureBox_MouseMove
+                        AddHandler SclickPipctureBox.MouseMove, AddressOf CSFormatPictureBox_MouseMove
                         Return
                     End If
                     ' The undo snapshot is taken only when at least one row will move, and before
@@ -265,6 +269,7 @@ Partial Public Class FSFormat
 
         sOffset = Me.picCps.Top * BasConst.PD_PIXELSMM_Y
         With Me.picGuideY
+            If .Image IsNot Nothing Then .Image.Dispose()
             .Image = New Bitmap(.Width, .Height)
             g = Graphics.FromImage(.Image)
         End With
@@ -287,8 +292,9 @@ Partial Public Class FSFormat
 
         g.Dispose()
 
-        sOffset = Me.picCps.Left * BasConst.PD_PIXELSMM_Y
+        sOffset = Me.picCps.Left * BasConst.PD_PIXELSMM_X
         With Me.picGuideX
+            If .Image IsNot Nothing Then .Image.Dispose()
             .Image = New Bitmap(.Width, .Height)
             g = Graphics.FromImage(.Image)
         End With
@@ -306,6 +312,7 @@ Partial Public Class FSFormat
         Next
 
         g.Dispose()
+        f.Dispose()
 
     End Sub
 #End Region
