@@ -523,6 +523,7 @@ Partial Public Class FSFormat
             Else
                 grpwrk.DrawImage(Imgws, intLeft, intTop, CSng(row(BasConst.PD_IMAGEDATA_WIDTH)) * S_RATE, CSng(row(BasConst.PD_IMAGEDATA_HEIGHT)) * S_RATE)
             End If
+            Imgws.Dispose()
         End Try
 
         ' bc is disposed after either path through the Try.
