@@ -151,6 +151,7 @@ Partial Public Class FSFormat
                     With dr
                         oGraphics.FillRectangle(br, S_PAPERMARGIN_LEFT + DirectCast(.Item(PD_IMAGEDATA_LEFT), Single), S_PAPERMARGIN_TOP + DirectCast(.Item(PD_IMAGEDATA_TOP), Single), DirectCast(.Item(PD_IMAGEDATA_WIDTH), Single), DirectCast(.Item(PD_IMAGEDATA_HEIGHT), Single))
                     End With
+                    br.Dispose()
                 Case VP.CtlID.Image, VP.CtlID.Freename 'イメージ,自由枠
                     ' Images and free frames are drawn straight onto oGraphics.
                     SpictureImage(oGraphics, dr)
@@ -185,10 +186,10 @@ Partial Public Class FSFormat
                             If DirectCast(dr(PD_IMAGEDATAwFont), Font).GdiVerticalFont = True Then
                                 fPicScaleOK = True
                                 ThisFont = New Font(DirectCast(dr(PD_IMAGEDATAwFont), Font).Name, DirectCast(dr(PD_IMAGEDATAwFont), Font).Size)
-                                If DirectCast(dr(PD_IMAGEDATAwFont), Font).Bold = True Then ThisFont = New Font(ThisFont, ThisFont.Style Or FontStyle.Bold)
-                                If DirectCast(dr(PD_IMAGEDATAwFont), Font).Italic = True Then ThisFont = New Font(ThisFont, ThisFont.Style Or FontStyle.Italic)
-                                If DirectCast(dr(PD_IMAGEDATAwFont), Font).Underline = True Then ThisFont = New Font(ThisFont, ThisFont.Style Or FontStyle.Underline)
-                                If DirectCast(dr(PD_IMAGEDATAwFont), Font).Strikeout = True Then ThisFont = New Font(ThisFont, ThisFont.Style Or FontStyle.Strikeout)
+                                If DirectCast(dr(PD_IMAGEDATAwFont), Font).Bold = True Then ThisFont = SAddPreviewFontStyle(ThisFont, FontStyle.Bold)
+                                If DirectCast(dr(PD_IMAGEDATAwFont), Font).Italic = True Then ThisFont = SAddPreviewFontStyle(ThisFont, FontStyle.Italic)
+                                If DirectCast(dr(PD_IMAGEDATAwFont), Font).Underline = True Then ThisFont = SAddPreviewFontStyle(ThisFont, FontStyle.Underline)
+                                If DirectCast(dr(PD_IMAGEDATAwFont), Font).Strikeout = True Then ThisFont = SAddPreviewFontStyle(ThisFont, FontStyle.Strikeout)
                             Else
                                 ThisFont = DirectCast(dr(PD_IMAGEDATAwFont), Font)
                             End If
@@ -487,7 +488,7 @@ Partial Public Class FSFormat
                                                         End If
                                                     Else
                                                         If iStrLen <= TextByteCount Then
-                                                            bmpStringBuf = BeginStr + s
+                                                            bmpStringBuf = s + EndStr
                                                         Else
                                                             If "1" = strLeft.Substring(1, 1) Then '後つめ
                                                                 bmpStringBuf = s + EndStr
@@ -592,10 +593,9 @@ Partial Public Class FSFormat
                                                         End If
                                                     Case Else
                                                         If fPicScaleOK = True Then '縦書き
-                                                            ' Here the centring offset uses the
-                                                            ' TextRenderer.MeasureText width of the whole
-                                                            ' string.
-                                                            g.TranslateTransform(0, (rcBound.Width - TextRenderer.MeasureText(g, bmpStringBuf, ThisFont, New Size(1000, 1000), TextFormatFlags.NoPadding).Width) * 0.5!)   '座標変換
+                                                            ' Here the centring offset uses the column
+                                                            ' length, Length × fFontH.
+                                                            g.TranslateTransform(0, (rcBound.Width - (fFontH * bmpStringBuf.Length)) * 0.5!)   '座標変換
                                                             For index As Integer = 0 To bmpStringBuf.Length - 1
                                                                 strChar = bmpStringBuf.Substring(index, 1)
                                                                 g.DrawString(strChar, ThisFont, ThisBrush, SDrawMoveX(g, ThisFont, fFontSize, strChar, True), 0)
@@ -628,12 +628,12 @@ Partial Public Class FSFormat
                                                             g.DrawString(bmpStringBuf, ThisFont, ThisBrush, 0, fPosNext, oStringFormat)
                                                         Else
                                                             '全体均等ぞろえ
-                                                            fPosNext = ((DirectCast(dr(PD_IMAGEDATA_HEIGHT), Single) - 2) / fScale - fDSPW * fScale) / (bmpStringBuf.Length - 1) / PD_PIXELSMM_X
+                                                            fPosNext = ((DirectCast(dr(PD_IMAGEDATA_HEIGHT), Single) - 1) / fScale - fDSPW * fScale) / (bmpStringBuf.Length - 1) / PD_PIXELSMM_X
                                                             ' fPosNext above is the free space shared among
                                                             ' Length - 1 gaps, and fDSPW becomes each
                                                             ' character's share of the drawn width. Example,
                                                             ' before the division by PD_PIXELSMM_X: a height of
-                                                            ' 22 at scale 1 with a width of 8 leaves 12 for 3
+                                                            ' 21 at scale 1, less 1, with a width of 8 leaves 12 for 3
                                                             ' gaps, which is 4 each.
                                                             fDSPW = fDSPW * fScale / bmpStringBuf.Length / PD_PIXELSMM_X
 
@@ -1017,7 +1017,6 @@ Partial Public Class FSFormat
                                         fPitch = DirectCast(dr(PD_IMAGEDATA_PICH), Single) / fScale / PD_PIXELSMM_X
                                         oStringFormat.Alignment = StringAlignment.Near
                                         g.ScaleTransform(fPicScaleX, fPicScaleY)
-                                        Dim iLineChar As Integer = 0
                                         Dim strLine As String = Nothing
                                         Dim fLineWidth As Single = 0
                                         Dim fLineTop As Single = 0
@@ -1054,7 +1053,6 @@ Partial Public Class FSFormat
                                                 ' line so far plus the next character, times PICH.
                                                 fLineWidth = P_SJis.GetByteCount(strLine + bmpStringBuf.Substring(index, 1)) * DirectCast(dr(PD_IMAGEDATA_PICH), Single)
                                                 If fLineWidth > fMaxWidth Then
-                                                    iLineChar = 0
                                                     fLineWidth = 0
                                                     If ThisFont.GdiVerticalFont = True Then
                                                         g.TranslateTransform(iTmpAutoColumnH, 0)
@@ -1062,13 +1060,14 @@ Partial Public Class FSFormat
                                                         g.TranslateTransform(0, iTmpAutoColumnH)
                                                     End If
                                                     strLine = dr("ImgAutoBegin").ToString
+                                                    For iBegin As Integer = 0 To strLine.Length - 1
+                                                        g.DrawString(strLine.Substring(iBegin, 1), ThisFont, ThisBrush, P_SJis.GetByteCount(strLine.Substring(0, iBegin)) * fPitch, 0, oStringFormat)
+                                                    Next
                                                 End If
                                                 strLine += bmpStringBuf.Substring(index, 1)
-                                                ' iLineChar counts the characters drawn on the
-                                                ' current line. It is reset on each wrap, so every
-                                                ' line starts back at x = 0.
-                                                g.DrawString(bmpStringBuf.Substring(index, 1), ThisFont, ThisBrush, P_SJis.GetByteCount(bmpStringBuf.Substring(0, iLineChar)) * fPitch, 0, oStringFormat)
-                                                iLineChar += 1
+                                                ' Each character's x comes from the byte count of the current line
+                                                ' before it, so continuation lines start after their prefix.
+                                                g.DrawString(bmpStringBuf.Substring(index, 1), ThisFont, ThisBrush, (P_SJis.GetByteCount(strLine) - P_SJis.GetByteCount(bmpStringBuf.Substring(index, 1))) * fPitch, 0, oStringFormat)
                                             Next
                                         End If
                                     End If
@@ -1082,6 +1081,8 @@ Partial Public Class FSFormat
                             End Select
 #End Region
 
+                            ThisBrush.Dispose()
+                            If fPicScaleOK = True Then ThisFont.Dispose()
                         End If
 
                         ' oGraphics keeps its transform from item to item, so it has to be cleared
@@ -1157,6 +1158,7 @@ Partial Public Class FSFormat
             End Select
 
             oGraphics.DrawRectangle(Pen01, posX, posY, CSng(DirectCast(dr(PD_IMAGEDATA_WIDTH), Single) * S_RATE), CSng(DirectCast(dr(PD_IMAGEDATA_HEIGHT), Single) * S_RATE)) '罫線
+            Pen01.Dispose()
             ' Clears NoClip so it does not carry over to the next item through the shared
             ' StringFormat.
             oStringFormat.FormatFlags = Nothing
@@ -1165,10 +1167,10 @@ Partial Public Class FSFormat
             oGraphics.ResetTransform() 'Graphics(変換を初期化)
 
 #End Region
-            ' Only the per-item surface and its Graphics are released here. bmpWork, brushes,
-            ' fonts and pens are not disposed in this loop.
+            ' The per-item surface, its Graphics and the background copy are released here.
             g.Dispose()
             bmp.Dispose()
+            bmpWork.Dispose()
         Next iCnt
 
         '表示
@@ -1185,9 +1187,19 @@ Partial Public Class FSFormat
             ' name, and the preview keeps whatever it showed before.
             MsgBox(Me.Name & "/" & "SpictureString" & " Last" & vbCrLf & ex.Message)
         End Try
+        oGraphics.Dispose()
         oImage.Dispose()
 
     End Sub
+
+    ''' <summary>
+    ''' Returns a copy of the font with the given style added and releases the original.
+    ''' </summary>
+    Private Shared Function SAddPreviewFontStyle(ByVal oFont As Font, ByVal eStyle As FontStyle) As Font
+        Dim oNewFont As New Font(oFont, oFont.Style Or eStyle)
+        oFont.Dispose()
+        Return oNewFont
+    End Function
 
 #End Region
 #End Region
