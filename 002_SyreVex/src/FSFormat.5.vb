@@ -79,17 +79,17 @@ Partial Public Class FSFormat
 
                                 'boxの設定
                                 .Left = CType((wkX + S_PAPERMARGIN_LEFT) * XrateS, Integer)
-                                ' wkH was read before the row's height was set to 0 above, so the
-                                ' height below still comes from the stored value. The top is
+                                ' The row's height was set to 0 above, so the height below comes
+                                ' from the line thickness. The top is
                                 ' raised by half the line thickness so the line is centred on its
                                 ' Y position.
                                 .Top = CType((wkY + S_PAPERMARGIN_TOP - DirectCast(wRow.Item(PD_IMAGEDATA_GRAPHICLINE), Single) * 0.5F) * YrateS, Integer)
                                 .Width = CType(wkW * XrateS, Integer)
                                 If 0.3F > DirectCast(wRow.Item(PD_IMAGEDATA_GRAPHICLINE), Single) Then
                                     '幅0.3mm未満の場合、幅を1ドットとする
-                                    .Height = (1 * YrateS)
+                                    .Height = (1 * S_RATE)
                                 Else
-                                    .Height = CType(wkH * YrateS, Integer)
+                                    .Height = CType(DirectCast(wRow.Item(PD_IMAGEDATA_GRAPHICLINE), Single) * YrateS, Integer)
                                 End If
 
                             ElseIf wkGraphicType = 0 AndAlso 3 = wkGraphicSlope Then
@@ -180,13 +180,13 @@ Partial Public Class FSFormat
 
                     Case 2 '180の場合
                         ctls.Left = CInt((pleft + S_PAPERMARGIN_LEFT) * pwXmm * S_RATE)
-                        ctls.Width = CInt(pwidth * pwYmm * S_RATE)
+                        ctls.Width = CInt(pwidth * pwXmm * S_RATE)
                         ' A line thinner than 1 px at this zoom gets a fixed 2 px tall control.
                         If 1 > sLine Then
                             ctls.Top = CInt(((ptop + S_PAPERMARGIN_TOP) * pwYmm - 1) * S_RATE)
                             ctls.Height = CInt(2)
                         Else
-                            ctls.Top = CInt(((ptop + S_PAPERMARGIN_TOP) * pwYmm - sLine * 0.5) * S_RATE)
+                            ctls.Top = CInt((ptop + S_PAPERMARGIN_TOP) * pwYmm * S_RATE - sLine * 0.5)
                             ' The control is 2 px taller than the line thickness.
                             ctls.Height = CInt(sLine + 2)
                         End If
@@ -199,7 +199,7 @@ Partial Public Class FSFormat
                             ctls.Left = CInt(((pleft + S_PAPERMARGIN_LEFT) * pwXmm - 1) * S_RATE)
                             ctls.Width = CInt(2)
                         Else
-                            ctls.Left = CInt(((pleft + S_PAPERMARGIN_LEFT) * pwXmm - sLine * 0.5) * S_RATE)
+                            ctls.Left = CInt((pleft + S_PAPERMARGIN_LEFT) * pwXmm * S_RATE - sLine * 0.5)
                             ctls.Width = CInt(sLine + 2)
                         End If
 
@@ -229,9 +229,9 @@ Partial Public Class FSFormat
 
         Dim widthMM As Single
         Dim heightMM As Single
-        ' Unlike in SsizeGraphic, pwXmm here is multiplied out, so millimetres are divided by it.
-        Dim pwXmm As Single = PD_PIXELSMM_X * S_RATE
-        Dim pwYmm As Single = PD_PIXELSMM_Y * S_RATE
+        ' Unlike in SsizeGraphic, pwXmm here is millimetres per pixel at the current zoom, so millimetres are divided by it.
+        Dim pwXmm As Single = PD_PIXELSMM_X / S_RATE
+        Dim pwYmm As Single = PD_PIXELSMM_Y / S_RATE
 
         Dim ctls As System.Windows.Forms.PictureBox = CType(row(PD_IMAGEDATAwCtlObj), System.Windows.Forms.PictureBox)
 
@@ -325,6 +325,7 @@ Partial Public Class FSFormat
         Dim wFormat As String
         Dim AutoPitch As Single
 
+        Try
         ctls = CType(row(PD_IMAGEDATAwCtlObj), System.Windows.Forms.PictureBox)
         Dim wType As Integer = DirectCast(row(PD_IMAGEDATA_TYPE), Integer)
 
@@ -333,10 +334,14 @@ Partial Public Class FSFormat
 
             Case 6 '縦線
                 ctls.Height = CType(row(PD_IMAGEDATAwFont), Font).Height
+                Dim oldImage As Image = ctls.BackgroundImage
                 ctls.BackgroundImage = New Bitmap(ctls.Width, ctls.Height)
+                If oldImage IsNot Nothing Then oldImage.Dispose()
                 tg = Graphics.FromImage(ctls.BackgroundImage)
                 brush = New SolidBrush(Color.Black)
                 tg.FillRectangle(brush, 0, 0, ctls.Width, ctls.Height)
+                brush.Dispose()
+                tg.Dispose()
                 ' Stores the new height in millimetres. Example: 20 px × 0.25 / 2 = 2.5 mm.
                 row.Item(PD_IMAGEDATA_HEIGHT) = ctls.Size.Height * PD_PIXELSMM_Y / S_RATE
 
@@ -582,7 +587,7 @@ Partial Public Class FSFormat
                     Else
                         If 0.0F = DirectCast(row(PD_IMAGEDATA_PICH), Single) Then
                             If xFont.GdiVerticalFont Then
-                                AutoPitch = xFont.GetHeight() / PD_PIXELSMM_Y * wTitNo
+                                AutoPitch = xFont.GetHeight() * PD_PIXELSMM_Y * wTitNo
                             Else
                                 AutoPitch = TextRenderer.MeasureText(g, StrDup(wTitNo, "0"c), xFont).Width
                             End If
@@ -663,9 +668,11 @@ Partial Public Class FSFormat
 
                                     For linecnt = 0 To AutoBB.Length - 1
                                         wLwith = TextRenderer.MeasureText(g, AutoBB.Substring(linecnt, 1), xFont).Width * sngHenpei
+                                        AutoWidth = AutoWidth + wLwith
                                         If AutoWidth > Tw_AutoWidth Then
                                             AutoHeight = AutoHeight + 1
                                             AutoBE = row("ImgAutoBegin").ToString
+                                            AutoWidth = TextRenderer.MeasureText(g, AutoBE, xFont).Width * sngHenpei + wLwith
                                         End If
                                         AutoBE = AutoBE & AutoBB.Substring(linecnt, 1)
                                     Next
@@ -679,11 +686,11 @@ Partial Public Class FSFormat
                                     Dim AutoSpase As Single = P_SJis.GetByteCount(row("ImgAutoBegin").ToString) * DirectCast(row(PD_IMAGEDATA_PICH), Single)
                                     For linecnt = 0 To AutoBB.Length - 1
                                         ' A line is counted each time the running width passes the
-                                        ' auto width, and the prefix width is added on each wrap.
+                                        ' auto width, and it restarts from the prefix width on each wrap.
                                         Nowwidth = Nowwidth + (P_SJis.GetByteCount(AutoBB.Substring(linecnt, 1)) * DirectCast(row(PD_IMAGEDATA_PICH), Single))
                                         If Nowwidth > Maxwidth Then
                                             AutoHeight = AutoHeight + 1
-                                            Nowwidth = Nowwidth + AutoSpase
+                                            Nowwidth = AutoSpase + (P_SJis.GetByteCount(AutoBB.Substring(linecnt, 1)) * DirectCast(row(PD_IMAGEDATA_PICH), Single))
                                         End If
                                     Next
                                 End If
@@ -746,19 +753,21 @@ Partial Public Class FSFormat
                 row(PD_IMAGEDATA_HEIGHT) = ((ctls.Size.Height) * PD_PIXELSMM_Y) * wrate
 
                 If 11 = wType OrElse 12 = wType Then
-                    row(PD_IMAGEDATA_TOP) = ctls.Top * PD_PIXELSMM_X * wrate
-                    row(PD_IMAGEDATA_LEFT) = ctls.Left * PD_PIXELSMM_Y * wrate
+                    row(PD_IMAGEDATA_TOP) = ctls.Top * PD_PIXELSMM_Y * wrate
+                    row(PD_IMAGEDATA_LEFT) = ctls.Left * PD_PIXELSMM_X * wrate
                 Else
                     ' The margin is subtracted so the stored position excludes it, matching the
                     ' margin that SresizeControl adds back.
-                    row(PD_IMAGEDATA_TOP) = (ctls.Top * PD_PIXELSMM_X * wrate) - S_PAPERMARGIN_TOP
-                    row(PD_IMAGEDATA_LEFT) = (ctls.Left * PD_PIXELSMM_Y * wrate) - S_PAPERMARGIN_LEFT
+                    row(PD_IMAGEDATA_TOP) = (ctls.Top * PD_PIXELSMM_Y * wrate) - S_PAPERMARGIN_TOP
+                    row(PD_IMAGEDATA_LEFT) = (ctls.Left * PD_PIXELSMM_X * wrate) - S_PAPERMARGIN_LEFT
                 End If
 
         End Select
 
+        Finally
         g.Dispose()
         gg.Dispose()
+        End Try
     End Sub
 
 End Class
