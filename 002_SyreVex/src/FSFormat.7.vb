@@ -72,6 +72,7 @@ Partial Public Class FSFormat
                     If S_RATE > 0.2F Then
                         S_RATE -= 0.2F
                         SPaperDisplay()
+                        SresizeControl()
                         SpictureString()
                     End If
                 End If
@@ -390,6 +391,7 @@ Partial Public Class FSFormat
         For Each fontFamily As FontFamily In fontFamilys
             PD_FONTARRAY.Add(fontFamily.Name.ToString)
         Next
+        installedFonts.Dispose()
         g.Dispose()
     End Sub
 
