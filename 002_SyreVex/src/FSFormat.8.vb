@@ -360,10 +360,12 @@ Err_:
 
                 End If
             Else
-                ' Later rows are always compared with the margin added. Any difference marks that
-                ' axis as mixed.
-                If PD_PRINTIMAGE_SET.sRECTTOP <> ThisTop + S_PAPERMARGIN_TOP Then EcheckTop = False
-                If PD_PRINTIMAGE_SET.sRECTLEFT <> ThisLeft + S_PAPERMARGIN_LEFT Then EcheckLeft = False
+                ' Later rows are taken by the first row's rule, without the margin for a background
+                ' type or section 1 outside list setting. Any difference marks that axis as mixed.
+                Dim NoMargin As Boolean = 11 = DirectCast(ThisROW.Item(PD_IMAGEDATA_TYPE), Integer) OrElse 12 = DirectCast(ThisROW.Item(PD_IMAGEDATA_TYPE), Integer) _
+                    OrElse Not S_LISTSETTING AndAlso DirectCast(ThisROW.Item(PD_IMAGEDATA_SECTION), Integer) = 1
+                If PD_PRINTIMAGE_SET.sRECTTOP <> If(NoMargin, ThisTop, ThisTop + S_PAPERMARGIN_TOP) Then EcheckTop = False
+                If PD_PRINTIMAGE_SET.sRECTLEFT <> If(NoMargin, ThisLeft, ThisLeft + S_PAPERMARGIN_LEFT) Then EcheckLeft = False
 
             End If
 
