@@ -147,8 +147,8 @@ Partial Public Class FSFormat
                 WiWidth = DirectCast(W_ROW.Item(PD_IMAGEDATAwCtlWidth), Integer)
                 ' Pixel size times pixels-per-unit over S_RATE gives the stored size. For example,
                 ' 40 px times 0.5 gives 20.
-                W_ROW.Item(PD_IMAGEDATA_HEIGHT) = WiHeight * WsngPY
-                W_ROW.Item(PD_IMAGEDATA_WIDTH) = WiWidth * WsngPX
+                W_ROW.Item(PD_IMAGEDATA_HEIGHT) = WiHeight * WsngPX
+                W_ROW.Item(PD_IMAGEDATA_WIDTH) = WiWidth * WsngPY
 
             Next
             ' The redraw is called once after all rows change, not per row.
@@ -493,7 +493,7 @@ Partial Public Class FSFormat
 
         Dim WC_TagName As String = ""           '文字列名
         Dim WSngPX As Single                    'ズーム含む座標
-        WSngPX = PD_PIXELSMM_Y / S_RATE
+        WSngPX = PD_PIXELSMM_X / S_RATE
         ' The item with the largest Left keeps its place.
         For WiSort As Integer = 0 To WRskFind.Length - 2
             WC_TagName = WRskFind(WiSort).Item("Name").ToString
