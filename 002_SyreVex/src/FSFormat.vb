@@ -277,7 +277,7 @@ Partial Public Class FSFormat
             If S_INT_ACTION = 0 Then
                 S_INT_ACTION = 1
             Else
-                If S_INT_ACTION = S_DATATABLE_UNDO.Length Then
+                If S_INT_ACTION <= S_DATATABLE_UNDO.Length Then
                     S_INT_ACTION += 1
                 End If
             End If
@@ -285,7 +285,7 @@ Partial Public Class FSFormat
         ' After an undo S_INT_ACTION is below the array length, so this resize drops every later
         ' snapshot and redo history is lost once a new change is recorded. With 3 snapshots and
         ' S_INT_ACTION 3, a new record grows the array to 4 and stores at index 3; after one undo
-        ' (S_INT_ACTION 2) it shrinks the array to 2 and overwrites index 1.
+        ' (S_INT_ACTION 2) it cuts the array back to 3 and stores at index 2.
         Array.Resize(S_DATATABLE_UNDO, S_INT_ACTION)
         ' A copy is stored so later edits to S_DATATABLE_FORMAT do not change the snapshot.
         S_DATATABLE_UNDO(S_INT_ACTION - 1) = S_DATATABLE_FORMAT.Copy()
@@ -296,6 +296,11 @@ Partial Public Class FSFormat
         If 1 > S_INT_ACTION Then Exit Sub
         Dim picObj As PictureBox
         Dim rctBounds As Rectangle
+        ' The state before the first undo is stored too, so a redo can bring it back.
+        If S_INT_ACTION = S_DATATABLE_UNDO.Length Then
+            Array.Resize(S_DATATABLE_UNDO, S_INT_ACTION + 1)
+            S_DATATABLE_UNDO(S_INT_ACTION) = S_DATATABLE_FORMAT.Copy()
+        End If
         S_INT_ACTION -= 1
         ' Restore from a copy so the stored snapshot stays usable for a later redo.
         S_DATATABLE_FORMAT = S_DATATABLE_UNDO(S_INT_ACTION).Copy()
@@ -336,18 +341,18 @@ Partial Public Class FSFormat
 
     Private Sub SretRedo()
         If S_DATATABLE_UNDO Is Nothing Then Exit Sub
-        ' Redo is possible only while snapshots remain beyond S_INT_ACTION.
-        If Not (S_INT_ACTION < S_DATATABLE_UNDO.Length) Then Exit Sub
+        ' Redo is possible only while a snapshot remains above S_INT_ACTION.
+        If Not (S_INT_ACTION < S_DATATABLE_UNDO.Length - 1) Then Exit Sub
         Dim picObj As PictureBox
         Dim rctBounds As Rectangle
         S_INT_ACTION += 1
-        S_DATATABLE_FORMAT = S_DATATABLE_UNDO(S_INT_ACTION - 1).Copy()
+        S_DATATABLE_FORMAT = S_DATATABLE_UNDO(S_INT_ACTION).Copy()
         For Each dtRow As DataRow In S_DATATABLE_FORMAT.Rows
             picObj = DirectCast(dtRow(BasConst.PD_IMAGEDATAwCtlObj), PictureBox)
             If DirectCast(dtRow("CtlDelete"), Boolean) Then
                 If picObj.Visible Then
                     picObj.Visible = False
-                    CSMarkerPictureBox_AddNew(dtRow)
+                    CSMarkerPictureBox_Delete(dtRow)
                     RemoveHandler picObj.MouseDown, AddressOf CSFormatPictureBox_MouseDown
                     AddHandler picObj.MouseDown, AddressOf CSFormatPictureBox_MouseDown
                     RemoveHandler picObj.MouseUp, AddressOf CSFormatPictureBox_MouseUp
