@@ -706,6 +706,7 @@ Module basMask
             System.Console.WriteLine(dataFileSize.ToString())
 
             ' Replaced on every call; the later steps and PF_MDBWORKSETUP use this connection.
+            If PD_connection_DATA IsNot Nothing AndAlso PD_connection_DATA.State <> ConnectionState.Closed Then PD_connection_DATA.Close()
             PD_connection_DATA = New OleDbConnection("PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & PD_FILENAME_DATAMDB)
             PD_command_DATA = PD_connection_DATA.CreateCommand
             PD_connection_DATA.Open()
@@ -1015,6 +1016,7 @@ Module basMask
         Dim chkDS As Boolean = False
         Dim chkDSDL As Boolean = False
         Dim chkDSL As Boolean = False
+        Dim chkRDCopy As Boolean = False
 
         Dim tableWDNo As Integer
         Dim tableWD As String
@@ -1162,6 +1164,7 @@ Module basMask
             ' sReserveCount gets the number of rows inserted; if the copy throws, it keeps its
             ' previous value.
             PD_SYSTEM_SETTING.sReserveCount = PD_command_WORK.ExecuteNonQuery()
+            chkRDCopy = True
         Catch ex As Exception
 
         End Try
@@ -1294,10 +1297,10 @@ Module basMask
         PD_connection_DATA.Close()
         PD_connection_WORK.Close()
 
-        ' Reserve data now lives in the work file, so the data file's DRData is dropped here;
+        ' Reserve data now lives in the work file, so once copied the data file's DRData is dropped here;
         ' PS_SAVE_RESERVE writes it back. The data file's DSData is left in place, and
         ' PS_SAVE_LIST replaces it.
-        If chkDR Then
+        If chkDR AndAlso chkRDCopy Then
             PF_EXECUTENONQUERY(strDELETE & "DRData", 0, False)
         End If
 
@@ -1374,6 +1377,7 @@ Module basMask
                            Dim formAdapter As New OleDbDataAdapter
                            Dim formCommand As OleDbCommand = formConnection.CreateCommand
                            formConnection.Open()
+                           Try
                            ' Awaited first, so the field IDs it prepares are set before any layout
                            ' row is read.
                            Await PS_PRINTFORMATFIELDID()
@@ -1407,7 +1411,7 @@ Module basMask
                                            If CBool(.Rows(intRow)("CtlFontUnderLine")) Then PD_ORIG_CONTROL(intRow).sFONT = New Font(PD_ORIG_CONTROL(intRow).sFONT, PD_ORIG_CONTROL(intRow).sFONT.Style Or FontStyle.Underline)
                                            ' Stored positions and sizes are divided by the
                                            ' per-millimetre pixel factors before being kept.
-                                           PD_ORIG_CONTROL(intRow).sCTLLEFT = CSng(.Rows(intRow)("CtlLeft")) / PD_PIXELSMM_Y
+                                           PD_ORIG_CONTROL(intRow).sCTLLEFT = CSng(.Rows(intRow)("CtlLeft")) / PD_PIXELSMM_X
                                            PD_ORIG_CONTROL(intRow).sCTLTOP = CSng(.Rows(intRow)("CtlTop")) / PD_PIXELSMM_Y
                                            PD_ORIG_CONTROL(intRow).sCTLHEIGHT = CSng(.Rows(intRow)("CtlHeight")) / PD_PIXELSMM_Y
                                            PD_ORIG_CONTROL(intRow).sCTLWIDTH = CSng(.Rows(intRow)("CtlWidth")) / PD_PIXELSMM_X
@@ -1561,9 +1565,11 @@ Module basMask
                                    Next
                                End If
                            End If
+                           Finally
                            formAdapter.Dispose()
                            formCommand.Dispose()
                            formConnection.Dispose()
+                           End Try
                        End Function)
     End Sub
 
