@@ -20,8 +20,8 @@ Public Class dRCondition
     End Sub
 
     ''' <summary>
-    ''' An unknown or Nothing action does nothing. Any exception from the chosen action is dropped
-    ''' here without a message.
+    ''' An unknown or Nothing action does nothing. Any exception from the chosen action is shown
+    ''' here in a message box.
     ''' </summary>
     Private Sub S_FUNCTION_RET(Optional strRetSyori As String = Nothing)
         Try
@@ -40,6 +40,7 @@ Public Class dRCondition
                     MyBase.Dispose()
             End Select
         Catch ex As Exception
+            MsgBox(Err.Description)
         End Try
     End Sub
 
@@ -143,11 +144,13 @@ Public Class dRCondition
             ' all find rows by ID, so the in-memory row needs it.
             Dim W_ID As Integer = CInt(PF_EXECUTESCALAR(PD_SQLWORK, 0, False))
             S_DATATABLE_CONDITION.Rows(myrow).Item("ID") = W_ID
+            S_DATATABLE_CONDITION.Rows(myrow).AcceptChanges()
             'DBへのインサート
             myAdapter = New OleDb.OleDbCommandBuilder(S_OLE_ADAPTER_CONDITION)
-            ' Setting ID changed the row again, so a second Update is needed to bring its state
-            ' back in line with the database.
+            ' The row was accepted after setting ID, so this Update has nothing left to send for
+            ' it.
             S_OLE_ADAPTER_CONDITION.Update(S_DATATABLE_CONDITION)
+            myAdapter.Dispose()
 
             'dgvリストへのインサート
             dgvQueryList = CType(Me.Controls("dgvCondition"), DataGridView)
@@ -233,13 +236,7 @@ Public Class dRCondition
                 .Rows(myrow).Item("SelectNo") = f.customItemNo
                 .Rows(myrow).Item("SelectTitle") = f.customItemName
                 .Rows(myrow).Item("Conditions") = CType(customOwnerForm.Controls("ComboANDOR"), System.Windows.Forms.ComboBox).Text
-                ' Editing rewrites DefaultCheck by table position: the row at index 0 becomes True
-                ' and every other row False.
-                If myrow = 0 Then
-                    .Rows(myrow).Item("DefaultCheck") = True
-                Else
-                    .Rows(myrow).Item("DefaultCheck") = False
-                End If
+                ' Editing leaves DefaultCheck as it is. Only the Default action changes it.
 
                 Try
                     For i As Integer = 1 To 10
