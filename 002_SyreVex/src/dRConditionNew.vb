@@ -32,7 +32,7 @@ Public Class dRConditionNew
         S_FUNCTION_RET(CType(Sender, Button).Tag.ToString)
     End Sub
     Private Sub S_FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
-        ' Any runtime error raised while handling a button is discarded at the label below, and
+        ' Any runtime error raised while handling a button is reported at the label below, and
         ' the dialog stays open.
         On Error GoTo Err_Renamed
 
@@ -52,6 +52,7 @@ Public Class dRConditionNew
 
         Exit Sub
 Err_Renamed:
+        MsgBox(Err.Description, MsgBoxStyle.Critical, Me.Text)
     End Sub
     Private Sub S_RET_ADDNEW()
         With Me
@@ -95,9 +96,9 @@ Err_Renamed:
                 Dim sMsg As basXML.PD_XML_MSGBOX_TYPE = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Name, "Control", "Item" + basXML.PF_XMLSTRING_INDEX("buttonOK"), "MsgBox" + basXML.PF_XMLSTRING_INDEX("EditRun"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                 sMsg.sMSGTEXT = "番号 = " + CType(.Controls("textNo"), TextBox).Text + vbCrLf + CType(.Controls("textTitle"), TextBox).Text + sMsg.sMSGTEXT
                 If vbYes = MsgBox(sMsg.sMSGTEXT, sMsg.sMSGSTYLE, sMsg.sMSGTITLE) Then
-                    DialogResult = System.Windows.Forms.DialogResult.OK
                     Me.customItemNo = CInt(CType(.Controls("textNo"), TextBox).Text)
                     Me.customItemName = CType(.Controls("textTitle"), TextBox).Text
+                    DialogResult = System.Windows.Forms.DialogResult.OK
                     Me.Close()
                     Me.Dispose()
                 End If
