@@ -65,7 +65,8 @@ Public Class dRDataLinkage
                     AddHandler ctr.Click, AddressOf fncMenu_Click
                     ' Only one level of submenu is wired. Items nested deeper get no click
                     ' handler.
-                    For Each ctrM As ToolStripDropDownItem In DirectCast(ctr, ToolStripMenuItem).DropDownItems
+                    For Each ctrM As ToolStripItem In DirectCast(ctr, ToolStripMenuItem).DropDownItems
+                        If (TypeOf ctrM Is ToolStripMenuItem) = False Then Continue For
                         AddHandler ctrM.Click, AddressOf fncMenu_Click
                     Next
                 Next
@@ -213,8 +214,7 @@ Public Class dRDataLinkage
     Private Sub S_FUNCTION_RET(Optional strRetSyori As String = Nothing)
 
         Try
-            ' Unknown tags do nothing. Any exception from a run is swallowed, so a failed linkage
-            ' shows no error from this form.
+            ' Unknown tags do nothing. Any exception from a run is shown in a message box.
             Select Case strRetSyori
                 Case "PrintGo"
                     S_RET_LINKAGEGO()
@@ -222,7 +222,7 @@ Public Class dRDataLinkage
                     Call Me.Close()
             End Select
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
