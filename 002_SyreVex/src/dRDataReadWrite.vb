@@ -432,7 +432,7 @@ EndSub:
                             Select Case PD_SYORI.sMenuRet
                                 Case "MS0201"
                                     strWhere = "[W_No] >= " & rWno
-                                    PD_SQLWORK = "Select * From DWDataLines Where D_No >= " & rWno & " Order By W_No"
+                                    PD_SQLWORK = "Select * From DWDataLines Where W_No >= " & rWno & " Order By W_No"
                                     PDADAPTER_LINES = New OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_WORK)
                                 Case "MS0401"
                                     strWhere = "[D_No] >= " & rDno
@@ -464,6 +464,7 @@ EndSub:
 
             Case 1
                 ' 処理をキャンセルした場合
+                Cursor = Cursors.Default
                 Exit Sub
             Case Else
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("InputCancel"))
@@ -832,12 +833,13 @@ EndSub:
         ' InStrRev is 1-based and returns 0 when there is no dot. For "data.csv" it gives 5, so
         ' Substring(5) yields "csv" without the dot. The comparisons below therefore use bare,
         ' case-sensitive extensions.
-        If ToolInt <> -1 Then
+        If ToolInt <> 0 Then
             ToolExt = ToolPath.Substring(ToolInt)
         End If
-        ' ToolPath keeps everything up to and including the last dot, so a new extension can be
-        ' appended directly: "data.xls" becomes "data." and then "data.csv".
-        ToolPath = Strings.Left(ToolPath, ToolInt)
+        ' ToolPath keeps everything up to and including the last dot (a path without a dot gets
+        ' one appended), so a new extension can be appended directly: "data.xls" becomes "data."
+        ' and then "data.csv".
+        ToolPath = If(ToolInt = 0, ToolPath & ".", Strings.Left(ToolPath, ToolInt))
 
         ' With no file type chosen, text is the default, with the first separator, quotation and
         ' encoding entries. The handlers below then read those indexes.
@@ -977,6 +979,8 @@ EndSub:
                 Select Case xType
                     Case 0 : .Rows(xRow).Cells(2).Value = "D_No"
                     Case 501 : .Rows(xRow).Cells(2).Value = "W_No"
+                    Case 502 : .Rows(xRow).Cells(2).Value = "Update_Date"
+                    Case 503 : .Rows(xRow).Cells(2).Value = "Update_Text"
                     Case 511 : .Rows(xRow).Cells(2).Value = "KuwakeNo"
                     Case 512 : .Rows(xRow).Cells(2).Value = "PrintNo"
                     Case 515 : .Rows(xRow).Cells(2).Value = "KuwakeKubun"
@@ -1588,7 +1592,7 @@ EndSub:
     End Sub
 
     Private Sub Sfunctionret(Optional strRetSyori As String = Nothing)
-        ' Any runtime error in the chosen action ends here without a message.
+        ' Any runtime error in the chosen action ends here and its description is shown.
         On Error GoTo Err_Renamed
         Select Case strRetSyori
             Case "Check" : Sretcheck()
@@ -1600,6 +1604,7 @@ EndSub:
 
         Exit Sub
 Err_Renamed:
+        MsgBox(Err.Description)
     End Sub
 
     Private Sub ButtonRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonRun.Click
@@ -1632,11 +1637,14 @@ Err_Renamed:
             If checkMatch.Checked = False Then
                 For I As Integer = 0 To gridOutput.Rows.Count - 1
                     If gridOutput.Rows(I).Cells(2).Value.ToString = "D_No" Then
-                        Exit Sub
+                        DNoAdd = False
+                        Exit For
                     End If
                 Next
-                PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("AlterInputErr"))
-                Exit Sub
+                If DNoAdd = True Then
+                    PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("AlterInputErr"))
+                    Exit Sub
+                End If
             End If
         End If
         Dim TFileType As Integer = 0
@@ -1966,6 +1974,8 @@ Err_Renamed:
                 Case "PrintNo" : selType = 512 : selDno = 0
                 Case "YamatoCode" : selType = 514 : selDno = 0
                 Case "Kugiri" : selType = 513 : selDno = 0
+                Case "Update_Date" : selType = 502 : selDno = 0
+                Case "Update_Text" : selType = 503 : selDno = 0
                 Case "Skip" : selType = 999 : selDno = 0
                 Case Else : selType = CInt(gridOutput.Rows(gridOutput.CurrentCell.RowIndex).Cells(2).Value.ToString.Substring(1))
             End Select
