@@ -208,7 +208,11 @@ WAIT_DOTCOUNT:
             Else
                 ' The value is reformatted with thousands separators. CInt reads the separators
                 ' back, but it throws on values beyond the Integer range.
-                .Text = CInt(.Text).ToString("#,##0")
+                Try
+                    .Text = CInt(.Text).ToString("#,##0")
+                Catch ex As OverflowException
+                    .Text = "0"
+                End Try
             End If
         End With
 
@@ -226,7 +230,11 @@ WAIT_DOTCOUNT:
         End If
         ' The cost is recomputed only when the total actually changes. textInk recomputes on every
         ' validation.
-        If D_DotTotal = CInt(textTotal.Text) Then Exit Sub
+        Try
+            If D_DotTotal = CInt(textTotal.Text) Then Exit Sub
+        Catch ex As OverflowException
+            textTotal.Text = "0"
+        End Try
 
         D_DotTotal = CInt(textTotal.Text)
         S_COST()
