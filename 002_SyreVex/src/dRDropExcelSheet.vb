@@ -37,7 +37,7 @@ Public Class dRDropExcelSheet
 
     Private Sub dRDropExcelSheet_Load(sender As Object, e As EventArgs) Handles Me.Load
 
-        ' Any open or read failure is swallowed. The list then stays empty and OK stays disabled.
+        ' Any open or read failure is shown in a message box. The list then stays empty and OK stays disabled.
         Try
 
             ' ----------------------------------
@@ -90,7 +90,7 @@ Public Class dRDropExcelSheet
             connect.Dispose()
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Name)
         End Try
 
         comboSheet.Focus()
