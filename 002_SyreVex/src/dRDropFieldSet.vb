@@ -690,11 +690,12 @@ Public Class dRDropFieldSet
             End If
             If "" <> xStr2 & xSHT Then
                 ' Example: xStr2 "|S1" and xSHT "S2" give "|S1|S2", which becomes {"S1","S2"}.
-                csSheets = (xStr2 & "|" & xSHT).Substring(1).Split("|")
+                csSheets = (xStr2 & If("" <> xSHT, "|" & xSHT, "")).Substring(1).Split("|")
             Else
                 csSheets = Nothing
             End If
         End If
+        ofdWrite.Dispose()
     End Sub
 
 End Class
