@@ -399,7 +399,9 @@ Public Class dRDropNewData
                                    '---------------------------------
                                    'グリッドにレコード数を取得。
                                    '---------------------------------
-                                   For intIndex = 0 To .Rows.Count - 1
+                                   For intIndex = 0 To CInt(Me.Invoke(Function() gridList.Rows.Count)) - 1
+                                       Dim iRow As Integer = intIndex
+                                       Dim sName As String = CStr(Me.Invoke(Function() gridList.Rows(iRow).Cells(0).FormattedValue.ToString))
 
                                        ' A file that fails to open or query leaves its count cell
                                        ' empty, and the loop goes on to the next row.
@@ -410,7 +412,7 @@ Public Class dRDropNewData
                                            ' ".mdb", the same path Load checked before listing the
                                            ' row.
                                            MdbDB.ConnectionString = "PROVIDER=Microsoft.ACE.OLEDB.12.0;" _
-                                                                  & "Data Source=" & BasConst.PD_SYSTEM_SETTING.sDataFolder & .Rows(intIndex).Cells(0).FormattedValue.ToString & ".mdb"
+                                                                  & "Data Source=" & BasConst.PD_SYSTEM_SETTING.sDataFolder & sName & ".mdb"
 
                                            'データベースに接続する
                                            MdbDB.Open()
@@ -430,9 +432,11 @@ Public Class dRDropNewData
                                            ' The count is written only after the connection is
                                            ' closed, so any earlier failure skips this row's
                                            ' count.
-                                           .Rows(intIndex).Cells(1).Value = intCount
+                                           Me.Invoke(Sub() gridList.Rows(iRow).Cells(1).Value = intCount)
                                        Catch ex As Exception
-                                           Console.WriteLine("Err=" & .Rows(intIndex).Cells(0).FormattedValue.ToString)
+                                           MdbCmd.Dispose()
+                                           MdbDB.Dispose()
+                                           Console.WriteLine("Err=" & sName)
                                        End Try
 
                                    Next
