@@ -396,6 +396,11 @@ Public Class dRDropReadData
     Private Async Sub dRDropReadData_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         Dim tsk As Task
 
+        Dim dataNames As New List(Of String)
+        For Each r As DataGridViewRow In gridList.Rows
+            dataNames.Add(r.Cells(0).FormattedValue.ToString)
+        Next
+
         ' Task を使用して、コントロールが応答する ---------------------------------------------------------------
         tsk = Task.Run(
             Sub()
@@ -408,10 +413,10 @@ Public Class dRDropReadData
                 'グリッドに入っているデータのMDB件数をセット
                 Try
                     With Me.gridList
-                        For i = 0 To .Rows.Count - 1
+                        For i = 0 To dataNames.Count - 1
                             Try
                                 cn = New OleDbConnection
-                                cn.ConnectionString = "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & PD_SYSTEM_SETTING.sDataFolder & .Rows(i).Cells(0).FormattedValue.ToString & ".mdb"
+                                cn.ConnectionString = "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & PD_SYSTEM_SETTING.sDataFolder & dataNames(i) & ".mdb"
 
                                 cn.Open()
 
@@ -426,9 +431,14 @@ Public Class dRDropReadData
 
                                 cn.Close()
                                 cn.Dispose()
-                                .Rows(i).Cells(1).Value = cCount
+                                Dim rowNo As Integer = i
+                                Dim rowCount As Integer = cCount
+                                Me.Invoke(Sub() Me.gridList.Rows(rowNo).Cells(1).Value = rowCount)
                             Catch ex As Exception
-                                Console.WriteLine("Err=" & .Rows(i).Cells(0).FormattedValue.ToString)
+                                Console.WriteLine("Err=" & dataNames(i))
+                            Finally
+                                cmd.Dispose()
+                                cn.Dispose()
                             End Try
                         Next
                     End With
