@@ -399,7 +399,7 @@ Public Class dRHistorySearch
                     Case "印刷日時"
                         wCOLNM = "Print_Date" : wDATATYPE = "日付"
                     Case "作業連番"
-                        wCOLNM = "W_No" : wDATATYPE = "数値"
+                        wCOLNM = "DHData.W_No" : wDATATYPE = "数値"
                     ' An unmatched name leaves wCOLNM empty. The SQL then fails and the error is
                     ' shown by the Catch below.
                     Case Else
@@ -441,7 +441,7 @@ Public Class dRHistorySearch
                         ' The negative forms and the upper-bound forms add "Or Is Null", so rows
                         ' with an empty field count as a match. The lower-bound forms (以上, 超過)
                         ' leave empty fields out.
-                        wSEN = wSEN & " <> ?" & " Or [" & wCOLNM & "] Is Null"
+                        wSEN = wSEN & " <> ?" & " Or " & wCOLNM & " Is Null"
                         wPARAM = S_SEARCHVALUE(wQUOTE, dFSRC.customString)
                     Case "先頭一致"
                         ' % is the Like wildcard through OLE DB. A % or _ typed in the search text
@@ -449,31 +449,31 @@ Public Class dRHistorySearch
                         wSEN = wSEN & " Like ?"
                         wPARAM = dFSRC.customString & "%"
                     Case "先頭不一致"
-                        wSEN = wSEN & " Not Like ?" & " Or [" & wCOLNM & "] Is Null"
+                        wSEN = wSEN & " Not Like ?" & " Or " & wCOLNM & " Is Null"
                         wPARAM = dFSRC.customString & "%"
                     Case "後方一致"
                         wSEN = wSEN & " Like ?"
                         wPARAM = "%" & dFSRC.customString
                     Case "後方不一致"
-                        wSEN = wSEN & " Not Like ?" & " Or [" & wCOLNM & "] Is Null"
+                        wSEN = wSEN & " Not Like ?" & " Or " & wCOLNM & " Is Null"
                         wPARAM = "%" & dFSRC.customString
                     Case "含む"
                         wSEN = wSEN & " Like ?"
                         wPARAM = "%" & dFSRC.customString & "%"
                     Case "含まない"
-                        wSEN = wSEN & " Not Like ?" & " Or [" & wCOLNM & "] Is Null"
+                        wSEN = wSEN & " Not Like ?" & " Or " & wCOLNM & " Is Null"
                         wPARAM = "%" & dFSRC.customString & "%"
                     Case "以上"
                         wSEN = wSEN & " >= ?"
                         wPARAM = S_SEARCHVALUE(wQUOTE, dFSRC.customString)
                     Case "以下"
-                        wSEN = wSEN & " <= ?" & " Or [" & wCOLNM & "] Is Null"
+                        wSEN = wSEN & " <= ?" & " Or " & wCOLNM & " Is Null"
                         wPARAM = S_SEARCHVALUE(wQUOTE, dFSRC.customString)
                     Case "超過"
                         wSEN = wSEN & " > ?"
                         wPARAM = S_SEARCHVALUE(wQUOTE, dFSRC.customString)
                     Case "未満"
-                        wSEN = wSEN & " < ?" & " Or [" & wCOLNM & "] Is Null"
+                        wSEN = wSEN & " < ?" & " Or " & wCOLNM & " Is Null"
                         wPARAM = S_SEARCHVALUE(wQUOTE, dFSRC.customString)
                     Case "空白"
                         wSEN = wSEN & " Is Null"
