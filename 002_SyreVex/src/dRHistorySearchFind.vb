@@ -171,6 +171,7 @@ Public Class dRHistorySearchFind
                     Case Else
                         '文字列（デフォルト）
                         s = "String"
+                        S_TYPE = 0
 
                 End Select
         End Select
