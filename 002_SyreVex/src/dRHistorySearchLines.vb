@@ -259,7 +259,7 @@ Public Class dRHistorySearchLines
             ClientSize = New Size(lmn_CDC.Width + PD_PANELMARGIN, lmn_CDC.Height + PD_PANELMARGIN + lmn_CDC.Top)
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
