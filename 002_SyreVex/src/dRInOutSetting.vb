@@ -182,8 +182,9 @@ Partial Public Class dRInOutSetting
             SAdp.Update(STbl)
 
             ' The database assigns ID on insert. The highest ID is taken to be this row's and
-            ' copied back, so the second Update writes the row with that ID.
+            ' copied back and accepted, since the database row already holds that ID.
             STbl.Rows(Row).Item("ID") = PF_EXECUTESCALAR("Select Max(ID) As mm From SWInOut", 0, False)
+            STbl.Rows(Row).AcceptChanges()
             SAdp.Update(STbl)
 
             cBld.Dispose()
@@ -249,6 +250,7 @@ Partial Public Class dRInOutSetting
             .EndEdit()
 
             ' A selected row is required. With an empty grid CurrentRow is Nothing.
+            If .CurrentRow Is Nothing Then Exit Sub
             ItemRow = .CurrentRow.Index
 
             ' Cells 2 and 3 hold the layout number and name, the same cells S_RET_EDIT reads.
@@ -306,6 +308,7 @@ Partial Public Class dRInOutSetting
 
         With CType(Me.Controls(C_DGV), DataGridView)
             ' データテーブルの該当行を取得する
+            If .CurrentRow Is Nothing Then Exit Sub
             ItemRow = .CurrentRow.Index
 
             ' Cell 2 must hold an integer. CInt fails on any other text.
@@ -320,6 +323,8 @@ Partial Public Class dRInOutSetting
             CType(Me.Controls(C_DGV), DataGridView).EndEdit()
 
             Dim Id As Integer = CInt(CType(Me.Controls(C_DGV), DataGridView).Rows(ItemRow).Cells("ID").Value.ToString)
+            Dim OldMenuRet As String = STbl.Rows(ItemRow).Item("MenuRet").ToString
+            Dim OldInOutNo As String = STbl.Rows(ItemRow).Item("InOutNo").ToString
 
             STbl.Rows(ItemRow).Item("MenuRet") = BasConst.PD_SYORI.sMenuRet
             STbl.Rows(ItemRow).Item("InOutNo") = customSw.customItemNo
@@ -369,10 +374,9 @@ Partial Public Class dRInOutSetting
                 End If
 
                 With CType(Me.Controls(C_DGV), DataGridView)
-                    ' These cells are read after the STbl row was overwritten, so they carry the
-                    ' values just set. Every detail row under that key is deleted and then rebuilt
-                    ' from CustomDataTbl.
-                    PD_SQLWORK = "Delete From SWInOutList Where MenuRet = '" & .Rows(ItemRow).Cells("MenuRet").FormattedValue.ToString & "' And InOutNo = " & .Rows(ItemRow).Cells("InOutNo").FormattedValue.ToString
+                    ' The key was saved before the STbl row was overwritten. Every detail row under
+                    ' that key is deleted and then rebuilt from CustomDataTbl.
+                    PD_SQLWORK = "Delete From SWInOutList Where MenuRet = '" & OldMenuRet & "' And InOutNo = " & OldInOutNo
                 End With
                 PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
 
@@ -418,6 +422,7 @@ Partial Public Class dRInOutSetting
         With CType(Me.Controls(C_DGV), DataGridView)
 
             ' データテーブルの該当行を取得する
+            If .CurrentRow Is Nothing Then Exit Sub
             ItemRow = .CurrentRow.Index
             ItemId = CInt(.Rows(.CurrentRow.Index).Cells("ID").Value.ToString)
 
@@ -517,7 +522,7 @@ Partial Public Class dRInOutSetting
         ' When the owner does not allow Kuwake numbers, a layout containing a KuwakeNo or PrintNo
         ' field is refused. Any count other than "0" blocks it.
         If Not CustomKuwake Then
-            PD_SQLWORK = "Select Count(*) From SWInOutList Where MenuRet = '" & BasConst.PD_SYORI.sMenuRet & "' And InOutNo = " & STbl.Rows(intItemRow).Item("InOutNo").ToString & " And (InOutName='KuwakeNo' Or InOutName='PrintNo')"
+            PD_SQLWORK = "Select Count(*) From SWInOutList Where MenuRet = '" & STbl.Rows(intItemRow).Item("MenuRet").ToString & "' And InOutNo = " & STbl.Rows(intItemRow).Item("InOutNo").ToString & " And (InOutName='KuwakeNo' Or InOutName='PrintNo')"
             Dim vRetCode As String = basOledb.PF_EXECUTESCALAR(PD_SQLWORK, 0, False)
             If vRetCode <> "0" Then
                 basXML.PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("NotKuwake"))
