@@ -43,7 +43,7 @@ Public Class dRInOutSettingNew
 
     End Sub
     Private Sub S_FUNCTION_RET(Optional strRetSyori As String = Nothing)
-        ' An error in either branch jumps to L1 and leaves the dialog open with no message.
+        ' An error in either branch jumps to L1, shows its description and leaves the dialog open.
         On Error GoTo L1
         Select Case strRetSyori
             Case "Run"
@@ -60,6 +60,7 @@ Public Class dRInOutSettingNew
         End Select
         Exit Sub
 L1:
+        MsgBox(Err.Description, MsgBoxStyle.Critical, Me.Name)
     End Sub
     Private Sub S_RET_ADDNEW()
         ' A VB string compared with Nothing also matches "", so an empty box is caught here.
