@@ -85,8 +85,13 @@ Public Class dRListSearch
                         ' gives 0. Invariant culture keeps "." as the decimal separator.
                         WHERE_SQL = WHERE_SQL & "=" & Val(Me.TxtSearchText.Text).ToString(Globalization.CultureInfo.InvariantCulture)
                     Case "日付"
-                        ' Date.Parse throws when the text is not a date.
-                        WHERE_SQL = WHERE_SQL & " = #" & Date.Parse(Me.TxtSearchText.Text).ToString("yyyy/MM/dd") & "#"
+                        ' Text that is not a date gives a condition that matches no row.
+                        Dim wDate As Date
+                        If Date.TryParse(Me.TxtSearchText.Text, wDate) Then
+                            WHERE_SQL = WHERE_SQL & " = #" & wDate.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "#"
+                        Else
+                            WHERE_SQL = WHERE_SQL & " Is Null And 1 = 0"
+                        End If
                     Case Else
                         WHERE_SQL = WHERE_SQL & " Like '"
                         ' F_Find 1 ends with the text, 2 contains it, 3 matches it exactly, and
