@@ -335,15 +335,17 @@ Err_Renamed:
     Private Sub S_RET_DATARET()
 
         'Master更新処理へ続く場合　セッティング(グリッドを保持)
-        PD_SYORI.sGridRow = CType(Me.Controls("DgvData"), System.Windows.Forms.DataGridView).CurrentRow.Index
+        Dim curGridRow As DataGridViewRow = CType(Me.Controls("DgvData"), System.Windows.Forms.DataGridView).CurrentRow
+        If curGridRow Is Nothing Then Exit Sub
+        PD_SYORI.sGridRow = PD_DATATABLE_DATA.Rows.IndexOf(CType(curGridRow.DataBoundItem, DataRowView).Row)
         Dim dtGridData As DataTable = CType(DgvData.DataSource, DataTable)
         Dim dt As DataTable = PD_DATATABLE_DATA
         For i As Integer = 0 To dt.Columns.Count - 1
             ' "AutoNo" is never copied into PpDataRow.
             If Not "AutoNo" = dt.Columns(i).ColumnName Then
                 Try
-                    ' The grid's row index is used directly as the row index into
-                    ' PD_DATATABLE_DATA. A PpDataRow column missing for a name raises, shows a
+                    ' The bound row's position in PD_DATATABLE_DATA is used as the row
+                    ' index. A PpDataRow column missing for a name raises, shows a
                     ' message for that column, and the loop goes on with the next column.
                     PpDataRow(dt.Columns(i).ColumnName) = dt.Rows(PD_SYORI.sGridRow).Item(i)
                 Catch ex As Exception
@@ -370,8 +372,9 @@ Err_Renamed:
             ' Restored only on the path that reaches the end of the grid setup.
             Me.Cursor = Cursors.WaitCursor
             ' The query runs on a worker thread so the form can paint meanwhile. A failed Fill is
-            ' swallowed, and the grid then shows whatever rows arrived before the failure,
+            ' reported, and the grid then shows whatever rows arrived before the failure,
             ' possibly none.
+            Dim fillErr As Exception = Nothing
             Await System.Threading.Tasks.Task.Run(
             Sub()
                 '処理データーTable 定義
@@ -382,8 +385,12 @@ Err_Renamed:
                 Try
                     PDADAPTER_DATA.Fill(PD_DATATABLE_DATA)
                 Catch ex As Exception
+                    fillErr = ex
                 End Try
             End Sub)
+            If fillErr IsNot Nothing Then
+                MsgBox(fillErr.Message)
+            End If
 
             '↓処理が完了した後に自動でコールバックされる↓
             If PD_SYORI.sMenuRet <> "MM0101" Then
