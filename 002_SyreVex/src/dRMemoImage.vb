@@ -22,13 +22,23 @@ Public Class dRMemoImage
             Exit Sub
         End If
 
-        ' The file stays locked while this image is in use.
-        Dim imgFromFile As Image = Image.FromFile(csFileName)
+        ' The file is released once the image has been copied.
+        Dim imgFromFile As Image
+        Using imgLoaded As Image = Image.FromFile(csFileName)
+            imgFromFile = New Bitmap(imgLoaded)
+        End Using
 
 
         Me.BackgroundImageLayout = ImageLayout.Zoom
         Me.BackgroundImage = imgFromFile
 
+    End Sub
+
+    Private Sub dRMemoImage_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If Me.BackgroundImage IsNot Nothing Then
+            Me.BackgroundImage.Dispose()
+            Me.BackgroundImage = Nothing
+        End If
     End Sub
 
 End Class
