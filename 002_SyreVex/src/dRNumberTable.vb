@@ -30,7 +30,7 @@ Public Class dRNumberTable
                 With CType(Me.Controls(S_DGV), CS_DATAGRIDVIEW)
                     ' Commits the edit on the current row, or that row's last change would not
                     ' reach Update.
-                    S_TBL.Rows(.CurrentRow.Index).EndEdit()
+                    CType(.CurrentRow.DataBoundItem, DataRowView).EndEdit()
                 End With
                 ' The builder creates the update commands from the select, which needs a key
                 ' column in the result.
@@ -97,9 +97,8 @@ Public Class dRNumberTable
                 End If
             Next
             .Width = .RowHeadersWidth + iColW + SystemInformation.VerticalScrollBarWidth
-            ' Every row is assumed to be as tall as row 0. Rows(0) needs at least one row in the
-            ' table.
-            .Height = .ColumnHeadersHeight + .Rows(0).Height * .Rows.Count + SystemInformation.HorizontalScrollBarHeight
+            ' Every row is assumed to be as tall as row 0. An empty table adds no row height.
+            .Height = .ColumnHeadersHeight + If(.Rows.Count = 0, 0, .Rows(0).Height * .Rows.Count) + SystemInformation.HorizontalScrollBarHeight
             ' Attached after binding, so filling the grid does not mark the table as changed.
             AddHandler .CellValueChanged, AddressOf gridView_CellValueChanged
         End With
