@@ -113,9 +113,9 @@ Friend Class dROrderby
 
         If listOrderby.Items.Count > 0 Then
             For i As Integer = 0 To listOrderby.Items.Count - 1
-                ' An entry counts as a duplicate when its display text starts with the field name,
-                ' so the same field cannot be added in either direction.
-                If item.SubItems(1).Text = Microsoft.VisualBasic.Left(listOrderby.Items(i).Text, Len(item.SubItems(1).Text)) Then
+                ' An entry counts as a duplicate when its display text is the field name followed by
+                ' " [", so the same field cannot be added in either direction.
+                If item.SubItems(1).Text & " [" = Microsoft.VisualBasic.Left(listOrderby.Items(i).Text, Len(item.SubItems(1).Text) + 2) Then
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, _
                                     "DspMessage", Me.Name, "Control", _
                                     "Item" & PF_XMLSTRING_INDEX(NameOf(buttonAsc)), _
@@ -181,7 +181,7 @@ Friend Class dROrderby
                 orderText = listOrderby.Items(i).Text
                 ' PadRight keeps Substring from throwing when an entry's text is shorter than the
                 ' field name.
-                If str = (orderText.PadRight(str.Length)).Substring(0, str.Length) Then
+                If str & " [" = (orderText.PadRight(str.Length + 2)).Substring(0, str.Length + 2) Then
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, _
                                     "DspMessage", Me.Name, "Control", _
                                     "Item" & PF_XMLSTRING_INDEX(NameOf(buttonDesc)), _
