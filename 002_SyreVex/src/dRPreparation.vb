@@ -7,7 +7,7 @@ Public Class dRPreparation
     ''' </summary>
     Private S_TXT As String = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML,
                             "DspMessage",
-                            Me.Name,
+                            "dRPreparation",
                             "Control",
                             "Item" & PF_XMLSTRING_INDEX("labelDsp"))
     ''' <summary>
