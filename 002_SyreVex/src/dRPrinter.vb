@@ -33,6 +33,18 @@ Public Class dRPrinter
      ByVal fMode As Integer) As Integer
     End Function
 
+    <DllImport("kernel32.dll", SetLastError:=True)>
+    Private Shared Function GlobalLock(ByVal hMem As IntPtr) As IntPtr
+    End Function
+
+    <DllImport("kernel32.dll", SetLastError:=True)>
+    Private Shared Function GlobalUnlock(ByVal hMem As IntPtr) As Boolean
+    End Function
+
+    <DllImport("kernel32.dll", SetLastError:=True)>
+    Private Shared Function GlobalFree(ByVal hMem As IntPtr) As IntPtr
+    End Function
+
     Private _printDoc As PrintDocument = Nothing
 
     ''' <summary>
@@ -144,10 +156,11 @@ Public Class dRPrinter
         Dim pDevMode As IntPtr = IntPtr.Zero
         Dim pDevModeOut As IntPtr = IntPtr.Zero
         Dim hPrinter As IntPtr = IntPtr.Zero
+        Dim hDevMode As IntPtr = IntPtr.Zero
         Try
             Dim printerName As String = Me._printDoc.PrinterSettings.PrinterName
-            pDevMode = Marshal.AllocHGlobal(Me._printDoc.PrinterSettings.GetHdevmode())
-            pDevModeOut = Marshal.AllocHGlobal(Me._printDoc.PrinterSettings.GetHdevmode())
+            hDevMode = Me._printDoc.PrinterSettings.GetHdevmode()
+            pDevMode = GlobalLock(hDevMode)
 
             ' If the printer cannot be opened, the click does nothing, and Finally still runs with
             ' a zero handle.
@@ -158,6 +171,7 @@ Public Class dRPrinter
             ' With null buffers and an fMode of 0, DocumentProperties returns the size in bytes of
             ' the driver's DEVMODE.
             Dim deviceCapacity As Integer = DocumentProperties(Me.Handle, hPrinter, printerName, IntPtr.Zero, IntPtr.Zero, 0)
+            pDevModeOut = Marshal.AllocHGlobal(deviceCapacity)
 
             ' With DM_IN_BUFFER, DM_IN_PROMPT and DM_OUT_BUFFER the driver's property sheet opens
             ' on pDevMode and writes its result to pDevModeOut. A return of 1 (IDOK) means the
@@ -175,7 +189,10 @@ Public Class dRPrinter
         Finally
             ' Finally runs on every Return path, so both buffers are released when opening fails
             ' or the sheet is cancelled.
-            Marshal.FreeHGlobal(pDevMode)
+            If (hDevMode <> IntPtr.Zero) Then
+                GlobalUnlock(hDevMode)
+                GlobalFree(hDevMode)
+            End If
             Marshal.FreeHGlobal(pDevModeOut)
 
             ClosePrinter(hPrinter)
