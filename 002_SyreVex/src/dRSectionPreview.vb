@@ -515,15 +515,17 @@ Public Class dRSectionPreview
                                             sngBmp = CSng(S_TBLLAYOUT.Rows(i)("ImgWidth")) / (intBmpHeight * BasConst.PD_PIXELSMM_Y)
                                         End If
                                     Case Else
-                                        If CSng(S_TBLLAYOUT.Rows(i)("ImgHeight")) / (intBmpHeight * BasConst.PD_PIXELSMM_X) <= CSng(S_TBLLAYOUT.Rows(i)("ImgHeight")) / (intBmpWidth * BasConst.PD_PIXELSMM_Y) Then
+                                        If CSng(S_TBLLAYOUT.Rows(i)("ImgHeight")) / (intBmpHeight * BasConst.PD_PIXELSMM_Y) <= CSng(S_TBLLAYOUT.Rows(i)("ImgWidth")) / (intBmpWidth * BasConst.PD_PIXELSMM_X) Then
                                             sngBmp = CSng(S_TBLLAYOUT.Rows(i)("ImgHeight")) / (intBmpHeight * BasConst.PD_PIXELSMM_Y)
                                         Else
-                                            sngBmp = CSng(S_TBLLAYOUT.Rows(i)("ImgHeight")) / (intBmpWidth * BasConst.PD_PIXELSMM_X)
+                                            sngBmp = CSng(S_TBLLAYOUT.Rows(i)("ImgWidth")) / (intBmpWidth * BasConst.PD_PIXELSMM_X)
                                         End If
                                 End Select
 
                                 .DrawImage(m_BmpImage, 0, 0, intBmpWidth * BasConst.PD_PIXELSMM_X * sngBmp, intBmpHeight * BasConst.PD_PIXELSMM_Y * sngBmp)
                         End Select
+                        m_BmpImage.Dispose()
+                        m_BmpImage = Nothing
 
                     Case "12"
                         'Object Compornent
@@ -758,7 +760,7 @@ Public Class dRSectionPreview
 
             Select Case e.PageSettings.PrinterSettings.PrintRange
                 Case PrintRange.AllPages
-                    If S_DATATABLE_MAILTOTAL.Rows.Count - 1 > S_DATATABLE_ROWS Then
+                    If S_DATATABLE_MAILTOTAL.Rows.Count - 1 > S_PAGECOUNT * 10 - 1 Then
 
                         S_PAGECOUNT += 1
                         e.HasMorePages = True
@@ -774,7 +776,7 @@ Public Class dRSectionPreview
 
                 Case PrintRange.SomePages
                     If e.PageSettings.PrinterSettings.ToPage > S_PAGECOUNT Then
-                        If S_DATATABLE_MAILTOTAL.Rows.Count - 1 > S_DATATABLE_ROWS Then
+                        If S_DATATABLE_MAILTOTAL.Rows.Count - 1 > S_PAGECOUNT * 10 - 1 Then
 
                             S_PAGECOUNT += 1
                             e.HasMorePages = True
@@ -2024,7 +2026,7 @@ Public Class dRSectionPreview
                         ' area, in hundredths of an inch.
                         Dim custom_width As Single = .PrintableArea.X + .PrintableArea.Width
                         Dim custom_height As Single = .PrintableArea.Y + .PrintableArea.Height
-                        .PaperSize = New Printing.PaperSize(.PaperSize.PaperName.ToString, Integer.Parse(custom_width.ToString), Integer.Parse(custom_height.ToString))
+                        .PaperSize = New Printing.PaperSize(.PaperSize.PaperName.ToString, CInt(custom_width), CInt(custom_height))
                         ' A PaperSize built from a name and a size has Kind Custom, so RawKind is
                         ' set back to the driver's 256 or 257.
                         .PaperSize.RawKind = intRawKind
@@ -2129,7 +2131,8 @@ Public Class dRSectionPreview
         If e.KeyCode = Keys.Enter Then
 
             '値チェック処理
-            If Not Me.txtPage.Text = "" AndAlso IsNumeric(Me.txtPage.Text) Then
+            Dim intInputPage As Integer = 0
+            If Not Me.txtPage.Text = "" AndAlso Integer.TryParse(Me.txtPage.Text, intInputPage) Then
             Else
                 MsgBox("入力された値が正しくあありません。")
                 Me.txtPage.Text = S_PAGECOUNT.ToString
@@ -2461,6 +2464,7 @@ Public Class dRSectionPreview
                 ' 比較元からコピー先へコピーします。
                 Marshal.Copy(binarydata, 0, mempt, binarydata.Length)
                 S_PRINTDOC.PrinterSettings.SetHdevmode(mempt)
+                Marshal.FreeHGlobal(mempt)
 
                 'ユーザー設定用紙の時に用紙サイズを印刷可能領域から再設定
                 With S_PRINTDOC
