@@ -14,6 +14,9 @@ Public Class dRSectionRule
     Private Sub dRSectionRule_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim bolCHK As Boolean = False
 
+        '編集中のセル・行の確定
+        S_EDITEND()
+
         For Each objROW As DataRow In S_TBL.Rows
             ' Added, modified and deleted rows all count as unsaved. Deleted rows stay in Rows
             ' with state Deleted until Update accepts them, so deletions are caught too.
@@ -227,6 +230,9 @@ Public Class dRSectionRule
             Exit Sub
         End If
 
+        '編集中のセル・行の確定
+        S_EDITEND()
+
         Dim cmdCB As New OleDb.OleDbCommandBuilder(S_ADP)       'データセットコマンドビルダー
         ' Update writes only changed rows and accepts them, so a later close finds nothing
         ' unsaved.
@@ -238,6 +244,18 @@ Public Class dRSectionRule
                                         "Control", "Item" & basXML.PF_XMLSTRING_INDEX("buttonSave"),
                                         "MsgBox" & basXML.PF_XMLSTRING_INDEX("Complete"))
 
+    End Sub
+
+    '編集中のセル・行の確定（手を付けていない新規行は確定しない）
+    Private Sub S_EDITEND()
+        With CType(Me.Controls(S_DGV), CS_DATAGRIDVIEW)
+            ' The row is taken before EndEdit, which may commit a typed new row and move to a blank one;
+            ' a new row is committed only when typed into.
+            Dim objEdit As DataRowView = If(.CurrentRow Is Nothing, Nothing, TryCast(.CurrentRow.DataBoundItem, DataRowView))
+            Dim bolEdit As Boolean = objEdit IsNot Nothing AndAlso (Not objEdit.IsNew OrElse .IsCurrentRowDirty)
+            .EndEdit()
+            If bolEdit Then objEdit.EndEdit()
+        End With
     End Sub
 
     'DELETEボタン押下時の処理
