@@ -167,8 +167,9 @@ Partial Public Class dRSectionWarifuEdit
             End With
 
 
-            ' The handler is added on every left press and removed only in MouseUp when the
+            ' The handler is attached once per box on a left press and removed in MouseUp when the
             ' release lands on another box.
+            RemoveHandler .MouseMove, AddressOf ctl_MouseMove
             AddHandler .MouseMove, AddressOf ctl_MouseMove
             .BringToFront()
         End With
@@ -234,6 +235,7 @@ Partial Public Class dRSectionWarifuEdit
             s_WSized = S_PAPERSIZE_WIDTH
             s_HSized = S_PAPERSIZE_HEIGHT
 
+            fontW.Dispose()
             fontW = New System.Drawing.Font("メイリオ", 8)
 
 
@@ -265,9 +267,13 @@ Partial Public Class dRSectionWarifuEdit
             With picGuideX
                 '新しいImageオブジェクトを作成して、それをPictureBoxコントロールのImageプロパティに設定する
 
+                Dim oldImgX As System.Drawing.Image = .Image
                 .Image = bmp.Clone(New System.Drawing.Rectangle(posXPic * -1, 0, .Width, .Height), bmp.PixelFormat)
+                If oldImgX IsNot Nothing Then oldImgX.Dispose()
 
             End With
+
+            bmp.Dispose()
 
             With picGuideY
                 '描画先とするImageオブジェクトを作成する
@@ -291,10 +297,13 @@ Partial Public Class dRSectionWarifuEdit
 
             With picGuideY
                 ' Any drawing failure is caught below, leaving the previous ruler images in place.
+                Dim oldImgY As System.Drawing.Image = .Image
                 .Image = bmp.Clone(New System.Drawing.Rectangle(0, posYPic * -1, .Width, .Height), bmp.PixelFormat)
+                If oldImgY IsNot Nothing Then oldImgY.Dispose()
 
             End With
 
+            bmp.Dispose()
             bmp = Nothing
             fontW.Dispose()
         Catch ex As Exception
