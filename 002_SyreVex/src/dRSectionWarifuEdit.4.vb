@@ -151,7 +151,7 @@ NEXT_SHAPE2:
 
                     ' The sentinel value left untouched means no shape matched a name, so no
                     ' preview box is drawn.
-                    If P_MOVETOP = 2147483646 OrElse P_MOVELEFT = 2147483646 Then Exit Sub
+                    If P_MOVETOP = 2147483646 OrElse P_MOVELEFT = 2147483646 Then cpen.Dispose() : Exit Sub
 
                     '幅、高さの設定
                     P_MOVERIGHT -= P_MOVELEFT
@@ -178,6 +178,7 @@ NEXT_SHAPE2:
                     Dim g = S_MAINPICTUREBOX.CreateGraphics()
                     g.DrawRectangle(cpen, selectedRect)
                     g.Dispose()
+                    cpen.Dispose()
                     ' Marks the layout as edited.
                     S_EDITCHECK = True
                 End If
@@ -408,6 +409,7 @@ NEXT_SHAPE:
                 '選択範囲の長方形をイメージ上に書き上げる
                 g.DrawRectangle(cpen, L_X1, L_X2, L_X3, L_X4)
                 g.Dispose()
+                cpen.Dispose()
 
         End Select
     End Sub
