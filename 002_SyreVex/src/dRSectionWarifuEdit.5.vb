@@ -126,6 +126,9 @@ NextForNEnd:
             ' Comparing with Nothing also matches an empty string. When no unlocked field is
             ' selected, nothing changes and no redraw happens.
             If LW_GRP = Nothing Then
+                LW_GRAP.Dispose()
+                LW_RIMG.Dispose()
+                LW_FNT.Dispose()
                 Exit Sub
             End If
             LW_GRP = LW_GRP.Substring(1)
@@ -284,6 +287,9 @@ NextForNEnd:
                 End With
             Next
             If LW_GRP = Nothing Then
+                LW_GRAP.Dispose()
+                LW_RIMG.Dispose()
+                LW_SCAL.Dispose()
                 Exit Sub
             End If
             LW_GRP = LW_GRP.Substring(1)
