@@ -100,6 +100,7 @@ Partial Public Class dRSectionWarifuEdit
         S_CMD = New OleDb.OleDbCommandBuilder(S_ADP)
         S_ADP.Update(S_TBL)
         S_CMD.Dispose()
+        If I_SHAPEMAXCOUNT = 0 Then Exit Sub
         Dim F_TOP As Single
         Dim F_BOTTOM As Single
         Dim F_HEIGHT As Single
@@ -280,6 +281,7 @@ Partial Public Class dRSectionWarifuEdit
         S_CMD = New OleDb.OleDbCommandBuilder(S_ADP)
         S_ADP.Update(S_TBL)
         S_CMD.Dispose()
+        If I_SHAPEMAXCOUNT = 0 Then Exit Sub
         Dim F_LEFT As Single
         Dim F_RIGHT As Single
         Dim F_WIDTH As Single
