@@ -63,9 +63,9 @@ Partial Class dRSectionWarifuEdit
 Retry_For:
             For Each pic As Control In S_MAINPICTUREBOX.Controls
                 ' Disposing a control removes it from Controls, so enumeration restarts from the
-                ' top after every removal. Every control whose name contains the item name is
+                ' top after every removal. Every control whose name ends with the item name is
                 ' removed, including its Move and Mark overlays.
-                If pic.Name.Contains(lstSelect(intpos)) Then pic.Dispose() : GoTo Retry_For
+                If pic.Name.EndsWith(lstSelect(intpos)) Then pic.Dispose() : GoTo Retry_For
 
             Next
         Next
@@ -133,7 +133,7 @@ Retry_For:
         Next
 
         ' If nothing is selected, the text entered in the dialog is discarded.
-        If strList = Nothing Then Exit Sub
+        If strList = Nothing Then InstringDrawToot.Dispose() : imgPicture.Dispose() : Exit Sub
         strList = strList.Substring(1)
 
         strNam = strList.Split(","c)
@@ -154,7 +154,7 @@ Retry_For:
                         .sRECTWIDTH = InstringDrawToot.MeasureString(StrDup(.sLENG, "9"c), .sFONT, 5000).Width
                     End With
                     intTOP = rctl.Height
-                    intLEFT = S_PRINTIMAGE(intCNT).sRECTWIDTH / PD_PIXELSMM_X
+                    intLEFT = CInt(S_PRINTIMAGE(intCNT).sRECTWIDTH / PD_PIXELSMM_X * S_RATE)
 
                     S_NAM = "Move" & rctl.Name.ToString
                     rctl = Nothing
@@ -171,6 +171,8 @@ Retry_For:
                 End If
             Next
         Next
+        InstringDrawToot.Dispose()
+        imgPicture.Dispose()
 
         '帳票項目印刷
         S_RET_PICPRINT()
@@ -357,6 +359,7 @@ Retry_For:
             Panel_Work.Name = "DmyPic" & CStr(intCNTMAX)
             Controls("picbox").Controls.Add(Panel_Work)
             Controls("picbox").Controls.Remove(Panel_Work)
+            Panel_Work.Dispose()
 
             '帳票項目印刷
             S_RET_PICPRINT()
@@ -459,8 +462,8 @@ Retry_For:
             ' The pixel size is rounded by CInt. The stored frame size below is then recomputed
             ' from it for every alignment. For example, 10.1 mm at 0.25 mm per pixel and rate 1
             ' gives 40 px, which is stored back as 10.0 mm.
-            rctl.Height = CInt(PD_PRINTIMAGE_SET.sIMAGEHEIGHT / PD_PIXELSMM_Y * S_RATE)
-            rctl.Width = CInt(PD_PRINTIMAGE_SET.sIMAGEWIDTH / PD_PIXELSMM_X * S_RATE)
+            rctl.Height = CInt(S_PRINTIMAGE(intCNT).sRECTHEIGHT / PD_PIXELSMM_Y * S_RATE)
+            rctl.Width = CInt(S_PRINTIMAGE(intCNT).sRECTWIDTH / PD_PIXELSMM_X * S_RATE)
             intTOP = rctl.Height
             intLEFT = rctl.Width
 
