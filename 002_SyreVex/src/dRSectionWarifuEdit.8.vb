@@ -149,6 +149,7 @@ Partial Public Class dRSectionWarifuEdit
 
                 If SGL_PWSY = 2147483646 OrElse
                    SGL_PWSX = 2147483646 Then
+                    map.Dispose()
                     Exit Sub
                 End If
 
@@ -201,6 +202,7 @@ Partial Public Class dRSectionWarifuEdit
                 Dim myGraph As Graphics = S_MAINPICTUREBOX.CreateGraphics()
                 myGraph.DrawRectangle(map, rect)
                 myGraph.Dispose()
+                map.Dispose()
 
                 S_EDITCHECK = True ' 変更あり
             Case Keys.Delete
