@@ -195,6 +195,8 @@ Partial Public Class dRSectionWarifuEdit
             AddHandler newItem.PreviewKeyDown, AddressOf picImg_PreviewKeyDown
             AddHandler newItem.KeyUp, AddressOf picImg_KeyUp
         Next
+        g.Dispose()
+        p.Dispose()
         S_RET_PICPRINT()
     End Sub
 
@@ -235,7 +237,7 @@ Partial Public Class dRSectionWarifuEdit
                     End With
                 End If
             Next
-            If iUpside = 2147483646 OrElse iLeftside = 2147483646 Then Exit Sub
+            If iUpside = 2147483646 OrElse iLeftside = 2147483646 Then myPen.Dispose() : Exit Sub
             ' The box around all selected fields is shifted by the cursor's travel since the drag
             ' start. For example, a box at left 100, top 40 with the start at (50,50) and the
             ' cursor at (70,45) is drawn at (120,35).
@@ -252,6 +254,7 @@ Partial Public Class dRSectionWarifuEdit
             '拡大後の描画
             g.DrawRectangle(myPen, rectArea)
             g.Dispose()
+            myPen.Dispose()
         End With
     End Sub
 
@@ -289,6 +292,7 @@ Partial Public Class dRSectionWarifuEdit
             .Width = ClientSize.Width - 18
             .Height = ClientSize.Height - fncMenu.Height - 18
         End With
+        fnt.Dispose()
         fnt = New Font("メイリオ", 8)                       '70%
 
         '数字の印刷 横
@@ -340,7 +344,7 @@ Partial Public Class dRSectionWarifuEdit
         With S_MAINPICTUREBOX
             ' The paper image covers the paper plus 50 mm, converted to pixels and scaled by
             ' S_RATE.
-            .BackgroundImage = New Bitmap(CInt((sng_print_Width + 50) / PD_PIXELSMM_X * S_RATE), CInt((sng_print_Height + 50) / PD_PIXELSMM_X * S_RATE))
+            .BackgroundImage = New Bitmap(CInt((sng_print_Width + 50) / PD_PIXELSMM_X * S_RATE), CInt((sng_print_Height + 50) / PD_PIXELSMM_Y * S_RATE))
 
             g = Graphics.FromImage(.BackgroundImage)    '用紙イメージに描く
         End With
@@ -351,6 +355,7 @@ Partial Public Class dRSectionWarifuEdit
         ' The whole sheet is filled with the no-print colour first. The printable area is then
         ' painted over it, so this order must stay.
         g.FillRectangle(b, 0, 0, S_PAPERSIZE_WIDTH * S_RATE - 0, S_PAPERSIZE_HEIGHT * S_RATE - 0)
+        b.Dispose()
         b = New SolidBrush(PD_PRINTIMAGE_COLOR_PAPER)
         g.FillRectangle(b, sng_print_Left * S_RATE, sng_Print_Top * S_RATE, sng_print_Width * S_RATE, sng_print_Height * S_RATE)        'xls行 -0.2
         Dim P As New Pen(PD_PRINTIMAGE_COLOR_GRID, 0.01)          'グリッド色
@@ -365,6 +370,8 @@ Partial Public Class dRSectionWarifuEdit
             g.DrawLine(P, 0, i, CInt(S_PAPERSIZE_WIDTH) * S_RATE, i)
         Next i
         g.Dispose()
+        b.Dispose()
+        P.Dispose()
 
         ' The paper goes behind its siblings so the field shapes draw over it.
         S_MAINPICTUREBOX.SendToBack()
@@ -390,7 +397,9 @@ Partial Public Class dRSectionWarifuEdit
         With picGuideX
             ' Only the ruler images are rebuilt here, using the strip sizes S_PAPERDISPLAY last
             ' set. The paper image is not redrawn.
+            Dim oldImg As Image = .Image
             .Image = New Bitmap(.Width, .Height)
+            If oldImg IsNot Nothing Then oldImg.Dispose()
             g = Graphics.FromImage(.Image)
         End With
         g.PageUnit = GraphicsUnit.Millimeter
@@ -409,7 +418,9 @@ Partial Public Class dRSectionWarifuEdit
         g.Dispose()
 
         With picGuideY
+            Dim oldImg As Image = .Image
             .Image = New Bitmap(.Width, .Height)
+            If oldImg IsNot Nothing Then oldImg.Dispose()
             g = Graphics.FromImage(.Image)
         End With
 
