@@ -75,6 +75,10 @@ Partial Public Class dRSectionWarifuFormat
             strCtlID = dr(i)("CtlName").ToString
             strCtls = strCtls & "," & strCtlID
             pb = CType(dr(i)(BasConst.PD_IMAGEDATAwCtlObj), PictureBox)
+            X = pb.Left
+            Y = pb.Top
+            W = pb.Width
+            H = pb.Height
 
             Select Case CInt(dr(i)(BasConst.PD_IMAGEDATA_TYPE))
                 Case 0 To 5, 21 To 29 'コントロールオブジェクト系
@@ -149,7 +153,7 @@ Partial Public Class dRSectionWarifuFormat
                                                     H = svY - .Height
                                                 End If
                                             Else
-                                                If 0 < (.Height - svY) Then
+                                                If 0 < (.Height + svY) Then
                                                     X = .Left
                                                     Y = .Top
                                                     W = .Width
@@ -398,7 +402,7 @@ Partial Public Class dRSectionWarifuFormat
                                                 dr(i)(BasConst.PD_IMAGEDATA_GRAPHICSLOPE) = 1
                                             End If
                                         Case Else
-                                            If .Top < S_MAINPANELEND.Y Then
+                                            If .Top > S_MAINPANELEND.Y Then
                                                 If CByte(dr(i)(BasConst.PD_IMAGEDATA_GRAPHICSLOPE)) = 0 Then
                                                     dr(i)(BasConst.PD_IMAGEDATA_GRAPHICSLOPE) = 1
                                                 Else
@@ -525,7 +529,7 @@ Partial Public Class dRSectionWarifuFormat
                                                 W = CInt((CSng(dr(i)(BasConst.PD_IMAGEDATA_GRAPHICLINE)) * scaleRateX) + 4) + 2
                                             ElseIf .Top + (.Height * 0.5) = S_MAINPANELEND.Y Then
                                                 dr(i)(BasConst.PD_IMAGEDATA_GRAPHICSLOPE) = 2
-                                                H = CInt((CSng(dr(i)(BasConst.PD_IMAGEDATA_GRAPHICLINE)) * scaleRateY * S_RATE) + 4) + 2
+                                                H = CInt((CSng(dr(i)(BasConst.PD_IMAGEDATA_GRAPHICLINE)) * scaleRateY) + 4) + 2
                                             Else
                                                 dr(i)(BasConst.PD_IMAGEDATA_GRAPHICSLOPE) = 1
                                             End If
@@ -599,7 +603,7 @@ Partial Public Class dRSectionWarifuFormat
                                 ElseIf CByte(dr(i)(BasConst.PD_IMAGEDATA_GRAPHICTYPE)) = 0 Then
                                     Select Case CByte(dr(i)(BasConst.PD_IMAGEDATA_GRAPHICSLOPE))
                                         Case 0, 1
-                                            If (.Left > S_MAINPANELEND.X AndAlso .Bottom > S_MAINPANELEND.Y) OrElse (.Left < S_MAINPANELEND.X AndAlso .Bottom < S_MAINPANELEND.Y) Then
+                                            If (.Left < S_MAINPANELEND.X AndAlso .Bottom > S_MAINPANELEND.Y) OrElse (.Left > S_MAINPANELEND.X AndAlso .Bottom < S_MAINPANELEND.Y) Then
                                             ElseIf .Left + (.Width * 0.5) = S_MAINPANELEND.X Then
                                                 dr(i)(BasConst.PD_IMAGEDATA_GRAPHICSLOPE) = 3
                                                 W = CInt((CSng(dr(i)(BasConst.PD_IMAGEDATA_GRAPHICLINE)) * scaleRateX) + 4) + 2
