@@ -178,6 +178,7 @@ Partial Public Class dRSectionWarifuFormat
         Dim S_DUMMYSET As New dSDummy
         S_DUMMYSET.StartPosition = FormStartPosition.CenterParent
         S_DUMMYSET.ShowDialog()
+        S_DUMMYSET.Dispose()
 
     End Sub
 
@@ -403,13 +404,16 @@ Partial Public Class dRSectionWarifuFormat
         '==============================
         '目盛はWindows上MMでは表示されないため、px*1.4で表示
         '==============================
+        S_FONT.Dispose()
         S_FONT = New Font("メイリオ", 8)
 
         '==============================
         '左　目盛設定　判断基準ピクセル
         '==============================
         With picGuideX
+            Dim S_OLDIMG As Image = .Image
             .Image = New Bitmap(.Width, .Height)
+            If S_OLDIMG IsNot Nothing Then S_OLDIMG.Dispose()
             S_DRAW = Graphics.FromImage(.Image)
         End With
 
@@ -437,7 +441,9 @@ Partial Public Class dRSectionWarifuFormat
         '上　目盛設定　判断基準ピクセル
         '==============================
         With picGuideY
+            Dim S_OLDIMG As Image = .Image
             .Image = New Bitmap(.Width, .Height)
+            If S_OLDIMG IsNot Nothing Then S_OLDIMG.Dispose()
             S_DRAW = Graphics.FromImage(.Image)
         End With
         S_DRAW.PageUnit = GraphicsUnit.Millimeter
@@ -466,7 +472,9 @@ Partial Public Class dRSectionWarifuFormat
         Dim S_STRPRINTDATA As String = ""
 
         With S_MAINPICTUREBOX
-            .BackgroundImage = New Bitmap(CInt(((S_PAPERSIZE_W + 50) / PD_PIXELSMM_X) * S_RATE), CInt(((S_PAPERSIZE_H + 50) / PD_PIXELSMM_X) * S_RATE))
+            Dim S_OLDBG As Image = .BackgroundImage
+            .BackgroundImage = New Bitmap(CInt(((S_PAPERSIZE_W + 50) / PD_PIXELSMM_X) * S_RATE), CInt(((S_PAPERSIZE_H + 50) / PD_PIXELSMM_Y) * S_RATE))
+            If S_OLDBG IsNot Nothing Then S_OLDBG.Dispose()
             'グラフィック設定
             S_DRAW = Graphics.FromImage(.BackgroundImage)
         End With
@@ -478,6 +486,7 @@ Partial Public Class dRSectionWarifuFormat
         ' The whole area is painted in the no-print colour first, then the paper colour is painted
         ' over it from the margin, so this order must stay.
         S_DRAW.FillRectangle(S_BRUSH, 0, 0, S_PAPERSIZE_WIDTH * S_RATE, S_PAPERSIZE_HEIGHT * S_RATE)
+        S_BRUSH.Dispose()
         S_BRUSH = New SolidBrush(PD_PRINTIMAGE_COLOR_PAPER)
         S_DRAW.FillRectangle(S_BRUSH, S_PAPERMARGIN_X * S_RATE, S_PAPERMARGIN_Y * S_RATE, S_PAPERSIZE_W * S_RATE, S_PAPERSIZE_H * S_RATE)
 
@@ -502,6 +511,8 @@ Partial Public Class dRSectionWarifuFormat
         Next
 
         S_DRAW.Dispose()
+        S_BRUSH.Dispose()
+        S_PEN.Dispose()
 
         ' Keeps the paper behind the layout item controls.
         S_MAINPICTUREBOX.SendToBack()
@@ -541,13 +552,16 @@ Partial Public Class dRSectionWarifuFormat
         '==============================
         '目盛りはWindows上MMでは表示されないため、px*1.4で表示
         '==============================
+        S_FONT.Dispose()
         S_FONT = New Font("メイリオ", 8)
 
         '==============================
         '左　目盛り設定　判断基準ピクセル
         '==============================
         With picGuideX
+            Dim S_OLDIMG As Image = .Image
             .Image = New Bitmap(.Width, .Height)
+            If S_OLDIMG IsNot Nothing Then S_OLDIMG.Dispose()
             S_DRAW = Graphics.FromImage(.Image)
         End With
 
@@ -571,7 +585,9 @@ Partial Public Class dRSectionWarifuFormat
         '上　目盛り設定　判断基準ピクセル
         '==============================
         With picGuideY
+            Dim S_OLDIMG As Image = .Image
             .Image = New Bitmap(.Width, .Height)
+            If S_OLDIMG IsNot Nothing Then S_OLDIMG.Dispose()
             S_DRAW = Graphics.FromImage(.Image)
         End With
         S_DRAW.PageUnit = GraphicsUnit.Millimeter
