@@ -159,6 +159,8 @@ Partial Public Class dRSectionWarifuFormat
                             End Select
                             R_Row.Item(PD_IMAGEDATA_BITMAPWIDTH) = BMP.Width * PD_PIXELSMM_X
                             R_Row.Item(PD_IMAGEDATA_BITMAPHEIGHT) = BMP.Height * PD_PIXELSMM_Y
+                            BMP.Dispose()
+                            BMP = Nothing
                         End If
 
                         Select Case I_Type
@@ -354,6 +356,8 @@ Partial Public Class dRSectionWarifuFormat
             AddHandler R_Ctl.PreviewKeyDown, AddressOf PS_PreviewKeyDown
             AddHandler R_Ctl.KeyUp, AddressOf PS_KeyUp
         Next
+        G_Image.Dispose()
+        P_Image.Dispose()
         Call S_PICTURE_STRING()
 LeavepicImg:
         AddHandler S_MAINPICTUREBOX.Move, AddressOf S_MAINPICTUREBOX_Move
