@@ -47,9 +47,9 @@ Partial Public Class dRSectionWarifuFormat
                     ' current one keeps following the mouse.
                     For Each ctl As Control In S_MAINPICTUREBOX.Controls
                         If TypeOf ctl Is PictureBox Then
-                            ' Every PictureBox on the page needs a name of at least six
-                            ' characters, or Substring throws.
-                            If "picImg" = ctl.Name.Substring(0, 6) Then
+                            ' Names shorter than six characters are padded before the prefix
+                            ' test.
+                            If "picImg" = ctl.Name.PadRight(6).Substring(0, 6) Then
                                 Dim picImg As PictureBox
                                 picImg = ctl
                                 If picImg.Name = S_ORIGINALNAME Then
@@ -336,6 +336,7 @@ NextLoop:
             singPaperSizeHeight = S_PAPERSIZE_HEIGHT
 
             'フォント指定の再設定（変更しないと行っていない）
+            tFnt.Dispose()
             tFnt = New Font("メイリオ", 8)
 
             'おいている場所にXとYコントロールに描画
@@ -364,7 +365,10 @@ NextLoop:
                     End If
                 Next
                 tGrp.Dispose()
+                Dim oldImgX As Image = .Image
                 .Image = tBmp.Clone(New Rectangle(intLeft * -1, 0, .Width, .Height), tBmp.PixelFormat)
+                tBmp.Dispose()
+                If oldImgX IsNot Nothing Then oldImgX.Dispose()
             End With
             With picGuideY
                 tBmp = New Bitmap(.Width, .Height - intTop)
@@ -385,7 +389,10 @@ NextLoop:
                     End If
                 Next
                 tGrp.Dispose()
+                Dim oldImgY As Image = .Image
                 .Image = tBmp.Clone(New Rectangle(0, intTop * -1, .Width, .Height), tBmp.PixelFormat)
+                tBmp.Dispose()
+                If oldImgY IsNot Nothing Then oldImgY.Dispose()
             End With
             tBmp = Nothing
             tFnt.Dispose()
