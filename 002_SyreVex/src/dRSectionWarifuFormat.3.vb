@@ -36,10 +36,10 @@ Partial Public Class dRSectionWarifuFormat
             ' Any failure for one row, such as a name with no matching control or an unreadable
             ' cell, is swallowed. That control stays where it was and the loop goes on.
             Try
-                workTop = workTop
-                workLeft = workLeft
-                workWidth = workWidth
-                workHeight = workHeight
+                workTop = CSng(R_ROW_FORMAT(PD_IMAGEDATA_TOP))
+                workLeft = CSng(R_ROW_FORMAT(PD_IMAGEDATA_LEFT))
+                workWidth = CSng(R_ROW_FORMAT(PD_IMAGEDATA_WIDTH))
+                workHeight = CSng(R_ROW_FORMAT(PD_IMAGEDATA_HEIGHT))
 
                 workCtl = S_MAINPICTUREBOX.Controls(R_ROW_FORMAT("CtlName").ToString)
                 workType = CInt(R_ROW_FORMAT(PD_IMAGEDATA_TYPE))
@@ -61,7 +61,7 @@ Partial Public Class dRSectionWarifuFormat
                                 If 0.3F > CSng(R_ROW_FORMAT(PD_IMAGEDATA_GRAPHICLINE)) Then
                                     .Height = CInt((1) * workRateV)
                                 Else
-                                    .Height = CInt(workHeight * workRateV)
+                                    .Height = CInt((CSng(R_ROW_FORMAT(PD_IMAGEDATA_GRAPHICLINE))) * workRateV)
                                 End If
                             ElseIf workType2 = 0 AndAlso workSlope = 3 Then '傾き４５度から垂直に変わる場合
                                 R_ROW_FORMAT(PD_IMAGEDATA_WIDTH) = 0
@@ -138,14 +138,14 @@ Partial Public Class dRSectionWarifuFormat
                 Select Case CByte(row(PD_IMAGEDATA_GRAPHICSLOPE)) '傾き
                     Case 2
                         .Left = CInt((g_Left + S_PAPERMARGIN_LEFT) * graphicRateY * S_RATE)
-                        .Width = CInt(g_Width * graphicRateX * S_RATE)
+                        .Width = CInt(g_Width * graphicRateY * S_RATE)
                         ' A line under 1 px gets a fixed 2 px band starting just above its top.
                         ' Thicker lines are centred on the top edge and padded by 2 px.
                         If g_graphicline < 1 Then
                             .Top = CInt(((g_Top + S_PAPERMARGIN_TOP) * graphicRateX - 1) * S_RATE)
                             .Height = 2
                         Else
-                            .Top = CInt(((g_Top + S_PAPERMARGIN_TOP) * graphicRateX - g_graphicline * 0.5) * S_RATE)
+                            .Top = CInt((g_Top + S_PAPERMARGIN_TOP) * graphicRateX * S_RATE - g_graphicline * 0.5)
                             .Height = CInt(g_graphicline + 2)
                         End If
                     Case 3
@@ -155,7 +155,7 @@ Partial Public Class dRSectionWarifuFormat
                             .Left = CInt(((g_Left + S_PAPERMARGIN_LEFT) * graphicRateY - 1) * S_RATE)
                             .Width = 2
                         Else
-                            .Left = CInt(((g_Left + S_PAPERMARGIN_LEFT) * graphicRateY - g_graphicline * 0.5) * S_RATE)
+                            .Left = CInt((g_Left + S_PAPERMARGIN_LEFT) * graphicRateY * S_RATE - g_graphicline * 0.5)
                             .Width = CInt(g_graphicline + 2)
                         End If
                     ' A diagonal line's box starts half a thickness above its top and is one
@@ -253,6 +253,7 @@ Partial Public Class dRSectionWarifuFormat
         Dim workControlType As Integer
         Dim workBarcode As String = ""
 
+        Try
         workCtl = CType(row(PD_IMAGEDATAwCtlObj), Windows.Forms.PictureBox)
         workControlType = CInt(row(PD_IMAGEDATA_TYPE))
         Select Case workControlType
@@ -260,10 +261,14 @@ Partial Public Class dRSectionWarifuFormat
                 ' The box takes the font's line height and keeps its width, then is filled solid
                 ' black.
                 workCtl.Height = CType(row(PD_IMAGEDATAwFont), Font).Height
+                Dim workOldImage As Image = workCtl.BackgroundImage
                 workCtl.BackgroundImage = New Bitmap(workCtl.Width, workCtl.Height)
+                If workOldImage IsNot Nothing Then workOldImage.Dispose()
                 wGr = Graphics.FromImage(workCtl.BackgroundImage)
                 sbBrush = New SolidBrush(Color.Black)
                 wGr.FillRectangle(sbBrush, 0, 0, workCtl.Width, workCtl.Height)
+                wGr.Dispose()
+                sbBrush.Dispose()
                 ' The new pixel height is converted back to mm, using the inverse of the forward
                 ' conversion.
                 row(PD_IMAGEDATA_HEIGHT) = _
@@ -334,7 +339,7 @@ Partial Public Class dRSectionWarifuFormat
                     ' count. For example, a 5-byte format with 4 digits gives 1.
                     If swWidthMoji.PadRight(4).Substring(0, 4) = "数値枠入" Then
                         workField = P_SJis.GetByteCount(PF_NUMERICFRAMING(swWidthMoji.Substring(4)))
-                        If workField = 0 Then workField = workField - CInt(row(PD_IMAGEDATAwDigit))
+                        If workField <> 0 Then workField = workField - CInt(row(PD_IMAGEDATAwDigit))
                     Else
                         workField = P_SJis.GetByteCount(swWidthMoji)
                         workField = workField - CInt(row(PD_IMAGEDATAwDigit))
@@ -532,7 +537,7 @@ Partial Public Class dRSectionWarifuFormat
                                         workAccumulate = workAccumulate + workOneMoji
                                         If workAccumulate > CSng(row(PD_IMAGEDATA_AUTOWIDTH)) Then '改行
                                             iAutoCount = iAutoCount + 1
-                                            workAccumulate = workAccumulate + workMarginOneLine
+                                            workAccumulate = workMarginOneLine + workOneMoji
                                         End If
                                     Next i
                                 End If
@@ -656,17 +661,19 @@ Exit_FORMAT:
                 ' Types 11 and 12 carry no paper margin, matching how S_RESIZECONTROL places them.
                 ' Both places must change together.
                 If workControlType = 11 OrElse workControlType = 12 Then
-                    row(PD_IMAGEDATA_TOP) = workCtl.Top * PD_PIXELSMM_X * workRate
-                    row(PD_IMAGEDATA_LEFT) = workCtl.Left * PD_PIXELSMM_Y * workRate
+                    row(PD_IMAGEDATA_TOP) = workCtl.Top * PD_PIXELSMM_Y * workRate
+                    row(PD_IMAGEDATA_LEFT) = workCtl.Left * PD_PIXELSMM_X * workRate
                 Else
-                    row(PD_IMAGEDATA_TOP) = workCtl.Top * PD_PIXELSMM_X * workRate - S_PAPERMARGIN_TOP
-                    row(PD_IMAGEDATA_LEFT) = workCtl.Left * PD_PIXELSMM_Y * workRate - S_PAPERMARGIN_LEFT
+                    row(PD_IMAGEDATA_TOP) = workCtl.Top * PD_PIXELSMM_Y * workRate - S_PAPERMARGIN_TOP
+                    row(PD_IMAGEDATA_LEFT) = workCtl.Left * PD_PIXELSMM_X * workRate - S_PAPERMARGIN_LEFT
                 End If
 
         End Select
 
-        g.Dispose()
-        bmp.Dispose()
+        Finally
+            g.Dispose()
+            bmp.Dispose()
+        End Try
 
     End Sub
 
