@@ -267,6 +267,7 @@ Partial Public Class dRSectionWarifuFormat
                     If S_RATE > 0.2 Then
                         S_RATE -= 0.2
                         Call S_PAPERDISPLAY()
+                        Call S_RESIZECONTROL()
                         S_PICTURE_STRING()
                     End If
                 End If
