@@ -464,6 +464,9 @@ Partial Public Class dRSectionWarifuFormat
 
 				ControlPaint.DrawReversibleFrame(New Rectangle(II_X + POI_O_BASE.X, II_Y + POI_O_BASE.Y, II_W, II_H), Color.Transparent, FrameStyle.Dashed)
 
+				OBJ_PEN.Dispose()
+				OBJ_G_PIC.Dispose()
+
 			Case Else
 
 		End Select
