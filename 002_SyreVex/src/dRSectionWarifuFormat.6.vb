@@ -409,8 +409,8 @@ Partial Public Class dRSectionWarifuFormat
             Dim intCtlLeft As Integer = CInt(intLeft / PD_PIXELSMM_X * Me.S_RATE)
 
             If Not intTop = -999 Then
-                ' The margin is removed here and added back when stored, so the stored top equals
-                ' the value entered in the dialog.
+                ' The margin is removed here, so the stored top is the value entered in the dialog
+                ' less the margin.
                 intTop = intTop - Me.S_PAPERMARGIN_TOP
             End If
 
@@ -428,14 +428,14 @@ Partial Public Class dRSectionWarifuFormat
 
                     ' 「-999」以外の場合
                     If Not intTop = -999 Then
-                        wrowImage(PD_IMAGEDATA_TOP) = intTop + Me.S_PAPERMARGIN_TOP
+                        wrowImage(PD_IMAGEDATA_TOP) = intTop
                         '印字位置をコントロールに設定。
                         wPic.Top = intCtlTop
                         wrowImage(PD_IMAGEDATAwCtlTop) = intCtlTop
                     End If
 
                     If Not intLeft = -999 Then
-                        wrowImage(PD_IMAGEDATA_LEFT) = intLeft + Me.S_PAPERMARGIN_LEFT
+                        wrowImage(PD_IMAGEDATA_LEFT) = intLeft
                         '印字位置をコントロールに設定。
                         wPic.Left = intCtlLeft
                         wrowImage(PD_IMAGEDATAwCtlLeft) = intCtlLeft
@@ -455,6 +455,7 @@ Partial Public Class dRSectionWarifuFormat
             S_EDITCHECK = True  '編集チェック
 
         End If
+        win_API.Dispose()
     End Sub
 
     ''' <summary>
@@ -826,7 +827,7 @@ Partial Public Class dRSectionWarifuFormat
         End If
         Dim tblArraySort() As DataRow = tblArray.Select("", "Left Asc")
         Dim strName As String = ""
-        Dim PIXELSMM_X As Single = PD_PIXELSMM_Y / S_RATE
+        Dim PIXELSMM_X As Single = PD_PIXELSMM_X / S_RATE
         ' Same scheme as the vertical case: the rightmost element by Left keeps its place and the
         ' others step rightward from StartLeft by width plus gap.
         For i = 0 To (tblArraySort.Length - 2)
@@ -866,6 +867,12 @@ Partial Public Class dRSectionWarifuFormat
         End With
 
         If DialogResult.Cancel <> dlg.ShowDialog() Then
+            Dim wBitMap As Image = Nothing
+            Try
+                wBitMap = Image.FromFile(dlg.FileName.ToString)
+            Catch ex As OutOfMemoryException
+                Exit Sub
+            End Try
             'Add Undo/Redo
             S_REC_UNDOREDO()
 
@@ -892,7 +899,7 @@ Partial Public Class dRSectionWarifuFormat
             wrowImage(PD_IMAGEDATA_LEFT) = 0                                        '原点からの印字位置（左）<4バイト>
             wrowImage(PD_IMAGEDATA_GRAPHICTYPE) = 9
             wrowImage(PD_IMAGEDATA_ALIGN) = 6
-            Dim wBitMap As Image = Image.FromFile(dlg.FileName.ToString)
+
             ' The paper size is converted to pixels for the comparison. An image wider or taller
             ' than the paper is given the paper size.
             If Me.S_PAPERSIZE_WIDTH / PD_PIXELSMM_X < wBitMap.Size.Width _
@@ -914,7 +921,7 @@ Partial Public Class dRSectionWarifuFormat
             ' once the size has been read.
             wBitMap.Dispose()
 
-            wpic.Size = New Size(CInt(CType(wrowImage(PD_IMAGEDATA_HEIGHT), Single) / PD_PIXELSMM_X * Me.S_RATE), CInt(CType(wrowImage(PD_IMAGEDATA_WIDTH), Single) / PD_PIXELSMM_Y * Me.S_RATE))
+            wpic.Size = New Size(CInt(CType(wrowImage(PD_IMAGEDATA_WIDTH), Single) / PD_PIXELSMM_X * Me.S_RATE), CInt(CType(wrowImage(PD_IMAGEDATA_HEIGHT), Single) / PD_PIXELSMM_Y * Me.S_RATE))
 
             ' A Font must be present because the font change casts this column to Font for every
             ' selected row.
