@@ -127,8 +127,12 @@ Partial Public Class dRSectionWarifuFormat
             End If
             SW_EXIST.Item(PD_IMAGEDATA_ALIGN) = PD_PRINTIMAGE_SET.sALIGNMENT
             SW_EXIST.Item(PD_IMAGEDATA_KAKUDO) = PD_PRINTIMAGE_SET.sANGLE
-            SW_EXIST.Item(PD_IMAGEDATA_BITMAPHEIGHT) = PD_PRINTIMAGE_SET.sIMAGEHEIGHT
-            SW_EXIST.Item(PD_IMAGEDATA_BITMAPWIDTH) = PD_PRINTIMAGE_SET.sIMAGEWIDTH
+            If Not (-1 = PD_PRINTIMAGE_SET.sIMAGEHEIGHT) Then
+                SW_EXIST.Item(PD_IMAGEDATA_BITMAPHEIGHT) = PD_PRINTIMAGE_SET.sIMAGEHEIGHT
+            End If
+            If Not (-1 = PD_PRINTIMAGE_SET.sIMAGEWIDTH) Then
+                SW_EXIST.Item(PD_IMAGEDATA_BITMAPWIDTH) = PD_PRINTIMAGE_SET.sIMAGEWIDTH
+            End If
             SW_EXIST.Item(PD_IMAGEDATA_AUTOSET) = PD_PRINTIMAGE_SET.sAUTOSET
             ' With AutoSet 4 the entered rectangle size is not written; either way the size is
             ' overwritten from the resized control below.
@@ -212,7 +216,7 @@ Partial Public Class dRSectionWarifuFormat
         '------ Cntrol情報取り込み
         '------ 既存データを検索
         Dim SW_DATAEXIST() As DataRow
-        SW_DATAEXIST = S_DATATABLE_FORMAT.Select("CtlSelect = True And ImgLock = False And ImgType = 0")
+        SW_DATAEXIST = S_DATATABLE_FORMAT.Select("CtlDelete = False And CtlSelect = True And ImgLock = False And ImgType = 0")
 
 
         '------ 選択データが見つからない時
