@@ -609,14 +609,16 @@ Partial Public Class dRSectionWarifuFormat
                 If ovObj.Name Is Nothing Then
                     '無処理
                 Else
-                    ' Only the object control itself is kept. Any other control whose name
-                    ' contains wCtlNm anywhere is disposed, which covers every marker name built
-                    ' as prefix plus control name, whatever its prefix.
+                    ' Only the object control itself is kept. Any other control whose name is a
+                    ' six-character "Pt" prefix followed by exactly wCtlNm is disposed, which covers
+                    ' every marker name built as prefix plus control name, whatever its prefix.
                     If ovObj.Name.ToString = wCtlNm Then    '消去不能オブジェクト?
                         Continue For    '対象外
                     Else
 
-                        If ovObj.Name.Contains(wCtlNm) Then '必要なマーカーならば
+                        If ovObj.Name.Length = wCtlNm.Length + 6 AndAlso
+                            ovObj.Name.StartsWith("Pt", StringComparison.Ordinal) AndAlso
+                            ovObj.Name.EndsWith(wCtlNm, StringComparison.Ordinal) Then '必要なマーカーならば
                             wDelNmAry &= ("," & ovObj.Name.ToString)
                         Else
                             '無処理
