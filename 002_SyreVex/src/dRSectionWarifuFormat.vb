@@ -197,10 +197,10 @@ Partial Public Class dRSectionWarifuFormat
     Private S_SNGMOVEY As Single = 0    '　　　　　　　　　　　　　　縦方向
 
     ''' <summary>
-    ''' Records a snapshot before an edit. S_INT_ACTION counts the stored snapshots. When it equals
-    ''' the array length, the array grows by one. After an undo it is smaller than the length, so
-    ''' the resize drops every later snapshot and the last kept slot is overwritten. Example: with 3
-    ''' snapshots and one undo, the count is 2, and the array is cut to 2 with slot 1 replaced.
+    ''' Records a snapshot before an edit. S_INT_ACTION counts the stored snapshots. It grows by one
+    ''' and the array is resized to it. After an undo it is smaller than the length, so the resize
+    ''' drops every later snapshot. Example: with 3 snapshots and one undo, the count is 2, and the
+    ''' array is cut to 3 with slot 2 replaced.
     ''' </summary>
     Private Sub S_REC_UNDOREDO()
 
@@ -210,7 +210,7 @@ Partial Public Class dRSectionWarifuFormat
             If S_INT_ACTION = 0 Then
                 S_INT_ACTION = 1
             Else
-                If S_INT_ACTION = S_DATATABLE_UNDO.Length Then S_INT_ACTION += 1
+                If S_INT_ACTION <= S_DATATABLE_UNDO.Length Then S_INT_ACTION += 1
             End If
         End If
         Array.Resize(S_DATATABLE_UNDO, S_INT_ACTION)
@@ -229,6 +229,11 @@ Partial Public Class dRSectionWarifuFormat
 
         If 1 > S_INT_ACTION Then Exit Sub
 
+        ' The state before the first undo is stored too, so a redo can bring it back.
+        If S_INT_ACTION = S_DATATABLE_UNDO.Length Then
+            Array.Resize(S_DATATABLE_UNDO, S_INT_ACTION + 1)
+            S_DATATABLE_UNDO(S_INT_ACTION) = S_DATATABLE_FORMAT.Copy
+        End If
         S_INT_ACTION -= 1
         S_DATATABLE_FORMAT = S_DATATABLE_UNDO(S_INT_ACTION).Copy
         For Each RECROW As DataRow In S_DATATABLE_FORMAT.Rows
@@ -263,17 +268,17 @@ Partial Public Class dRSectionWarifuFormat
 
     End Sub
     ''' <summary>
-    ''' Redo is allowed only while the count is below the array length, meaning an undo has not yet
+    ''' Redo is allowed only while a snapshot exists above the count, meaning an undo has not yet
     ''' been overwritten by a new recording.
     ''' </summary>
     Private Sub S_RET_REDO()
         Dim PICBOX As PictureBox
         Dim RCTZAHYO As Rectangle
         If S_DATATABLE_UNDO Is Nothing Then Exit Sub
-        If S_INT_ACTION >= S_DATATABLE_UNDO.Length Then Exit Sub
+        If S_INT_ACTION >= S_DATATABLE_UNDO.Length - 1 Then Exit Sub
 
         S_INT_ACTION += 1
-        S_DATATABLE_FORMAT = S_DATATABLE_UNDO(S_INT_ACTION - 1).Copy
+        S_DATATABLE_FORMAT = S_DATATABLE_UNDO(S_INT_ACTION).Copy
         For Each RECROW As DataRow In S_DATATABLE_FORMAT.Rows
             PICBOX = CType(RECROW.Item(BasConst.PD_IMAGEDATAwCtlObj), PictureBox)
             ' Rows flagged as deleted in the restored snapshot are hidden, not removed, so a later
@@ -427,7 +432,9 @@ Partial Public Class dRSectionWarifuFormat
                     Case 501
                         str1 = "作業連番"
                     Case Else
-                        If BasConst.PD_DATATABLE_MASKALL.Rows(numno - 1).Item("F_No").ToString = numno.ToString Then
+                        If numno > BasConst.PD_DATATABLE_MASKALL.Rows.Count Then
+                            str1 = Nothing
+                        ElseIf BasConst.PD_DATATABLE_MASKALL.Rows(numno - 1).Item("F_No").ToString = numno.ToString Then
                             str1 = BasConst.PD_DATATABLE_MASKALL.Rows(numno - 1).Item("F_Name").ToString
                             strv = BasConst.PD_DATATABLE_MASKALL.Rows(numno - 1).Item("F_Setting").ToString
                         End If
@@ -460,6 +467,8 @@ Partial Public Class dRSectionWarifuFormat
                     DTTABLZ.Dispose()
                     ADPTERZ.Dispose()
                 Catch ex As Exception
+                    If DTTABLZ IsNot Nothing Then DTTABLZ.Dispose()
+                    If ADPTERZ IsNot Nothing Then ADPTERZ.Dispose()
                     str1 = Nothing
                 End Try
         End Select
