@@ -5,7 +5,7 @@ Partial Class dRSectionWarifuFormat
     ''' Draws every row of S_DATATABLE_FORMAT whose CtlDelete is False onto one page bitmap, then
     ''' shows it in S_MAINPICTUREBOX scaled by S_RATE. It writes defaults back into the rows:
     ''' BARTYPE DBNull becomes 0, SCALING below 1 becomes 100, and PICH DBNull becomes 0 in the
-    ''' AUTOSET 0/1 path.
+    ''' text path.
     ''' </summary>
     Private Sub S_PICTURE_STRING()
 
@@ -132,7 +132,7 @@ Partial Class dRSectionWarifuFormat
             End If
             ' bmp2 is a scratch copy of the page under the item's control bounds. These bounds
             ' must lie inside the page bitmap for Clone to succeed.
-            bmp2 = BmpPageAll.Clone(Hdc_PageSize_Zentai, BmpPageAll.PixelFormat)
+            bmp2 = BmpPageAll.Clone(New Rectangle(Hdc_PageSize_Zentai.X, Hdc_PageSize_Zentai.Y, Math.Max(1, Hdc_PageSize_Zentai.Width), Math.Max(1, Hdc_PageSize_Zentai.Height)), BmpPageAll.PixelFormat)
             gr = Graphics.FromImage(bmp2)
             ' gr draws in pixels of bmp2, while G stays in millimetres. Offsets handed to gr and
             ' offsets handed to G are therefore in different units.
@@ -234,6 +234,9 @@ Partial Class dRSectionWarifuFormat
                             ' G is set back to millimetres just before this, so ObjWidth is
                             ' measured in the same unit as AUTOWIDTH.
                             If CByte(row(PD_IMAGEDATA_AUTOSET)) <> 0 Then
+                                If DBNull.Value Is row(PD_IMAGEDATA_PICH) Then
+                                    row(PD_IMAGEDATA_PICH) = 0
+                                End If
                                 Select Case ImgType
                                     Case 0
                                         If CSng(row(PD_IMAGEDATA_PICH)) = 0 Then
@@ -308,8 +311,8 @@ Partial Class dRSectionWarifuFormat
                                 End Select
                             End If
 
-                            ContX = CSng(row(PD_IMAGEDATA_LEFT))
-                            ContY = CSng(row(PD_IMAGEDATA_TOP))
+                            ContX = wPaperMarginLeft + CSng(row(PD_IMAGEDATA_LEFT))
+                            ContY = wPaperMarginTop + CSng(row(PD_IMAGEDATA_TOP))
                             G.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
                             gr.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
 
@@ -412,7 +415,7 @@ Partial Class dRSectionWarifuFormat
                                                     End If
                                                 End If
 
-                                                gr.DrawString(KariMoji, CType(row(PD_IMAGEDATAwFont), Font), myBrush, Hdc_PageSize_Zentai.Width, 0, SsG)
+                                                gr.DrawString(KariMoji, CType(row(PD_IMAGEDATAwFont), Font), myBrush, Hdc_PageSize_Zentai.Width / zentai_X, 0, SsG)
                                                 ' 描写されているビットマップを表示
                                                 G.DrawImage(bmp2, 0, 0)
                                                 ' SsG is shared by every row, so the alignment is
@@ -491,7 +494,7 @@ Partial Class dRSectionWarifuFormat
                                                             ' magnification 1, less a string width of 20, leaves
                                                             ' 20 for 4 gaps, i.e. 5 per gap before the division
                                                             ' by PD_PIXELSMM_X.
-                                                            Suii_Kyori = (((CSng(row(PD_IMAGEDATA_HEIGHT)) - 2) / magnification) - (StPic2_W * magnification)) / (KariMoji.Length - 1) / PD_PIXELSMM_X
+                                                            Suii_Kyori = (((CSng(row(PD_IMAGEDATA_HEIGHT)) - 1) / magnification) - (StPic2_W * magnification)) / (KariMoji.Length - 1) / PD_PIXELSMM_X
                                                             ' Character i goes at i gaps plus i average widths,
                                                             ' since Substring(0, i).Length equals i.
                                                             StPic2_W = StPic2_W * magnification / KariMoji.Length / PD_PIXELSMM_X
@@ -916,9 +919,9 @@ Partial Class dRSectionWarifuFormat
                                             Suii_H3 &= KariMoji.Substring(i, 1)
 
                                             If CType(row(PD_IMAGEDATAwFont), Font).GdiVerticalFont Then
-                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, P_SJis.GetByteCount(KariMoji.Substring(0, Lw_St)) * Ddx_Zent, SsG)
+                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, P_SJis.GetByteCount(KariMoji.Substring(i - Lw_St, Lw_St)) * Ddx_Zent, SsG)
                                             Else
-                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, P_SJis.GetByteCount(KariMoji.Substring(0, Lw_St)) * Ddx_Zent, 0, SsG)
+                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, P_SJis.GetByteCount(KariMoji.Substring(i - Lw_St, Lw_St)) * Ddx_Zent, 0, SsG)
                                             End If
                                             Lw_St += 1
 
@@ -929,6 +932,7 @@ Partial Class dRSectionWarifuFormat
                                     KariP = Nothing
                                     gr.Clear(Color.White)
                             End Select
+                            myBrush.Dispose()
 
                         End If
 
@@ -985,6 +989,7 @@ Partial Class dRSectionWarifuFormat
             ' added.
             G.DrawRectangle(myPen, S_PAPERMARGIN_LEFT + CSng(row(PD_IMAGEDATA_LEFT)), S_PAPERMARGIN_TOP + CSng(row(PD_IMAGEDATA_TOP)),
                                        CSng(row(PD_IMAGEDATA_WIDTH)), CSng(row(PD_IMAGEDATA_HEIGHT)))
+            myPen.Dispose()
 
             ' The vertical and NoClip flags would otherwise carry over to the next row's text.
             SsG.FormatFlags = CType(0, StringFormatFlags)
@@ -1009,6 +1014,7 @@ Partial Class dRSectionWarifuFormat
         Catch ex As Exception
             MsgBox(Me.Name & "/S_Picture_String Last" & vbCrLf & ex.Message)
         End Try
+        G.Dispose()
         BmpPageAll.Dispose()
     End Sub
 End Class
