@@ -123,12 +123,13 @@ Public Class dRSelectAllInput
                 Dim intRow As Integer = dgv.CurrentCell.RowIndex
                 Dim intCol As Integer = dgv.CurrentCell.ColumnIndex
                 FrmR.CustomSansyo = strSupport
-                FrmR.CustomSearch = dgv.Rows(intRow).Cells(intCol).Value.ToString
+                FrmR.CustomSearch = Convert.ToString(dgv.Rows(intRow).Cells(intCol).Value)
                 FrmR.CustomRowIndex = intRow
                 FrmR.CustomOwnerForm = Me
                 FrmR.CustomCardCheck = False
                 FrmR.Owner = Me
                 FrmR.ShowDialog()
+                FrmR.Dispose()
         End Select
         '----- 入力支援設定 ----------------------------------------------------
         dgv = Nothing
@@ -267,6 +268,7 @@ Public Class dRSelectAllInput
                     ' box is not entered again. On cancel, focus stays here.
                     SelectNextControl(CType(sender, CS_MaxByteTextBox), True, True, True, True)
                 End If
+                FrmR.Dispose()
         End Select
         sc = Nothing
     End Sub
@@ -448,7 +450,7 @@ Public Class dRSelectAllInput
                                             If vbNullString <> strselect Then
                                                 strselect &= ","
                                             End If
-                                            strselect &= idkey & "=" & .Text
+                                            strselect &= idkey & "=" & CDbl(.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
                                         End If
                                     Case "日付", "日時"
                                         If IsDate(.Text) Then
@@ -458,7 +460,7 @@ Public Class dRSelectAllInput
                                             ' The # delimiters mark a date literal in the
                                             ' Access-style SQL used throughout this form. Text
                                             ' that is not a date is dropped.
-                                            strselect &= idkey & "=#" & .Text & "#"
+                                            strselect &= idkey & "=#" & CDate(.Text).ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                         End If
                                     Case Else
                                         If vbNullString <> strselect Then
@@ -504,6 +506,7 @@ Public Class dRSelectAllInput
         End If
         sryu.CustomOwnerForm = Me
         sryu.ShowDialog(Me)
+        sryu.Dispose()
         '-------------------------------------------
         '   表示メッセージ定義XMLよりメッセージ読込(Function)
         '   罫線設定
@@ -1036,6 +1039,7 @@ Public Class dRSelectAllInput
                 End With
                 If PD_SYORI.sMenuRet <> "MS0401" Then
                     cTextColumn1 = New DataGridViewTextBoxColumn         'テキストボックス
+                    .Columns.Add(cTextColumn1)
                     With .Columns(.Columns.Count - 1)
                         .Name = "W_No"
                         .DataPropertyName = "W_No"
@@ -1043,12 +1047,14 @@ Public Class dRSelectAllInput
                     End With
                 End If
                 cTextColumn1 = New DataGridViewTextBoxColumn         'テキストボックス
+                .Columns.Add(cTextColumn1)
                 With .Columns(.Columns.Count - 1)
                     .Name = "D_No"
                     .DataPropertyName = "D_No"
                     .Visible = False
                 End With
                 cTextColumn1 = New DataGridViewTextBoxColumn         'テキストボックス
+                .Columns.Add(cTextColumn1)
                 With .Columns(.Columns.Count - 1)
                     .Name = "L_No"
                     .DataPropertyName = "L_No"
@@ -1239,7 +1245,7 @@ Public Class dRSelectAllInput
                                     .sIMEMODE = "2"
                                     .sINPUTMASK = 4
                                 Case "ｶｽﾀﾏ"
-                                    PD_SYSTEM_SETTING.sYbCdCk = CInt(PD_DATATABLE_MASKBAS.Rows(i).Item("F_No")).ToString("000") & wkSetting.Replace("ｶｽﾀﾏ", "")
+                                    PD_SYSTEM_SETTING.sYbCdCk = CInt(dtt.Rows(i).Item("F_No")).ToString("000") & wkSetting.Replace("ｶｽﾀﾏ", "")
                                 Case Else
                                     Select Case wkSetting.PadRight(2).Substring(0, 2)
                                         Case "住所"
