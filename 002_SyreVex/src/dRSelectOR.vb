@@ -184,6 +184,8 @@ Public Class dRSelectOR
                     If Not Date.TryParse(strRaw, dtmTmp) Then
                         strDlm = "'"
                         strVal = strRaw.Replace("'", "''")
+                    Else
+                        strVal = dtmTmp.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
                     End If
                 ElseIf Not Decimal.TryParse(strRaw, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, decTmp) Then
                     strDlm = "'"
