@@ -414,7 +414,7 @@ Public Class dRSortingCode
 
         Dim dstPostPost As DataSet
         dstPostPost = New DataSet
-        If comboPost.Visible Then
+        If stVisible Then
             ' The selected name is used as a database file under sDataFolder, and its SMMask table
             ' is read with the [path].[table] form.
             PD_SQLWORK = "SELECT F_No,F_Name FROM [" & PD_SYSTEM_SETTING.sDataFolder & Me.comboShip.Text & "].[SMMask] Where F_Type='文字列' ORDER BY F_NO"
