@@ -100,11 +100,12 @@ Friend Class dRSystemNumber
     Private Sub txtNo_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs)
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         On Error GoTo EventExit
-        ' Only Backspace, character code 46 and digits get through; any other key becomes code 0
+        ' Only Backspace and digits get through; any other key, the period included, becomes code 0
         ' and is marked handled, so the box never receives it.
         Select Case KeyAscii
             Case 8  'Back Space
-            Case 46 'Delete
+            Case 46 'Period
+                KeyAscii = 0
             Case 48 To 57 '0～9
             Case Else
                 KeyAscii = 0
