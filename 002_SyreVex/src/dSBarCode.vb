@@ -334,7 +334,7 @@ Public Class dSBarCode
             End With
             With Me.textElmParc
                 AddHandler .KeyPress, AddressOf txtBoxNumber_KeyPress
-                AddHandler .LostFocus, AddressOf txtBoxInt_LostFocus
+                AddHandler .LostFocus, AddressOf txtBoxDbl_LostFocus
             End With
             With Me.textMsgHeight
                 AddHandler .KeyPress, AddressOf txtBoxNumber_KeyPress
@@ -370,8 +370,7 @@ Public Class dSBarCode
     Private Sub txtBoxInt_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         With CType(sender, TextBox)
             If .Text <> Nothing Then
-                ' CInt rounds to even, so "2.5" becomes "2" and "12.7" becomes "13". textElmParc
-                ' uses this handler too, so a fractional ratio is rounded when focus leaves.
+                ' CInt rounds to even, so "2.5" becomes "2" and "12.7" becomes "13".
                 .Text = CInt(.Text).ToString
             End If
         End With
