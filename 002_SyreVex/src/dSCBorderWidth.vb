@@ -27,6 +27,7 @@ Public Class dSCBorderWidth
         End If
         ' Shown to three decimals, e.g. 0.07 becomes "0.070".
         textBorderWidth.Text = customWidth.ToString("0.000")
+        buttonCancel.CausesValidation = False
 
     End Sub
 
@@ -61,7 +62,10 @@ Public Class dSCBorderWidth
         If "" <> textBorderWidth.Text Then
             ' Values above 2.5 mm keep focus in the box. An empty box passes here and is filled in
             ' Validated.
-            If 2.5 < CDbl(textBorderWidth.Text) Then
+            Dim width As Double
+            If Not Double.TryParse(textBorderWidth.Text, width) Then
+                e.Cancel = True
+            ElseIf 2.5 < width Then
                 'XXｍｍを超えて指定する事は出来ません
                 basXML.PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("textWidth"), "MsgBox" & PF_XMLSTRING_INDEX("Over"))
                 e.Cancel = True
