@@ -29,9 +29,9 @@ Partial Public Class dRSectionWarifuEdit
 
         With S_MAINPICTUREBOX
             ' The preview is the paper size plus 50 mm on each axis, converted from millimetres to
-            ' pixels with PD_PIXELSMM_X and zoomed. A 210 mm wide sheet at zoom 2 gets (260 /
-            ' PD_PIXELSMM_X) * 2 pixels. Both axes use the X constant.
-            .Image = New Bitmap(CInt((pNowPaperWidth + 50) / BasConst.PD_PIXELSMM_X * S_RATE), CInt((pNowPaperHeight + 50) / BasConst.PD_PIXELSMM_X * S_RATE))
+            ' pixels with PD_PIXELSMM_X and PD_PIXELSMM_Y and zoomed. A 210 mm wide sheet at zoom 2
+            ' gets (260 / PD_PIXELSMM_X) * 2 pixels.
+            .Image = New Bitmap(CInt((pNowPaperWidth + 50) / BasConst.PD_PIXELSMM_X * S_RATE), CInt((pNowPaperHeight + 50) / BasConst.PD_PIXELSMM_Y * S_RATE))
 
         End With
         Dim g As Graphics = Graphics.FromImage(S_MAINPICTUREBOX.Image)
