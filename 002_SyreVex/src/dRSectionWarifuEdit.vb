@@ -232,11 +232,11 @@ Partial Public Class dRSectionWarifuEdit
                     ' S_RATE / PD_PIXELSMM_X. For example, with S_RATE = 2 and PD_PIXELSMM_X = 10,
                     ' a left of 20 plus a margin of 5 gives 25 * 2 / 10 = 5.
                     shpWk.Left = CInt((.sRECTLEFT + S_PAPERMARGIN_LEFT) * S_RATE / PD_PIXELSMM_X)
-                    shpWk.Top = CInt((.sRECTTOP + S_PAPERMARGIN_TOP) * S_RATE / PD_PIXELSMM_X)
+                    shpWk.Top = CInt((.sRECTTOP + S_PAPERMARGIN_TOP) * S_RATE / PD_PIXELSMM_Y)
 
                     ' Width and height are sizes, not positions, so no margin is added.
                     shpWk.Width = CInt((.sRECTWIDTH) * S_RATE / PD_PIXELSMM_X)
-                    shpWk.Height = CInt((.sRECTHEIGHT) * S_RATE / PD_PIXELSMM_X)
+                    shpWk.Height = CInt((.sRECTHEIGHT) * S_RATE / PD_PIXELSMM_Y)
 
                 End With
 
