@@ -236,7 +236,7 @@ Partial Public Class fSCset
                         JDBD = JCTL
                         JDBD.Left = WLEFT      '順にセット
                         WLEFTPOS = JDBD.Left
-                        PD_CARD_CONTROL(JCTL.Tag).sCTLLEFT = WLEFT * PD_PIXELSMM_Y  'mmにしてから文字列に格納
+                        PD_CARD_CONTROL(JCTL.Tag).sCTLLEFT = WLEFT * PD_PIXELSMM_X  'mmにしてから文字列に格納
                         WNAM = "Move" & JDBD.Name.ToString
                         JDBD = Nothing
                         Try
