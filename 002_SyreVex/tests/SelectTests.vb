@@ -149,6 +149,28 @@ Public Class SelectTests
                       "番号 = 1" & vbCrLf & "鈴木さん選択した設定を削除しますか？"}, Boxes.Texts)
     End Sub
 
+    ' M16: F2 変更 of a saved filter keeps the default mark (F9 既定) where it is: here on the second filter.
+    <Fact>
+    Public Sub ConditionRec_EditKeepsTheDefault()
+        Open("MS0201")
+        OnDialog(Of dRCondition)(Sub(d)
+                                     For Each no In {"1", "2"}
+                                         OnDialog(Of dRConditionNew)(Sub(n)
+                                                                         n.textNo.Text = no
+                                                                         n.textTitle.Text = "条件" & no
+                                                                         n.buttonOK.PerformClick()
+                                                                     End Sub)
+                                         d.fncMenu.Items("AddNew").PerformClick()
+                                     Next
+                                     d.fncMenu.Items("Default").PerformClick()
+                                     OnDialog(Of dRConditionNew)(Sub(n) n.buttonOK.PerformClick())
+                                     d.fncMenu.Items("Edit").PerformClick()
+                                     d.fncMenu.Items("Close").PerformClick()
+                                 End Sub)
+        Click("ConditionRec")
+        Assert.Equal("1:0,2:-1", PF_EXECUTESCALAR("Select Group_Concat(SelectNo & ':' & DefaultCheck) From UserCondition", 0, False))
+    End Sub
+
     ' M24: the section work (区分作業, DrSection) opens on the selection with the postal-code field of the field settings;
     ' a separator position without a separator gives the program's message and runs nothing; a move rule is deleted in
     ' its rule list by F8 pressed while the rule's cell is typed into. The run itself takes its SQL from DrSection/Source nodes of TorbenorRun.xml, which the first commit
