@@ -143,7 +143,7 @@ Partial Public Class dRSectionWarifuFormat
                 ' picture.
                 Select Case IMAGE_kakudo
                     Case 90, 270
-                        grpwrk.TranslateTransform(CSng((IMAGE_height - hyoujiY) * 0.5!), CSng((IMAGE_width - hyoujiX) * 0.5!))
+                        grpwrk.TranslateTransform(CSng((IMAGE_height - hyoujiX) * 0.5!), CSng((IMAGE_width - hyoujiY) * 0.5!))
                     Case Else
                         grpwrk.TranslateTransform(CSng((IMAGE_width - hyoujiX) * 0.5!), CSng((IMAGE_height - hyoujiY) * 0.5!))
                 End Select
@@ -214,7 +214,8 @@ Partial Public Class dRSectionWarifuFormat
                 End If
         End Select
 
-
+        pen.Dispose()
+        brush.Dispose()
         grpwrk.RotateTransform(0)
         grpwrk.ScaleTransform(1, 1)
         grpwrk.ResetTransform()
