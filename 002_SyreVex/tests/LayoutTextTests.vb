@@ -49,4 +49,32 @@ Public Class LayoutTextTests
         Assert.True(inside > 0 AndAlso outside = 0, $"ink inside the boxes: {inside}, outside: {outside}")
     End Sub
 
+    ' C3 → テスト印刷(枠一杯を基準) on a data folder without test data (no DigitData table): the page handler prints the
+    ' items' own texts instead of failing on a first data row that is not there.
+    <Fact>
+    Public Sub LayoutDesigner_TestPrintsWithoutTestData()
+        PF_EXECUTENONQUERY("DROP TABLE DigitData", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
+        PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, " &
+            "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
+            "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
+            "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, 1, 1, 100, 'F001', 0, " &
+            "0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
+        Dim fr As New FSFormat With {.CS_FormatTable = "PPImg00001", .CS_FormNo = 1, .CS_FormName = "伝票", .CS_TESTPAGE = 1}
+        fr.Show()
+        Application.DoEvents()
+        ' What the menu item and SretTestprint set for one label on the sheet.
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        For Each f In {"S_TEST", "S_ImpV", "S_ImpH"}
+            GetType(FSFormat).GetField(f, flags).SetValue(fr, If(f = "S_TEST", CObj(True), 1))
+        Next
+        Using doc As New Printing.PrintDocument, page As New Bitmap(827, 1169), g As Graphics = Graphics.FromImage(page)
+            Dim e As New Printing.PrintPageEventArgs(g, New Rectangle(0, 0, 827, 1169), New Rectangle(0, 0, 827, 1169), doc.DefaultPageSettings)
+            GetType(FSFormat).GetMethod("SdocPrintpage", flags).Invoke(fr, {doc, e})
+            Assert.False(e.HasMorePages)
+        End Using
+    End Sub
+
 End Class
