@@ -55,7 +55,8 @@ Partial Public Class FSFormat
         If dt.Rows.Count > 0 Then
             S_SETTINGNO = CInt(Val(dt.Rows(0).Item("SettingNo").ToString))
             S_PRINTDOC.PrinterSettings.PrinterName = dt.Rows(0).Item("PrinterName").ToString
-            LoadPrinterSetting(CS_FormNo, S_SETTINGNO)
+            Dim hDevMode As IntPtr = LoadPrinterSetting(CS_FormNo, S_SETTINGNO)
+            If hDevMode <> IntPtr.Zero Then System.Runtime.InteropServices.Marshal.FreeHGlobal(hDevMode)
             S_PAPERSIZE_HEIGHT = CSng(Val(dt.Rows(0).Item("PaperHeight").ToString))
             S_PAPERSIZE_WIDTH = CSng(Val(dt.Rows(0).Item("PaperWidht").ToString))
             S_PAPERMARGIN_LEFT = CSng(Val(dt.Rows(0).Item("MarginLeft").ToString))
