@@ -716,7 +716,8 @@ Partial Public Class DsPrintFormNew
                                             "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("PrinterNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                     Else
                         Me.S_Doc.PrinterSettings.PrinterName = CStr(Me.CS_DataRows.Item("PrinterName").ToString)
-                        LoadPrinterSetting(Me.S_Doc)
+                        Dim DevMode As IntPtr = LoadPrinterSetting(Me.S_Doc)
+                        If DevMode <> IntPtr.Zero Then System.Runtime.InteropServices.Marshal.FreeHGlobal(DevMode)
                     End If
 
 
