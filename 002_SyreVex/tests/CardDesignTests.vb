@@ -81,4 +81,22 @@ Public Class CardDesignTests
         menu.Close()
     End Sub
 
+    ' C8: 線幅 (fSCset's frame width dialog) with a lone "." typed: leaving the box for ＯＫ keeps the focus in it, and
+    ' キャンセル still takes the focus and closes the dialog, whose Control box is hidden.
+    <Fact>
+    Public Sub CardDesigner_BorderWidthWithALoneDotCanBeCancelled()
+        Dim d As New dSCBorderWidth
+        d.Show()
+        Application.DoEvents()
+        d.textBorderWidth.Focus()
+        d.textBorderWidth.Text = "."
+        d.buttonOK.Focus()
+        Application.DoEvents()
+        Assert.True(d.textBorderWidth.Focused)
+        Assert.True(d.buttonCancel.Focus())
+        d.buttonCancel.PerformClick()
+        Application.DoEvents()
+        Assert.True(d.IsDisposed)
+    End Sub
+
 End Class
