@@ -77,4 +77,31 @@ Public Class LayoutTextTests
         End Using
     End Sub
 
+    ' C3: with the fixed text (picImg1, after the template's field) selected and the page zoomed in once (拡大, 1.2), 線追加
+    ' puts the new line under the text, at its left and its bottom (20 + 8 mm), drawn there at the zoom.
+    <Fact>
+    Public Sub LayoutDesigner_LineAddedWhileZoomedGoesUnderTheSelectedItem()
+        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
+        PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, " &
+            "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
+            "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
+            "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', 0, " &
+            "0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
+        Dim fr As New FSFormat With {.CS_FormatTable = "PPImg00001", .CS_FormNo = 1, .CS_FormName = "伝票"}
+        fr.Show()
+        Application.DoEvents()
+        Dim item As Control = fr.picCps.Controls("picImg1")
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(item, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+        Dim before = fr.picCps.Controls.Cast(Of Control)().ToArray()
+        For Each tag In {"Expansion", "Line"}
+            fr.fncMenu.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripItem)()).Single(Function(x) x.Name = tag).PerformClick()
+            Application.DoEvents()
+        Next
+        Dim line = fr.picCps.Controls.Cast(Of Control)().Except(before).Single(Function(c) c.Name.StartsWith("picImg"))
+        Assert.Equal(20 / BasConst.PD_PIXELSMM_X * 1.2, line.Left, 0)
+        Assert.InRange(line.Top, 28 / BasConst.PD_PIXELSMM_Y * 1.2 - 6, 28 / BasConst.PD_PIXELSMM_Y * 1.2 + 6)
+    End Sub
+
 End Class
