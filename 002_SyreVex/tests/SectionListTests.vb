@@ -201,4 +201,30 @@ Public Class SectionListTests
         Assert.Contains("保存を実行しますか？", Boxes.Texts)
     End Sub
 
+    ' 割付 layout editor opened as the preview opens it: the 区分 item narrowed to 80 %, undone (Ctrl+Z) and redone
+    ' (Ctrl+Y); F7 保存 writes the redone 80 %.
+    <Fact>
+    Public Sub WarifuLayout_RedoRestoresTheUndoneEdit()
+        OnDialog(Of dRSectionWarifuFormat)(Sub(f)
+                                               Dim item = f.Controls.Find("picImg0", True)(0)
+                                               Dim down As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
+                                               GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {down})
+                                               GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {down})
+                                               CType(f.fncMenu.Items("Other"), ToolStripMenuItem).DropDownItems("FontWidth").PerformClick()
+                                               For Each key In {Keys.Z, Keys.Y}
+                                                   GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {New KeyEventArgs(Keys.Control Or key)})
+                                               Next
+                                               f.fncMenu.Items("Save").PerformClick()
+                                               f.fncMenu.Items("Close").PerformClick()
+                                           End Sub, active:=True)
+        OnDialog(Of dRSectionWarifuScal)(Sub(w)
+                                             w.textScal.Text = "80"
+                                             w.buttonOK.PerformClick()
+                                         End Sub, active:=True)
+        Using f As New dRSectionWarifuFormat
+            f.ShowDialog()
+        End Using
+        Assert.Equal("0:80,1:100,5:100,2:100,3:100,8:100", PF_EXECUTESCALAR("Select Group_Concat(ImgDataNo & ':' & ImgHenpei) From (Select ImgDataNo, ImgHenpei From WarifuImage Order By AutoNo)", 2, False))
+    End Sub
+
 End Class
