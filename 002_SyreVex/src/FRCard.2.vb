@@ -356,12 +356,12 @@ Partial Friend Class FRCard
                                         Case "数値"
 
                                             ' A value that does not parse as a number or a date
-                                            ' leaves .Text unassigned. DirectCast needs the stored
-                                            ' value to be a boxed Double or Date; any other type
-                                            ' goes to the Catch.
+                                            ' leaves .Text unassigned. Numbers are converted with
+                                            ' CDbl; DirectCast needs a date to be a boxed Date, any
+                                            ' other type goes to the Catch.
                                             If IsNumeric(PD_DATATABLE_WORK.Rows(iWORKNO)(sField).ToString) Then
 
-                                                .Text = DirectCast(PD_DATATABLE_WORK.Rows(iWORKNO)(sField), Double).ToString(.Format)
+                                                .Text = CDbl(PD_DATATABLE_WORK.Rows(iWORKNO)(sField)).ToString(.Format)
                                             End If
                                         Case "日付", "日時"
 
