@@ -96,6 +96,21 @@ Public Class SearchTests
         Assert.Equal("2", Work("Select D_No From DWData"))
     End Sub
 
+    ' M1: in the list sorted by a column head, DataRet opens the card on the row chosen, not on the row that stood there
+    ' before the sort, and Grid goes back to the list on that row.
+    <Fact>
+    Public Sub FindRun_SortedListOpensTheChosenRow()
+        Find().Controls("textField1").Text = "%0001"
+        Click("FindRun")
+        Dim g = CType(Open(Of FRGrid)().Controls("dgvRead"), DataGridView)
+        g.Sort(g.Columns("D_No"), System.ComponentModel.ListSortDirection.Descending)
+        g.CurrentCell = g(1, 0)
+        Click("DataRet")
+        Assert.Equal("3", Open(Of FRCard)().Controls("textD_No").Text)
+        Click("Grid")
+        Assert.Equal("3", CType(Open(Of FRGrid)().Controls("dgvRead"), DataGridView).CurrentRow.Cells("D_No").Value.ToString())
+    End Sub
+
     ' M2: a new card saved (after the program's question) becomes a DMData row under the next data number, and the
     ' counter in SSSetting moves on; an edited card is written back to its row.
     <Fact>
