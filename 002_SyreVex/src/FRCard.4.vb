@@ -70,6 +70,9 @@ Partial Class FRCard
                         Else
                             If aTextBox.Text = "" Then
                                 dtRowDATA(sDATANAME) = DBNull.Value
+                            ElseIf dtRowDATA.Table.Columns(sDATANAME).DataType IsNot GetType(String) AndAlso IsNumeric(aTextBox.Text) Then
+                                ' A number shown in its format (3,702) goes into a number column as its value.
+                                dtRowDATA(sDATANAME) = CDbl(aTextBox.Text)
                             Else
                                 dtRowDATA(sDATANAME) = aTextBox.Text
                             End If
