@@ -1870,6 +1870,7 @@ Partial Friend Class FRCardSimp
                             ' On OK, TAB moves on to the next cell.
                             SendKeys.Send("{TAB}")
                         End If
+                        FrmR.Dispose()
                 End Select
             Catch ex As Exception
 
@@ -1924,6 +1925,7 @@ Partial Friend Class FRCardSimp
         Select Case e.KeyCode
             Case Keys.Up
                 e.IsInputKey = True
+                RemoveHandler CType(sender, Control).PreviewKeyDown, AddressOf GRIDVIEW_PreviewKeyDown
                 SendKeys.Send("+{TAB}")
         End Select
     End Sub
@@ -2095,6 +2097,7 @@ Partial Friend Class FRCardSimp
             .csFileName = sFile
         }
         FRW.ShowDialog()
+        FRW.Dispose()
     End Sub
     Private Sub FRCardSimp_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         '■█■█■█■█■█■██■█■█■█■█■█■█■█■█■█■█■
