@@ -128,6 +128,23 @@ Public Class SearchTests
         Assert.Equal("東京都港区1-1", Data("Select F002 From DMData Where D_No = 4"))
     End Sub
 
+    ' M2: a 数値 field with a format (#,##0) over a number column: the card shows the record's number in that format, and
+    ' the record saved keeps the number, without an error box.
+    <Fact>
+    Public Sub NumberField_ShownInItsFormatAndKept()
+        For Each t In {"DMData", "DHData", "DYData", "DigitData"}
+            PF_EXECUTENONQUERY("Alter Table " & t & " Add Column F006 INTEGER", 0, False)
+        Next
+        PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_InputMask, F_Section, F_Overlap, F_Dnp) Values (6, '金額', '数値', 8, '半角英数', '#,##0', False, False, False)", 0, False)
+        PF_EXECUTENONQUERY("Update DMData Set F006 = 1234 Where D_No = 1", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Dim fr = Card("山田")
+        Assert.Equal("1,234", fr.Controls("textField6").Text)
+        Click("Save")
+        Assert.Equal("1234", Data("Select F006 From DMData Where D_No = 1"))
+        Assert.Equal({"更新しますか？", "更新しました。"}, Boxes.Texts)
+    End Sub
+
     ' M2: CopyAddNew (Ctrl+F1) makes an unsaved copy of the card; SaveAddNew (Ctrl+F7) saves it and makes the next copy.
     <Fact>
     Public Sub CopyAddNewAndSaveAddNew_AddACopy()
