@@ -542,6 +542,26 @@ Public Class SelectTests
         Assert.Empty(Boxes.Texts)
     End Sub
 
+    ' M31: with the hits sorted by a column (郵便番号 descending), the record picked is the row's, 鈴木花子 (530-0001), not
+    ' the one that stood at its place before the sort.
+    <Fact>
+    Public Sub ListSearch_PutsThePickedRecordOfTheSortedHits()
+        Dim dgv = OpenList()
+        OnDialog(Of dRListSearch)(Sub(d)
+                                      d.Controls("TxtSearchText").Text = "x"
+                                      CType(d.Controls("BtnRun"), Button).PerformClick()
+                                  End Sub)
+        OnDialog(Of dRListSelect)(Sub(d)
+                                      Dim g = CType(d.Controls("DgvData"), DataGridView)
+                                      If g.Rows.Count < 3 Then Throw New InvalidOperationException()     ' the hits still loading
+                                      g.Sort(g.Columns("F001"), System.ComponentModel.ListSortDirection.Descending)
+                                      g.CurrentCell = g.Rows(0).Cells("F001")
+                                      d.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "DataRet").PerformClick()
+                                  End Sub)
+        Click("Search")
+        Assert.Equal("鈴木花子", CStr(dgv.Rows(0).Cells("F003").Value))
+    End Sub
+
     ' M29: the issue history (MS0301, DHData, here two issued records) is searched and an edited row saved back.
     <Fact>
     Public Sub History_SearchesAndSavesTheIssuedRecords()
