@@ -205,6 +205,26 @@ Public Class SelectTests
         Assert.Equal("1", PF_EXECUTESCALAR("Select Count(*) From MailSectionMove Where MoveNumber = '09'", 2, False))
     End Sub
 
+    ' M24: a move rule typed into its cell of the rule list (dRSectionRule) is saved by F7 (保存) with its editor still
+    ' open, and no blank rule comes with it.
+    <Fact>
+    Public Sub SectionRule_SavesTheRuleBeingTyped()
+        OpenAll("MS0201")
+        OnDialog(Of DrSection)(Sub(d)
+                                   OnDialog(Of dRSectionRule)(Sub(r)
+                                                                  Dim g = CType(r.Controls("dgvRule"), DataGridView)
+                                                                  g.CurrentCell = g.Rows(0).Cells("MoveNumber")
+                                                                  Type(g, "05")
+                                                                  r.buttonSave.PerformClick()
+                                                                  r.buttonClose.PerformClick()
+                                                                  OnDialog(Of DrSection)(Sub(d2) d2.buttonClose.PerformClick())
+                                                              End Sub)
+                                   d.buttonRule.PerformClick()
+                               End Sub)
+        Click("SectionWork")
+        Assert.Equal("1|13", PF_EXECUTESCALAR("Select Sum(MoveNumber = '05') & '|' & Count(*) From MailSectionMove", 2, False))
+    End Sub
+
     ' A value typed into the current cell of a grid, as a user types it.
     Private Shared Sub Type(dgv As DataGridView, value As String)
         dgv.Focus()
