@@ -101,7 +101,7 @@ Partial Module BasForm
                     ElseIf BasConst.PD_DATATABLE_POST.Rows.Count > 1 Then
 
                         '郵便番号サポートSELECT（ADRPOST（郵便番号のみ表示））（20080686_1）
-                        Dim PL_DIALOG As New dRPostalAddressSelect() With {.CS_TBL = BasConst.PD_DATATABLE_POST.Copy(), .StartPosition = FormStartPosition.CenterParent, .CS_OPT = "ADRPOST"}
+                        Using PL_DIALOG As New dRPostalAddressSelect() With {.CS_TBL = BasConst.PD_DATATABLE_POST.Copy(), .StartPosition = FormStartPosition.CenterParent, .CS_OPT = "ADRPOST"}
 
                         ' Only Yes counts as a choice. Any other dialog result returns True so the
                         ' caller's Validating is cancelled.
@@ -115,6 +115,7 @@ Partial Module BasForm
                         Else
                             Return True
                         End If
+                        End Using
                     End If
                 Next
 
