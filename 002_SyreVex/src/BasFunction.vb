@@ -427,7 +427,7 @@ PERR:   MsgBox("外字確認処理エラー(PF_isGaiji)" & vbCrLf & Err.Number &
                             If Not SetSelect Then
                                 Return (PD_DATATABLE_POST.Rows(0).Item("YBNO").ToString.Substring(0, 3) & "-" & PD_DATATABLE_POST.Rows(0).Item("YBNO").ToString.Substring(3))
                             End If
-                            Dim FPostalAddressSelect As New dRPostalAddressSelect With {
+                            Using FPostalAddressSelect As New dRPostalAddressSelect With {
                                 .CS_TBL = PD_DATATABLE_POST.Copy(),
                                 .StartPosition = FormStartPosition.CenterParent,
                                 .CS_OPT = "ADRPOST"
@@ -438,6 +438,7 @@ PERR:   MsgBox("外字確認処理エラー(PF_isGaiji)" & vbCrLf & Err.Number &
                                 YBINDEX = FPostalAddressSelect.CS_SELECT_ROWINDEX
                                 Return (PD_DATATABLE_POST.Rows(YBINDEX).Item("YBNO").ToString.Substring(0, 3) & "-" & PD_DATATABLE_POST.Rows(YBINDEX).Item("YBNO").ToString.Substring(3))
                             End If
+                            End Using
                         End If
                     End If
                 Next YBINDEX
