@@ -423,6 +423,22 @@ Public Class SelectTests
         Assert.Equal("", Convert.ToString(dgv.Rows(0).Cells("F003").Value))
     End Sub
 
+    ' M31: on a list sorted by a column, 削除 (F8) blanks the row shown as current, not the row at that place in the
+    ' unsorted list.
+    <Fact>
+    Public Sub ListDelete_OnASortedListBlanksTheRowShown()
+        Dim dgv = OpenList()
+        For Each r In {0, 1}
+            dgv.CurrentCell = dgv.Rows(r).Cells("D_No")
+            Type(dgv, CStr(r + 1))
+        Next
+        dgv.CurrentCell = dgv.Rows(2).Cells("F003")
+        dgv.Sort(dgv.Columns("D_No"), System.ComponentModel.ListSortDirection.Descending)
+        dgv.CurrentCell = dgv.Rows(0).Cells("F003")
+        Click("Delete")
+        Assert.Equal({"1"}, dgv.Rows.Cast(Of DataGridViewRow)().Select(Function(x) Convert.ToString(x.Cells("D_No").Value)).Where(Function(v) v <> ""))
+    End Sub
+
     ' M31: 明細 (F4) opens the row's detail lines (FRLines, shown by ShowDialog) as a dialog that takes input; its 保存
     ' (F7) keeps a typed line in DSDataLines without a message; closed (as by the window's X), it leaves the list's strip on.
     <Fact>
