@@ -208,6 +208,25 @@ Public Class SearchTests
         Assert.False(Forms.FMMain.FncMenu.Items("Reserve").Enabled)
     End Sub
 
+    ' 単一印刷 on the reserve list sorted by a column prints the row shown as current: the print menu's index is that
+    ' row's place in the reserve's table, not the grid's.
+    <Fact>
+    Public Sub ReserveSinglePrint_OnASortedListPrintsTheRowShown()
+        LayoutField()
+        Card("山田")
+        Click("Reserve")
+        Open(Of FRFind)().Controls("textField3").Text = "鈴木"
+        Click("FindRun")
+        Click("Reserve")
+        Shortcut(Open(Of FRFind)(), Keys.F9)
+        Dim g = CType(Open(Of FRReserve)().Controls("gridData"), DataGridView)
+        g.Sort(g.Columns("W_No"), System.ComponentModel.ListSortDirection.Descending)
+        g.CurrentCell = g.Rows(0).Cells("F003")
+        Click("SinglePrint")
+        Dim pm = Application.OpenForms.OfType(Of DrPrintMenu)().Single()
+        Assert.Equal("鈴木花子", BasConst.PD_DATATABLE_PRINT.Rows(pm.CS_IndexStart)("F003"))
+    End Sub
+
     ' F12 with a reserve pending asks, and Yes empties DRData and, with a 明細 field, DRDataLines before the menu.
     <Fact>
     Public Sub Close_DiscardsThePendingReserve()
