@@ -290,6 +290,18 @@ Public Class SelectTests
         Assert.Equal("1,2", PF_EXECUTESCALAR("Select Group_Concat(D_No) From (Select D_No From DMData Order By D_No)", 0, False))
     End Sub
 
+    ' M30: the master's grid sorted by a column header (登録番号, descending): F8 deletes the row the user is on, not
+    ' the one at its place in the unsorted set.
+    <Fact>
+    Public Sub Master_SortedDeletesTheRowOnScreen()
+        Dim fr = OpenAll("MS0401")
+        fr.dgvSelect.Sort(fr.dgvSelect.Columns("D_No"), System.ComponentModel.ListSortDirection.Descending)
+        fr.dgvSelect.ClearSelection()
+        fr.dgvSelect.CurrentCell = fr.dgvSelect.Rows(0).Cells("F003")
+        Click("Delete")
+        Assert.Equal("1,2", PF_EXECUTESCALAR("Select Group_Concat(D_No) From (Select D_No From DMData Order By D_No)", 0, False))
+    End Sub
+
     ' M30: the master's 連番付加 (dRNumbering) run with nothing chosen gives its first message and stays open, running nothing.
     <Fact>
     Public Sub Numbering_WantsAFieldBeforeItRuns()
