@@ -115,6 +115,25 @@ Public Class SelectTests
         Assert.Empty(Boxes.Texts.Skip(1))
     End Sub
 
+    ' M15: with a sort order set (並べ替え), a new search and an added one (追加選択) keep it (before, one of them built
+    ' an Order By with "D_NoD_No" or ",,D_No" and threw).
+    <Fact>
+    Public Sub Select_KeepsTheSortOrderOnLaterSearches()
+        Dim fr = OpenAll("MS0201")
+        OnDialog(Of dROrderby)(Sub(d)
+                                   d.listField.Items(3).Selected = True
+                                   d.buttonDesc.PerformClick()
+                                   d.buttonRun.PerformClick()
+                               End Sub)
+        Click("Orderby")
+        Condition(fr, 1, "登録番号", "1", "以上")
+        fr.buttonRun.PerformClick()
+        Click("AddSelect")
+        Condition(fr, 1, "登録番号", "2", "以上")
+        fr.buttonRun.PerformClick()
+        Assert.Equal({"鈴木花子", "山田太郎", "佐藤一郎"}, fr.dgvSelect.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("F003").Value)))
+    End Sub
+
     ' M16: the conditions on the screen are saved under a number and a name (条件登録 → dRCondition, F1 新規 →
     ' dRConditionNew; no name gives the program's message) into UserCondition, the saved row, double-clicked, puts
     ' them back on the screen, and F8 deletes it.
