@@ -172,7 +172,6 @@ Partial Friend Class FRCard
 
     Private Sub FRCard_KeyUp(Sender As Object, e As KeyEventArgs) Handles Me.KeyUp
         ' Only the Ctrl release is handled here; the menu change applies only on the MS0101 screen.
-        If e.KeyCode <> Keys.ControlKey Then Exit Sub
         Select Case e.KeyCode
             Case Keys.ControlKey
                 e.Handled = True
