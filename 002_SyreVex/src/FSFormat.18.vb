@@ -689,20 +689,10 @@ Partial Public Class FSFormat
             ' Converts the pixel position back to millimetres, removing the margin for items placed
             ' with it; for example, if
             ' PD_PIXELSMM_X is 0.25 and S_RATE is 1, Left 200 with margin 10 gives ImgLeft 40.
-            Dim bolNoMargin As Boolean = False
-            Select Case addRow.Item(BasConst.PD_IMAGEDATA_TYPE)
-                Case ConstItemNo.cnsLine, ConstItemNo.cnsSquare
-                    bolNoMargin = True
-                Case Else
-                    If Not S_LISTSETTING AndAlso addRow.Item(BasConst.PD_IMAGEDATA_SECTION) = ConstPage.Wkb Then bolNoMargin = True
-            End Select
-            If bolNoMargin Then
-                addRow.Item("ImgLeft") = (AddPicBox.Left * BasConst.PD_PIXELSMM_X / S_RATE)
-                addRow.Item("ImgTop") = (AddPicBox.Top * BasConst.PD_PIXELSMM_Y / S_RATE)
-            Else
-                addRow.Item("ImgLeft") = (AddPicBox.Left * BasConst.PD_PIXELSMM_X / S_RATE) - S_PAPERMARGIN_LEFT
-                addRow.Item("ImgTop") = (AddPicBox.Top * BasConst.PD_PIXELSMM_Y / S_RATE) - S_PAPERMARGIN_TOP
-            End If
+            Dim bolNoMargin As Boolean = addRow.Item(BasConst.PD_IMAGEDATA_TYPE) = ConstItemNo.cnsLine OrElse addRow.Item(BasConst.PD_IMAGEDATA_TYPE) = ConstItemNo.cnsSquare _
+                OrElse Not S_LISTSETTING AndAlso addRow.Item(BasConst.PD_IMAGEDATA_SECTION) = ConstPage.Wkb
+            addRow.Item("ImgLeft") = (AddPicBox.Left * BasConst.PD_PIXELSMM_X / S_RATE) - If(bolNoMargin, 0, S_PAPERMARGIN_LEFT)
+            addRow.Item("ImgTop") = (AddPicBox.Top * BasConst.PD_PIXELSMM_Y / S_RATE) - If(bolNoMargin, 0, S_PAPERMARGIN_TOP)
 
             addRow.Item("CtlObj") = AddPicBox
             S_DATATABLE_FORMAT.Rows.Add(addRow)
