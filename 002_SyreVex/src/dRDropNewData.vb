@@ -385,6 +385,10 @@ Public Class dRDropNewData
         Me.Cursor = Cursors.WaitCursor
         ' Counting runs after the dialog is shown, so the name box can be used while each file is
         ' opened in turn; column 1 fills row by row.
+        Dim dataNames As New List(Of String)
+        For Each r As DataGridViewRow In gridList.Rows
+            dataNames.Add(r.Cells(0).FormattedValue.ToString)
+        Next
         Await Task.Run(Sub()
                            Dim MdbDB As New System.Data.OleDb.OleDbConnection
                            Dim MdbCmd As New System.Data.OleDb.OleDbCommand
@@ -399,9 +403,9 @@ Public Class dRDropNewData
                                    '---------------------------------
                                    'グリッドにレコード数を取得。
                                    '---------------------------------
-                                   For intIndex = 0 To CInt(Me.Invoke(Function() gridList.Rows.Count)) - 1
+                                   For intIndex = 0 To dataNames.Count - 1
                                        Dim iRow As Integer = intIndex
-                                       Dim sName As String = CStr(Me.Invoke(Function() gridList.Rows(iRow).Cells(0).FormattedValue.ToString))
+                                       Dim sName As String = dataNames(intIndex)
 
                                        ' A file that fails to open or query leaves its count cell
                                        ' empty, and the loop goes on to the next row.
