@@ -23,17 +23,7 @@ Public Class LayoutTextTests
     ' millimetres; the texts' ink lies inside the items' boxes and nowhere else on the page.
     <Fact>
     Public Sub LayoutDesigner_DrawsAnItemsTextInsideItsBox()
-        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
-        PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, " &
-            "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
-            "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
-            "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', 0, " &
-            "0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
-        Dim fr As New FSFormat With {.CS_FormatTable = "PPImg00001", .CS_FormNo = 1, .CS_FormName = "伝票"}
-        fr.Show()
-        Application.DoEvents()
+        Dim fr = OpenDesigner("0, 0, 100, 'お届け先'")
         ' The items' boxes, each with its dotted frame drawn just inside.
         Dim items = fr.picCps.Controls.OfType(Of PictureBox)().Select(Function(c) Rectangle.Inflate(c.Bounds, 2, 2)).ToArray()
         Dim page = DirectCast(fr.picCps.Image, Bitmap)
@@ -54,17 +44,7 @@ Public Class LayoutTextTests
     <Fact>
     Public Sub LayoutDesigner_TestPrintsWithoutTestData()
         PF_EXECUTENONQUERY("DROP TABLE DigitData", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
-        PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, " &
-            "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
-            "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
-            "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, 1, 1, 100, 'F001', 0, " &
-            "0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
-        Dim fr As New FSFormat With {.CS_FormatTable = "PPImg00001", .CS_FormNo = 1, .CS_FormName = "伝票", .CS_TESTPAGE = 1}
-        fr.Show()
-        Application.DoEvents()
+        Dim fr = OpenDesigner("1, 1, 100, 'F001'", 1)
         ' What the menu item and SretTestprint set for one label on the sheet.
         Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         For Each f In {"S_TEST", "S_ImpV", "S_ImpH"}
@@ -81,17 +61,7 @@ Public Class LayoutTextTests
     ' puts the new line under the text, at its left and its bottom (20 + 8 mm), drawn there at the zoom.
     <Fact>
     Public Sub LayoutDesigner_LineAddedWhileZoomedGoesUnderTheSelectedItem()
-        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
-        PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
-        PF_EXECUTENONQUERY("INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, " &
-            "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
-            "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
-            "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, 0, 0, 100, 'お届け先', 0, " &
-            "0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
-        Dim fr As New FSFormat With {.CS_FormatTable = "PPImg00001", .CS_FormNo = 1, .CS_FormName = "伝票"}
-        fr.Show()
-        Application.DoEvents()
+        Dim fr = OpenDesigner("0, 0, 100, 'お届け先'")
         Dim item As Control = fr.picCps.Controls("picImg1")
         GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(item, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
         Dim before = fr.picCps.Controls.Cast(Of Control)().ToArray()
@@ -103,5 +73,22 @@ Public Class LayoutTextTests
         Assert.Equal(20 / BasConst.PD_PIXELSMM_X * 1.2, line.Left, 0)
         Assert.InRange(line.Top, 28 / BasConst.PD_PIXELSMM_Y * 1.2 - 6, 28 / BasConst.PD_PIXELSMM_Y * 1.2 + 6)
     End Sub
+
+    ' The slip form 伝票 (printer PDF, A4) with one item at 20,20 mm, 60 × 8 mm, its type, data number, scaling and text
+    ' given by sItem, opened in the designer (with iTestPage labels for テスト印刷).
+    Private Shared Function OpenDesigner(ByVal sItem As String, Optional ByVal iTestPage As Integer = 0) As FSFormat
+        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
+        PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPImg00001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, " &
+            "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
+            "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
+            "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, " & sItem & ", 0, " &
+            "0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
+        Dim fr As New FSFormat With {.CS_FormatTable = "PPImg00001", .CS_FormNo = 1, .CS_FormName = "伝票", .CS_TESTPAGE = iTestPage}
+        fr.Show()
+        Application.DoEvents()
+        Return fr
+    End Function
 
 End Class

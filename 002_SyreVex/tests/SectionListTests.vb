@@ -170,18 +170,10 @@ Public Class SectionListTests
     <Fact>
     Public Sub WarifuLayout_SavesAndPrintsTheUsersLayout()
         OnDialog(Of dRSectionWarifuFormat)(Sub(f)
-                                               Dim item = f.Controls.Find("picImg0", True)(0)
-                                               Dim down As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
-                                               GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {down})
-                                               GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {down})
-                                               CType(f.fncMenu.Items("Other"), ToolStripMenuItem).DropDownItems("FontWidth").PerformClick()
+                                               NarrowTheSectionItem(f)
                                                f.fncMenu.Items("Save").PerformClick()
                                                f.fncMenu.Items("Close").PerformClick()
                                            End Sub, active:=True)
-        OnDialog(Of dRSectionWarifuScal)(Sub(w)
-                                             w.textScal.Text = "80"
-                                             w.buttonOK.PerformClick()
-                                         End Sub, active:=True)
         Preview(Sub(p)
                     p.itemEdit.PerformClick()
                     Print(p)
@@ -206,25 +198,31 @@ Public Class SectionListTests
     <Fact>
     Public Sub WarifuLayout_RedoRestoresTheUndoneEdit()
         OnDialog(Of dRSectionWarifuFormat)(Sub(f)
-                                               Dim item = f.Controls.Find("picImg0", True)(0)
-                                               Dim down As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
-                                               GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {down})
-                                               GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {down})
-                                               CType(f.fncMenu.Items("Other"), ToolStripMenuItem).DropDownItems("FontWidth").PerformClick()
+                                               Dim item = NarrowTheSectionItem(f)
                                                For Each key In {Keys.Z, Keys.Y}
                                                    GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {New KeyEventArgs(Keys.Control Or key)})
                                                Next
                                                f.fncMenu.Items("Save").PerformClick()
                                                f.fncMenu.Items("Close").PerformClick()
                                            End Sub, active:=True)
-        OnDialog(Of dRSectionWarifuScal)(Sub(w)
-                                             w.textScal.Text = "80"
-                                             w.buttonOK.PerformClick()
-                                         End Sub, active:=True)
         Using f As New dRSectionWarifuFormat
             f.ShowDialog()
         End Using
         Assert.Equal("0:80,1:100,5:100,2:100,3:100,8:100", PF_EXECUTESCALAR("Select Group_Concat(ImgDataNo & ':' & ImgHenpei) From (Select ImgDataNo, ImgHenpei From WarifuImage Order By AutoNo)", 2, False))
     End Sub
+
+    ' In the 割付 layout editor f: the 区分 item (picImg0) clicked and narrowed to 80 % (文字幅, dRSectionWarifuScal).
+    Private Shared Function NarrowTheSectionItem(f As dRSectionWarifuFormat) As Control
+        OnDialog(Of dRSectionWarifuScal)(Sub(w)
+                                             w.textScal.Text = "80"
+                                             w.buttonOK.PerformClick()
+                                         End Sub, active:=True)
+        Dim item = f.Controls.Find("picImg0", True)(0)
+        Dim down As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {down})
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {down})
+        CType(f.fncMenu.Items("Other"), ToolStripMenuItem).DropDownItems("FontWidth").PerformClick()
+        Return item
+    End Function
 
 End Class

@@ -594,17 +594,7 @@ Public Class SelectTests
     Public Sub ListSearch_PutsThePickedRecordIntoTheRow(current As String)
         Dim dgv = OpenList()
         dgv.CurrentCell = dgv.Rows(0).Cells(current)
-        OnDialog(Of dRListSearch)(Sub(d)
-                                      d.Controls("TxtSearchText").Text = "x"
-                                      CType(d.Controls("BtnRun"), Button).PerformClick()
-                                  End Sub)
-        OnDialog(Of dRListSelect)(Sub(d)
-                                      Dim g = CType(d.Controls("DgvData"), DataGridView)
-                                      If g.Rows.Count < 3 Then Throw New InvalidOperationException()     ' the hits still loading
-                                      g.CurrentCell = g.Rows(1).Cells(g.Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.Visible).Index)
-                                      d.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "DataRet").PerformClick()
-                                  End Sub)
-        Click("Search")
+        SearchAndPick(Sub(g) g.CurrentCell = g.Rows(1).Cells(g.Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.Visible).Index))
         Assert.Equal({"2", "530-0001", "鈴木花子"}, {"D_No", "F001", "F003"}.Select(Function(c) CStr(dgv.Rows(0).Cells(c).Value)))
         Assert.Empty(Boxes.Texts)
     End Sub
@@ -614,6 +604,16 @@ Public Class SelectTests
     <Fact>
     Public Sub ListSearch_PutsThePickedRecordOfTheSortedHits()
         Dim dgv = OpenList()
+        SearchAndPick(Sub(g)
+                          g.Sort(g.Columns("F001"), System.ComponentModel.ListSortDirection.Descending)
+                          g.CurrentCell = g.Rows(0).Cells("F001")
+                      End Sub)
+        Assert.Equal("鈴木花子", CStr(dgv.Rows(0).Cells("F003").Value))
+    End Sub
+
+    ' 検索 (F3) in the list on "x" (dRListSearch); once its three hits are in, pick sets the hit that dRListSelect's F5 決定
+    ' puts into the list's current row.
+    Private Sub SearchAndPick(pick As Action(Of DataGridView))
         OnDialog(Of dRListSearch)(Sub(d)
                                       d.Controls("TxtSearchText").Text = "x"
                                       CType(d.Controls("BtnRun"), Button).PerformClick()
@@ -621,12 +621,10 @@ Public Class SelectTests
         OnDialog(Of dRListSelect)(Sub(d)
                                       Dim g = CType(d.Controls("DgvData"), DataGridView)
                                       If g.Rows.Count < 3 Then Throw New InvalidOperationException()     ' the hits still loading
-                                      g.Sort(g.Columns("F001"), System.ComponentModel.ListSortDirection.Descending)
-                                      g.CurrentCell = g.Rows(0).Cells("F001")
+                                      pick(g)
                                       d.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "DataRet").PerformClick()
                                   End Sub)
         Click("Search")
-        Assert.Equal("鈴木花子", CStr(dgv.Rows(0).Cells("F003").Value))
     End Sub
 
     ' M29: the issue history (MS0301, DHData, here two issued records) is searched and an edited row saved back.

@@ -421,11 +421,7 @@ Public Class SupportTests
     ' a database in use.
     <Fact>
     Public Sub Backup_IsRefusedWithoutTheListOfDatabases()
-        StartedWithEvs()
-        BasConst.PD_SYORI.sDispMenu = "MM0201"
-        BasConst.PD_DATAFOLDER_CHECK = True   ' the menu on the main window, as FMMain shows it
-        Forms.FMMenu.MdiParent = Forms.FMMain
-        Forms.FMMenu.Show()
+        ShowMenu("MM0201")
         System.IO.File.Delete(Dir & "_MaskList.Ap")
         Forms.FMMenu.SMenuRet("MS6601")
         Assert.Equal({"ファイルが使用中です。他の画面を閉じてから実行してください。"}, Boxes.Texts)
@@ -434,11 +430,7 @@ Public Class SupportTests
     ' 戻る of the support menu shows the main menu with 補助機能, the item the support menu was opened by, selected.
     <Fact>
     Public Sub SupportMenuReturn_SelectsItsItemInTheMainMenu()
-        StartedWithEvs()
-        BasConst.PD_SYORI.sDispMenu = "MM0101"
-        BasConst.PD_DATAFOLDER_CHECK = True   ' the menu on the main window, as FMMain shows it
-        Forms.FMMenu.MdiParent = Forms.FMMain
-        Forms.FMMenu.Show()
+        ShowMenu("MM0101")
         Forms.FMMenu.SMenuRet("MM0201")
         Forms.FMMenu.SMenuRet("MM0101")
         Assert.Equal("MM0201", Forms.FMMenu.ListMenu.SelectedItems(0).Tag)
@@ -470,6 +462,15 @@ Public Class SupportTests
     Private Shared Sub StartedWithEvs()
         Dim args As String() = Environment.GetCommandLineArgs().Concat({"/evs"}).ToArray()
         mono_runtime_set_main_args(args.Length, args)
+    End Sub
+
+    ' After a start with /evs, the menu sMenu on the main window, as FMMain shows it.
+    Private Shared Sub ShowMenu(ByVal sMenu As String)
+        StartedWithEvs()
+        BasConst.PD_SYORI.sDispMenu = sMenu
+        BasConst.PD_DATAFOLDER_CHECK = True
+        Forms.FMMenu.MdiParent = Forms.FMMain
+        Forms.FMMenu.Show()
     End Sub
 
     ' U10: お問い合わせ shows the contact text of _Message.xml in the data folder.
