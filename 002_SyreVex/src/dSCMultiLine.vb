@@ -36,8 +36,12 @@ Public Class dSCMultiLine
             ' 表示行数の有無
         ElseIf textLines.Text = "" Then
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("txtLinesNull"))
+        ElseIf Not IsNumeric(textDigit.Text) Then
+            Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("txtDigitNull"))
+        ElseIf Not IsNumeric(textLines.Text) Then
+            Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("txtLinesNull"))
         Else
-            ' VB compares Nothing as an empty string, so both checks above reject only blank
+            ' VB compares Nothing as an empty string, so the first two checks above reject only blank
             ' boxes; the properties change only on this path.
             intMultiDigit = CInt(textDigit.Text)
             intMultiLines = CInt(textLines.Text)
