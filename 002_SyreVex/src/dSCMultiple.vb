@@ -117,7 +117,7 @@ Public Class dSCMultiple
                 If intWindowTop = 0 And intWindowLeft = 0 Then
 
                     intWindowLeft = (PD_SYSTEM_SETTING.sLinesLocationX / PD_PIXELSMM_X)
-                    intWindowTop = (PD_SYSTEM_SETTING.sLinesLocationY / PD_PIXELSMM_X)
+                    intWindowTop = (PD_SYSTEM_SETTING.sLinesLocationY / PD_PIXELSMM_Y)
                     Location = New Point(pointA.X + intWindowLeft, pointA.Y + intWindowTop)
                 Else
                     Me.Left = pointA.X + intWindowLeft
@@ -215,12 +215,13 @@ ERR_RET:
             dSBH.customTag = intPointer
             dSBH.FormOwnerForm = FormOwnerForm
             dSBH.intDataNo = .sDATANO
-            dSBH.intWindowTop = .sREFERENCETOP
-            dSBH.intWindowLeft = .sREFERENCELEFT
+            dSBH.intWindowTop = .sREFERENCETOP / PD_PIXELSMM_Y
+            dSBH.intWindowLeft = .sREFERENCELEFT / PD_PIXELSMM_X
             dSBH.FontSet = .sREFERENCEFONT
-            dSBH.intWindowHeight = .sREFERENCEHEIGHT
-            dSBH.intWindowWidth = .sREFERENCEWIDTH
+            dSBH.intWindowHeight = .sREFERENCEHEIGHT / PD_PIXELSMM_Y
+            dSBH.intWindowWidth = .sREFERENCEWIDTH / PD_PIXELSMM_X
             dSBH.ShowDialog(Me)
+            dSBH.Dispose()
         End With
 
     End Sub
@@ -416,6 +417,7 @@ ERR_RET:
                             ITM_MENUS.Name = "Reference" & CInt(LDTB_TEMP.Rows(intCNT).Item("F_No").ToString)
                             ITM_MENUS.Tag = "Reference" & CInt(LDTB_TEMP.Rows(intCNT).Item("F_No").ToString)
                             ITM_MENUS.Text = "外参設定(" & LDTB_TEMP.Rows(intCNT).Item("F_Name").ToString & ")"
+                            popMenu.Items.Add(ITM_MENUS)
                         Case "荷参"
                             PD_CARD_CONTROL(PD_CONTROLCOUNT).sTYPE = 128 ' 荷物参照
                             intRet = 8
@@ -423,6 +425,7 @@ ERR_RET:
                             ITM_MENUS.Name = "Reference" & CInt(LDTB_TEMP.Rows(intCNT).Item("F_No").ToString)
                             ITM_MENUS.Tag = "Reference" & CInt(LDTB_TEMP.Rows(intCNT).Item("F_No").ToString)
                             ITM_MENUS.Text = "荷参設定(" & LDTB_TEMP.Rows(intCNT).Item("F_Name").ToString & ")"
+                            popMenu.Items.Add(ITM_MENUS)
                         Case Else
                             If str_Setting.Contains("印刷ＰＦ") Then
                                 PD_CARD_CONTROL(PD_CONTROLCOUNT).sTYPE = 123
@@ -513,7 +516,7 @@ ERR_RET:
         With FMMain
             ' Space left between the dialog's screen position and FMMain's client edge, less menu,
             ' status bar and scroll bar.
-            intFormClientHeight = .ClientSize.Height - .FncMenu.Height - .SbStatusBar.Height - SystemInformation.HorizontalScrollBarHeight - Me.Top
+            intFormClientHeight = .ClientSize.Height - .FncMenu.Height - .SbStatusBar.Height - SystemInformation.HorizontalScrollBarHeight - Me.Top + .PointToScreen(FMMain.ClientRectangle.Location()).Y
             intFormClientWidth = .ClientSize.Width - SystemInformation.VerticalScrollBarWidth - Me.Left + .PointToScreen(FMMain.ClientRectangle.Location()).X
         End With
 
@@ -589,8 +592,12 @@ ERR_RET:
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
             .AllowUserToResizeColumns = False
             .Width = isWidth + .RowHeadersWidth + .ColumnCount + SystemInformation.VerticalScrollBarWidth
-            ' The grid is 20 rows high, and Rows(0) requires at least one row in the table.
-            .Height = .Rows(0).Height * 20
+            ' The grid is 20 rows high, using the row template height when the table is empty.
+            If .RowCount > 0 Then
+                .Height = .Rows(0).Height * 20
+            Else
+                .Height = .RowTemplate.Height * 20
+            End If
             AddHandler .MouseUp, AddressOf Me.ctl_MouseUp
         End With
 
