@@ -88,6 +88,7 @@ Public Class dSCTabOrder
                     ' A press on an unselected row still drags that row, together with any rows
                     ' already selected.
                     S_LIST_ROWINDEXSELECT.Add(S_INTEGER_ROWINDEX_MOUSEDOWN)
+                    S_LIST_ROWINDEXSELECT.Sort()
                 End If
 
                 'ドラッグを開始するサイズを計算する
@@ -156,10 +157,10 @@ Public Class dSCTabOrder
                         lric = lric + 1
                     End If
                 Next
-                ' A drop below the last row gives -1, so lric becomes -1 and the block goes in at
-                ' index 0, the top.
+                ' A drop below the last row gives -1, so lric is set so that the block goes in
+                ' after the last remaining row, the end.
                 If S_INTEGER_ROWINDEXOFITEMUNDER_MOUSETODROP - lric <= -1 Then
-                    lric = S_INTEGER_ROWINDEXOFITEMUNDER_MOUSETODROP
+                    lric = S_INTEGER_ROWINDEXOFITEMUNDER_MOUSETODROP - dt.Rows.Count
                 End If
                 For i As Integer = lr.Count - 1 To 0 Step -1
                     ' Each copy goes back in at the same index from the last to the first, so the
@@ -285,7 +286,7 @@ Public Class dSCTabOrder
             .Columns(2).Visible = False
             .Columns(3).Visible = False
             .Columns(4).Visible = False
-            .Height = .Rows(0).Height * 14.5
+            .Height = If(.Rows.Count > 0, .Rows(0).Height, .RowTemplate.Height) * 14.5
             AddHandler .CellPainting, AddressOf Me.dgvTab_CellPainting
             AddHandler .MouseDown, AddressOf grdMask_MouseDown
             AddHandler .MouseMove, AddressOf grdMask_MouseMove
