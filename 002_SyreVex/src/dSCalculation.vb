@@ -354,7 +354,12 @@ Public Class dSCalculation
                     clsTextBox.Text = "1.0"
                 Else
                     ' Normalizes a dummy-print take-out to one decimal, e.g. "2" becomes "2.0".
-                    clsTextBox.Text = CType(clsTextBox.Text, Single).ToString("0.0")
+                    ' Text that is not a number is replaced by the default.
+                    If IsNumeric(clsTextBox.Text) Then
+                        clsTextBox.Text = CType(clsTextBox.Text, Single).ToString("0.0")
+                    Else
+                        clsTextBox.Text = "1.0"
+                    End If
                 End If
             Else
                 If Nothing = clsTextBox.Text Then
