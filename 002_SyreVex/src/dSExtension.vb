@@ -131,7 +131,7 @@ Public Class dSExtension
         If CType(sender, TextBox).Text <> vbNullString Then
             ' This normalizes to three decimals: "2" becomes "2.000" and ".5" becomes "0.500". The
             ' conversion uses the current culture, and empty text is left empty.
-            CType(sender, TextBox).Text = String.Format("{0:##0.000}", CType(CType(sender, TextBox).Text, Double))
+            CType(sender, TextBox).Text = String.Format("{0:##0.000}", If(IsNumeric(CType(sender, TextBox).Text), CDbl(CType(sender, TextBox).Text), 0))
         End If
     End Sub
 
@@ -141,13 +141,17 @@ Public Class dSExtension
     Private Sub BtnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonOK.Click
 
         Dim iloop As Integer = 0
-        ' sRdoTag is reused by all three group loops and is not reset between them. A group with
-        ' no checked button keeps the tag found in the group before it.
+        ' sRdoTag is reused by all three group loops. It is reset before the angle loop only. A
+        ' group with no checked button otherwise keeps the tag found in the group before it.
         Dim sRdoTag As Integer = 0
 
         Dim sPRINTIMAGE As New PC_PRINTIMAGE_CONTEXT
         ' The key filter and MaxLength 3 limit this to at most three digits. The value is a
         ' percentage.
+        If textScaling.Text = vbNullString Then
+            textScaling.Focus()
+            Return
+        End If
         sPRINTIMAGE.sSCALING = CInt(textScaling.Text)
         If textPich.Text <> vbNullString Then
             ' Lengths are entered in cm and stored as ten times that value. For example, "1.500"
@@ -178,6 +182,7 @@ Public Class dSExtension
         End Select
 
         '回転
+        sRdoTag = -1
         For iloop = 0 To groupAngle.Controls.Count - 1
             If TypeOf groupAngle.Controls.Item(iloop) Is RadioButton Then
                 If CType(groupAngle.Controls.Item(iloop), RadioButton).Checked = True Then
@@ -197,6 +202,8 @@ Public Class dSExtension
                 sPRINTIMAGE.sANGLE = 180   '180°
             Case 3
                 sPRINTIMAGE.sANGLE = 270   '270°
+            Case Else
+                sPRINTIMAGE.sANGLE = PD_PRINTIMAGE_SET.sANGLE
         End Select
 
         '自動調整
@@ -264,7 +271,7 @@ Public Class dSExtension
         '印刷しない
         sPRINTIMAGE.sTRANSPARENT = checkTransparent.Checked
 
-        ' The result is handed back through PD_PRINTIMAGE_SET. Cancel and the early return above
+        ' The result is handed back through PD_PRINTIMAGE_SET. Cancel and the early returns above
         ' leave it unchanged.
         PD_PRINTIMAGE_SET = sPRINTIMAGE
 
@@ -377,6 +384,7 @@ Public Class dSExtension
                     ' disables the width, lines and start-character boxes.
                     radioAutoSet0.Checked = True
                 End If
+                If radioAutoSet1.Checked = False Then textPich.Enabled = True
             Case 3  '均等
                 textPich.Enabled = False
                 textPich.Text = "0.000"
