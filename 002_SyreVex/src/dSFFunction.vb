@@ -435,6 +435,9 @@ Public Class dSFFunction
     Private Sub Next_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Select Case intFunction
             Case 6 '郵便
+                ' A list not on screen keeps the code saved when its step was left; from the function
+                ' list every code starts again at "000".
+                Dim strKeep As String = If(intStep > 0, strFunction3, "").PadRight(9, "0"c)
                 If Me.Controls(C_PANEL1).Controls.ContainsKey(C_LISTYUBIN1) Then
                     With CType(Me.Controls(C_PANEL1).Controls(C_LISTYUBIN1), ListView)
                         If .Items.Count > 0 Then
@@ -447,8 +450,8 @@ Public Class dSFFunction
                     strFunction2 = "000"
                 End If
 
-                If Me.Controls.ContainsKey(C_PANEL2) Then
-                    With CType(Me.Controls(C_PANEL2).Controls(C_LISTYUBIN2), ListView)
+                If Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN2, True).Length > 0 Then
+                    With CType(Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN2, True)(0), ListView)
                         If .Items.Count > 0 Then
                             strFunction3 = Format(CType(.Items.Item(0).SubItems.Item(1).Text, Integer), "000")
                         Else
@@ -456,11 +459,11 @@ Public Class dSFFunction
                         End If
                     End With
                 Else
-                    strFunction3 = "000"
+                    strFunction3 = strKeep.Substring(0, 3)
                 End If
 
-                If Me.Controls.ContainsKey(C_PANEL3) Then
-                    With CType(Me.Controls(C_PANEL3).Controls(C_LISTYUBIN3), ListView)
+                If Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN3, True).Length > 0 Then
+                    With CType(Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN3, True)(0), ListView)
                         If .Items.Count > 0 Then
                             strFunction3 &= Format(CType(.Items.Item(0).SubItems.Item(1).Text, Integer), "000")
                         Else
@@ -469,11 +472,11 @@ Public Class dSFFunction
                     End With
 
                 Else
-                    strFunction3 &= "000"
+                    strFunction3 &= strKeep.Substring(3, 3)
                 End If
 
-                If Me.Controls.ContainsKey(C_PANEL4) Then
-                    With CType(Me.Controls(C_PANEL4).Controls(C_LISTYUBIN4), ListView)
+                If Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN4, True).Length > 0 Then
+                    With CType(Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN4, True)(0), ListView)
                         If .Items.Count > 0 Then
                             strFunction3 &= Format(CType(.Items.Item(0).SubItems.Item(1).Text, Integer), "000")
                         Else
@@ -481,7 +484,7 @@ Public Class dSFFunction
                         End If
                     End With
                 Else
-                    strFunction3 &= "000"
+                    strFunction3 &= strKeep.Substring(6, 3)
                 End If
 
         End Select
@@ -583,6 +586,7 @@ Public Class dSFFunction
                         ' Next is enabled at this step only after the postal list has received an
                         ' entry.
                         With CType(Me.Controls(C_PANEL1).Controls(C_LISTYUUBIN), ListView)
+                            If .Items.Count = 0 Then Exit Sub
                             strFunction2 = Format(CType(.Items.Item(0).SubItems.Item(1).Text, Integer), "000")
                             .SelectedItems.Clear()
                         End With
@@ -728,6 +732,9 @@ Public Class dSFFunction
 
         Select Case intFunction
             Case 6 '郵便
+                ' A list not on screen keeps the code saved when its step was left; from the function
+                ' list every code starts again at "000".
+                Dim strKeep As String = If(intStep > 0, strFunction3, "").PadRight(9, "0"c)
                 If Me.Controls(C_PANEL1).Controls.ContainsKey(C_LISTYUBIN1) Then
                     With CType(Me.Controls(C_PANEL1).Controls(C_LISTYUBIN1), ListView)
                         If .Items.Count > 0 Then
@@ -740,8 +747,8 @@ Public Class dSFFunction
                     strFunction2 = "000"
                 End If
 
-                If Me.Controls.ContainsKey(C_PANEL2) Then
-                    With CType(Me.Controls(C_PANEL2).Controls(C_LISTYUBIN2), ListView)
+                If Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN2, True).Length > 0 Then
+                    With CType(Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN2, True)(0), ListView)
                         If .Items.Count > 0 Then
                             strFunction3 = Format(CType(.Items.Item(0).SubItems.Item(1).Text, Integer), "000")
                         Else
@@ -749,11 +756,11 @@ Public Class dSFFunction
                         End If
                     End With
                 Else
-                    strFunction3 = "000"
+                    strFunction3 = strKeep.Substring(0, 3)
                 End If
 
-                If Me.Controls.ContainsKey(C_PANEL3) Then
-                    With CType(Me.Controls(C_PANEL3).Controls(C_LISTYUBIN3), ListView)
+                If Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN3, True).Length > 0 Then
+                    With CType(Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN3, True)(0), ListView)
                         If .Items.Count > 0 Then
                             strFunction3 &= Format(CType(.Items.Item(0).SubItems.Item(1).Text, Integer), "000")
                         Else
@@ -762,11 +769,11 @@ Public Class dSFFunction
                     End With
 
                 Else
-                    strFunction3 &= "000"
+                    strFunction3 &= strKeep.Substring(3, 3)
                 End If
 
-                If Me.Controls.ContainsKey(C_PANEL4) Then
-                    With CType(Me.Controls(C_PANEL4).Controls(C_LISTYUBIN4), ListView)
+                If Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN4, True).Length > 0 Then
+                    With CType(Me.Controls(C_PANEL1).Controls.Find(C_LISTYUBIN4, True)(0), ListView)
                         If .Items.Count > 0 Then
                             strFunction3 &= Format(CType(.Items.Item(0).SubItems.Item(1).Text, Integer), "000")
                         Else
@@ -774,7 +781,7 @@ Public Class dSFFunction
                         End If
                     End With
                 Else
-                    strFunction3 &= "000"
+                    strFunction3 &= strKeep.Substring(6, 3)
                 End If
         End Select
 
@@ -988,8 +995,8 @@ Public Class dSFFunction
                         '2014.07.01追加
                         strFunction5 = "I"
                         With CType(Me.Controls(C_PANEL1).Controls(C_LISTSENTAKU), CS_DATAGRIDVIEW)
-                            ' Same "I" layout as in CompletionButtonClick, except that the first
-                            ' matching row is taken.
+                            ' Same "I" layout as in CompletionButtonClick; the first matching row
+                            ' is taken.
                             For i = 0 To CType(.Columns.Item(1), DataGridViewComboBoxColumn).Items.Count - 1
                                 If CType(.Columns.Item(1), DataGridViewComboBoxColumn).Items.Item(i).ToString <> "" Then
                                     strSearch = CType(.Columns.Item(1), DataGridViewComboBoxColumn).Items.Item(i).ToString
@@ -1113,6 +1120,7 @@ Public Class dSFFunction
                                 If .Rows(k).Cells(1).FormattedValue.ToString = strSearch Then
                                     strFunction5 &= (k + 1).ToString("000")
                                     bolExist = True
+                                    Exit For
                                 End If
                             Next
                             If bolExist = False Then
