@@ -82,7 +82,7 @@ Public Class dSFOutsideTable
             For iRow = 0 To csGrid.Rows.Count - 1
                 csRow = csGrid.Rows(iRow)
                 '同じ番号がないかチェック
-                If (iNewNum = CInt(csRow.Cells("OutsideNo").Value.ToString)) Then
+                If (IsNumeric(csRow.Cells("OutsideNo").Value) = False OrElse iNewNum = CInt(csRow.Cells("OutsideNo").Value.ToString)) Then
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Button",
                          "Item" & PF_XMLSTRING_INDEX("OK"), "MsgBox" & PF_XMLSTRING_INDEX("Exp_No"))
                     Exit Sub
@@ -100,27 +100,30 @@ Public Class dSFOutsideTable
         If (MsgBoxResult.Yes = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Button",
                              "Item" & PF_XMLSTRING_INDEX("OK"), "MsgBox" & PF_XMLSTRING_INDEX("Run"))) Then
             '変更の有無をチェック
+            Dim csDt As DataTable = csGrid.DataSource
             For iRow = 0 To csOutTbl.Rows.Count - 1
                 Try
-                    ' Compares by position and stops before the grid's last row. The grid rows
-                    ' have been resorted and deletions already accepted, so a row at the same
-                    ' index may not be the same record. Any error on a row is ignored and the loop
+                    ' Compares by position with the grid's bound table, whose row order is not
+                    ' changed by sorting, and stops after its last row. Deleted rows shift the
+                    ' positions and so count as changes. Any error on a row is ignored and the loop
                     ' moves on.
-                    If (iRow >= csGrid.Rows.Count - 1) Then Exit For
-                    If (csOutTbl.Rows(iRow)("OutsideNo").ToString <> csGrid.Rows(iRow).Cells("OutsideNo").Value.ToString) Then
+                    If (iRow >= csDt.Rows.Count) Then Exit For
+                    If (csOutTbl.Rows(iRow)("OutsideNo").ToString <> csDt.Rows(iRow)("OutsideNo").ToString) Then
                         bTChange = True
                     End If
-                    If (csOutTbl.Rows(iRow)("OutsideName").ToString <> csGrid.Rows(iRow).Cells("OutsideName").Value.ToString) Then
+                    If (csOutTbl.Rows(iRow)("OutsideName").ToString <> csDt.Rows(iRow)("OutsideName").ToString) Then
                         bSChange = True
                     End If
-                    If (csOutTbl.Rows(iRow)("OutsideFields").ToString <> csGrid.Rows(iRow).Cells("OutsideFields").Value.ToString) Then
+                    If (csOutTbl.Rows(iRow)("OutsideFields").ToString <> csDt.Rows(iRow)("OutsideFields").ToString) Then
                         bSChange = True
                     End If
                 Catch ex As Exception
                 End Try
             Next iRow
-            If Not (bTChange = False AndAlso bSChange = True) OrElse
-                 Not (bAdd = True) Then
+            bAdd = (csDt.Rows.Count > csOutTbl.Rows.Count)
+            bDel = (csDt.Rows.Count < csOutTbl.Rows.Count)
+            If (bTChange = True OrElse bSChange = True) OrElse
+                 (bAdd = True OrElse bDel = True) Then
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Button",
                                  "Item" & PF_XMLSTRING_INDEX("OK"), "MsgBox" & PF_XMLSTRING_INDEX("Change"))
             End If
@@ -185,6 +188,7 @@ Public Class dSFOutsideTable
         If (DialogResult.OK = csDia.ShowDialog(Me)) Then
 
         End If
+        csDia.Dispose()
     End Sub
 
     ''' <summary>
@@ -425,8 +429,10 @@ ERR_PROC:
         ' The form height follows the last button added, which sits at the same Top as the others.
         Me.Height = csButton.Top + csButton.Height + 50
         ' Binds a copy rather than csOutTbl itself, so edits, additions and deletions stay local
-        ' until OK. This runs last, after the columns, handlers and buttons exist.
+        ' until OK. This runs after the columns, handlers and buttons exist, and the bound rows
+        ' are then sorted on column 0.
         csGrid.DataSource = csOutTbl.Copy
+        csGrid.Sort(csGrid.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
     End Sub
 
     ''' <summary>
