@@ -781,6 +781,7 @@ sPopMenu_Click_Err:
             pic.Tag = iMaxTag
             drNew("CtlTag") = iMaxTag
             csBr = New SolidBrush(MappingInfomation.sFONTCOLOR)
+            csBr.Dispose()
             pic.Location = New System.Drawing.Point(t_LEFT, t_TOP)
             drNew("CtlTop") = pic.Top
             drNew("CtlLeft") = pic.Left
@@ -823,7 +824,7 @@ sPopMenu_Click_Err:
             drNew("ImgLeft") = (pic.Left - csMarginLeft) * PD_PIXELSMM_X
             drNew("ImgHeight") = pic.Height * PD_PIXELSMM_Y
             drNew("ImgBarHeight") = drNew("ImgHeight")
-            drNew("ImgWidth") = pic.Width * PD_PIXELSMM_Y
+            drNew("ImgWidth") = pic.Width * PD_PIXELSMM_X
             ' ImgBmpHeight and ImgBmpWidth are set only for image types. Other rows keep the zero
             ' default.
             If 3 < CType(drNew("ImgAlign"), Byte) Then
@@ -1152,7 +1153,7 @@ sPopMenu_Click_Err:
             MappingInfomation.sRECTTOP = br.Top * PD_PIXELSMM_Y
             MappingInfomation.sRECTLEFT = br.Left * PD_PIXELSMM_X
             MappingInfomation.sRECTHEIGHT = br.Height * PD_PIXELSMM_Y
-            MappingInfomation.sRECTWIDTH = br.Width * PD_PIXELSMM_Y
+            MappingInfomation.sRECTWIDTH = br.Width * PD_PIXELSMM_X
             If 3 < MappingInfomation.sALIGNMENT Then
                 MappingInfomation.sIMAGEHEIGHT = br.Height * PD_PIXELSMM_Y
                 MappingInfomation.sIMAGEWIDTH = br.Width * PD_PIXELSMM_X
@@ -1384,7 +1385,7 @@ PF_RET_IMAGE_FIELDADD_OLD_Err:
                         If rctShp.BorderStyle = DashStyle.Solid Then
                             ' Selected shapes lose their solid border here. The label is anchored
                             ' below the lowest of them.
-                            rctShp.BorderStyle = DashStyle.DashDotDot
+                            rctShp.BorderStyle = DashStyle.Dot
                             If chgflg = False Then
                                 t_LEFT = rctShp.Left
                                 t_TOP = rctShp.Top + rctShp.Height
@@ -1528,8 +1529,8 @@ PF_RET_IMAGE_LABELADD_Err:
         Next
         P_MAXTAG = P_MAXTAG + 1
         With lstD
-            MappingInfomation.sRECTTOP = P_TOP / PD_PIXELSMM_Y
-            MappingInfomation.sRECTLEFT = P_LEFT / PD_PIXELSMM_X
+            MappingInfomation.sRECTTOP = P_TOP * PD_PIXELSMM_Y
+            MappingInfomation.sRECTLEFT = P_LEFT * PD_PIXELSMM_X
             MappingInfomation.sDATATYPE = 1                    '種別
             ' The stored number is the number column minus 1. For example, "5" gives 4.
             MappingInfomation.sFILDSNO = CType(.Items(.SelectedItems.Item(0).Index).SubItems(0).Text, Integer) - 1 'フィールドNo
