@@ -4,12 +4,14 @@ Option Explicit On
 Public Class dSFieldChangeLine
 
     Private Sub OK_Button_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnOK.Click
+        Dim iLine As Integer
         If cboLin.Text = "" Then
             MsgBox("行番号は必ず指定してください。", MsgBoxStyle.OkOnly, PD_APPTITLE)
+        ElseIf Not Integer.TryParse(cboLin.Text, iLine) Then
+            MsgBox("行番号は数値で指定してください。", MsgBoxStyle.OkOnly, PD_APPTITLE)
         Else
-            ' Replaces the shared settings with a new object, so only the chosen line number is
-            ' set on it.
-            PD_PRINTIMAGE_SET = New BasConst.PC_PRINTIMAGE_CONTEXT With {.sLinesCountE = CInt(cboLin.Text)}
+            ' Updates only the chosen line number on the shared settings; other fields are kept.
+            PD_PRINTIMAGE_SET.sLinesCountE = iLine
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         End If
