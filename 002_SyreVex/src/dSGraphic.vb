@@ -146,6 +146,7 @@ Public Class dSGraphic
                             AddHandler .KeyPress, New System.Windows.Forms.KeyPressEventHandler(AddressOf txtBox_KeyPress)
                             AddHandler .Click, New System.EventHandler(AddressOf txtColor_Click)
                         Case Else
+                            AddHandler .KeyPress, New System.Windows.Forms.KeyPressEventHandler(AddressOf txtBox_KeyPress)
                             AddHandler .LostFocus, New System.EventHandler(AddressOf txtBox_LostFocus)
                     End Select
                 End With
@@ -208,7 +209,7 @@ Public Class dSGraphic
             With CType(sender, TextBox)
                 ' Text is rounded to three decimals with at least one integer digit, e.g. "1.5"
                 ' becomes "1.500".
-                .Text = String.Format("{0:##0.000}", CDbl(.Text))
+                .Text = String.Format("{0:##0.000}", If(IsNumeric(.Text), CDbl(.Text), 0))
                 Debug.Print(.Name)
                 Select Case .Name.ToString
                     ' A zero height forces the slope to horizontal, and a zero width forces it to
