@@ -53,6 +53,7 @@ Public Class dSImage
         End Select
 
         'Angle
+        lStatus = -1
         For lIndex = 0 To gruopAngle.Controls.Count - 1
             If TypeOf gruopAngle.Controls(lIndex) Is RadioButton Then
                 If CType(gruopAngle.Controls(lIndex), RadioButton).Checked Then
@@ -61,7 +62,7 @@ Public Class dSImage
                 End If
             End If
         Next
-        ' lStatus is not reset after the layout loop. It holds whichever Tag was read last.
+        ' lStatus is reset before the angle loop. It stays -1 when no angle button is checked.
         Select Case lStatus
             Case 0
                 clSetImage.sANGLE = 0
@@ -71,6 +72,8 @@ Public Class dSImage
                 clSetImage.sANGLE = 180
             Case 3
                 clSetImage.sANGLE = 270
+            Case Else
+                clSetImage.sANGLE = PD_PRINTIMAGE_SET.sANGLE
         End Select
 
         '幅
@@ -171,7 +174,7 @@ Public Class dSImage
     Private Sub txtBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         If CType(sender, TextBox).Text <> vbNullString Then
             ' Normalises the entry to three decimals, so "12.5" becomes "12.500".
-            CType(sender, TextBox).Text = String.Format("{0:##0.000}", CDbl(CType(sender, TextBox).Text))
+            CType(sender, TextBox).Text = String.Format("{0:##0.000}", If(IsNumeric(CType(sender, TextBox).Text), CDbl(CType(sender, TextBox).Text), 0))
         End If
     End Sub
 
