@@ -283,7 +283,7 @@ Public Class dSLabel
                     ' selected shape always overrides it, even if it sits higher.
                     If rectLST.BorderStyle = C_OBJ_RETSELECT Then
                         ' 選択解除
-                        rectLST.BorderStyle = DashStyle.DashDotDot
+                        rectLST.BorderStyle = C_OBJ_NONSELECT
                         ' 手書き伝票内の印影移動時に位置をもとに戻せるように
                         If bFirstflg = False Then
                             iPosX = rectLST.Left
@@ -330,6 +330,8 @@ Public Class dSLabel
         PrintImageLog.sRECTWIDTH = rectLABEL.Width * PD_PIXELSMM_X
 
         PD_PRINTIMAGE_SET = PrintImageLog
+
+        bSolidBrush.Dispose()
 
         Dim dmyPic As New TextBox
         dmyPic.Name = "DmyPic" & nMaxCntNo + 1
