@@ -299,6 +299,7 @@ Friend Class dSLayoutReadWrite
                     PF_EXECUTENONQUERY(PD_SQLWORK, 0, False)
                 Catch ex As Exception
                     MsgBox(Name & "/S_RET_READ Error" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, PD_APPTITLE)
+                    Continue For
                 End Try
 
             Else
