@@ -538,7 +538,7 @@ Public Class dSListSection
             If .Text <> vbNullString Then
                 ' The typed value is normalised to three decimals. For example, "1.5" becomes
                 ' "1.500".
-                .Text = String.Format("{0:##0.000}", CSng(.Text))
+                .Text = String.Format("{0:##0.000}", If(IsNumeric(.Text), CSng(.Text), 0.0F))
             Else
                 ' An empty box becomes "0.000" so that the conversion on OK always has a number.
                 .Text = "0.000"
@@ -656,6 +656,7 @@ Public Class dSListSection
         ImgPic.Tag = WX
         imgRow("CtlTag") = WX
         imgRow(PD_IMAGEDATA_SCALING) = 100L
+        brush.Dispose()
         brush = New System.Drawing.SolidBrush(objRow.sFONTCOLOR)
 
         ImgPic.Location = New System.Drawing.Point(WKX, WKY)
@@ -684,7 +685,7 @@ Public Class dSListSection
 
         imgRow("ImgHeight") = ImgPic.Height * PD_PIXELSMM_Y
 
-        imgRow("ImgWidth") = ImgPic.Width * PD_PIXELSMM_Y
+        imgRow("ImgWidth") = ImgPic.Width * PD_PIXELSMM_X
         ' With ImgAlign fixed at 1 above, the bitmap size is not set for total elements.
         If CByte(imgRow("ImgAlign")) > 3 Then
             imgRow("ImgBmpHeight") = ImgPic.Height * PD_PIXELSMM_Y
@@ -707,6 +708,7 @@ Public Class dSListSection
         wkPic.Name = "DmyPic" & WX
         Me.csOForm.Controls("picbox").Controls.Add(wkPic)
         Me.csOForm.Controls("picbox").Controls.Remove(wkPic)
+        brush.Dispose()
         S_ADD = True
 
     End Sub
