@@ -96,8 +96,13 @@ Public Class dSPoint
         'テキストボックスの内容が "" の場合は処理を行わない
         If "" = (DirectCast(sender, TextBox)).Text Then Exit Sub
         With DirectCast(sender, TextBox)
-            ' Reformats to three decimals, e.g. "1.2" becomes "1.200".
-            .Text = CSng(.Text).ToString("0.000")
+            ' Reformats to three decimals, e.g. "1.2" becomes "1.200"; text that is not a number is cleared.
+            Dim value As Single
+            If Single.TryParse(.Text, value) Then
+                .Text = value.ToString("0.000")
+            Else
+                .Text = ""
+            End If
         End With
     End Sub
 
@@ -115,7 +120,9 @@ Public Class dSPoint
 
         ' The margin is compared with the centimetre entry, not the scaled value, so it must be
         ' given in centimetres.
-        If csMarginTop > CSng((DirectCast(sender, TextBox)).Text) Then
+        Dim topValue As Single
+        If Not Single.TryParse((DirectCast(sender, TextBox)).Text, topValue) Then Return
+        If csMarginTop > topValue Then
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, _
                               "Form", _
                               "MsgBox" & _
@@ -135,7 +142,9 @@ Public Class dSPoint
             Return
         End If
 
-        If csMarginLeft > CSng((DirectCast(sender, TextBox)).Text) Then
+        Dim leftValue As Single
+        If Not Single.TryParse((DirectCast(sender, TextBox)).Text, leftValue) Then Return
+        If csMarginLeft > leftValue Then
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, _
                               "Form", _
                               "MsgBox" & _
