@@ -647,6 +647,8 @@ Public Class dSPrintFunction
 
         WK_gra.DrawString(WK_PrintImage.sTEXT, WK_Font, brs, 0, 0, format)
         WK_gra.Dispose()
+        brs.Dispose()
+        format.Dispose()
 
         WK_Rect.BackgroundImage = WK_bmp
 
@@ -654,7 +656,7 @@ Public Class dSPrintFunction
         WK_PrintImage.sRECTTOP = WK_Rect.Top * BasConst.PD_PIXELSMM_Y       '   ラベルのロケーション
         WK_PrintImage.sRECTLEFT = WK_Rect.Left * BasConst.PD_PIXELSMM_X
         WK_PrintImage.sRECTHEIGHT = WK_Rect.Height * BasConst.PD_PIXELSMM_Y '   ラベルのサイズ 
-        WK_PrintImage.sRECTWIDTH = WK_Rect.Width * BasConst.PD_PIXELSMM_Y
+        WK_PrintImage.sRECTWIDTH = WK_Rect.Width * BasConst.PD_PIXELSMM_X
         If WK_PrintImage.sALIGNMENT > 3 Then
             WK_PrintImage.sIMAGEHEIGHT = WK_Rect.Height * BasConst.PD_PIXELSMM_Y
             WK_PrintImage.sIMAGEWIDTH = WK_Rect.Width * BasConst.PD_PIXELSMM_X
