@@ -44,14 +44,15 @@ Public Class dSPrintOutSide
         m_DataGridView = Nothing
 
         ' The results are set before Close so the caller can read them once ShowDialog returns.
-        Me.DialogResult = System.Windows.Forms.DialogResult.OK
-
         Dim dgv As CS_DATAGRIDVIEW = Controls.Item(S_DGVOUTSIDE)
         ' Cells are read by position, so the first Field in the XML must map OutsideNo and the
         ' second OutsideName; Option Strict Off converts Value implicitly, so a non-numeric or
         ' null first cell throws here.
-        customOutSideNo = dgv.SelectedRows(0).Cells(0).Value
-        customOutSideName = dgv.SelectedRows(0).Cells(1).Value
+        Dim wOutSideNo As Integer = dgv.SelectedRows(0).Cells(0).Value
+        Dim wOutSideName As String = dgv.SelectedRows(0).Cells(1).Value
+        customOutSideNo = wOutSideNo
+        customOutSideName = wOutSideName
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         dgv = Nothing
         Me.Close()
     End Sub
