@@ -406,7 +406,7 @@ ErrorHandle:
             ImageInfo.sRECTTOP = curShape.Top * PD_PIXELSMM_Y       '図形外形上DOT
             ImageInfo.sRECTLEFT = curShape.Left * PD_PIXELSMM_X      '図形外形左DOT
             ImageInfo.sRECTHEIGHT = curShape.Height * PD_PIXELSMM_Y    '図形外形高さDOT ,Sheight
-            ImageInfo.sRECTWIDTH = curShape.Width * PD_PIXELSMM_Y    '図形外形幅DOT
+            ImageInfo.sRECTWIDTH = curShape.Width * PD_PIXELSMM_X    '図形外形幅DOT
             ' Only the memo-image type, alignment 4, is above 3, so only it gets an image size.
             If ImageInfo.sALIGNMENT > 3 Then
                 ImageInfo.sIMAGEHEIGHT = curShape.Height * PD_PIXELSMM_Y '画像サイズDOT)
@@ -417,6 +417,7 @@ ErrorHandle:
             PD_PRINTIMAGE_SET = ImageInfo
 
             curShape = Nothing
+            brush.Dispose()
 
 
             ' Adding and then removing a throwaway TextBox raises ControlAdded and ControlRemoved
@@ -490,7 +491,7 @@ ErrorHandle:
                     For iLoopC1 = 0 To .Shapes.Count - 1
                         If TypeOf (.Shapes(iLoopC1)) Is RectangleShape Then
                             With CType(.Shapes(iLoopC1), RectangleShape)
-                                If .Name.Substring(0, 6) = "picImg" Then
+                                If .Name.ToString.PadRight(6).Substring(0, 6) = "picImg" Then
                                     If CInt(.Tag) > iLoopC2 Then '最近追加したイメージ
                                         iLoopC2 = CInt(.Tag)    'インデックス
                                         iLeft = .Left        'アイテムの最後選択項目を取得
@@ -519,7 +520,7 @@ ErrorHandle:
                         If TypeOf (.Shapes(iLoopC1)) Is RectangleShape Then
                             '図形が四角ならば、共通処理
                             With CType(.Shapes(iLoopC1), RectangleShape)
-                                If .Name.Substring(0, 6) = "picImg" Then
+                                If .Name.ToString.PadRight(6).Substring(0, 6) = "picImg" Then
                                     If .BorderStyle = System.Drawing.Drawing2D.DashStyle.Solid Then
                                         .BorderStyle = System.Drawing.Drawing2D.DashStyle.DashDotDot
                                         If bDataCheck = False Then
