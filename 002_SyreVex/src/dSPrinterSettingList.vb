@@ -510,6 +510,11 @@ Err_Renam:
             ' renamed to its new number. Settings without a file are skipped.
             S_OLDFILE = S_PRINTSETFOLDER & strPath & Format(CS_FormNo, "00000") & Format(Dt.Rows(I)("Original"), "000") & ".dat"
             S_NEWFILE = S_PRINTSETFOLDER & strPath & Format(CS_FormNo, "00000") & Format(Dt.Rows(I)("AutoNo"), "000") & ".dat"
+            ' A file already at the new name belongs to no remaining setting, since lower numbers
+            ' were moved first, so it is removed before the rename.
+            If S_OLDFILE <> S_NEWFILE AndAlso PF_FILEEXISTS(S_NEWFILE) Then
+                IO.File.Delete(S_NEWFILE)
+            End If
             If PF_FILEEXISTS(S_OLDFILE) Then
                 IO.File.Move(S_OLDFILE, S_NEWFILE)
             End If
