@@ -63,8 +63,8 @@ Public Class dSRequired
                     ' Substring(1) drops the "F" and Integer.Parse removes leading zeros, so
                     ' "F007" is searched as "7". An entry whose remainder is not an integer
                     ' throws.
-                    If .FindItemWithText(Integer.Parse(fsplit(intI).Substring(1)).ToString(), True, 0) IsNot Nothing Then
-                        listField.Items(.FindItemWithText(Integer.Parse(fsplit(intI).Substring(1)).ToString(), True, 0).Index).Selected = True
+                    If .FindItemWithText(Integer.Parse(fsplit(intI).Substring(1)).ToString(), False, 0, False) IsNot Nothing Then
+                        listField.Items(.FindItemWithText(Integer.Parse(fsplit(intI).Substring(1)).ToString(), False, 0, False).Index).Selected = True
                     End If
                 Next intI
 
