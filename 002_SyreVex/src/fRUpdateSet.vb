@@ -68,6 +68,7 @@ Public Class fRUpdateSet
             ' first character decides, and only codes 2 to 5 open the reference dialog.
             Select Case tINPUTSUPPORT.PadRight(1).Substring(0, 1)
                 Case "2", "3", "4", "5"
+                    frmR.Dispose()
                     frmR = New DrReference
                     Dim tRow As Integer = dsender.CurrentCell.RowIndex
                     Dim tCol As Integer = dsender.CurrentCell.ColumnIndex
@@ -180,9 +181,7 @@ Public Class fRUpdateSet
 
         With dgv
             'バーコードの設定  
-            If PD_DATATABLE_POSTBAR.Rows.Count = 0 Then
-                Exit Sub
-            End If
+            If PD_DATATABLE_POSTBAR.Rows.Count <> 0 Then
 
             '郵便番号項目かのチェック
             Dim tDATANO2 As String
@@ -202,6 +201,7 @@ Public Class fRUpdateSet
                     Exit For
                 End If
             Next
+            End If
 
             '計算チェック
             '連続かつgridview非対応なのでここでチェック
@@ -375,7 +375,6 @@ Public Class fRUpdateSet
             AddHandler .CellPainting, AddressOf dgvRecd_CellPainting
             AddHandler .CellEnter, AddressOf dgvSelect_CellEnter
             AddHandler .DataError, AddressOf GridView_DataError
-            AddHandler .CellEnter, AddressOf dgvSelect_CellEnter
             AddHandler .CellValueChanged, AddressOf GridView_CellValueChanged
             AddHandler .CellValidated, AddressOf GridView_CellValidated
             AddHandler .CellValidating, AddressOf GridView_CellValidating
@@ -645,7 +644,9 @@ Public Class fRUpdateSet
                     PF_EXECUTENONQUERY(PD_SQLWORK, 0, False)
                 End If
                 'グリッドからの削除
-                dgv.Rows.RemoveAt(iRow)
+                Dim drDel As DataRow = CType(dgv.Rows(iRow).DataBoundItem, DataRowView).Row
+                drDel.Delete()
+                If drDel.RowState = DataRowState.Deleted Then drDel.AcceptChanges()
             Else
                 '行選択がされている場合
                 Dim dt As DataTable = CType(dgv.DataSource, DataTable)
@@ -662,7 +663,9 @@ Public Class fRUpdateSet
                         End If
 
                         'グリッドからの削除
-                        dgv.Rows.Remove(R)
+                        Dim drSel As DataRow = CType(R.DataBoundItem, DataRowView).Row
+                        drSel.Delete()
+                        If drSel.RowState = DataRowState.Deleted Then drSel.AcceptChanges()
                     End If
                 Next
             End If
@@ -751,7 +754,7 @@ Public Class fRUpdateSet
                             If "" <> PD_SQLWORK Then PD_SQLWORK &= ","
                             'データタイプで値の設定を切り分ける　３タイプ
                             Select Case pdSaveLines.Columns(ii).DataType.Name
-                                Case "Double", "integer"
+                                Case "Double", "Int32"
                                     If pdSaveLines.Rows(iLCount)(ii).ToString = "" Then
                                         PD_SQLWORK &= pdSaveLines.Columns(ii).ColumnName & "=" & "Null"
                                     Else
@@ -820,6 +823,7 @@ Public Class fRUpdateSet
                 ' Any failure while opening FRLines is reported with the GridOpen message.
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "FRLines", "Form", "MsgBox" & PF_XMLSTRING_INDEX("GridOpen"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             End Try
+            frmLines.Dispose()
 
         End If
 
@@ -875,7 +879,7 @@ Public Class fRUpdateSet
             bUpdate_Check = CBool(.Rows(.CurrentRow.Index).Cells("Update_Check").Value)
             iRowNo = .CurrentRow.Index
         End With
-        iUpdate_No = CInt(PD_DATATABLE_WORK.Rows(iRowNo)("Update_No").ToString)
+        iUpdate_No = CInt(CType(CType(Me.Controls(S_DGV), CS_DATAGRIDVIEW).Rows(iRowNo).DataBoundItem, DataRowView).Row("Update_No").ToString)
 
 
         '選択しているデータが更新済み時の処理
@@ -891,7 +895,7 @@ Public Class fRUpdateSet
 
         'ワークのデータを更新する
         Dim rowWork As DataRow
-        rowWork = PD_DATATABLE_WORK.Rows(iRowNo)
+        rowWork = CType(CType(Me.Controls(S_DGV), CS_DATAGRIDVIEW).Rows(iRowNo).DataBoundItem, DataRowView).Row
         If rowWork Is Nothing Then
             Exit Sub
         End If
@@ -952,7 +956,7 @@ Public Class fRUpdateSet
         Dim dgv As CS_DATAGRIDVIEW = CType(Controls(S_DGV), CS_DATAGRIDVIEW)
         ' ReadOnly on Update_Check blocks only user edits, so the flag can still be set from code.
         dgv.Rows(dgv.CurrentRow.Index).Cells("Update_Check").Value = True
-        PD_DATATABLE_WORK.Rows(dgv.CurrentRow.Index).EndEdit()
+        rowWork.EndEdit()
         dgv = Nothing
         Dim cbWork As New OleDbCommandBuilder(PDADAPTER_DATA)
         PDADAPTER_DATA.Update(PD_DATATABLE_WORK)
@@ -1036,7 +1040,7 @@ Public Class fRUpdateSet
 
         '無い場合にはテーブル作成
         If PF_TABLEEXISTS("SMGridLayout", 0, Nothing, False) = False Then
-            PD_SQLWORK = "CREATE TABLE SMGridLayout ( MenuRet Nvarchar(20) Null,ColumnID INTEGER DEFAULT 0, RowHeight INTEGER DEFAULT 0, ColumnWidth Integer,ColumnVew Bit DEFAULT 0);"
+            PD_SQLWORK = "CREATE TABLE SMGridLayout ( MenuRet Nvarchar(20) Null,ColumnID INTEGER DEFAULT 0, ColumnName Nvarchar(30) Null, RowHeight INTEGER DEFAULT 0, ColumnWidth Integer,ColumnVew Bit DEFAULT 0);"
             PF_EXECUTENONQUERY(PD_SQLWORK, 0, False)
         End If
 
