@@ -68,6 +68,7 @@ Partial Public Class fSCset
             MsgBox("現在選択されているデータにマスクテーブルが存在しません。" & vbCrLf &
                        "他のデータを選択するか、項目設定をしてください")
             F_FORMDEFAULT_EDIT = False
+            G.Dispose()
             Exit Function
         End If
 
@@ -311,10 +312,13 @@ Partial Public Class fSCset
                 End With
                 ' Only a fill is drawn here. The visible frame comes from the shape's own black
                 ' BorderColor.
-                G.FillRectangle(New SolidBrush(PD_CARD_CONTROL(PD_CONTROLCOUNT).sBACKCOLOR), rectf)
+                jobSolidBrush = New SolidBrush(PD_CARD_CONTROL(PD_CONTROLCOUNT).sBACKCOLOR)
+                G.FillRectangle(jobSolidBrush, rectf)
+                jobSolidBrush.Dispose()
                 jobSolidBrush = New SolidBrush(PD_CARD_CONTROL(PD_CONTROLCOUNT).sFORECOLOR)
                 ' The field name is drawn inside the input box as well as in its caption.
                 G.DrawString(PD_CARD_CONTROL(PD_CONTROLCOUNT).sTEXT, PD_CARD_CONTROL(PD_CONTROLCOUNT).sFONT, jobSolidBrush, rectf, MySTF)
+                jobSolidBrush.Dispose()
 
                 PD_CONTROLCOUNT = PD_CONTROLCOUNT + 1
 
@@ -356,6 +360,7 @@ Partial Public Class fSCset
 
                 jobSolidBrush = New SolidBrush(PD_CARD_CONTROL(PD_CONTROLCOUNT).sFORECOLOR)
                 G.DrawString(PD_CARD_CONTROL(PD_CONTROLCOUNT).sTEXT, PD_CARD_CONTROL(PD_CONTROLCOUNT).sFONT, jobSolidBrush, rectf, MySTF)
+                jobSolidBrush.Dispose()
                 PD_CONTROLCOUNT = PD_CONTROLCOUNT + 1
 
                 PITCH_Y = PITCH_Y + GH_UNIT + 2
