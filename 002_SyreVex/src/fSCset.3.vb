@@ -391,10 +391,8 @@ Partial Public Class fSCset
 
         Next
 
-        ' After Next, W_Loop is one past the last index, so this sets the count to the number of
-        ' design rows (0 for an empty table). It replaces the running count of filled slots kept
-        ' above.
-        BasConst.PD_CONTROLCOUNT = W_Loop
+        ' PD_CONTROLCOUNT keeps the running count of filled slots kept above (0 for an empty
+        ' table).
 
         PS_DataTable.Dispose()
 
@@ -515,7 +513,9 @@ Partial Public Class fSCset
 
                     ' Slots with type 0 get no fill.
                     If Not .sTYPE = 0 Then
-                        W_CTG.FillRectangle(New SolidBrush(.sBACKCOLOR), W_REALF)
+                        Using W_BGBRUSH As New SolidBrush(.sBACKCOLOR)
+                            W_CTG.FillRectangle(W_BGBRUSH, W_REALF)
+                        End Using
                     End If
 
                     If W_REALT = 999 Then
@@ -539,6 +539,7 @@ Partial Public Class fSCset
                             ' = 12.5, rounded up to 13.
                             W_CTG.DrawString(.sTEXT, .sFONT, W_fSOLDBRUSH, W_REALF.X, W_REALF.Y + CInt(Math.Ceiling((W_REALF.Height - W_FTOP) * 0.5)), W_FSTR)
                         End If
+                        W_fSOLDBRUSH.Dispose()
 
                     End If
 
