@@ -86,6 +86,7 @@ Partial Public Class fSCset
                 mMOVE.BringToFront()
                 AddHandler mMOVE.MouseDown, AddressOf movectl_MouseDown
                 AddHandler mMOVE.MouseUp, AddressOf movectl_MouseUp
+                RemoveHandler .KeyUp, AddressOf S_PICT_KeyUp
                 AddHandler .KeyUp, AddressOf S_PICT_KeyUp
             End With
         End If
@@ -108,7 +109,9 @@ Partial Public Class fSCset
                     End With
                     ' MouseMove is attached only after a left press on the overlay, so the dashed
                     ' outline is drawn only while a drag is in progress.
+                    RemoveHandler .MouseMove, AddressOf movectl_MouseMove
                     AddHandler .MouseMove, AddressOf movectl_MouseMove
+                    RemoveHandler .KeyUp, AddressOf S_PICT_KeyUp
                     AddHandler .KeyUp, AddressOf S_PICT_KeyUp
                     .BringToFront()
                 End With
@@ -191,7 +194,7 @@ Partial Public Class fSCset
                     ' Strips the four-letter "Move" prefix to get the shape name; "Move12" gives
                     ' "12". The padding keeps Substring from throwing on names shorter than four
                     ' characters.
-                    wID = .Name.PadRight(6).Substring(4)
+                    wID = .Name.PadRight(4).Substring(4)
 
                     For Each oneShape As PowerPacks.Shape In S_CONT.Shapes
                         If Nothing Is oneShape.Name Then
@@ -404,6 +407,7 @@ Partial Public Class fSCset
                 ' Drawn after the Refresh above so the previous rectangle is gone.
                 g.DrawRectangle(CordblProp, wX, wY, wW, wH)
                 g.Dispose()
+                CordblProp.Dispose()
 
         End Select
     End Sub
