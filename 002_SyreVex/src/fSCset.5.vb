@@ -24,10 +24,10 @@ Partial Public Class fSCset
         End Select
         Select Case e.KeyCode
             Case Keys.Left, Keys.Right, Keys.Up, Keys.Down
-                ' 500 is the starting value for the running minimum. If no selected item is found,
-                ' top or left is still 500 and the routine exits before drawing.
-                Dim WK_TOP As Single = 500
-                Dim WK_LEFT As Single = 500
+                ' Single.MaxValue is the starting value for the running minimum. If no selected item
+                ' is found, top or left is still Single.MaxValue and the routine exits before drawing.
+                Dim WK_TOP As Single = Single.MaxValue
+                Dim WK_LEFT As Single = Single.MaxValue
                 Dim WK_HEIGHT As Single = 0
                 Dim WK_WIDTH As Single = 0
                 For Each Shp As Shape In S_CONT.Shapes
@@ -65,10 +65,10 @@ Partial Public Class fSCset
                         End With
                     End With
                 Next
+                If (WK_TOP = Single.MaxValue Or WK_LEFT = Single.MaxValue) Then Exit Sub
                 Dim Pen = New System.Drawing.Pen(Brushes.Black, 0.1F)
                 Pen.DashStyle = Drawing2D.DashStyle.Dot
                 Dim Rect As New RectangleF
-                If (WK_TOP = 500 Or WK_LEFT = 500) Then Exit Sub
                 WK_WIDTH = WK_WIDTH - WK_LEFT
                 WK_HEIGHT = WK_HEIGHT - WK_TOP
                 Rect = New RectangleF
@@ -87,6 +87,7 @@ Partial Public Class fSCset
                 PrintPict.PageUnit = GraphicsUnit.Millimeter
                 PrintPict.DrawRectangle(Pen, Rect.X, Rect.Y, Rect.Width, Rect.Height)
                 PrintPict.Dispose()
+                Pen.Dispose()
                 ' Only arrow moves set the change flag here.
                 S_CHANGE = True
             Case Keys.Delete
@@ -218,12 +219,14 @@ Partial Public Class fSCset
                 popItem.Name = "Grid_Reference" & CInt(DtMskDecimal.Rows(WJ)("F_No").ToString)
                 popItem.Tag = "Grid_Reference" & CInt(DtMskDecimal.Rows(WJ)("F_No").ToString)
                 popItem.Text = "外参設定(" & DtMskDecimal.Rows(WJ)("F_Name").ToString & ")"
+                popMenu.Items.Add(popItem)
                 '荷参設定
             ElseIf InStr(WK_SETTING, "荷参") Then
                 popItem = New ToolStripMenuItem
                 popItem.Name = "Grid_Reference" & CInt(DtMskDecimal.Rows(WJ)("F_No").ToString)
                 popItem.Tag = "Grid_Reference" & CInt(DtMskDecimal.Rows(WJ)("F_No").ToString)
                 popItem.Text = "荷参設定(" & DtMskDecimal.Rows(WJ)("F_Name").ToString & ")"
+                popMenu.Items.Add(popItem)
             Else
 
             End If
@@ -417,8 +420,11 @@ Partial Public Class fSCset
                 e.Cancel = True
             Else
 
-                ' Item visibility is not reset in this branch, so it stays as the last single-item
-                ' opening left it.
+                ' Item visibility is reset in this branch: grid-line items are hidden and the
+                ' others are shown.
+                For Each toolItem As System.Windows.Forms.ToolStripItem In popMenu.Items
+                    toolItem.Visible = Not toolItem.Name.Contains("Grid")
+                Next
                 popMenu.Items.Item("Position").Enabled = True
                 popMenu.Items.Item("Text").Enabled = False                                    'テキスト
                 popMenu.Items.Item("Reference").Enabled = False                              '参照
