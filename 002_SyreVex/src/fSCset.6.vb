@@ -142,6 +142,7 @@ ErrorHandler:
             ' Only set when the dialog returns OK.
             S_CHANGE = True
         End If
+        ufPP_BorderWidth.Dispose()
     End Sub
 
 End Class
