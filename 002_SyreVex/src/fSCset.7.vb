@@ -86,8 +86,8 @@ Partial Public Class fSCset
                     sValue = sValue & "?,"
                     sValue = sValue & .sMULTILINEDIGIT & ","
                     sValue = sValue & .sMULTILINELINE & ","
-                    sValue = sValue & (.sREFERENCETOP - (19 * PD_PIXELSMM_X)) & ","
-                    sValue = sValue & (.sREFERENCELEFT - (19 * PD_PIXELSMM_Y)) & ","
+                    sValue = sValue & (.sREFERENCETOP - (19 * PD_PIXELSMM_Y)) & ","
+                    sValue = sValue & (.sREFERENCELEFT - (19 * PD_PIXELSMM_X)) & ","
                     sValue = sValue & .sREFERENCEHEIGHT & ","
                     sValue = sValue & .sREFERENCEWIDTH & ","
                     ' When no lookup font is set, the field's own font is stored, so the name and
@@ -116,7 +116,7 @@ Partial Public Class fSCset
                     ' bound to the one placeholder.
                     PD_command_DATA.Parameters.Clear()
                     PD_command_DATA.Parameters.AddWithValue("@CtlText", If(.sTEXT, ""))
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 End With
             End If
         Next
@@ -150,7 +150,7 @@ Partial Public Class fSCset
                 If CType(.Rows(I).Item("CtlFontItalic"), Boolean) = True Then PD_ORIG_CONTROL(I).sFONT = New Font(PD_ORIG_CONTROL(I).sFONT, PD_ORIG_CONTROL(I).sFONT.Style Or FontStyle.Italic)
                 If CType(.Rows(I).Item("CtlFontStrike"), Boolean) = True Then PD_ORIG_CONTROL(I).sFONT = New Font(PD_ORIG_CONTROL(I).sFONT, PD_ORIG_CONTROL(I).sFONT.Style Or FontStyle.Strikeout)
                 If CType(.Rows(I).Item("CtlFontUnderLine"), Boolean) = True Then PD_ORIG_CONTROL(I).sFONT = New Font(PD_ORIG_CONTROL(I).sFONT, PD_ORIG_CONTROL(I).sFONT.Style Or FontStyle.Underline)
-                PD_ORIG_CONTROL(I).sCTLLEFT = CType(.Rows(I).Item("CtlLeft").ToString, Single) / PD_PIXELSMM_Y
+                PD_ORIG_CONTROL(I).sCTLLEFT = CType(.Rows(I).Item("CtlLeft").ToString, Single) / PD_PIXELSMM_X
                 PD_ORIG_CONTROL(I).sCTLTOP = CType(.Rows(I).Item("CtlTop").ToString, Single) / PD_PIXELSMM_Y
                 PD_ORIG_CONTROL(I).sCTLHEIGHT = CType(.Rows(I).Item("CtlHeight").ToString, Single) / PD_PIXELSMM_Y
                 PD_ORIG_CONTROL(I).sCTLWIDTH = CType(.Rows(I).Item("CtlWidth").ToString, Single) / PD_PIXELSMM_X
@@ -177,7 +177,7 @@ Partial Public Class fSCset
                 PD_ORIG_CONTROL(I).sTABINDEX = CType(.Rows(I).Item("CtlTabIndex").ToString, Integer)
                 PD_ORIG_CONTROL(I).sUSE = True
 
-                Select Case Not PD_ORIG_CONTROL(I).sTYPE
+                Select Case PD_ORIG_CONTROL(I).sTYPE
                     Case 0, 100, 110
                     Case Else
                         Select Case int_Cnt
@@ -234,16 +234,15 @@ Partial Public Class fSCset
     ''' <param name="intDataNo"></param>
     Private Sub S_RET_GRIDREFERENCE(ByVal intDataNo As Integer)
         Dim intTag As Integer
-        intTag = 0
+        intTag = -1
         For I = 0 To 999
             If PD_CARD_CONTROL(I).sDATANO = intDataNo Then
                 intTag = I
                 Exit For
             End If
         Next
-        ' 0 doubles as the not-found value, so a match in slot 0 also leaves without opening the
-        ' dialog.
-        If intTag = 0 Then Exit Sub
+        ' -1 is the not-found value, so the dialog is not opened when no slot matches.
+        If intTag = -1 Then Exit Sub
         'グリッドの参照画面ダイアログを開く
         Dim frmDial As New dSCMultiple
         frmDial.FormOwnerForm = Me
@@ -284,6 +283,7 @@ Partial Public Class fSCset
 
         'データの変更フラグをセットする
         S_CHANGE = True
+        frmDial.Dispose()
     End Sub
 
     ''' <summary>
@@ -318,6 +318,7 @@ Partial Public Class fSCset
             End If
         Next
         frmDial.ShowDialog()
+        frmDial.Dispose()
 
     End Sub
 
@@ -369,6 +370,7 @@ Partial Public Class fSCset
             ' On cancel the grid line bitmap is cleared.
             S_BMPLINE = Nothing
         End If
+        frm.Dispose()
 
     End Sub
 
