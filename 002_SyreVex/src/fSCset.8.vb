@@ -54,7 +54,7 @@ Partial Public Class fSCset
         fdSCGrid.FormOwnerForm = Me
         fdSCGrid.Custom_SCONT = S_CONT
         fdSCGrid.intOwnWidth = CInt(PD_CARD_CONTROL(999).sCTLWIDTH / PD_PIXELSMM_X)
-        fdSCGrid.intOwnHeight = CInt(PD_CARD_CONTROL(999).sCTLHEIGHT / PD_PIXELSMM_X)
+        fdSCGrid.intOwnHeight = CInt(PD_CARD_CONTROL(999).sCTLHEIGHT / PD_PIXELSMM_Y)
         If System.Windows.Forms.DialogResult.OK = fdSCGrid.ShowDialog Then
             S_BMPLINE = fdSCGrid.BMPIMAGE
 
@@ -138,6 +138,7 @@ Partial Public Class fSCset
                     '対象レイヤー番号を取得
                     If tagPanel.CustomBorderColor = BasConst.PD_TARGETCOLOR And tagPanel.CustomBorderWidth = BasConst.PD_TARGETBORDERWIDTH Then
                         itmRec = CInt(tagPanel.Tag.ToString)
+                        intWidth = 0 : intHeight = 0
 
                         '各コントロールに設定値を更新
                         PD_CARD_CONTROL(itmRec).sFONT = myFont.Font
@@ -218,10 +219,10 @@ Partial Public Class fSCset
                         If myPrint IsNot PD_CARD_CONTROL(itmRec).sFONT Then
                             bquantity = False
                         End If
-                        ' A colour mismatch also clears bquantity, not bSub, so the colour preset
-                        ' always stays that of the first selected shape.
+                        ' A colour mismatch clears bSub, so the dialog opens without a colour
+                        ' preset.
                         If getcolor <> PD_CARD_CONTROL(itmRec).sFORECOLOR Then
-                            bquantity = False
+                            bSub = False
                         End If
                     End If
                 End If
