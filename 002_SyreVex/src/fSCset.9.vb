@@ -127,7 +127,7 @@ Partial Public Class fSCset
     Private Sub S_RET_LABELADD()
         Dim intPlace As Integer = 0
         Dim intTOP As Integer = 0
-        Dim intLEFT As Integer = 0
+        Dim intLEFT As Integer = Integer.MaxValue
 
         Dim dcLBL As New dSLabel
         dcLBL.Owner = Me
@@ -151,7 +151,7 @@ Partial Public Class fSCset
                     Dim itmShp As RectangleShape = CType(tsN, RectangleShape)
                     If itmShp.BorderColor = PD_TARGETCOLOR Then
                         If intTOP < itmShp.Bottom Then intTOP = itmShp.Bottom
-                        If intLEFT < itmShp.Left Then intLEFT = itmShp.Left
+                        If intLEFT > itmShp.Left Then intLEFT = itmShp.Left
                     End If
                 End If
             Next
@@ -300,7 +300,7 @@ Partial Public Class fSCset
 
                         '移動用コントロールを削除する場合があるため
                         Try
-                            For Each itmCTL As Control In S_CONT.Controls
+                            For Each itmCTL As Control In S_PICT.Controls
                                 If TypeOf itmCTL Is PictureBox Then
                                     Dim itmBOX As PictureBox = CType(itmCTL, PictureBox)
                                     If itmBOX.Name = "Move" & strName(intCNT) Then
