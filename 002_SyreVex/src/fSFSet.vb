@@ -679,6 +679,7 @@ Public Class fSFset
                             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML,
                                          "DspMessage", Me.Name, "DataGridView",
                                          "Rule", "MsgBox" & PF_XMLSTRING_INDEX("LinesOverlap"))
+                            .CurrentCell.Value = False
                             Return
                             'セクションでidp設定時のmsgbox
                         ElseIf CBool(.Rows(e.RowIndex).Cells("F_Section").Value) Then
@@ -986,6 +987,7 @@ Public Class fSFset
                 If .Rows(S_INTEGER_ROWINDEX_MOUSEDOWN).Selected = False Then
                     S_LIST_ROWINDEXSELECT.Add(S_INTEGER_ROWINDEX_MOUSEDOWN)
                 End If
+                S_LIST_ROWINDEXSELECT.Sort()
                 'remember the point where the mouse down occurred.
                 'The DragSize indicates the size that the mouse can move
                 'before a drag event should be started.
@@ -1045,6 +1047,8 @@ Public Class fSFset
                     Next
                 Catch ex As Exception
                     Debug.Print(Err.Description)
+                    MsgBox(ex.Message)
+                    Return
                 End Try
                 'remove original rows which have been moved
 
@@ -1220,7 +1224,7 @@ Syori_Error:
         Dim bIdpExist As Boolean = False
         With DirectCast(Me.Controls(S_DGVITEM), DataGridView)
             For iLoopX As Integer = 0 To .Rows.Count - 1
-                If "" = .Rows(iLoopX).Cells("F_Name").FormattedValue.ToString Then
+                If "" = .Rows(iLoopX).Cells("F_Name").FormattedValue.ToString AndAlso iLoopX > dtblMask.Rows.Count - 1 Then
                     Continue For
                 End If
                 '権限判定-4
@@ -1304,9 +1308,13 @@ Syori_Error:
                 Else
                     FormDiag.CsFieldSaveStep = 15
                 End If
+                FormDiag.CsFieldFindMethod = S_FINDMETHOD
                 If Windows.Forms.DialogResult.No = FormDiag.ShowDialog(Me) Then
                     Exit Sub
                 End If
+                Dim Oledbm As New OleDb.OleDbCommandBuilder(S_OLE_ADAPTER_OUT)
+                S_OLE_ADAPTER_OUT.Update(S_DATATABLE_OUT)
+                Oledbm.Dispose()
             End If
             ' Set before Close so that CellValidating cannot cancel the close.
             S_CLOSECHECK = True         'クローズの時は処理しない(不要となる)
@@ -1601,11 +1609,15 @@ Syori_Error:
                 With DirectCast(Me.Controls(S_DGVITEM), DataGridView)
                     Dim iRows As Integer = CInt(PF_GETXMLSTRING(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "DataGridView", "Rows"))
                     ' Tops the table back up to the XML Rows count, e.g. 200 rows less 3 deleted
-                    ' adds rows numbered 198 to 200. The array fills only the first column, F_No
-                    ' in the SELECT order; the flag columns stay empty, unlike the padding made at
-                    ' load.
+                    ' adds rows numbered 198 to 200. Each new row gets its F_No, and its flags
+                    ' start False like the padding made at load.
                     For i As Integer = .Rows.Count + 1 To iRows
-                        dtblmask.Rows.Add(New Object() {i})
+                        Dim newRow As DataRow = dtblmask.NewRow()
+                        newRow("F_No") = i
+                        newRow("F_Dnp") = False
+                        newRow("F_Section") = False
+                        newRow("F_Overlap") = False
+                        dtblmask.Rows.Add(newRow)
                     Next
                 End With
             End If
@@ -1712,6 +1724,10 @@ eipErr:
                     Else
                         If "" = .Rows(iLoopA).Cells("F_Name").FormattedValue.ToString Then
                             .Rows.RemoveAt(iLoopA)
+                            newRow = dtblmask.NewRow
+                            newRow("F_Dnp") = False
+                            newRow("F_Section") = False
+                            newRow("F_Overlap") = False
                             dtblmask.Rows.Add(newRow)
                         End If
                     End If
@@ -1935,9 +1951,10 @@ eipErr:
         With DirectCast(sender, TextBox)
             ' An empty line count becomes 0, and anything above 250 is refused; for example, 250
             ' passes and 251 does not.
+            Dim iLine As Integer = 0
             If "" = .Text Then
                 .Text = "0"
-            ElseIf Integer.Parse(.Text) > 250 Then
+            ElseIf Not Integer.TryParse(.Text, iLine) OrElse iLine > 250 Then
                 MsgBox(PF_GETXMLSTRING(PD_SYSTEM_SETTING.sDspMessageXML,
                                        "DspMessage", Me.Name, "Control",
                                        "Rule", "txt_Line", "MsgBox"))
@@ -1947,6 +1964,6 @@ eipErr:
     End Sub
 
     Private Sub txtBox_KeyPress(sender As Object, e As KeyPressEventArgs)
-        PF_KEYPRESS(2, e.KeyChar)
+        e.Handled = PF_KEYPRESS(2, e.KeyChar)
     End Sub
 End Class
