@@ -859,8 +859,8 @@ Friend Class fSLinkageField
 												PD_SQLWORK &= "'" & TextLinkagePath.Text.Replace("'", "''") & "', "
 												PD_SQLWORK &= DirectCast(ComboLinkageTimeStamp.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString & ", "
 												PD_SQLWORK &= DirectCast(ComboLinkageType.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString & ", "
-												PD_SQLWORK &= DirectCast(ComboLinkageFieldDelimiter.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString & ", "
-												PD_SQLWORK &= DirectCast(ComboLinkageTextDelimiter.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString & ", "
+												PD_SQLWORK &= If(ComboLinkageFieldDelimiter.SelectedItem Is Nothing, "0", DirectCast(ComboLinkageFieldDelimiter.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString) & ", "
+												PD_SQLWORK &= If(ComboLinkageTextDelimiter.SelectedItem Is Nothing, "0", DirectCast(ComboLinkageTextDelimiter.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString) & ", "
 												PD_SQLWORK &= DirectCast(ComboLinkageHeader.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString & ", "
 												PD_SQLWORK &= DirectCast(ComboLinkageWriting.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString & ", "
 												PD_SQLWORK &= DirectCast(ComboLinkageCode.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString & ", "
@@ -879,8 +879,8 @@ Friend Class fSLinkageField
 												PD_SQLWORK &= "LinkagePath = '" & TextLinkagePath.Text.Replace("'", "''") & "', "
 												PD_SQLWORK &= "LinkageTimeStamp = " & DirectCast(ComboLinkageTimeStamp.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX & ", "
 												PD_SQLWORK &= "LinkageType = " & DirectCast(ComboLinkageType.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX & ", "
-												PD_SQLWORK &= "LinkageFieldDelimiter = " & DirectCast(ComboLinkageFieldDelimiter.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX & ", "
-												PD_SQLWORK &= "LinkageTextDelimiter = " & DirectCast(ComboLinkageTextDelimiter.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX & ", "
+												PD_SQLWORK &= "LinkageFieldDelimiter = " & If(ComboLinkageFieldDelimiter.SelectedItem Is Nothing, "0", DirectCast(ComboLinkageFieldDelimiter.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString) & ", "
+												PD_SQLWORK &= "LinkageTextDelimiter = " & If(ComboLinkageTextDelimiter.SelectedItem Is Nothing, "0", DirectCast(ComboLinkageTextDelimiter.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX.ToString) & ", "
 												PD_SQLWORK &= "LinkageHeader = " & DirectCast(ComboLinkageHeader.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX & ", "
 												PD_SQLWORK &= "LinkageWriting = " & DirectCast(ComboLinkageWriting.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX & ", "
 												PD_SQLWORK &= "LinkageCode = " & DirectCast(ComboLinkageCode.SelectedItem, BasConst.CL_COMBOCOLUMN).CL_COMBOCOLUMN_INDEX & ", "
@@ -1016,6 +1016,7 @@ Rtn:
 				If Not .Rows(S_INTEGER_ROWINDEX_MOUSEDOWN).Selected Then
 					S_LIST_ROWINDEXSELECT.Add(S_INTEGER_ROWINDEX_MOUSEDOWN)
 				End If
+				S_LIST_ROWINDEXSELECT.Sort()
 				
 				Dim g_DragSize As Size = SystemInformation.DragSize
 				' The drag box is centered on the press point. With a 4×4 DragSize and a press at
@@ -1190,7 +1191,8 @@ Rtn:
 	''' </summary>
 	Private Sub txtBox_LostFocus(sender As Object, e As EventArgs)
 		Dim Ctl As TextBox = CType(sender, TextBox)
-		If Ctl.Text <> Nothing Then
+		Dim dblValue As Double
+		If Ctl.Text <> Nothing AndAlso Double.TryParse(Ctl.Text, dblValue) Then
 			If 9.9 < CDbl(Ctl.Text) OrElse 0 > CDbl(Ctl.Text) Then
 				basXML.PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Control", "Item" & basXML.PF_XMLSTRING_INDEX("TextLinkageAlertTime"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("OutOfRange"))
 				Ctl.Text = "9.9"
