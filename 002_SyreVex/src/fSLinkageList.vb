@@ -144,6 +144,7 @@ Friend Class fSLinkageList
     Private Sub S_RET_EDIT()
         Dim intNO As Integer
         With S_DGV
+            If .CurrentRow Is Nothing Then Exit Sub
             intNO = CType(.Rows(.CurrentRow.Index).Cells(0).Value, Integer)
         End With
         Try
@@ -220,6 +221,9 @@ Friend Class fSLinkageList
             Catch ex As Exception
 
             End Try
+            If PD_connection_DATA.State = ConnectionState.Open Then
+                PD_connection_DATA.Close()
+            End If
         End If
         fsInput.Dispose()
     End Sub
@@ -260,7 +264,7 @@ Friend Class fSLinkageList
                         Case MsgBoxResult.No
                             Continue For
                         Case MsgBoxResult.Cancel
-                            Exit Sub
+                            Exit For
                     End Select
 
                     ' The definition row and its field rows share LinkageNo, so both tables are
@@ -300,18 +304,18 @@ Friend Class fSLinkageList
             End If
             Try
                 PD_SQLWORK = "Delete * From SWDataLinkage Where LinkageNo = " & intKey.ToString
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                If -1 = PF_EXECUTENONQUERY(PD_SQLWORK, 0, True) Then Exit Try
 
                 PD_SQLWORK = "Delete * From SWDataLinkageField Where LinkageNo = " & intKey.ToString
                 PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                Dim dgr As DataGridViewRow = S_DGV.CurrentRow
+                S_DGV.Rows.Remove(dgr)
             Catch ex As Exception
 
             End Try
             If PD_connection_DATA.State = ConnectionState.Open Then
                 PD_connection_DATA.Close()
             End If
-            Dim dgr As DataGridViewRow = S_DGV.CurrentRow
-            S_DGV.Rows.Remove(dgr)
         End If
     End Sub
 
