@@ -524,8 +524,14 @@ Friend Class fSPset
                         ' Image table names are the prefix plus the number padded to five digits.
                         ' For example, 12 gives PPImg00012 or PLImg00012.
                         PrintImgTable = PrintTable & Format(dSPCom.customFormNo, "00000")
+                        Dim bImgExists As Boolean = PF_TABLEEXISTS(PrintImgTable)
                         PD_SQLWORK = "SELECT * INTO " & PrintImgTable & " FROM " & PrintTable & Format(iFNO, "00000")
                         Call PF_EXECUTENONQUERY(PD_SQLWORK)
+                        If bImgExists OrElse PF_TABLEEXISTS(PrintImgTable) = False Then
+                            MessageBox.Show("レイアウトデータのコピーができませんでした。", PD_APPTITLE)
+                            dSPCom.Dispose()
+                            Exit Sub
+                        End If
 
                         Try
                             ' SELECT INTO copies columns and data but not the AutoNo primary key.
@@ -1090,10 +1096,10 @@ Friend Class fSPset
                 'カレント行セット
                 With CType(Me.Controls(S_DGVITEM), DataGridView)
 
-                    ' Case 2 writes the default columns 2 and 3. Any other value writes the
+                    ' Case 2 or 3 writes the default columns 2 and 3. Any other value writes the
                     ' alternate columns 4 and 5.
                     Select Case iCel
-                        Case 2
+                        Case 2, 3
                             .Rows(.CurrentRow.Index).Cells(2).Value = DsPrintFormEdit.CS_DataRows("PrinterName").ToString
                             .Rows(.CurrentRow.Index).Cells(3).Value = DsPrintFormEdit.CS_DataRows("PaperName").ToString
                         Case Else
@@ -1655,15 +1661,20 @@ Friend Class fSPset
 
         Next
 
-        tbl.Dispose()
-
         '一覧の書式番号振り直し
         With CType(Me.Controls(S_DGVITEM), DataGridView)
             For iCnt As Integer = 0 To .Rows.Count - 1
-                .Rows(iCnt).Cells(0).Value = iCnt + 1
+                For Each mapRow As DataRow In tbl.Rows
+                    If mapRow.Item("Original").ToString = .Rows(iCnt).Cells(0).Value.ToString Then
+                        .Rows(iCnt).Cells(0).Value = mapRow.Item("AutoNo").ToString
+                        Exit For
+                    End If
+                Next
             Next
 
         End With
+
+        tbl.Dispose()
 
         PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("NoSort"), "MsgBox" & PF_XMLSTRING_INDEX("Ok"))
 
@@ -1739,12 +1750,14 @@ Friend Class fSPset
 
                                 '更新したプロパティより設定取得
                                 printDoc.PrinterSettings.SetHdevmode(pDevMode)
+                                Marshal.FreeHGlobal(pDevMode)
                             End If
                         End If
                     Catch ex As Exception
                         MsgBox(MsgBoxTitle.sMSGTEXT & vbCrLf & "書式番号 = " & tbl.Rows(i).Item("PFormNo").ToString & " のプリンタ = " & tbl.Rows(i).Item("SettingNo").ToString & "の情報取得ができませんでした。", MsgBoxTitle.sMSGSTYLE, MsgBoxTitle.sMSGTITLE)
                     End Try
-
+                Else
+                    Continue For
                 End If
 
 
@@ -1966,12 +1979,16 @@ Friend Class fSPset
             Dim tbl As New DataTable
             oleda.Fill(tbl)
             If 0 < tbl.Rows.Count Then
-                S_COPY_PRINTERNAME = DirectCast(tbl.Rows(0).Item("PrinterName"), String)
+                Dim sCopyPrinter As String = DirectCast(tbl.Rows(0).Item("PrinterName"), String)
                 ' These are DirectCast to String, so a NULL in any of them throws and nothing is
                 ' copied.
-                S_COPY_PAPERNAME = DirectCast(tbl.Rows(0).Item("PaperName"), String)
-                S_COPY_SOURCENAME = DirectCast(tbl.Rows(0).Item("SourceName"), String)
-                S_COPY_DRIVER = tbl.Rows(0).Item("DriverData")
+                Dim sCopyPaper As String = DirectCast(tbl.Rows(0).Item("PaperName"), String)
+                Dim sCopySource As String = DirectCast(tbl.Rows(0).Item("SourceName"), String)
+                Dim bCopyDriver As Byte() = tbl.Rows(0).Item("DriverData")
+                S_COPY_PRINTERNAME = sCopyPrinter
+                S_COPY_PAPERNAME = sCopyPaper
+                S_COPY_SOURCENAME = sCopySource
+                S_COPY_DRIVER = bCopyDriver
             End If
 
             tbl.Dispose()
@@ -2039,7 +2056,7 @@ Friend Class fSPset
                 Next selCell
 
             Catch ex As Exception
-
+                MsgBox(Err.Description)
             End Try
 
             tbl.Dispose()
@@ -2179,6 +2196,7 @@ Friend Class fSPset
                 Next selCell
 
             Catch ex As Exception
+                MsgBox(Err.Description)
             End Try
 
             tbl.Dispose()
