@@ -53,6 +53,7 @@ Friend Class fSSystem
                     Dim hol As New dSDeliveryDate
                     hol.StartPosition = FormStartPosition.CenterParent
                     hol.ShowDialog()
+                    hol.Dispose()
                 End If
             Case Keys.K
                 If e.Modifiers = Keys.Control Then
@@ -136,6 +137,7 @@ Friend Class fSSystem
         Else
             checkPreviewMenu.Checked = True
         End If
+        checkBlankLine.Checked = PD_SYSTEM_SETTING.sBlankLine
         checkUpdate.Checked = PD_SYSTEM_SETTING.sUpdateCheck
         checkYbcode.Checked = PD_SYSTEM_SETTING.sYbcodeCheck
         checkSaveComplet.Checked = PD_SYSTEM_SETTING.sSaveComplet
@@ -466,10 +468,11 @@ Friend Class fSSystem
 
 
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
+                Exit Sub
             End Try
 
-            ' The dialog closes after a confirmed save even if the block above raised.
+            ' The dialog closes after a confirmed save unless the block above raised.
             Me.Close()
 
         End If
@@ -492,8 +495,8 @@ Friend Class fSSystem
     End Sub
     ''' <summary>
     ''' Empty text, or a value outside 0 to 10 inclusive, cancels validation and keeps focus in the
-    ''' box. An empty string equals Nothing in VB, so the first test covers a cleared box. CInt
-    ''' raises on text that is not a number.
+    ''' box. An empty string equals Nothing in VB, so the first test covers a cleared box. Text
+    ''' that is not a number is treated as out of range.
     ''' </summary>
     Private Sub textBackupCount_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles textBackupCount.Validating
         Dim work As PD_XML_MSGBOX_TYPE
@@ -505,7 +508,11 @@ Friend Class fSSystem
             e.Cancel = True
         Else
             Dim cnt As Integer
-            cnt = CInt(textBackupCount.Text)
+            Try
+                cnt = CInt(textBackupCount.Text)
+            Catch ex As Exception
+                cnt = -1
+            End Try
             If cnt >= 0 AndAlso cnt <= 10 Then
                 'True値としてLAST保存
             Else
