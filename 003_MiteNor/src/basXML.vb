@@ -367,7 +367,7 @@ Err_PF_GETXMLSTRING:
 
             Call PF_SETXMLSTRING("0", PD_SYSTEM_SETTING.sSettingXML, "System_Setting", lpNestName1)
 
-            Return ""
+            Return "0"
         ElseIf sStrKey = PD_SYSTEM_SETTING.sSettingXML & ":System_Setting:MdbChangeBounds" Then
 
             'MDBパスを入れる
@@ -682,10 +682,11 @@ Err_PF_GETXMLNODESTRING:
                 PF_SETXMLSTRING = True
 
             ElseIf sStrKey = PD_SYSTEM_SETTING.sSettingXML & ":System_Setting:Font" Then
-                ' A Name write creates the whole lpNestName2 group, while a Size write only adds
-                ' under an existing group, so for a new font group Name has to be written before
-                ' Size. Errors in this branch are not caught and reach the caller.
-                If lpNestName3 = CN_XML_ELEMENT_NAME Then
+                ' A Name write creates the whole lpNestName2 group when none exists, while a Size
+                ' write only adds under an existing group, so for a new font group Name has to be
+                ' written before Size. Errors in this branch are not caught and reach the caller.
+                If lpNestName3 = CN_XML_ELEMENT_NAME _
+                    AndAlso oXmlDoc.Elements(lpRootName).Elements(lpNestName1).Elements(lpNestName2).Count = 0 Then
                     Dim NewXmlElement As New XElement(lpNestName2, New XElement(lpNestName3, lpSetValue))
 
                     'XMLにサブ構造を追加
