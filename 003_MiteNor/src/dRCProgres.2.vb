@@ -53,8 +53,8 @@ Partial Public Class dRCProgres
 
         ' One PrintDocument serves every row of every database. The size and source loops assign
         ' only on a match, and SetHdevmode is skipped when the stored data is larger than the
-        ' driver reports. In those cases the previous row's settings carry into this row and are
-        ' saved with it.
+        ' driver reports. In those cases the row falls back to the printer's defaults, since its
+        ' settings are reset first.
         Dim psX As New System.Drawing.Printing.PrintDocument()
         psS = Nothing
         psrcS = Nothing
@@ -112,13 +112,16 @@ Partial Public Class dRCProgres
                             If S_PRINTERCHECK(dtMax.Rows(j).Item("PrinterName").ToString) = False Then
                                 S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "のプリンタ「" & dtMax.Rows(j).Item("PrinterName").ToString & "」がインストールされていません。,Err")
                             Else
+                                psX.PrinterSettings = New PrinterSettings()
                                 psX.PrinterSettings.PrinterName = dtMax.Rows(j).Item("PrinterName").ToString
+                                psX.DefaultPageSettings = New PageSettings(psX.PrinterSettings)
                                 ' A DBNull value also converts to "", so a null column and an
                                 ' empty one both take this path and the row stays unchanged.
                                 If "" = dtMax.Rows(j).Item("DriverData").ToString Then
                                     S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "の用紙情報が保存されていません。,Err")
                                 Else
                                     Try
+                                        gllhPrinter = IntPtr.Zero
                                         ' If the column does not hold a byte array, this cast
                                         ' throws and the catch logs that the settings could not be
                                         ' obtained.
@@ -137,12 +140,13 @@ Partial Public Class dRCProgres
 
                                             ' The stored settings are applied only when they fit
                                             ' within the size the installed driver reports.
-                                            ' Otherwise the row is rebuilt from whatever settings
-                                            ' psX already holds.
+                                            ' Otherwise the row is rebuilt from the printer's
+                                            ' default settings.
                                             If lpdataX.Length <= nBytes Then
                                                 gllDevMode = Marshal.AllocHGlobal(nBytes)
-                                                Marshal.Copy(lpdataX, 0, gllDevMode, nBytes)
+                                                Marshal.Copy(lpdataX, 0, gllDevMode, lpdataX.Length)
                                                 psX.PrinterSettings.SetHdevmode(gllDevMode)
+                                                Marshal.FreeHGlobal(gllDevMode)
                                             End If
 
                                             '用紙サイズ
@@ -189,7 +193,6 @@ Partial Public Class dRCProgres
                                                 GlobalFree(gllhDevMode)
                                                 GlobalUnlock(gllhPrintTray)
                                                 GlobalFree(gllhPrintTray)
-                                                ClosePrinter(gllhPrinter)
                                                 S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "の用紙情報更新,OK")
                                             Catch ex As Exception
                                                 S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "の用紙情報の更新ができません。,Err")
@@ -197,6 +200,11 @@ Partial Public Class dRCProgres
                                         End If
                                     Catch ex As Exception
                                         S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "の用紙情報が取得できません。,Err")
+                                    Finally
+                                        If gllhPrinter <> IntPtr.Zero Then
+                                            ClosePrinter(gllhPrinter)
+                                            gllhPrinter = IntPtr.Zero
+                                        End If
                                     End Try
                                 End If
                             End If
@@ -231,11 +239,14 @@ Partial Public Class dRCProgres
                             If S_PRINTERCHECK(dtMax.Rows(j).Item("PrinterName").ToString) = False Then
                                 S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "のプリンタ「" & dtMax.Rows(j).Item("PrinterName").ToString & "」がインストールされていません。,Err")
                             Else
+                                psX.PrinterSettings = New PrinterSettings()
                                 psX.PrinterSettings.PrinterName = dtMax.Rows(j).Item("PrinterName").ToString
+                                psX.DefaultPageSettings = New PageSettings(psX.PrinterSettings)
                                 If "" = dtMax.Rows(j).Item("DriverData").ToString Then
                                     S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "の用紙情報が保存されていません。,Err")
                                 Else
                                     Try
+                                        gllhPrinter = IntPtr.Zero
                                         lpdataX = CType(dtMax.Rows(j).Item("DriverData"), Byte())
                                         'Byte配列をIntPtr型へ変換する。
                                         If OpenPrinter(dtMax.Rows(j).Item("PrinterName").ToString, gllhPrinter, IntPtr.Zero) = False Then
@@ -246,8 +257,9 @@ Partial Public Class dRCProgres
 
                                             If lpdataX.Length <= nBytes Then
                                                 gllDevMode = Marshal.AllocHGlobal(nBytes)
-                                                Marshal.Copy(lpdataX, 0, gllDevMode, nBytes)
+                                                Marshal.Copy(lpdataX, 0, gllDevMode, lpdataX.Length)
                                                 psX.PrinterSettings.SetHdevmode(gllDevMode)
+                                                Marshal.FreeHGlobal(gllDevMode)
                                             End If
 
                                             '用紙サイズ
@@ -283,7 +295,6 @@ Partial Public Class dRCProgres
                                                 GlobalFree(gllhDevMode)
                                                 GlobalUnlock(gllhPrintTray)
                                                 GlobalFree(gllhPrintTray)
-                                                ClosePrinter(gllhPrinter)
                                                 S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")のリスト書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "の用紙情報更新,OK")
                                             Catch ex As Exception
                                                 S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "の用紙情報の更新ができません。,Err")
@@ -291,6 +302,11 @@ Partial Public Class dRCProgres
                                         End If
                                     Catch ex As Exception
                                         S_TEXTREC(sBuckSqM, Now & ",(" & lines(I) & ")の印刷書式 = " & dtMax.Rows(j).Item("PFormNo").ToString & "の用紙情報が取得できません。,Err")
+                                    Finally
+                                        If gllhPrinter <> IntPtr.Zero Then
+                                            ClosePrinter(gllhPrinter)
+                                            gllhPrinter = IntPtr.Zero
+                                        End If
                                     End Try
                                 End If
                             End If
