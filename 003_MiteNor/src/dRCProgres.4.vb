@@ -244,9 +244,9 @@ Partial Public Class dRCProgres
                 If "2.011" > dbdCmd.ExecuteScalar().ToString() Then
                     MsgBox(sMotoDat & "が最新バージョンになっていません。" & vbCrLf _
                            & "最新バージョンにしてからコンバートを行ってください。", vbOKOnly, "楽送")
-                    ' GoTo L1 leaves the list loop entirely. Later lists, the closing of the
-                    ' open connections and the outside-reference pass are all skipped, and the
-                    ' form closes.
+                    ' GoTo L1 leaves the list loop entirely. Later lists and the
+                    ' outside-reference pass are skipped, the open connections are closed
+                    ' at L1, and the form closes.
                     GoTo L1
                 End If
             Catch ex As Exception
@@ -1712,8 +1712,8 @@ Partial Public Class dRCProgres
                                 ' of font size × 0.3, so 0 maps to 0.3 and 10 to 3. Its slope
                                 ' compares the old coordinates. Equal top and height give 2,
                                 ' and equal left and width give 3. Otherwise the slope is 1
-                                ' when the top is greater, and 0 if not. These comparisons are
-                                ' on text, so "900" counts as greater than "1000".
+                                ' when the top is greater, and 0 if not. The equality checks
+                                ' are on text, and the top is compared as a number.
                                 Select Case bMemoLine
                                     Case 1
                                         sSQL = sSQL & "0,0,"
@@ -1733,7 +1733,7 @@ Partial Public Class dRCProgres
                                             If dbdTbl.Rows(iFor).Item("ImgLeft").ToString() = dbdTbl.Rows(iFor).Item("ImgWidth").ToString() Then
                                                 sSQL = sSQL & "3,"
                                             Else
-                                                If dbdTbl.Rows(iFor).Item("ImgTop").ToString() > dbdTbl.Rows(iFor).Item("ImgHeight").ToString() Then
+                                                If CLng(dbdTbl.Rows(iFor).Item("ImgTop").ToString()) > CLng(dbdTbl.Rows(iFor).Item("ImgHeight").ToString()) Then
                                                     sSQL = sSQL & "1,"
                                                 Else
                                                     sSQL = sSQL & "0,"
@@ -1916,6 +1916,7 @@ Partial Public Class dRCProgres
                             Try
                                 'データNo
                                 bMemo = False
+                                bMemoLine = 0
                                 bMemoSect = False
 
                                 sSQL = "INSERT INTO " & sFdList & " ( ImgSect, ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontName, ImgFontSize, ImgType, ImgDataNo, ImgAlign, ImgText, " _
@@ -2079,7 +2080,11 @@ Partial Public Class dRCProgres
 
                                         'SMD内対象項目
                                         'データNo
-                                        If 4300 > CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Then
+                                        If 4001 = CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Then
+                                            sSQL = sSQL & "5,101," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                        ElseIf 4002 = CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Then
+                                            sSQL = sSQL & "5,102," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                        ElseIf 4300 > CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Then
                                             sSQL = sSQL & "5," & (CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) - 4200) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                         Else
                                             sSQL = sSQL & "5," & CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Mod 1000 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
@@ -2311,7 +2316,7 @@ Partial Public Class dRCProgres
                                             If dbdTbl.Rows(iFor).Item("ImgLeft").ToString() = dbdTbl.Rows(iFor).Item("ImgWidth").ToString() Then
                                                 sSQL = sSQL & "3,"
                                             Else
-                                                If dbdTbl.Rows(iFor).Item("ImgTop").ToString() > dbdTbl.Rows(iFor).Item("ImgHeight").ToString() Then
+                                                If CLng(dbdTbl.Rows(iFor).Item("ImgTop").ToString()) > CLng(dbdTbl.Rows(iFor).Item("ImgHeight").ToString()) Then
                                                     sSQL = sSQL & "1,"
                                                 Else
                                                     sSQL = sSQL & "0,"
@@ -2485,6 +2490,8 @@ Partial Public Class dRCProgres
                     dbwAdpInOut = New OleDb.OleDbDataAdapter(sSQL, dbw)
                     dbwTblInOut = New DataTable()
                     dbwAdpInOut.Fill(dbwTblInOut)
+                    dbw.Close()
+                    dbw.Dispose()
 
                     If dbwTblInOut.Rows.Count = 0 Then
                         Me.S_TEXTREC(strOutputFileName, _
@@ -2532,9 +2539,10 @@ Partial Public Class dRCProgres
                 dbdCmd.ExecuteNonQuery()
 
             Catch ex As Exception
-
+                Me.S_TEXTREC(strOutputFileName, _
+                     Now & "," & aryData(ii) & ",外部参照設定変換,エラー," & Err.Description & "," & sSQL)
             Finally
-                ' Any error above skips the rest of this list with no log entry. The
+                ' Any error above skips the rest of this list and is logged. The
                 ' connection is closed either way.
                 If Not dbd.State = ConnectionState.Closed Then
                     'データベースの切断
@@ -2546,6 +2554,8 @@ Partial Public Class dRCProgres
         Next ii
 
 L1:
+        If dbd.State <> ConnectionState.Closed Then dbd.Close()
+        If dbwCmdInOut.Connection IsNot Nothing Then dbwCmdInOut.Connection.Close()
         Me.Close()
         ' Disposed from the message loop: Mono's ShowDialog still reads the Handle after this Enter handler returns.
         Me.BeginInvoke(New MethodInvoker(AddressOf Dispose))
