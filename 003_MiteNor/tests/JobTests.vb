@@ -164,4 +164,24 @@ Public Class JobTests
         Assert.Contains("1,一覧,5,5,0,0,0,0,0,4,0,0,0,0,0,0,0,2,True,-1,False,-1,False,-1,False,-1,False,3,-1,-1,0,0,0,PDF,A4,,8,6,1,1,1,0,0,0,0", lines)
     End Sub
 
+    <Fact>
+    Public Sub Convert_GivesAListsSmdItemThePrintFormsNumber()
+        ' 4001 and 4002 become 101 and 102 in a list form as in a print form.
+        Use(Path.Combine(Src, "得意先.mdb"))
+        PF_EXECUTENONQUERY("INSERT INTO HrLst001 (ImgSect, ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontSize, ImgDataNo, ImgAlign, ImgText) VALUES (5, 600, 300, 2000, 2000, 10, 4001, 0, 'ページ')", 0)
+        Main.buttonRun.PerformClick()
+
+        Assert.Equal("101", Saved("得意先", "Select ImgDataNo From PLImg00001 Where ImgText = 'ページ'"))
+    End Sub
+
+    <Fact>
+    Public Sub Convert_ComparesAMemoLinesEndsAsNumbers()
+        ' A line from top 900 down to 1000 slopes down (0), though "900" sorts after "1000" as text.
+        Use(Path.Combine(Src, "得意先.mdb"))
+        PF_EXECUTENONQUERY("INSERT INTO HrImg001 (ImgTop, ImgLeft, ImgHeight, ImgWidth, ImgFontSize, ImgDataNo, ImgAlign, ImgCol) VALUES (900, 100, 1000, 2000, 1, 1, 0, '0')", 0)
+        Main.buttonRun.PerformClick()
+
+        Assert.Equal("0", Saved("得意先", "Select ImgGraphicSlope From PPImg00001 Where ImgType = 7"))
+    End Sub
+
 End Class
