@@ -118,7 +118,7 @@ Partial Public Class FSFormat
                 '文字列拡張 
                 W_ROW.Item(PD_IMAGEDATA_ALIGN) = PD_PRINTIMAGE_SET.sALIGNMENT                    '文字列位置揃え
                 W_ROW.Item("ImgHenpei") = PD_PRINTIMAGE_SET.sSCALING                      '拡張率
-                W_ROW.Item(PD_IMAGEDATA_KAKUDO) = PD_PRINTIMAGE_SET.sANGLE                        '文字列角度
+                If PD_PRINTIMAGE_SET.sANGLE <> -1 Then W_ROW.Item(PD_IMAGEDATA_KAKUDO) = PD_PRINTIMAGE_SET.sANGLE         '文字列角度
                 W_ROW.Item(PD_IMAGEDATA_PICH) = PD_PRINTIMAGE_SET.sCHARGAP                       '文字間隔
                 W_ROW.Item(PD_IMAGEDATA_AUTOSET) = PD_PRINTIMAGE_SET.sAUTOSET                      '自動桁揃え
                 W_ROW.Item(PD_IMAGEDATA_AUTOWIDTH) = PD_PRINTIMAGE_SET.sAUTOWIDTH                   '自動桁揃え幅
