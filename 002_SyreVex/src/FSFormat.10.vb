@@ -371,7 +371,9 @@ Partial Public Class FSFormat
                     End If
 
                     r(PD_IMAGEDATA_ALIGN) = .sALIGNMENT
-                    r(PD_IMAGEDATA_KAKUDO) = .sANGLE
+                    If .sANGLE <> -1 Then
+                        r(PD_IMAGEDATA_KAKUDO) = .sANGLE
+                    End If
                     r(PD_IMAGEDATA_BITMAPHEIGHT) = .sIMAGEHEIGHT
                     r(PD_IMAGEDATA_BITMAPWIDTH) = .sIMAGEWIDTH
                     r(PD_IMAGEDATA_AUTOSET) = .sAUTOSET
