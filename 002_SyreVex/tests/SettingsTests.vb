@@ -503,4 +503,62 @@ Public Class SettingsTests
         Assert.Equal(New DateTime(2026, 11, 1, 10, 0, 0), CDate(PF_EXECUTESCALAR("Select Print_Date From DHData Where W_No = 7", 0, False)))
     End Sub
 
+    ' C3: the designer's 拡張 (dSExtension) on the added 氏名 with its 倍率 box cleared and OK stays open on that box;
+    ' 150 then is saved (F7).
+    <Fact>
+    Public Sub LayoutDesigner_ExtensionWithScalingClearedStaysOpen()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps), stayed As Boolean
+        OnDialog(Of dSExtension)(Sub(d)
+                                     d.textScaling.Text = ""
+                                     d.buttonOK.PerformClick()
+                                     stayed = d.Visible
+                                     d.textScaling.Text = "150"
+                                     d.buttonOK.PerformClick()
+                                 End Sub)
+        Run(fs, "Extension")
+        Run(fs, "Save")
+        Assert.True(stayed)
+        Assert.Equal("150", Data("Select ImgHenpei From PPImg00001 Where ImgDataNo = 3"))
+    End Sub
+
+    ' C3: 氏名 turned to 90 degrees in 拡張, then 拡張 confirmed unchanged on all items (氏名 and the others at 0): each
+    ' keeps its own angle, saved (F7).
+    <Fact>
+    Public Sub LayoutDesigner_ExtensionOnMixedAnglesKeepsEachAngle()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps)
+        OnDialog(Of dSExtension)(Sub(d)
+                                     d.radioAngle90.Checked = True
+                                     d.buttonOK.PerformClick()
+                                 End Sub)
+        Run(fs, "Extension")
+        For Each r As DataRow In CType(GetType(FSFormat).GetField("S_DATATABLE_FORMAT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fs), DataTable).Rows
+            r("CtlSelect") = True
+        Next
+        OnDialog(Of dSExtension)(Sub(d) d.buttonOK.PerformClick())
+        Run(fs, "Extension")
+        Run(fs, "Save")
+        Assert.Equal("90", Data("Select ImgKakudo From PPImg00001 Where ImgDataNo = 3"))
+        Assert.Equal("0|0", Data("Select Min(ImgKakudo) & '|' & Max(ImgKakudo) From PPImg00001 Where ImgDataNo <> 3"))
+    End Sub
+
+    ' C3: 位置調整 with a lone decimal point left in the 左 box takes the 上 entry and leaves the item's left edge.
+    <Fact>
+    Public Sub LayoutDesigner_PositionDialogIgnoresALoneDecimalPoint()
+        Dim ps As fSPset = Nothing, fs = DesignName(ps)
+        Run(fs, "Save")
+        Dim left As String = Data("Select ImgLeft From PPImg00001 Where ImgDataNo = 3")
+        OnDialog(Of dSPoint)(Sub(d)
+                                 d.textAfterLeft.Text = "."
+                                 For Each m In {"OnValidating", "OnLostFocus"}
+                                     GetType(Control).GetMethod(m, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(d.textAfterLeft, {If(m = "OnValidating", New System.ComponentModel.CancelEventArgs(), EventArgs.Empty)})
+                                 Next
+                                 d.textAfterTop.Text = "5"
+                                 d.buttonOK.PerformClick()
+                             End Sub)
+        Run(fs, "Positioning")
+        Run(fs, "Save")
+        Assert.Equal(50, CDbl(Data("Select ImgTop From PPImg00001 Where ImgDataNo = 3")), 0)
+        Assert.Equal(left, Data("Select ImgLeft From PPImg00001 Where ImgDataNo = 3"))
+    End Sub
+
 End Class
