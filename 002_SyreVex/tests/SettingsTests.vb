@@ -561,4 +561,28 @@ Public Class SettingsTests
         Assert.Equal(left, Data("Select ImgLeft From PPImg00001 Where ImgDataNo = 3"))
     End Sub
 
+    ' C4: of the slip form's printer settings 1 to 3 (F4:プリンター), each with its setting file, 2 deleted (F8:削除) and
+    ' the rest renumbered (番号整列): setting 3 becomes 2 and takes its file along.
+    <Fact>
+    Public Sub PrinterSetting_RenumberAfterDeleteMovesTheFiles()
+        BasConst.PD_SYORI.sMenuRet = "MS8101"
+        Dim folder As String = Dir & "_PrinterSetting/" & BasConst.PD_SYSTEM_SETTING.sMdbName & "/"
+        Directory.CreateDirectory(folder)
+        For n = 1 To 3
+            If n > 1 Then PF_EXECUTENONQUERY("Insert Into PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, PaperHeight, PaperWidht, DefaultCheck) Values (1, '伝票', " & n & ", 'PDF', 'A4', 297, 210, 0)", 0, False)
+            File.WriteAllText(folder & "Form00001" & n.ToString("000") & ".dat", n.ToString())
+        Next
+        Dim fr = Open(Of fSPset)()
+        Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(0)
+        OnDialog(Of dSPrinterSettingList)(Sub(d)
+                                              Grid(d).CurrentCell = Grid(d).Rows(1).Cells(0)
+                                              Run(d, "Delete")
+                                              Run(d, "NoSort")
+                                              d.Close()
+                                          End Sub)
+        Run(fr, "Printer")
+        Assert.Equal("1|2", Data("Select Min(SettingNo) & '|' & Max(SettingNo) From PPPrinter Where PFormNo = 1"))
+        Assert.Equal("3", File.ReadAllText(folder & "Form00001002.dat"))
+    End Sub
+
 End Class
