@@ -99,4 +99,34 @@ Public Class CardDesignTests
         Assert.True(d.IsDisposed)
     End Sub
 
+    ' C8: 複数行 with letters pasted into 折り返し桁数 (the key filter sees typed keys only): ＯＫ asks for the digits and
+    ' the dialog stays open.
+    <Fact>
+    Public Sub CardDesigner_MultiLineWithPastedLettersAsksForTheDigits()
+        Dim d As New dSCMultiLine
+        d.Show()
+        Application.DoEvents()
+        d.textDigit.Text = "abc"
+        d.textLines.Text = "3"
+        d.buttonOK.PerformClick()
+        Assert.Equal({"桁数を入力してください。"}, Boxes.Texts)
+        Assert.False(d.IsDisposed)
+    End Sub
+
+    ' C8: F5:タブ順 with a field dragged onto the empty space below the last row puts that field last.
+    <Fact>
+    Public Sub CardDesigner_TabOrderDropBelowTheLastRowPutsTheFieldLast()
+        Dim cont As ShapeContainer = Nothing
+        Open(cont)
+        Dim d As New dSCTabOrder
+        d.Show()
+        Application.DoEvents()
+        Dim g = CType(d.Controls("dgvTabOrder"), DataGridView), name = CStr(g.Rows(1).Cells(0).Value)
+        Dim r = g.GetCellDisplayRectangle(0, 1, False)
+        Raise(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+        Dim p = g.PointToScreen(New Drawing.Point(r.X + 5, g.ClientSize.Height - 5))
+        Raise(g, "OnDragDrop", New DragEventArgs(Nothing, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move))
+        Assert.Equal(name, CStr(g.Rows(g.RowCount - 1).Cells(0).Value))
+    End Sub
+
 End Class

@@ -585,4 +585,23 @@ Public Class SettingsTests
         Assert.Equal("3", File.ReadAllText(folder & "Form00001002.dat"))
     End Sub
 
+    ' C7: 郵便番号 (F6 機能設定): a field put in the 補助住所 list (3/5) is there again after 戻る and 次へ, not the saved code.
+    <Fact>
+    Public Sub FieldSet_PostalChoiceComesBackAfterStepBack()
+        Forms.fSFset.MdiParent = Forms.FMMain
+        Forms.fSFset.Show()
+        Dim d As New dSFFunction With {.Text = "郵便番号", .Tag = "郵便番号004"}
+        d.Show()
+        For Each b In {"btnNEXT", "btnNEXT"}
+            CType(d.Controls(b), Button).PerformClick()
+        Next
+        Dim f = CType(d.Controls.Find("lstFIELD", True)(0), ListView), name = f.Items(0).SubItems(1).Text
+        f.Items(0).Selected = True
+        f.GetType().GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
+        For Each b In {"btnRETURN", "btnNEXT"}
+            CType(d.Controls(b), Button).PerformClick()
+        Next
+        Assert.Equal(name, CType(d.Controls.Find("lstYubin2", True)(0), ListView).Items(0).Text)
+    End Sub
+
 End Class
