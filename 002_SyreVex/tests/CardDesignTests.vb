@@ -129,4 +129,21 @@ Public Class CardDesignTests
         Assert.Equal(name, CStr(g.Rows(g.RowCount - 1).Cells(0).Value))
     End Sub
 
+    ' C8: F3:明細設定's grid window offers the lookup of a detail field set to 荷参 in its right-click menu.
+    <Fact>
+    Public Sub CardDesigner_GridWindowOffersThePackageLookup()
+        TestData.LinesField()
+        basOledb.PF_EXECUTENONQUERY("Update SMMask Set F_Setting = '荷参001005W100I001' Where F_No = 5", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Dim items As String() = Nothing
+        TestData.OnDialog(Of dSCMultiple)(Sub(d)
+                                              items = d.popMenu.Items.Cast(Of ToolStripItem)().Select(Function(x) x.Text).ToArray()
+                                              d.Close()
+                                          End Sub)
+        Dim cont As ShapeContainer = Nothing
+        Open(cont)
+        TestData.Click("GridSet")
+        Assert.Contains("荷参設定(品名)", items)
+    End Sub
+
 End Class
