@@ -604,4 +604,16 @@ Public Class SettingsTests
         Assert.Equal(name, CType(d.Controls.Find("lstYubin2", True)(0), ListView).Items(0).Text)
     End Sub
 
+    ' C7: 外部データ (F9 on 項目設定 in 変更) opens its table of outside data, the 名称 column a list of the data.
+    <Fact>
+    Public Sub FieldSet_OutsideDataOpens()
+        Forms.fSFset.MdiParent = Forms.FMMain
+        Forms.fSFset.Show()
+        Dim shown As Boolean = False
+        OnDialog(Of dSFOutsideTable)(Sub(d) shown = True)
+        Run(Forms.fSFset, "Edit")
+        Run(Forms.fSFset, "Outside")
+        Assert.True(shown)
+    End Sub
+
 End Class
