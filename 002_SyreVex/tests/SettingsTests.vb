@@ -490,6 +490,29 @@ Public Class SettingsTests
         Assert.Equal(1, Grid(fr).Rows.Count)
     End Sub
 
+    ' C11: a definition of the kind 固定長, its delimiters left empty as the check allows for that kind, is saved (before,
+    ' the empty delimiter combos made every save fail).
+    <Fact>
+    Public Sub Linkage_FixedLengthSavedWithoutDelimiters()
+        Dim fr = Open(Of fSLinkageList)()
+        OnDialog(Of fSLinkageField)(Sub(d)
+                                        d.TextLinkageNo.Text = "1"
+                                        d.TextLinkageName.Text = "出荷"
+                                        d.TextLinkagePath.Text = Dir & "出荷.txt"
+                                        For Each c In {d.ComboLinkageType, d.ComboLinkageCode, d.ComboLinkageWriting, d.ComboLinkageTimeStamp, d.ComboLinkageHeader}
+                                            c.SelectedIndex = 0
+                                        Next
+                                        For Each v In {"LinkageField:お届け先", "DgvCharacter:文字", "DgvFullHalf:変換なし", "LinkageDigit:20", "DgvType:空白"}
+                                            d.DgvSetting.Rows(0).Cells(v.Split(":"c)(0)).Value = v.Split(":"c)(1)
+                                        Next
+                                        Run(d, "Save")
+                                        d.Close()
+                                    End Sub)
+        Run(fr, "AddNew")
+        Assert.Equal({"保存を実行しますか？", "保存が完了しました。"}, Boxes.Texts)
+        Assert.Equal("出荷|0|0|0", Data("Select LinkageName & '|' & LinkageType & '|' & LinkageFieldDelimiter & '|' & LinkageTextDelimiter From SWDataLinkage Where LinkageNo = 1"))
+    End Sub
+
     ' C7: saving the field layout keeps each history row's print date (DHData, rebuilt by the save).
     <Fact>
     Public Sub FieldSet_SaveKeepsThePrintDatesOfTheHistory()

@@ -454,6 +454,41 @@ Public Class SupportTests
         Assert.False(Forms.FMMain.FncMenu.Items("Update").Enabled)
     End Sub
 
+    ' U9 with two scheduled updates (山田's and then 鈴木's): the list sorted by 更新日 ascending, 更新実行 on its first row
+    ' applies 山田's update to 山田's record (before, the row of the same place in the table, 鈴木's, was copied onto it).
+    <Fact>
+    Public Sub UpdateSet_SortedListAppliesTheSelectedUpdate()
+        Schedule("山田太郎", "山田花子", 1)
+        Schedule("鈴木花子", "鈴木春子", 2)
+        Dim fr = Open(Of fRUpdateSet)("MS6701"), g = Grid(fr)
+        g.Sort(g.Columns("Update_Date"), ComponentModel.ListSortDirection.Ascending)
+        g.CurrentCell = g.Rows(0).Cells("D_No")
+        Run(fr, "Update")
+        Assert.Equal("1", PF_EXECUTESCALAR("Select Count(*) From DMData Where F003 = '山田花子' And F001 = '100-0001'", 0, False))
+        Assert.Equal("1", PF_EXECUTESCALAR("Select Count(*) From DMData Where F003 = '鈴木花子'", 0, False))
+    End Sub
+
+    ' U9: after 削除 of one scheduled update, 保存 saves the edit of the one left (before, the adapter deleted the removed
+    ' row again and failed).
+    <Fact>
+    Public Sub UpdateSet_SaveAfterDeleteKeepsTheEditOfTheRest()
+        Schedule("山田太郎", "山田花子", 1)
+        Schedule("鈴木花子", "鈴木春子", 2)
+        Dim fr = Open(Of fRUpdateSet)("MS6701"), g = Grid(fr)
+        g.CurrentCell = g.Rows(0).Cells("D_No")
+        Run(fr, "Delete")
+        g.CurrentCell = g.Rows(0).Cells("Update_Text")
+        g.Focus() : g.BeginEdit(True) : g.EditingControl.Text = "確認済" : g.NotifyCurrentCellDirty(True)
+        Run(fr, "Save")
+        Assert.Equal("確認済", PF_EXECUTESCALAR("Select Update_Text From DYData Where Update_No = 1", 0, False))
+        Assert.Equal("0", PF_EXECUTESCALAR("Select Count(*) From DYData Where Update_No = 2", 0, False))
+    End Sub
+
+    ' A scheduled update (DYData, as a card saves it) giving the record named name the new name.
+    Private Shared Sub Schedule(name As String, newName As String, no As Integer)
+        PF_EXECUTENONQUERY("INSERT INTO DYData (D_No, F001, F002, F003, Update_No, Update_Date, Update_Text, Update_Check) Select D_No, F001, F002, '" & newName & "', " & no & ", '2026-01-0" & no & " 00:00:00', '改姓', 0 From DMData Where F003 = '" & name & "'", 0, False)
+    End Sub
+
     ' The process's command line as Mono hands it to Environment.GetCommandLineArgs (Mono's embedding call).
     <Runtime.InteropServices.DllImport("__Internal")>
     Private Shared Function mono_runtime_set_main_args(argc As Integer, argv As String()) As Integer
