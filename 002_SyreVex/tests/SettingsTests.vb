@@ -513,6 +513,25 @@ Public Class SettingsTests
         Assert.Equal("出荷|0|0|0", Data("Select LinkageName & '|' & LinkageType & '|' & LinkageFieldDelimiter & '|' & LinkageTextDelimiter From SWDataLinkage Where LinkageNo = 1"))
     End Sub
 
+    ' C11: F2 変更 (or Enter) in the linkage list with no definition yet does nothing (before, the missing current row
+    ' raised out of the command).
+    <Fact>
+    Public Sub Linkage_EditWithoutDefinitionsDoesNothing()
+        Dim fr = Open(Of fSLinkageList)()
+        Run(fr, "Edit")
+        Assert.Empty(Application.OpenForms.OfType(Of fSLinkageField)())
+    End Sub
+
+    ' C11: the 警告時間 box left holding only a decimal point becomes 0.0, as an empty box does (before, the conversion
+    ' raised out of the focus handler).
+    <Fact>
+    Public Sub Linkage_AlertTimeOfAPointBecomesZero()
+        Dim d = Open(Of fSLinkageField)()
+        d.TextLinkageAlertTime.Text = "."
+        d.GetType().GetMethod("txtBox_LostFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(d, {d.TextLinkageAlertTime, EventArgs.Empty})
+        Assert.Equal("0.0", d.TextLinkageAlertTime.Text)
+    End Sub
+
     ' C7: saving the field layout keeps each history row's print date (DHData, rebuilt by the save).
     <Fact>
     Public Sub FieldSet_SaveKeepsThePrintDatesOfTheHistory()
