@@ -317,6 +317,7 @@ Partial Public Class fSCset
                 WBOTTOM = (.Height + .Top) * 0.254F
             End With
 
+            WFONT.Dispose()
             WFONT = New Font("メイリオ", 8)
 
             '水平方向（真横）
@@ -344,7 +345,10 @@ Partial Public Class fSCset
                     End If
                 Next
                 WG.Dispose()
+                Dim WOLD As Image = .Image
                 .Image = WBMP.Clone(New Rectangle(WJ * -1, 0, .Width, .Height), WBMP.PixelFormat)
+                WBMP.Dispose()
+                If WOLD IsNot Nothing Then WOLD.Dispose()
             End With
 
             '垂直方向（縦）
@@ -367,7 +371,10 @@ Partial Public Class fSCset
                     End If
                 Next
                 WG.Dispose()
+                Dim WOLD As Image = .Image
                 .Image = WBMP.Clone(New Rectangle(0, WI * -1, .Width, .Height), WBMP.PixelFormat)
+                WBMP.Dispose()
+                If WOLD IsNot Nothing Then WOLD.Dispose()
             End With
 
             WBMP = Nothing
