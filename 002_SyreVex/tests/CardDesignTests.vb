@@ -146,4 +146,39 @@ Public Class CardDesignTests
         Assert.Contains("荷参設定(品名)", items)
     End Sub
 
+    ' C8: a field saved far down the sheet (past 500 mm) and then moved 1 mm more by a key keeps the move when
+    ' F12:閉じる ends the designer, as a move higher up does.
+    <Fact>
+    Public Sub CardDesigner_KeyMoveFarDownIsSavedOnClose()
+        BasConst.PD_SYORI.sDispMenu = "MM0301"
+        BasConst.PD_DATAFOLDER_CHECK = True
+        Dim cont As ShapeContainer = Nothing
+        Dim s = Open(cont)
+        Dim top As Single = BasConst.PD_CARD_CONTROL(CInt(s.Tag)).sCTLTOP
+        Press(cont, s)
+        For i = 1 To 50
+            Raise(cont, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Down Or Keys.Control))
+        Next
+        TestData.Click("Save")
+        Press(cont, s)
+        Raise(cont, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(Keys.Down))
+        Raise(cont, "OnKeyUp", New KeyEventArgs(Keys.Down))
+        TestData.Click("Close")
+        Dim saved = basOledb.PF_EXECUTESCALAR("Select CtlTop From SMCARDFORM Where CtlType = 1 And CtlText = '氏名'", 0, False)
+        Assert.Equal(top + 501, CSng(saved), 3)
+    End Sub
+
+    ' C8: F8:削除 on a selected field takes its frame and the move box laid over it off the sheet.
+    <Fact>
+    Public Sub CardDesigner_DeletedFieldLeavesNoMoveBox()
+        Dim cont As ShapeContainer = Nothing
+        Dim s = Open(cont)
+        Press(cont, s)
+        Dim sheet = Application.OpenForms.OfType(Of fSCset)().Single().picBox.Controls(0)
+        Assert.NotNull(sheet.Controls("Move" & s.Name))
+        TestData.Click("Delete")
+        Assert.DoesNotContain(s, cont.Shapes.OfType(Of RectangleShape)())
+        Assert.Null(sheet.Controls("Move" & s.Name))
+    End Sub
+
 End Class
