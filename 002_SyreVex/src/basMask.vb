@@ -1441,9 +1441,9 @@ Module basMask
                                            PD_ORIG_CONTROL(intRow).sTABINDEX = CInt(.Rows(intRow)("CtlTabIndex"))
                                            PD_ORIG_CONTROL(intRow).sUSE = True
                                            Select Case PD_ORIG_CONTROL(intRow).sTYPE
-                                               ' Control types -1, -101 and -111 get no IME mode,
-                                               ' format or data type.
-                                               Case -1, -101, -111
+                                               ' Labels (0), group boxes (100) and the grid (110) get no
+                                               ' IME mode, format or data type.
+                                               Case 0, 100, 110
                                                Case Else
                                                    Select Case intDataNo
                                                        ' Data number -1 has no field; 0 and 501 only switch
