@@ -181,4 +181,18 @@ Public Class CardDesignTests
         Assert.Null(sheet.Controls("Move" & s.Name))
     End Sub
 
+    ' C8: a detail field (明細) whose setting is an outside-table lookup (外参) gets its 外参設定 item in the designer's
+    ' menu, as a 参照 field gets 参照設定.
+    <Fact>
+    Public Sub CardDesigner_MenuOffersOutsideLookupOfDetailField()
+        TestData.LinesField()
+        basOledb.PF_EXECUTENONQUERY("Update SMMask Set F_Setting = '外参得意先' Where F_No = 5", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        Dim cont As ShapeContainer = Nothing
+        Open(cont)
+        Dim fr = Application.OpenForms.OfType(Of fSCset)().Single()
+        Dim menu = CType(fr.GetType().GetProperty("popMenu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fr), ContextMenuStrip)
+        Assert.Equal("外参設定(品名)", menu.Items("Grid_Reference5")?.Text)
+    End Sub
+
 End Class
