@@ -1602,7 +1602,7 @@ Syori_Error:
                 For Each row As DataGridViewRow In .SelectedRows
                     'デフォルトの行は削除しない
                     If Not row.IsNewRow Then
-                        .Rows.Remove(row)
+                        DirectCast(row.DataBoundItem, DataRowView).Delete()
                     End If
                 Next
                 'データグリッドのDataTableの減らされた行をデータテーブルに反映
