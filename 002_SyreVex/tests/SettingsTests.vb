@@ -658,4 +658,19 @@ Public Class SettingsTests
         Assert.True(shown)
     End Sub
 
+    ' C7: a field whose row is selected and deleted (F8) is gone from SMMask and from the data after saving.
+    <Fact>
+    Public Sub FieldSet_DeletedFieldIsDropped()
+        Forms.fSFset.MdiParent = Forms.FMMain
+        Forms.fSFset.Show()
+        Dim fr = Forms.fSFset, g = Grid(fr)
+        Run(fr, "Edit")
+        g.ClearSelection()
+        g.Rows(2).Selected = True
+        Run(fr, "Delete")
+        Run(fr, "Save")
+        Assert.Equal("0", Data("Select Count(*) From SMMask Where F_Name = '氏名'"))
+        Assert.Equal("保存が完了しました。", Boxes.Texts.Last())
+    End Sub
+
 End Class
