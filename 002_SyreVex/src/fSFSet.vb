@@ -397,11 +397,7 @@ Public Class fSFset
         ' 200 add 170 rows; nothing is added when the table already has that many. The flags start
         ' as False so that CBool reads in validation and saving never meet an empty value.
         For iLoopX = S_DATATABLE_MASK.Rows.Count + 1 To iRow
-            Dim Row As DataRow = S_DATATABLE_MASK.NewRow()
-            Row("F_Dnp") = False
-            Row("F_Section") = False
-            Row("F_Overlap") = False
-            S_DATATABLE_MASK.Rows.Add(Row)
+            S_DATATABLE_MASK.Rows.Add(F_NEWMASKROW(S_DATATABLE_MASK))
         Next
         'Simple Setting
         If PD_SYSTEM_SETTING.sSyskbn = 2 Then
@@ -1612,11 +1608,8 @@ Syori_Error:
                     ' adds rows numbered 198 to 200. Each new row gets its F_No, and its flags
                     ' start False like the padding made at load.
                     For i As Integer = .Rows.Count + 1 To iRows
-                        Dim newRow As DataRow = dtblmask.NewRow()
+                        Dim newRow As DataRow = F_NEWMASKROW(dtblmask)
                         newRow("F_No") = i
-                        newRow("F_Dnp") = False
-                        newRow("F_Section") = False
-                        newRow("F_Overlap") = False
                         dtblmask.Rows.Add(newRow)
                     Next
                 End With
@@ -1657,11 +1650,7 @@ eipErr:
                                      "MsgBox" & PF_XMLSTRING_INDEX("Run")) Then
             With DirectCast(Me.Controls(S_DGVITEM), CS_DATAGRIDVIEW)
                 Dim dtblmask As DataTable = CType(.DataSource(), DataTable)
-                Dim newRow As DataRow
-                newRow = dtblmask.NewRow()
-                newRow("F_Dnp") = False
-                newRow("F_Section") = False
-                newRow("F_Overlap") = False
+                Dim newRow As DataRow = F_NEWMASKROW(dtblmask)
                 ' The blank row goes in at the current row, pushing it and the rows below down;
                 ' its flags start False like the load padding.
                 dtblmask.Rows.InsertAt(newRow, .CurrentRow.Index)
@@ -1712,7 +1701,6 @@ eipErr:
             Dim iSectionNo As Integer = 0
             With DirectCast(Me.Controls(S_DGVITEM), CS_DATAGRIDVIEW)
                 Dim dtblmask As DataTable = CType(.DataSource(), DataTable)
-                Dim newRow As DataRow = dtblmask.NewRow
                 ' Upward scan. iSectionNo first marks the last named row; every blank row above it
                 ' is then removed and a row appended to the table, so named rows become contiguous
                 ' while the total row count stays the same.
@@ -1724,11 +1712,7 @@ eipErr:
                     Else
                         If "" = .Rows(iLoopA).Cells("F_Name").FormattedValue.ToString Then
                             .Rows.RemoveAt(iLoopA)
-                            newRow = dtblmask.NewRow
-                            newRow("F_Dnp") = False
-                            newRow("F_Section") = False
-                            newRow("F_Overlap") = False
-                            dtblmask.Rows.Add(newRow)
+                            dtblmask.Rows.Add(F_NEWMASKROW(dtblmask))
                         End If
                     End If
                 Next
@@ -1962,6 +1946,18 @@ eipErr:
             End If
         End With
     End Sub
+
+    ''' <summary>
+    ''' A new blank row of the field table, not yet added. Its flags start False, so that CBool
+    ''' reads in validation and saving never meet an empty value.
+    ''' </summary>
+    Private Shared Function F_NEWMASKROW(ByVal dtblmask As DataTable) As DataRow
+        Dim newRow As DataRow = dtblmask.NewRow()
+        newRow("F_Dnp") = False
+        newRow("F_Section") = False
+        newRow("F_Overlap") = False
+        Return newRow
+    End Function
 
     Private Sub txtBox_KeyPress(sender As Object, e As KeyPressEventArgs)
         e.Handled = PF_KEYPRESS(2, e.KeyChar)
