@@ -2080,15 +2080,16 @@ Partial Public Class dRCProgres
 
                                         'SMD内対象項目
                                         'データNo
-                                        If 4001 = CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Then
-                                            sSQL = sSQL & "5,101," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
-                                        ElseIf 4002 = CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Then
-                                            sSQL = sSQL & "5,102," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
-                                        ElseIf 4300 > CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Then
-                                            sSQL = sSQL & "5," & (CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) - 4200) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
-                                        Else
-                                            sSQL = sSQL & "5," & CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Mod 1000 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
-                                        End If
+                                        Select Case CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False))
+                                            Case 4001
+                                                sSQL = sSQL & "5,101," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                            Case 4002
+                                                sSQL = sSQL & "5,102," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                            Case Is < 4300
+                                                sSQL = sSQL & "5," & (CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) - 4200) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                            Case Else
+                                                sSQL = sSQL & "5," & CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Mod 1000 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                        End Select
                                         sSQL = sSQL & S_VAL(dbdTbl.Rows(iFor).Item("ImgText").ToString(), True) & ","
 
                                     Case 5 'フリーエリア＆マスクリストにない固定項目
