@@ -31,18 +31,14 @@ Public Class dSCMultiLine
     ' OKボタンの制御
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' 折り返し桁数の有無
-        If textDigit.Text = Nothing Then
+        If Not IsNumeric(textDigit.Text) Then
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("txtDigitNull"))
             ' 表示行数の有無
-        ElseIf textLines.Text = "" Then
-            Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("txtLinesNull"))
-        ElseIf Not IsNumeric(textDigit.Text) Then
-            Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("txtDigitNull"))
         ElseIf Not IsNumeric(textLines.Text) Then
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("txtLinesNull"))
         Else
-            ' VB compares Nothing as an empty string, so the first two checks above reject only blank
-            ' boxes; the properties change only on this path.
+            ' The checks above reject a blank box and text that is not a number, such as pasted
+            ' letters; the properties change only on this path.
             intMultiDigit = CInt(textDigit.Text)
             intMultiLines = CInt(textLines.Text)
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
