@@ -151,42 +151,21 @@ Partial Module BasInsatu
         Dim SngStrWidth As Single
         Dim sngIchixxx As Single
 
-        Dim OldFont As Font
-        Dim OldFont2 As Font
+        Dim eStyle As FontStyle = FontStyle.Regular
         'フォントスタイル
-        If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTBOLD), Boolean) Then
-            ' The four style fields are not guarded, so each must be a Boolean. gstring is
-            ' replaced first, so gstring.Style already holds every flag applied so far, and
-            ' gstring2 takes that combined style. After the first flag the two are separate Font
-            ' objects, even for a horizontal face.
-            OldFont = gstring
-            OldFont2 = gstring2
-            gstring = New Font(gstring, gstring.Style Or FontStyle.Bold)
-            gstring2 = New Font(gstring2, gstring.Style Or FontStyle.Bold)
-            OldFont.Dispose()
-            OldFont2.Dispose()
-        End If
-        If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTITALIC), Boolean) Then
-            OldFont = gstring
-            OldFont2 = gstring2
-            gstring = New Font(gstring, gstring.Style Or FontStyle.Italic)
-            gstring2 = New Font(gstring2, gstring.Style Or FontStyle.Italic)
-            OldFont.Dispose()
-            OldFont2.Dispose()
-        End If
-        If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTUNDERLINE), Boolean) Then
-            OldFont = gstring
-            OldFont2 = gstring2
-            gstring = New Font(gstring, gstring.Style Or FontStyle.Underline)
-            gstring2 = New Font(gstring2, gstring.Style Or FontStyle.Underline)
-            OldFont.Dispose()
-            OldFont2.Dispose()
-        End If
-        If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTSTRIKE), Boolean) Then
-            OldFont = gstring
-            OldFont2 = gstring2
-            gstring = New Font(gstring, gstring.Style Or FontStyle.Strikeout)
-            gstring2 = New Font(gstring2, gstring.Style Or FontStyle.Strikeout)
+        ' The four style fields are not guarded, so each must be a Boolean. The flags are
+        ' gathered first and both fonts are replaced once: gstring gets its style with them, and
+        ' gstring2 takes that combined style, so after a flag the two are separate Font objects,
+        ' even for a horizontal face.
+        If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTBOLD), Boolean) Then eStyle = eStyle Or FontStyle.Bold
+        If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTITALIC), Boolean) Then eStyle = eStyle Or FontStyle.Italic
+        If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTUNDERLINE), Boolean) Then eStyle = eStyle Or FontStyle.Underline
+        If DirectCast(LayoutRow(BasConst.PD_IMAGEDATA_FONTSTRIKE), Boolean) Then eStyle = eStyle Or FontStyle.Strikeout
+        If eStyle <> FontStyle.Regular Then
+            Dim OldFont As Font = gstring
+            Dim OldFont2 As Font = gstring2
+            gstring = New Font(gstring, gstring.Style Or eStyle)
+            gstring2 = New Font(gstring2, gstring.Style)
             OldFont.Dispose()
             OldFont2.Dispose()
         End If
