@@ -81,16 +81,16 @@ Partial Module BasForm
             ReDim BasConst.PD_CARD_CONTROL(999)
 
             'コントロールの幅・高さの設定
-            Dim SiakshgSize_CtlHeight As Integer
-            Dim SiakshgSize_CtlWidth As Integer
+            Dim iCtlHeight As Integer
+            Dim iCharWidth As Integer
 
             sizControl = PF_FORMCONTROLSIZE(BasConst.PD_FONT_CARD, BasConst.CN_CONTROLSIZE_CHECKSTRING, 0, Nothing)
-            SiakshgSize_CtlHeight = sizControl.Height
+            iCtlHeight = sizControl.Height
             ' This is the width of one character: the measured width of the check string divided
             ' by its length. Convert.ToInt32 rounds halves to even, so a 10-character string
             ' measuring 75 px gives 7.5, which becomes 8, and one measuring 65 px gives 6.5, which
             ' becomes 6.
-            SiakshgSize_CtlWidth = Convert.ToInt32(sizControl.Width / BasConst.CN_CONTROLSIZE_CHECKSTRING.Length)
+            iCharWidth = Convert.ToInt32(sizControl.Width / BasConst.CN_CONTROLSIZE_CHECKSTRING.Length)
 
             'フォント設定
             ActFrm.Font = BasConst.PD_FONT_CARD
@@ -115,7 +115,7 @@ Partial Module BasForm
                 .Location = New System.Drawing.Point(10, iT_Top_Start + 3)
                 ' sizControl keeps this label size, and every field label below reuses it, so all
                 ' labels share one width.
-                .Size = New System.Drawing.Size(SiakshgSize_CtlWidth * IME_CMODE_ROMAN, SiakshgSize_CtlHeight)
+                .Size = New System.Drawing.Size(iCharWidth * IME_CMODE_ROMAN, iCtlHeight)
                 sizControl = .Size
             End With
 
@@ -130,7 +130,7 @@ Partial Module BasForm
                 ' Every field control is aligned to this left edge.
                 iT_Left_NAME = .Left
                 iT_Top_Start_1 = .Top
-                .Size = New System.Drawing.Size(SiakshgSize_CtlWidth * 8, SiakshgSize_CtlHeight)
+                .Size = New System.Drawing.Size(iCharWidth * 8, iCtlHeight)
                 .TextAlign = HorizontalAlignment.Right
                 .Tag = 0
                 .ImeMode = System.Windows.Forms.ImeMode.Off
@@ -158,7 +158,7 @@ Partial Module BasForm
             'Maskbasを基本にフォームに項目を追加するループの開始
             F_Simp = ""
 
-            Dim iCtlMaxKionNO As Integer
+            Dim iFieldNo As Integer
 
             IEnd_i = basMask.Pb_MaskBasRow + 1
             ' The loop runs up to Pb_MaskBasRow inclusive and reads ADtb.Rows(I), so that value
@@ -168,7 +168,7 @@ Partial Module BasForm
                 F_Setting = ADtb.Rows(I).Item("F_Setting").ToString
                 ' DirectCast only accepts a boxed Integer, so F_No must come back as a 32-bit
                 ' integer column; a Short, Long or DBNull value throws.
-                iCtlMaxKionNO = DirectCast(ADtb.Rows(I).Item("F_No"), Integer)
+                iFieldNo = DirectCast(ADtb.Rows(I).Item("F_No"), Integer)
                 F_Simp = ADtb.Rows(I).Item("F_Simplicity").ToString()
 
                 '2018.07.03 ADD 高細精対応
@@ -246,11 +246,11 @@ Partial Module BasForm
 
                         CardTextBox = New CS_MaxByteTextBox
                         With CardTextBox
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sUSE = True
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sDATANO = iCtlMaxKionNO
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sDATANAME = ADtb.Rows(I).Item("F_Name").ToString
-                            .Name = "checkField" & iCtlMaxKionNO
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sCONTROLNAME = .Name
+                            PD_CARD_CONTROL(iFieldNo).sUSE = True
+                            PD_CARD_CONTROL(iFieldNo).sDATANO = iFieldNo
+                            PD_CARD_CONTROL(iFieldNo).sDATANAME = ADtb.Rows(I).Item("F_Name").ToString
+                            .Name = "checkField" & iFieldNo
+                            PD_CARD_CONTROL(iFieldNo).sCONTROLNAME = .Name
                             .Font = PD_FONT_CARD
                             .ForeColor = Color.Black
                             .BackColor = Color.White
@@ -259,12 +259,12 @@ Partial Module BasForm
                             ' The check field is a read-only two-character text box. Its slot gets
                             ' no data type, input mask, format or tab index here.
                             .ReadOnly = True
-                            .Size = New System.Drawing.Size(SiakshgSize_CtlWidth * 2, SiakshgSize_CtlHeight)
+                            .Size = New System.Drawing.Size(iCharWidth * 2, iCtlHeight)
 
                             iT_Top = .Height
                             .Location = New System.Drawing.Point(iT_Left_NAME, iT_Top_Start + 1)
 
-                            .Tag = iCtlMaxKionNO
+                            .Tag = iFieldNo
                             '2018.07.03 ADD　高細精対応
                             If BasConst.PD_SYSTEM_SETTING.sSyskbn = 3 Then
                                 If strNAME <> "FRFind" Then
@@ -281,12 +281,12 @@ Partial Module BasForm
                     Case 0, 11, 12, 13, 14
                         CardTextBox = New CS_MaxByteTextBox
                         With CardTextBox
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sUSE = True
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sDATANO = iCtlMaxKionNO
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sDATANAME = ADtb.Rows(I).Item("F_Name").ToString
-                            .Name = "textField" & iCtlMaxKionNO
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sCONTROLNAME = .Name
-                            .Tag = iCtlMaxKionNO
+                            PD_CARD_CONTROL(iFieldNo).sUSE = True
+                            PD_CARD_CONTROL(iFieldNo).sDATANO = iFieldNo
+                            PD_CARD_CONTROL(iFieldNo).sDATANAME = ADtb.Rows(I).Item("F_Name").ToString
+                            .Name = "textField" & iFieldNo
+                            PD_CARD_CONTROL(iFieldNo).sCONTROLNAME = .Name
+                            .Tag = iFieldNo
                             .AutoSize = False
                             .TabIndex = iT_Index
                             ' F_Leng must come back as Int16 for this DirectCast, and the same
@@ -295,7 +295,7 @@ Partial Module BasForm
                             .Location = New System.Drawing.Point(iT_Left_NAME, iT_Top_Start + 1)
                             ' Width is the character width times F_Leng plus 2. For example,
                             ' F_Leng 20 at 8 px per character gives 176 px.
-                            .Size = New System.Drawing.Size(SiakshgSize_CtlWidth * (.MaxByteLength + 2), SiakshgSize_CtlHeight)
+                            .Size = New System.Drawing.Size(iCharWidth * (.MaxByteLength + 2), iCtlHeight)
                             '2018.07.03 ADD　高細精対応
                             If BasConst.PD_SYSTEM_SETTING.sSyskbn = 3 Then
                                 If strNAME <> "FRFind" Then
@@ -316,7 +316,7 @@ Partial Module BasForm
                             End If
 
                             iT_Top = .Height
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sMAXDIGIT = .MaxLength
+                            PD_CARD_CONTROL(iFieldNo).sMAXDIGIT = .MaxLength
 
 
                             '-------------------------------------------------------------------------------------------------
@@ -330,26 +330,26 @@ Partial Module BasForm
 
                                 Select Case ADtb.Rows(I).Item("F_Type").ToString
                                     Case "数値"
-                                        PD_CARD_CONTROL(iCtlMaxKionNO).sDATATYPE = 1
-                                        PD_CARD_CONTROL(iCtlMaxKionNO).sINPUTMASK = 2
+                                        PD_CARD_CONTROL(iFieldNo).sDATATYPE = 1
+                                        PD_CARD_CONTROL(iFieldNo).sINPUTMASK = 2
 
                                         .TextAlign = HorizontalAlignment.Right
                                     Case "日付"
-                                        PD_CARD_CONTROL(iCtlMaxKionNO).sDATATYPE = 2
-                                        PD_CARD_CONTROL(iCtlMaxKionNO).sINPUTMASK = 3
+                                        PD_CARD_CONTROL(iFieldNo).sDATATYPE = 2
+                                        PD_CARD_CONTROL(iFieldNo).sINPUTMASK = 3
                                         .TextAlign = HorizontalAlignment.Center
                                         ' An empty F_InputMask also equals Nothing here, so it
                                         ' falls back to the default date format.
                                         If strYubin = Nothing Then strYubin = "yyyy/MM/dd"
 
                                     Case "日時"
-                                        PD_CARD_CONTROL(iCtlMaxKionNO).sDATATYPE = 4
-                                        PD_CARD_CONTROL(iCtlMaxKionNO).sINPUTMASK = 3
+                                        PD_CARD_CONTROL(iFieldNo).sDATATYPE = 4
+                                        PD_CARD_CONTROL(iFieldNo).sINPUTMASK = 3
                                         .TextAlign = HorizontalAlignment.Center
                                         If strYubin = Nothing Then strYubin = "yyyy/MM/dd HH:mm:ss"
 
                                     Case Else
-                                        PD_CARD_CONTROL(iCtlMaxKionNO).sDATATYPE = 0
+                                        PD_CARD_CONTROL(iFieldNo).sDATATYPE = 0
 
                                         .TextAlign = HorizontalAlignment.Left
                                         strYubin = Nothing
@@ -357,26 +357,26 @@ Partial Module BasForm
                                 .DataType = ADtb.Rows(I).Item("F_Type").ToString
 
                                 .Format = strYubin
-                                PD_CARD_CONTROL(iCtlMaxKionNO).sFORMATSTRING = strYubin
+                                PD_CARD_CONTROL(iFieldNo).sFORMATSTRING = strYubin
 
                             End If
 
                             'TEXTボックスのImemodeを設定
                             Select Case ADtb.Rows(I).Item("F_Type").ToString
                                 Case "数値"
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sINPUTMASK = 2
+                                    PD_CARD_CONTROL(iFieldNo).sINPUTMASK = 2
                                 Case "日付"
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sINPUTMASK = 3
+                                    PD_CARD_CONTROL(iFieldNo).sINPUTMASK = 3
                                 Case "日時"
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sINPUTMASK = 3
+                                    PD_CARD_CONTROL(iFieldNo).sINPUTMASK = 3
 
                                 Case Else
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sINPUTMASK = 0
+                                    PD_CARD_CONTROL(iFieldNo).sINPUTMASK = 0
                             End Select
 
                             ' A 郵便番号 anywhere in the setting is applied last, so mask 4 wins over
                             ' the type-based mask.
-                            If InStr(F_Setting, "郵便番号") Then PD_CARD_CONTROL(iCtlMaxKionNO).sINPUTMASK = 4
+                            If InStr(F_Setting, "郵便番号") Then PD_CARD_CONTROL(iFieldNo).sINPUTMASK = 4
                             sImeMode_TXT = ADtb.Rows(I).Item("F_Ime").ToString
                             ' Both the digit code and the Japanese name are accepted. Anything
                             ' else, including empty, turns the IME off.
@@ -384,26 +384,26 @@ Partial Module BasForm
 
                                 Case "2", "ひらがな"
                                     .ImeMode = System.Windows.Forms.ImeMode.Hiragana
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.Hiragana
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.Hiragana
                                 Case "3", "全角カタカナ", "全角ｶﾀｶﾅ"
                                     .ImeMode = System.Windows.Forms.ImeMode.Katakana
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.Katakana
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.Katakana
 
                                 Case "4", "半角カタカナ", "半角ｶﾀｶﾅ"
                                     .ImeMode = System.Windows.Forms.ImeMode.KatakanaHalf
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.KatakanaHalf
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.KatakanaHalf
 
                                 Case "5", "全角英数"
                                     .ImeMode = System.Windows.Forms.ImeMode.AlphaFull
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.AlphaFull
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.AlphaFull
 
                                 Case "6", "半角英数"
                                     .ImeMode = System.Windows.Forms.ImeMode.Alpha
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.Alpha
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.Alpha
 
                                 Case Else
                                     .ImeMode = System.Windows.Forms.ImeMode.Off
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.Off
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.Off
 
                             End Select
                         End With
@@ -415,15 +415,15 @@ Partial Module BasForm
                         FieldComboBox = New System.Windows.Forms.ComboBox
 
                         With FieldComboBox
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sUSE = True
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sDATANO = iCtlMaxKionNO
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sDATANAME = ADtb.Rows(I).Item("F_Name").ToString
-                            .Name = "comboField" & iCtlMaxKionNO
-                            PD_CARD_CONTROL(iCtlMaxKionNO).sCONTROLNAME = .Name
-                            .Tag = iCtlMaxKionNO
+                            PD_CARD_CONTROL(iFieldNo).sUSE = True
+                            PD_CARD_CONTROL(iFieldNo).sDATANO = iFieldNo
+                            PD_CARD_CONTROL(iFieldNo).sDATANAME = ADtb.Rows(I).Item("F_Name").ToString
+                            .Name = "comboField" & iFieldNo
+                            PD_CARD_CONTROL(iFieldNo).sCONTROLNAME = .Name
+                            .Tag = iFieldNo
                             .DropDownStyle = ComboBoxStyle.DropDown
                             .MaxLength = DirectCast(ADtb.Rows(I).Item("F_Leng"), Short)
-                            .Size = New System.Drawing.Size(SiakshgSize_CtlWidth * (.MaxLength + 4), SiakshgSize_CtlHeight)
+                            .Size = New System.Drawing.Size(iCharWidth * (.MaxLength + 4), iCtlHeight)
                             iT_Top = .Height
                             .Location = New System.Drawing.Point(iT_Left_NAME, iT_Top_Start + 1)
                             str = ADtb.Rows(I).Item("F_Ime").ToString
@@ -431,22 +431,22 @@ Partial Module BasForm
 
                                 Case "2", "ひらがな"
                                     .ImeMode = System.Windows.Forms.ImeMode.Hiragana
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.Hiragana
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.Hiragana
                                 Case "3", "全角カタカナ", "全角ｶﾀｶﾅ"
                                     .ImeMode = System.Windows.Forms.ImeMode.Katakana
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.Katakana
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.Katakana
                                 Case "4", "半角カタカナ", "半角ｶﾀｶﾅ"
                                     .ImeMode = System.Windows.Forms.ImeMode.KatakanaHalf
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.KatakanaHalf
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.KatakanaHalf
                                 Case "5", "全角英数"
                                     .ImeMode = System.Windows.Forms.ImeMode.AlphaFull
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.AlphaFull
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.AlphaFull
                                 Case "6", "半角英数"
                                     .ImeMode = System.Windows.Forms.ImeMode.Alpha
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.Alpha
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.Alpha
                                 Case Else
                                     .ImeMode = System.Windows.Forms.ImeMode.Off
-                                    PD_CARD_CONTROL(iCtlMaxKionNO).sIntIMEMODE = System.Windows.Forms.ImeMode.Off
+                                    PD_CARD_CONTROL(iFieldNo).sIntIMEMODE = System.Windows.Forms.ImeMode.Off
                             End Select
 
                             PD_SQLWORK = Nothing
@@ -530,21 +530,21 @@ Partial Module BasForm
                 'ラベル設定
                 LabelField = New System.Windows.Forms.Label
                 With LabelField
-                    .Name = "labelField" & iCtlMaxKionNO
+                    .Name = "labelField" & iFieldNo
                     .Size = sizControl
                     .Location = New System.Drawing.Point(10, iT_Top_Start + 4)
                     .Text = PD_DATATABLE_MASKBAS.Rows(I).Item("F_Name").ToString
                     ' The tag is Sintype followed by the three-digit field number. Sintype 11 with
                     ' field 7 gives "11007", and Sintype 0 with field 7 gives "0007", so the
                     ' length varies.
-                    .Tag = Sintype.ToString & iCtlMaxKionNO.ToString("000")
+                    .Tag = Sintype.ToString & iFieldNo.ToString("000")
                 End With
 
                 ActFrm.Controls.Add(LabelField)
 
                 'フォームの名前がFrCardの時のみ設定内容を把握しPD_CARD_CONTROLに保存
                 If strNAME = "FRCard" Or strNAME = "FRCardSimp" Then
-                    With PD_CARD_CONTROL(iCtlMaxKionNO)
+                    With PD_CARD_CONTROL(iFieldNo)
                         .sPRINTSET = 0
                         .sFURIKANASET = 0
                         .sYUBINSET = ""
@@ -646,7 +646,7 @@ Partial Module BasForm
             Next
 
             '*********************************************************************************************************************
-            iCtlMaxKionNO = iCtlMaxKionNO + 1
+            iFieldNo = iFieldNo + 1
 
             'メニューによる処理分岐
             Select Case PD_SYORI.sMenuRet
@@ -665,7 +665,7 @@ Partial Module BasForm
                             PD_CARD_CONTROL(501).sDATANAME = "W_No"
                             .Name = "textW_No"
                             .Tag = 501
-                            .Size = New System.Drawing.Size(SiakshgSize_CtlWidth * 8, SiakshgSize_CtlHeight)
+                            .Size = New System.Drawing.Size(iCharWidth * 8, iCtlHeight)
                             .Location = New System.Drawing.Point(iT_Left_NAME, iT_Top_Start + 1)
 
                             .TextAlign = HorizontalAlignment.Right
@@ -685,7 +685,7 @@ Partial Module BasForm
                         With LabelField
                             ' The name uses the last mask row's F_No plus 1. It stays clear of the
                             ' field labels only while F_No rises with row order.
-                            .Name = "labelField" & iCtlMaxKionNO
+                            .Name = "labelField" & iFieldNo
                             .Size = sizControl
                             .Location = New System.Drawing.Point(10, iT_Top_Start + 4)
                             .Text = "作業連番"
