@@ -111,14 +111,14 @@ ErrorHandler:
 
         If ufPP_BorderWidth.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
             Dim sBDREX As Integer = 0
-            Dim intBORDERWIDTH As Integer = 0
+            Dim intTag As Integer = 0
 
             For Each objShp In S_CONT.Shapes
                 If TypeOf objShp Is PowerPacks.RectangleShape Then
                     objRecShp = objShp
                     If objRecShp.BorderColor = PD_TARGETCOLOR Then
-                        intBORDERWIDTH = CInt(objRecShp.Tag.ToString)
-                        PD_CARD_CONTROL(intBORDERWIDTH).sBORDERWIDTH = ufPP_BorderWidth.customWidth
+                        intTag = CInt(objRecShp.Tag.ToString)
+                        PD_CARD_CONTROL(intTag).sBORDERWIDTH = ufPP_BorderWidth.customWidth
                         ' Old width minus new width in pixels. The size drops by this and the
                         ' corner moves by half of it. For example, 4 to 2 gives 2: width and
                         ' height lose 2, and left and top gain 1.
@@ -130,10 +130,10 @@ ErrorHandler:
                         ' a difference of 1 moves it by 0.
                         sBDREX = CInt(sBDREX * 0.5)
                         objRecShp.Location = New Drawing.Point(objRecShp.Left + sBDREX, objRecShp.Top + sBDREX)
-                        PD_CARD_CONTROL(intBORDERWIDTH).sCTLWIDTH = objRecShp.Width * PD_PIXELSMM_X
-                        PD_CARD_CONTROL(intBORDERWIDTH).sCTLHEIGHT = objRecShp.Height * PD_PIXELSMM_Y
-                        PD_CARD_CONTROL(intBORDERWIDTH).sCTLLEFT = objRecShp.Left * PD_PIXELSMM_X
-                        PD_CARD_CONTROL(intBORDERWIDTH).sCTLTOP = objRecShp.Top * PD_PIXELSMM_Y
+                        PD_CARD_CONTROL(intTag).sCTLWIDTH = objRecShp.Width * PD_PIXELSMM_X
+                        PD_CARD_CONTROL(intTag).sCTLHEIGHT = objRecShp.Height * PD_PIXELSMM_Y
+                        PD_CARD_CONTROL(intTag).sCTLLEFT = objRecShp.Left * PD_PIXELSMM_X
+                        PD_CARD_CONTROL(intTag).sCTLTOP = objRecShp.Top * PD_PIXELSMM_Y
                     End If
                     objRecShp = Nothing
                 Else
