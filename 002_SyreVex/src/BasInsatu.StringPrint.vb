@@ -149,7 +149,7 @@ Partial Module BasInsatu
         Dim SngGPx As Single
         Dim SngKaigyou As Single
         Dim SngStrWidth As Single
-        Dim sngIchixxx As Single
+        Dim sngPitch As Single
 
         Dim eStyle As FontStyle = FontStyle.Regular
         'フォントスタイル
@@ -608,20 +608,20 @@ Partial Module BasInsatu
         End If
 
         Dim s_Moji As String
-        Dim sngpich As String
+        Dim strPitch As String
         Dim Width_Height As SizeF
         Try
             Select Case BAutoSet
                 Case 0, 1 'フォーム上の枠長さに収める。１行
                     ' PICH holds a fixed pitch in millimetres per byte, and an empty value or 0
                     ' selects proportional drawing. CSng parses it in the current culture.
-                    sngpich = LayoutRow(BasConst.PD_IMAGEDATA_PICH).ToString
-                    If Nothing = sngpich Then
-                        sngIchixxx = 0
+                    strPitch = LayoutRow(BasConst.PD_IMAGEDATA_PICH).ToString
+                    If Nothing = strPitch Then
+                        sngPitch = 0
                     Else
-                        sngIchixxx = CSng(sngpich)
+                        sngPitch = CSng(strPitch)
                     End If
-                    If sngIchixxx = 0 Then
+                    If sngPitch = 0 Then
                         ' BImgAlign: 0 left, 1 right, 2 centre, 3 justified.
                         Select Case BImgAlign
                             Case 0 '前から処理
@@ -1146,14 +1146,14 @@ JumpKansen1:
                                 End If
                         End Select
                     Else
-                        '文字間隔(sngIchixxx)指定
+                        '文字間隔(sngPitch)指定
                         S_MojiS = S_HukaMoto & S_MojiS & S_HukaSaki
                         GrpW.ScaleTransform(SngScale, SngStrHeigth)
                         ' The configured pitch is meant on the page, but drawing happens after
                         ' ScaleTransform, so it is divided here. A 2.5 mm pitch at scale 0.5
                         ' becomes 5 local units, which the transform brings back to 2.5 mm. From
-                        ' here on sngIchixxx is in local units.
-                        sngIchixxx = sngIchixxx / SngAutoSet
+                        ' here on sngPitch is in local units.
+                        sngPitch = sngPitch / SngAutoSet
                         FStrInfo = New StringInfo(S_MojiS)
                         P_iEnd_i = FStrInfo.LengthInTextElements - 1
 
@@ -1166,7 +1166,7 @@ JumpKansen1:
                                             ' Vertical columns advance every character by twice
                                             ' the pitch, whatever its byte count. The horizontal
                                             ' path below uses byte counts instead.
-                                            sngIchixxx = sngIchixxx * 2
+                                            sngPitch = sngPitch * 2
                                             For P_i = 0 To P_iEnd_i
                                                 s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
                                                 sizeF1 = SDrawSize(GrpW, gstring, SngFontYmm, s_Moji, False)
@@ -1182,9 +1182,9 @@ JumpKansen1:
                                                             GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight)
                                                             GrpW.RotateTransform(Angle)
                                                         End If
-                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx, sngIchixxx)
+                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx, sngPitch)
                                                     Case "(", ")", "（", "）"
-                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx * -1, sngIchixxx * -0.15)
+                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx * -1, sngPitch * -0.15)
                                                         If 90 = Angle Then
                                                             GrpW.RotateTransform(Angle)
                                                             GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight)
@@ -1194,14 +1194,14 @@ JumpKansen1:
                                                             GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight)
                                                             GrpW.RotateTransform(Angle)
                                                         End If
-                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx, sngIchixxx * 1.15)
+                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx, sngPitch * 1.15)
                                                     Case "ぁ", "ぃ", "ぅ", "ぇ", "ぉ", "っ", "ゃ", "ゅ", "ょ", "ァ", "ィ", "ゥ", "ェ", "ォ", "ッ", "ャ", "ュ", "ョ"
-                                                        GrpW.TranslateTransform(sngIchixxx * 0.1, 0)
+                                                        GrpW.TranslateTransform(sngPitch * 0.1, 0)
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(sngIchixxx * -0.1, sngIchixxx)
+                                                        GrpW.TranslateTransform(sngPitch * -0.1, sngPitch)
                                                     Case Else
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, sngIchixxx)
+                                                        GrpW.TranslateTransform(0, sngPitch)
                                                 End Select
                                             Next P_i
                                         Else
@@ -1211,7 +1211,7 @@ JumpKansen1:
                                                 ' applies per byte, not per character. If the
                                                 ' preceding text counts 3 bytes and the pitch is 2
                                                 ' mm, the next character starts at 6 mm.
-                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngIchixxx, 0, strFormat)
+                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngPitch, 0, strFormat)
                                             Next P_i
                                         End If
                                     Case Else
@@ -1220,7 +1220,7 @@ JumpKansen1:
                                             SngFontYmm = GrpW.MeasureString("霞", gstring, 5000, StringFormat.GenericTypographic).Width * 1.05
                                             SngFontXmm = SngFontYmm
                                             GrpW.TranslateTransform(-1 * SngFontXmm * 0.8, 0)
-                                            sngIchixxx = sngIchixxx * 2
+                                            sngPitch = sngPitch * 2
                                             For P_i = 0 To P_iEnd_i
                                                 s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
                                                 sizeF1 = SDrawSize(GrpW, gstring, SngFontYmm, s_Moji, False)
@@ -1230,41 +1230,41 @@ JumpKansen1:
                                                         GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                         GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                        GrpW.TranslateTransform(SngFontXmm * -0.75, sngIchixxx)
+                                                        GrpW.TranslateTransform(SngFontXmm * -0.75, sngPitch)
                                                     Case "(", ")", "（", "）"
-                                                        GrpW.TranslateTransform(SngFontXmm * 0.8, sngIchixxx * -0.15)
+                                                        GrpW.TranslateTransform(SngFontXmm * 0.8, sngPitch * -0.15)
                                                         GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                         GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngIchixxx * 1.15)
+                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngPitch * 1.15)
                                                     Case "ぁ", "ぃ", "ぅ", "ぇ", "ぉ", "っ", "ゃ", "ゅ", "ょ", "ァ", "ィ", "ゥ", "ェ", "ォ", "ッ", "ャ", "ュ", "ョ"
-                                                        GrpW.TranslateTransform(0, sngIchixxx * -0.1)
+                                                        GrpW.TranslateTransform(0, sngPitch * -0.1)
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontXmm, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, sngIchixxx * 1.1)
+                                                        GrpW.TranslateTransform(0, sngPitch * 1.1)
                                                     Case Else
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontXmm, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, sngIchixxx)
+                                                        GrpW.TranslateTransform(0, sngPitch)
                                                 End Select
                                             Next P_i
                                         Else
                                             For P_i = 0 To P_iEnd_i
-                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngIchixxx, 0, strFormat)
+                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngPitch, 0, strFormat)
                                             Next P_i
                                         End If
                                 End Select
                             Case 1
                                 Select Case Angle
                                     Case 90, 270
-                                        SngStrWidth = (SngHeight / SngAutoSet - BasConst.P_SJis.GetByteCount(S_MojiS) * sngIchixxx) * 0.5
+                                        SngStrWidth = (SngHeight / SngAutoSet - BasConst.P_SJis.GetByteCount(S_MojiS) * sngPitch) * 0.5
                                         If BolVFont = True Then
                                             If 90 = Angle Then
                                                 ' Right-aligned fixed-pitch columns start two
                                                 ' pitches before the end of the original frame
                                                 ' height and step backwards two pitches per
                                                 ' character.
-                                                GrpW.TranslateTransform(SngGPx * SngFontXmm, (a_SizeF.Width - sngIchixxx * 2) * SngAutoSet)
+                                                GrpW.TranslateTransform(SngGPx * SngFontXmm, (a_SizeF.Width - sngPitch * 2) * SngAutoSet)
                                             Else
-                                                GrpW.TranslateTransform(SngGPx * SngFontXmm, (a_SizeF.Height - sngIchixxx * 2) * SngAutoSet)
+                                                GrpW.TranslateTransform(SngGPx * SngFontXmm, (a_SizeF.Height - sngPitch * 2) * SngAutoSet)
                                             End If
                                             For P_i = P_iEnd_i To 0 Step -1
                                                 s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
@@ -1283,7 +1283,7 @@ JumpKansen1:
                                                         End If
                                                         GrpW.TranslateTransform(SngGPx * SngFontXmm, sizeF1.SngWidth * -1)
                                                     Case "(", ")", "（", "）"
-                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx * -1, sngIchixxx * -0.2)
+                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx * -1, sngPitch * -0.2)
                                                         If 90 = Angle Then
                                                             GrpW.RotateTransform(Angle)
                                                             GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight)
@@ -1293,25 +1293,25 @@ JumpKansen1:
                                                             GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight)
                                                             GrpW.RotateTransform(Angle)
                                                         End If
-                                                        GrpW.TranslateTransform(SngGPx * SngFontXmm, sngIchixxx * -1.8)
+                                                        GrpW.TranslateTransform(SngGPx * SngFontXmm, sngPitch * -1.8)
                                                     Case "ぁ", "ぃ", "ぅ", "ぇ", "ぉ", "っ", "ゃ", "ゅ", "ょ", "ァ", "ィ", "ゥ", "ェ", "ォ", "ッ", "ャ", "ュ", "ョ"
                                                         GrpW.TranslateTransform(0, SngFontYmm * -0.1)
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
                                                         GrpW.TranslateTransform(0, SngFontYmm * -0.9)
                                                     Case Else
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, -2 * sngIchixxx)
+                                                        GrpW.TranslateTransform(0, -2 * sngPitch)
                                                 End Select
                                             Next P_i
                                         Else
                                             GrpW.TranslateTransform(SngStrWidth, 0)
                                             For P_i = 0 To P_iEnd_i
-                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngIchixxx, 0, strFormat)
+                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngPitch, 0, strFormat)
                                             Next P_i
                                         End If
                                     Case Else
                                         If BolVFont = True Then
-                                            GrpW.TranslateTransform(SngFontXmm * -0.8, (a_SizeF.Width - sngIchixxx * 2) * SngAutoSet)
+                                            GrpW.TranslateTransform(SngFontXmm * -0.8, (a_SizeF.Width - sngPitch * 2) * SngAutoSet)
                                             For P_i = P_iEnd_i To 0 Step -1
                                                 s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
                                                 sizeF1 = SDrawSize(GrpW, gstring, SngFontYmm, s_Moji, False)
@@ -1321,36 +1321,36 @@ JumpKansen1:
                                                         GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                         GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngIchixxx * -2)
+                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngPitch * -2)
                                                     Case "(", ")", "（", "）"
-                                                        GrpW.TranslateTransform(SngFontXmm * 0.8, sngIchixxx * -0.2)
+                                                        GrpW.TranslateTransform(SngFontXmm * 0.8, sngPitch * -0.2)
                                                         GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                         GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngIchixxx * -1.8)
+                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngPitch * -1.8)
                                                     Case "ぁ", "ぃ", "ぅ", "ぇ", "ぉ", "っ", "ゃ", "ゅ", "ょ", "ァ", "ィ", "ゥ", "ェ", "ォ", "ッ", "ャ", "ュ", "ョ"
-                                                        GrpW.TranslateTransform(0, sngIchixxx * -0.3)
+                                                        GrpW.TranslateTransform(0, sngPitch * -0.3)
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontXmm, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, sngIchixxx * -1.7)
+                                                        GrpW.TranslateTransform(0, sngPitch * -1.7)
                                                     Case Else
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontXmm, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, -2 * sngIchixxx)
+                                                        GrpW.TranslateTransform(0, -2 * sngPitch)
                                                 End Select
                                             Next P_i
                                         Else
                                             ' This shifts the text so the last byte ends on the
                                             ' frame edge. A 40 mm frame at scale 1, 12 bytes and a
                                             ' 2 mm pitch shift by 16 mm.
-                                            GrpW.TranslateTransform(SngWidth / SngAutoSet - BasConst.P_SJis.GetByteCount(S_MojiS) * sngIchixxx, 0)
+                                            GrpW.TranslateTransform(SngWidth / SngAutoSet - BasConst.P_SJis.GetByteCount(S_MojiS) * sngPitch, 0)
                                             For P_i = 0 To P_iEnd_i
-                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngIchixxx, 0, strFormat)
+                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngPitch, 0, strFormat)
                                             Next P_i
                                         End If
                                 End Select
                             Case 2
                                 Select Case Angle
                                     Case 90, 270
-                                        SngStrWidth = (SngHeight / SngAutoSet - BasConst.P_SJis.GetByteCount(S_MojiS) * sngIchixxx) * 0.5
+                                        SngStrWidth = (SngHeight / SngAutoSet - BasConst.P_SJis.GetByteCount(S_MojiS) * sngPitch) * 0.5
                                         If BolVFont = True Then
                                             If 90 = Angle Then
                                                 ' Vertical centring counts two pitches per
@@ -1358,9 +1358,9 @@ JumpKansen1:
                                                 ' two-pitch advance in the loop. A 60 mm length, 5
                                                 ' characters and a 3 mm pitch give (60 - 30) / 2 =
                                                 ' 15, times SngAutoSet.
-                                                GrpW.TranslateTransform(SngFontXmm * SngGPx, (a_SizeF.Width - sngIchixxx * S_MojiS.Length * 2) * 0.5 * SngAutoSet)
+                                                GrpW.TranslateTransform(SngFontXmm * SngGPx, (a_SizeF.Width - sngPitch * S_MojiS.Length * 2) * 0.5 * SngAutoSet)
                                             Else
-                                                GrpW.TranslateTransform(SngFontXmm * SngGPx, (a_SizeF.Height - sngIchixxx * S_MojiS.Length * 2) * 0.5 * SngAutoSet)
+                                                GrpW.TranslateTransform(SngFontXmm * SngGPx, (a_SizeF.Height - sngPitch * S_MojiS.Length * 2) * 0.5 * SngAutoSet)
                                             End If
                                             For P_i = 0 To P_iEnd_i
                                                 s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
@@ -1377,9 +1377,9 @@ JumpKansen1:
                                                             GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight)
                                                             GrpW.RotateTransform(Angle)
                                                         End If
-                                                        GrpW.TranslateTransform(SngGPx * SngFontXmm, sngIchixxx * 2)
+                                                        GrpW.TranslateTransform(SngGPx * SngFontXmm, sngPitch * 2)
                                                     Case "(", ")", "（", "）"
-                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx * -1, sngIchixxx * -0.2)
+                                                        GrpW.TranslateTransform(SngFontXmm * SngGPx * -1, sngPitch * -0.2)
                                                         If 90 = Angle Then
                                                             GrpW.RotateTransform(Angle)
                                                             GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight)
@@ -1389,29 +1389,29 @@ JumpKansen1:
                                                             GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight)
                                                             GrpW.RotateTransform(Angle)
                                                         End If
-                                                        GrpW.TranslateTransform(SngGPx * SngFontXmm, sngIchixxx * 2.2)
+                                                        GrpW.TranslateTransform(SngGPx * SngFontXmm, sngPitch * 2.2)
                                                     Case "ぁ", "ぃ", "ぅ", "ぇ", "ぉ", "っ", "ゃ", "ゅ", "ょ", "ァ", "ィ", "ゥ", "ェ", "ォ", "ッ", "ャ", "ュ", "ョ"
-                                                        GrpW.TranslateTransform(0, sngIchixxx * -0.2)
+                                                        GrpW.TranslateTransform(0, sngPitch * -0.2)
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, sngIchixxx * 2.2)
+                                                        GrpW.TranslateTransform(0, sngPitch * 2.2)
                                                     Case Else
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, sngIchixxx * 2)
+                                                        GrpW.TranslateTransform(0, sngPitch * 2)
                                                 End Select
                                             Next P_i
                                         Else
                                             GrpW.TranslateTransform(SngStrWidth, 0)
                                             For P_i = 0 To P_iEnd_i
-                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngIchixxx, 0, strFormat)
+                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngPitch, 0, strFormat)
                                             Next P_i
                                         End If
                                     Case Else
                                         ' Centred fixed-pitch text leaves half the spare length on
                                         ' each side. A 40 mm frame at scale 1 and 10 bytes at 2 mm
                                         ' give 10 mm.
-                                        SngStrWidth = (SngWidth / SngAutoSet - BasConst.P_SJis.GetByteCount(S_MojiS) * sngIchixxx) * 0.5
+                                        SngStrWidth = (SngWidth / SngAutoSet - BasConst.P_SJis.GetByteCount(S_MojiS) * sngPitch) * 0.5
                                         If BolVFont = True Then
-                                            GrpW.TranslateTransform(-1 * SngFontXmm * 0.8, (SngWidth / SngAutoSet - (S_MojiS.Length * 2) * sngIchixxx) * 0.5)
+                                            GrpW.TranslateTransform(-1 * SngFontXmm * 0.8, (SngWidth / SngAutoSet - (S_MojiS.Length * 2) * sngPitch) * 0.5)
                                             For P_i = 0 To P_iEnd_i
                                                 s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
                                                 sizeF1 = SDrawSize(GrpW, gstring, SngFontYmm, s_Moji, False)
@@ -1421,26 +1421,26 @@ JumpKansen1:
                                                         GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                         GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngIchixxx * 2)
+                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngPitch * 2)
                                                     Case "(", ")", "（", "）"
-                                                        GrpW.TranslateTransform(SngFontXmm * 0.8, sngIchixxx * -0.2)
+                                                        GrpW.TranslateTransform(SngFontXmm * 0.8, sngPitch * -0.2)
                                                         GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                         GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngIchixxx * 2.2)
+                                                        GrpW.TranslateTransform(SngFontXmm * -0.8, sngPitch * 2.2)
                                                     Case "ぁ", "ぃ", "ぅ", "ぇ", "ぉ", "っ", "ゃ", "ゅ", "ょ", "ァ", "ィ", "ゥ", "ェ", "ォ", "ッ", "ャ", "ュ", "ョ"
-                                                        GrpW.TranslateTransform(0, sngIchixxx * -0.2)
+                                                        GrpW.TranslateTransform(0, sngPitch * -0.2)
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontXmm, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, sngIchixxx * 2.2)
+                                                        GrpW.TranslateTransform(0, sngPitch * 2.2)
                                                     Case Else
                                                         GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontXmm, s_Moji, False), 0)
-                                                        GrpW.TranslateTransform(0, sngIchixxx * 2)
+                                                        GrpW.TranslateTransform(0, sngPitch * 2)
                                                 End Select
                                             Next P_i
                                         Else
                                             GrpW.TranslateTransform(SngStrWidth, 0)
                                             For P_i = 0 To P_iEnd_i
-                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngIchixxx, 0, strFormat)
+                                                GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, BasConst.P_SJis.GetByteCount(S_MojiS.Substring(0, P_i)) * sngPitch, 0, strFormat)
                                             Next P_i
                                         End If
                                 End Select
@@ -1461,13 +1461,13 @@ JumpKansen1:
                     ' AUTOBEGIN is printed at the start of every continuation line. Its length
                     ' counts against TmpKaigyo like any other text.
                     TmpKaistr = LayoutRow(BasConst.PD_IMAGEDATA_AUTOBEGIN).ToString
-                    sngpich = LayoutRow(BasConst.PD_IMAGEDATA_PICH).ToString
+                    strPitch = LayoutRow(BasConst.PD_IMAGEDATA_PICH).ToString
                     FStrInfo_ = New StringInfo(TmpKaistr)
                     P_iEnd_i = FStrInfo.LengthInTextElements - 1
-                    If Nothing = sngpich Then
-                        sngIchixxx = 0
+                    If Nothing = strPitch Then
+                        sngPitch = 0
                     Else
-                        sngIchixxx = Single.Parse(sngpich)
+                        sngPitch = Single.Parse(strPitch)
                     End If
                     ' AUTOWIDTH must be stored as Single here. Unlike the earlier read, this one
                     ' is not guarded, and any other type ends in the message at the bottom.
@@ -1477,7 +1477,7 @@ JumpKansen1:
                     GrpW.ScaleTransform(SngScale, SngStrHeigth)
                     ' With no pitch, vertical faces are drawn one character at a time with
                     ' measured sizes; horizontal text is split by measured width.
-                    If sngIchixxx = 0 Then
+                    If sngPitch = 0 Then
                         If BolVFont = True Then
                             Select Case Angle
                                 Case 90, 270
@@ -1667,7 +1667,7 @@ JumpKansen1:
                                         sizeF1 = SDrawSize(GrpW, gstring, SngFontYmm, s_Moji, False)
                                         Select Case s_Moji
                                             Case "-", "－", "ー", "ｰ", "(", ")", "（", "）", "～", "=", "＝"
-                                                If TmpKaigyo < SngTuika + sngIchixxx * 2 Then
+                                                If TmpKaigyo < SngTuika + sngPitch * 2 Then
                                                     GrpW.TranslateTransform(-SngBreath, -SngTuika)
                                                     SngTuika = 0
                                                     For P_ii = 0 To FStrInfo_.LengthInTextElements - 1
@@ -1685,12 +1685,12 @@ JumpKansen1:
                                                                     GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                                     GrpW.RotateTransform(Angle)
                                                                 End If
-                                                                GrpW.TranslateTransform(SngFontXmm * -1.1, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                                GrpW.TranslateTransform(SngFontXmm * -1.1, sngPitch * 2)
+                                                                SngTuika = SngTuika + sngPitch * 2
                                                             Case Else
                                                                 GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                                GrpW.TranslateTransform(0, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                                GrpW.TranslateTransform(0, sngPitch * 2)
+                                                                SngTuika = SngTuika + sngPitch * 2
                                                         End Select
                                                     Next P_ii
                                                     s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
@@ -1706,10 +1706,10 @@ JumpKansen1:
                                                     GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                     GrpW.RotateTransform(Angle)
                                                 End If
-                                                GrpW.TranslateTransform(SngFontXmm * -1.1, sngIchixxx * 2)
-                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                GrpW.TranslateTransform(SngFontXmm * -1.1, sngPitch * 2)
+                                                SngTuika = SngTuika + sngPitch * 2
                                             Case Else
-                                                If TmpKaigyo < SngTuika + sngIchixxx * 2 Then
+                                                If TmpKaigyo < SngTuika + sngPitch * 2 Then
                                                     GrpW.TranslateTransform(-SngBreath, -SngTuika)
                                                     SngTuika = 0
                                                     For P_ii = 0 To FStrInfo_.LengthInTextElements - 1
@@ -1727,19 +1727,19 @@ JumpKansen1:
                                                                     GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                                     GrpW.RotateTransform(Angle)
                                                                 End If
-                                                                GrpW.TranslateTransform(SngFontXmm * -1.1, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                                GrpW.TranslateTransform(SngFontXmm * -1.1, sngPitch * 2)
+                                                                SngTuika = SngTuika + sngPitch * 2
                                                             Case Else
                                                                 GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                                GrpW.TranslateTransform(0, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                                GrpW.TranslateTransform(0, sngPitch * 2)
+                                                                SngTuika = SngTuika + sngPitch * 2
                                                         End Select
                                                     Next P_ii
                                                     s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
                                                 End If
                                                 GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                GrpW.TranslateTransform(0, sngIchixxx * 2)
-                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                GrpW.TranslateTransform(0, sngPitch * 2)
+                                                SngTuika = SngTuika + sngPitch * 2
                                         End Select
                                     Next P_i
                                 Case Else
@@ -1761,12 +1761,12 @@ JumpKansen1:
                                                                 GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                                 GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                                 GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                                GrpW.TranslateTransform(SngFontXmm * -1.15, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                                GrpW.TranslateTransform(SngFontXmm * -1.15, sngPitch * 2)
+                                                                SngTuika = SngTuika + sngPitch * 2
                                                             Case Else
                                                                 GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                                GrpW.TranslateTransform(0, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                                GrpW.TranslateTransform(0, sngPitch * 2)
+                                                                SngTuika = SngTuika + sngPitch * 2
                                                         End Select
                                                     Next P_ii
                                                     s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
@@ -1776,8 +1776,8 @@ JumpKansen1:
                                                 GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                 GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                 GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                GrpW.TranslateTransform(SngFontXmm * -1.15, sngIchixxx * 2)
-                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                GrpW.TranslateTransform(SngFontXmm * -1.15, sngPitch * 2)
+                                                SngTuika = SngTuika + sngPitch * 2
                                             Case Else
                                                 If TmpKaigyo < SngTuika + SngFontYmm Then
                                                     GrpW.TranslateTransform(-SngBreath, -SngTuika)
@@ -1791,19 +1791,19 @@ JumpKansen1:
                                                                 GrpW.RotateTransform(Angle + 90 * SngGPx) '９０°回転
                                                                 GrpW.DrawString(s_Moji, gstring, cBrush, 0, sizeF1.SngHeight * SngGPx)
                                                                 GrpW.RotateTransform(Angle - 90 * SngGPx)
-                                                                GrpW.TranslateTransform(SngFontXmm * -1.15, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                                GrpW.TranslateTransform(SngFontXmm * -1.15, sngPitch * 2)
+                                                                SngTuika = SngTuika + sngPitch * 2
                                                             Case Else
                                                                 GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                                GrpW.TranslateTransform(0, sngIchixxx * 2)
-                                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                                GrpW.TranslateTransform(0, sngPitch * 2)
+                                                                SngTuika = SngTuika + sngPitch * 2
                                                         End Select
                                                     Next P_ii
                                                     s_Moji = FStrInfo.SubstringByTextElements(P_i, 1)
                                                 End If
                                                 GrpW.DrawString(s_Moji, gstring, cBrush, SDrawMoveX(GrpW, gstring, SngFontpx, s_Moji, False), 0)
-                                                GrpW.TranslateTransform(0, sngIchixxx * 2)
-                                                SngTuika = SngTuika + sngIchixxx * 2
+                                                GrpW.TranslateTransform(0, sngPitch * 2)
+                                                SngTuika = SngTuika + sngPitch * 2
                                         End Select
                                     Next P_i
                             End Select
@@ -1813,7 +1813,7 @@ JumpKansen1:
                             Dim I_ByteCnt As Integer = 0
                             P_iEnd_i = FStrInfo.LengthInTextElements - 1
                             For P_i = 0 To P_iEnd_i
-                                SngStrWidth = BasConst.P_SJis.GetByteCount(FStrInfo.SubstringByTextElements(P_i, 1)) * sngIchixxx
+                                SngStrWidth = BasConst.P_SJis.GetByteCount(FStrInfo.SubstringByTextElements(P_i, 1)) * sngPitch
                                 SngTuika = SngTuika + SngStrWidth
                                 ' SngTuika already includes the current character, so the line
                                 ' breaks before a character would pass TmpKaigyo. A GDI vertical
@@ -1833,15 +1833,15 @@ JumpKansen1:
                                     ' character that overflowed.
                                     GrpW.DrawString(LayoutRow(BasConst.PD_IMAGEDATA_AUTOBEGIN).ToString, gstring, cBrush, 0, 0, strFormat)
                                     I_ByteCnt = ByteKaistr
-                                    SngTuika = SngStrWidth + ByteKaistr * sngIchixxx
+                                    SngTuika = SngStrWidth + ByteKaistr * sngPitch
                                 End If
-                                ' In this wrap branch sngIchixxx was not divided by SngAutoSet, so
+                                ' In this wrap branch sngPitch was not divided by SngAutoSet, so
                                 ' the offset is divided here to undo ScaleTransform. The running
                                 ' total SngTuika and the limit TmpKaigyo stay unscaled.
                                 If gstring.GdiVerticalFont Then
-                                    GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, 0, I_ByteCnt * sngIchixxx / SngAutoSet, strFormat)
+                                    GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, 0, I_ByteCnt * sngPitch / SngAutoSet, strFormat)
                                 Else
-                                    GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, I_ByteCnt * sngIchixxx / SngAutoSet, 0, strFormat)
+                                    GrpW.DrawString(FStrInfo.SubstringByTextElements(P_i, 1), gstring, cBrush, I_ByteCnt * sngPitch / SngAutoSet, 0, strFormat)
                                 End If
                                 I_ByteCnt = I_ByteCnt + BasConst.P_SJis.GetByteCount(FStrInfo.SubstringByTextElements(P_i, 1))
                             Next P_i
