@@ -184,7 +184,7 @@ Partial Module BasInsatu
 
         Dim IimgSize As Size
 
-        Dim iReudIndex As Integer
+        Dim iAngle As Integer
 
         '画像情報取得
         If layoutRow(PD_IMAGEDATA_WIDTH).ToString <> "" Then
@@ -210,7 +210,7 @@ Partial Module BasInsatu
         If IimgSize.Width <= 0 Then Exit Sub
 
         '指定された角度を取得
-        iReudIndex = layoutRow(PD_IMAGEDATA_KAKUDO)
+        iAngle = layoutRow(PD_IMAGEDATA_KAKUDO)
 
         If bolPrint = True Then
             '印刷実行時（画像コントロール作成不要）
@@ -253,7 +253,7 @@ Partial Module BasInsatu
 
             Case "11", "12"     '罫線
 
-                Select Case iReudIndex
+                Select Case iAngle
                     Case 90
                         ' Types 11 and 12 also subtract the page margins from the translation; the
                         ' other types place the image at sngLEFT/sngTOP as given.
@@ -267,7 +267,7 @@ Partial Module BasInsatu
                 End Select
 
             Case Else
-                Select Case iReudIndex
+                Select Case iAngle
                     Case 90
                         ' GDI+ rotates clockwise about the translated origin, so at 90 degrees the
                         ' drawing extends to the left of it; moving right by the box width brings
@@ -290,14 +290,14 @@ Partial Module BasInsatu
 
         ' The rotation must follow the translation so it pivots on the moved origin. Angles other
         ' than 90, 180 and 270 still rotate, but they keep the 0-degree placement.
-        grpwrk.RotateTransform(iReudIndex)
+        grpwrk.RotateTransform(iAngle)
 
         Try
 
             Select Case CByte(layoutRow(PD_IMAGEDATA_ALIGN))
                 ' Draws at the native size (pixel count times PD_PIXELSMM), ignoring the box size.
                 Case 4  '拡大・縮小（サイズ指定）
-                    Select Case iReudIndex
+                    Select Case iAngle
                         ' The rotation already turns the image, so the size arguments keep
                         ' their order.
                         Case 90, 270
@@ -311,7 +311,7 @@ Partial Module BasInsatu
                     ' Fit within the box and keep the aspect ratio by taking the smaller of the
                     ' two axis ratios. For example, a 40 x 20 mm box and an 80 x 20 mm image give
                     ' min(20/20, 40/80) = 0.5, so the image is drawn 40 x 10 mm.
-                    Select Case iReudIndex
+                    Select Case iAngle
                         Case 90, 270
                             If sngimgHeightR / sngimgWidthP <= sngimgWidthR / sngimgHeightP Then
                                 sngScale = sngimgHeightR / sngimgWidthP
@@ -328,7 +328,7 @@ Partial Module BasInsatu
 
                     Dim sngSize1 As Single = sngimgWidthP * sngScale
                     Dim sngSize2 As Single = sngimgHeightP * sngScale
-                    Select Case iReudIndex
+                    Select Case iAngle
                         Case 90, 270
                             ' Centres the scaled image in the box, measured in the rotated frame.
                             ' In the example above the offset is (0, 5) mm.
@@ -341,7 +341,7 @@ Partial Module BasInsatu
                 Case 6
                     '拡大・縮小（縦横にあわせる）
 
-                    Select Case iReudIndex
+                    Select Case iAngle
                         ' Stretches to the box on both axes, without keeping the aspect ratio.
                         Case 90, 270
                             grpwrk.DrawImage(cpBmp, 0, 0, sngimgHeightR, sngimgWidthR)
