@@ -476,18 +476,18 @@ Partial Module BasInsatu
         ' 120-wide text gives 40. The result is negative when the text is wider. SngSet is
         ' subtracted from a pixel width before any scaling, so only the result is converted by
         ' PD_PIXELSMM_X. Nothing is measured as one space.
-        Dim sginamX As Single
+        Dim sngMoveX As Single
         Dim sgstr As String = " "
         If SgSet Is Nothing = False Then sgstr = SgSet
         Dim szTA As Size = TextRenderer.MeasureText(GrpSet, sgstr, FntSet, New Size(100, 100), TextFormatFlags.NoPadding)
 
         If BolPixsel = True Then
-            sginamX = ((SngSet - szTA.Width) * 0.5)
+            sngMoveX = ((SngSet - szTA.Width) * 0.5)
         Else
-            sginamX = ((SngSet - szTA.Width) * PD_PIXELSMM_X * 0.5)
+            sngMoveX = ((SngSet - szTA.Width) * PD_PIXELSMM_X * 0.5)
         End If
 
-        Return sginamX
+        Return sngMoveX
 
     End Function
     ''' <summary>
