@@ -342,8 +342,8 @@ Partial Public Class fSCset
         Select Case e.Button
             Case Windows.Forms.MouseButtons.Left
                 Dim g As Graphics = S_PICT.CreateGraphics()
-                Dim CordblProp As New Pen(Color.Blue, 1)
-                CordblProp.DashStyle = Drawing2D.DashStyle.Dash
+                Dim penSelect As New Pen(Color.Blue, 1)
+                penSelect.DashStyle = Drawing2D.DashStyle.Dash
                 With S_PICT
                     S_MAINPANELEND = New Point(S_PICT.PointToClient(Cursor.Position).X, S_PICT.PointToClient(Cursor.Position).Y)
                 End With
@@ -405,9 +405,9 @@ Partial Public Class fSCset
                 S_CHANGE = True
                 S_PICT.Refresh()
                 ' Drawn after the Refresh above so the previous rectangle is gone.
-                g.DrawRectangle(CordblProp, wX, wY, wW, wH)
+                g.DrawRectangle(penSelect, wX, wY, wW, wH)
                 g.Dispose()
-                CordblProp.Dispose()
+                penSelect.Dispose()
 
         End Select
     End Sub
