@@ -63,7 +63,7 @@ Partial Module BasForm
                                         xmlELM = .ChildNodes(I).ChildNodes(II)
                                         ' Entries are appended without clearing, so calling this
                                         ' twice on one form doubles the list.
-                                        CType(ctl, System.Windows.Forms.ComboBox).Items.Add(New BasConst.CL_COMBOCOLUMN(xmlELM.GetAttribute("Index").ToString, .ChildNodes(I).ChildNodes(II).InnerText))
+                                        CType(ctl, System.Windows.Forms.ComboBox).Items.Add(New BasConst.CL_COMBOCOLUMN(xmlELM.GetAttribute("Index"), .ChildNodes(I).ChildNodes(II).InnerText))
                                     Next II
                             End Select
                         Next I
@@ -106,7 +106,7 @@ Partial Module BasForm
 
                                                 For II = 0 To IEnd_ii
                                                     xmlELM = .ChildNodes(I).ChildNodes(II)
-                                                    CType(ctls, System.Windows.Forms.ComboBox).Items.Add(New BasConst.CL_COMBOCOLUMN(xmlELM.GetAttribute("Index").ToString, .ChildNodes(I).ChildNodes(II).InnerText))
+                                                    CType(ctls, System.Windows.Forms.ComboBox).Items.Add(New BasConst.CL_COMBOCOLUMN(xmlELM.GetAttribute("Index"), .ChildNodes(I).ChildNodes(II).InnerText))
                                                 Next II
                                         End Select
                                     Next I
