@@ -36,7 +36,7 @@ Partial Module BasForm
             IEnd_i = oFields.Count - 1
             For I = 0 To IEnd_i
                 oField = oFields.Item(I)
-                Select Case oField.GetAttribute("Style").ToString
+                Select Case oField.GetAttribute("Style")
                     Case "TextBox"
                         ColText = New DataGridViewTextBoxColumn
                         .Columns.Add(ColText)
@@ -126,7 +126,7 @@ Partial Module BasForm
             IEnd_i = oFields.Count - 1
             For I = 0 To IEnd_i
                 oField = oFields(I)
-                Select Case oField.GetAttribute("Style").ToString
+                Select Case oField.GetAttribute("Style")
                     Case "TextBox"
                         ColText = New DataGridViewTextBoxColumn
                         .Columns.Add(ColText)
@@ -176,7 +176,7 @@ Partial Module BasForm
                                     oChildField = oFields.Item(I).ChildNodes.Item(II).ChildNodes.Item(III)
                                     ' Each item is a CL_COMBOCOLUMN keyed by its Index attribute.
                                     ' A missing Index reads as "", and CInt("") throws.
-                                    DirectCast(setGrid.Columns(I), DataGridViewComboBoxColumn).Items.Add(New CL_COMBOCOLUMN(CInt(oChildField.GetAttribute("Index").ToString), oFields.Item(I).ChildNodes.Item(II).ChildNodes.Item(III).InnerText))
+                                    DirectCast(setGrid.Columns(I), DataGridViewComboBoxColumn).Items.Add(New CL_COMBOCOLUMN(CInt(oChildField.GetAttribute("Index")), oFields.Item(I).ChildNodes.Item(II).ChildNodes.Item(III).InnerText))
                                 Next
                         End Select
                     Next
