@@ -258,7 +258,7 @@ Partial Module BasInsatu
             intPaperWidth = 0
             intPaperHeight = 0
             xmlPr = xnPap(intPjJ)
-            strPaperName = xmlPr.GetAttribute("Index").ToString
+            strPaperName = xmlPr.GetAttribute("Index")
 
             For i As Integer = 0 To xnPap(intPjJ).ChildNodes.Count - 1
                 Select Case xnPap(intPjJ).ChildNodes(i).Name
