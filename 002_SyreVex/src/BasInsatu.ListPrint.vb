@@ -83,7 +83,7 @@ Partial Module BasInsatu
                                     For k As Integer = 0 To PD_DATATABLE_LINES.Columns.Count - 1
                                         ' AutoNo, D_No, L_No and W_No are ignored, so a slot with
                                         ' only these filled counts as empty.
-                                        Dim colNm As String = PD_DATATABLE_LINES.Columns(k).ColumnName.ToString
+                                        Dim colNm As String = PD_DATATABLE_LINES.Columns(k).ColumnName
 
                                         'カラム名によってはスキップ
                                         If colNm = "AutoNo" OrElse
@@ -166,7 +166,7 @@ Partial Module BasInsatu
                                 Dim getData0 As Integer = 0
                                 For i = (S_COUNTLINES + 1) To PD_SYSTEM_SETTING.sLinesCount
                                     For k As Integer = 0 To PD_DATATABLE_LINES.Columns.Count - 1
-                                        Dim colNm As String = PD_DATATABLE_LINES.Columns(k).ColumnName.ToString
+                                        Dim colNm As String = PD_DATATABLE_LINES.Columns(k).ColumnName
 
                                         'カラム名によってはスキップ
                                         If colNm = "AutoNo" OrElse
@@ -313,7 +313,7 @@ Partial Module BasInsatu
                     ' the parent group ends too. Every column name must be non-empty, or Substring
                     ' throws.
                     For i = 0 To S_TABLEGROUP(0).Columns.Count - 1
-                        col = S_TABLEGROUP(0).Columns(i).ColumnName.ToString
+                        col = S_TABLEGROUP(0).Columns(i).ColumnName
                         If "S" = col.Substring(0, 1) Then Exit For
                         If S_TABLEGROUP(0).Rows(S_IROWGROUP(0)).Item(col).ToString <> S_TABLEGROUP(1).Rows(S_IROWGROUP(1)).Item(col).ToString Then
 
@@ -392,7 +392,7 @@ Partial Module BasInsatu
                 If S_IROWGROUP(2) < S_TABLEGROUP(2).Rows.Count Then
 
                     For i = 0 To S_TABLEGROUP(1).Columns.Count - 1
-                        col = S_TABLEGROUP(1).Columns(i).ColumnName.ToString
+                        col = S_TABLEGROUP(1).Columns(i).ColumnName
                         If "S" = col.Substring(0, 1) Then Exit For
                         If S_TABLEGROUP(1).Rows(S_IROWGROUP(1)).Item(col).ToString <> S_TABLEGROUP(2).Rows(S_IROWGROUP(2)).Item(col).ToString Then
 
@@ -458,7 +458,7 @@ Partial Module BasInsatu
                 If S_IROWGROUP(3) < S_TABLEGROUP(3).Rows.Count Then
 
                     For i = 0 To S_TABLEGROUP(2).Columns.Count - 1
-                        col = S_TABLEGROUP(2).Columns(i).ColumnName.ToString
+                        col = S_TABLEGROUP(2).Columns(i).ColumnName
                         If "S" = col.Substring(0, 1) Then Exit For
                         If S_TABLEGROUP(2).Rows(S_IROWGROUP(2)).Item(col).ToString <> S_TABLEGROUP(3).Rows(S_IROWGROUP(3)).Item(col).ToString Then
 
@@ -525,7 +525,7 @@ Partial Module BasInsatu
                 If S_IROWGROUP(4) < S_TABLEGROUP(4).Rows.Count Then
 
                     For i = 0 To S_TABLEGROUP(3).Columns.Count - 1
-                        col = S_TABLEGROUP(3).Columns(i).ColumnName.ToString
+                        col = S_TABLEGROUP(3).Columns(i).ColumnName
                         If "S" = col.Substring(0, 1) Then Exit For
                         If S_TABLEGROUP(3).Rows(S_IROWGROUP(3)).Item(col).ToString <> S_TABLEGROUP(4).Rows(S_IROWGROUP(4)).Item(col).ToString Then
 
