@@ -280,7 +280,7 @@ Partial Module BasInsatu
                                 ' as real and the item prints blank without advancing.
                                 For j As Integer = 0 To PD_DATALINE_PRINT.Columns.Count - 1
 
-                                    Select Case PD_DATALINE_PRINT.Columns(j).ColumnName.ToString
+                                    Select Case PD_DATALINE_PRINT.Columns(j).ColumnName
                                         Case "AutoNo", "D_No", "L_No", "W_No"
                                         Case Else
                                             If Nothing <> (PD_DATALINE_PRINT.Rows(i - 1)(j).ToString()) Then Return Nothing
