@@ -60,7 +60,7 @@ Partial Module BasInsatu
                 ' The list is built before the working columns are added, so it names only the
                 ' database columns, in the order the query returned them.
                 For i = 0 To tblList.Columns.Count - 1
-                    BasConst.P_PPIMG_FIELD = BasConst.P_PPIMG_FIELD & ", " & tblList.Columns.Item(i).ColumnName.ToString
+                    BasConst.P_PPIMG_FIELD = BasConst.P_PPIMG_FIELD & ", " & tblList.Columns.Item(i).ColumnName
                 Next
                 ' This drops the leading comma but keeps the space after it. With columns ImgSect
                 ' and ImgTop, ", ImgSect, ImgTop" becomes " ImgSect, ImgTop". If the table had no
