@@ -300,7 +300,7 @@ Partial Module BasForm
 						' Every '=' is removed, not only the leading one, e.g. =Date() becomes
 						' Date().
 						strManji = strManji.Replace("=", "")
-					ElseIf (strManji.Substring(0, 1) = Chr(34)) And (strManji.Substring(strManji.Length - 1, 1) = Chr(34)) _
+					ElseIf (strManji.Substring(0, 1) = ControlChars.Quote) And (strManji.Substring(strManji.Length - 1, 1) = ControlChars.Quote) _
 						Or (strManji.Substring(0, 1) = "'") And (strManji.Substring(strManji.Length - 1, 1) = "'") Then
 					Else
 						' Text not already enclosed in double or single quotes is wrapped in
@@ -372,7 +372,7 @@ Partial Module BasForm
 						'先頭が＝の時、''で括られていないマンションを''で括る
 						If strManji.Substring(0, 1) = "=" Then '先頭が＝
 							strManji = strManji.Replace("=", "")
-						ElseIf (strManji.Substring(0, 1) = Chr(34)) And (strManji.Substring(strManji.Length - 1, 1) = Chr(34)) _
+						ElseIf (strManji.Substring(0, 1) = ControlChars.Quote) And (strManji.Substring(strManji.Length - 1, 1) = ControlChars.Quote) _
 							Or (strManji.Substring(0, 1) = "'") And (strManji.Substring(strManji.Length - 1, 1) = "'") Then
 						Else
 							strManji = "'" & strManji & "'"
@@ -466,7 +466,7 @@ Partial Module BasForm
 					'先頭が＝の時、''で括られていないマンションを''で括る
 					If strManji.Substring(0, 1) = "=" Then '先頭が＝
 						strManji = strManji.Replace("=", "")
-					ElseIf (strManji.Substring(0, 1) = Chr(34)) And (strManji.Substring(strManji.Length - 1, 1) = Chr(34)) _
+					ElseIf (strManji.Substring(0, 1) = ControlChars.Quote) And (strManji.Substring(strManji.Length - 1, 1) = ControlChars.Quote) _
 						Or (strManji.Substring(0, 1) = "'") And (strManji.Substring(strManji.Length - 1, 1) = "'") Then
 					Else
 						strManji = "'" & strManji & "'"
