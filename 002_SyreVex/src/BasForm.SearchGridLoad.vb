@@ -20,12 +20,7 @@ Partial Module BasForm
 
         ActGrd.EditMode = DataGridViewEditMode.EditOnEnter
 
-        Dim FontW As Font = PD_FONT_LIST
-
-        Dim sTEXTW As String = CN_CONTROLSIZE_CHECKSTRING
-        Dim sFontSizeMagW As Integer = 0
-
-        Dim sizeW As Size = PF_FORMCONTROLSIZE(FontW, sTEXTW, sFontSizeMagW, Nothing)
+        Dim sizeW As Size = PF_FORMCONTROLSIZE(PD_FONT_LIST, CN_CONTROLSIZE_CHECKSTRING, 0, Nothing)
 
         ' Average pixel width of one character. For example, a 120 px check string of 10
         ' characters gives 12.
