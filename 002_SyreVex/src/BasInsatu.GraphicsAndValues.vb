@@ -746,8 +746,7 @@ Err_:
                     ' For 特殊, the option text starts at character 9.
                     If strinpSiki.Substring(7, 2) = "特殊" Then
                         '特殊
-                        Dim strrtnX As String = PF_PRINTOPTIONCALCU(strinpTxt, strinpSiki.Substring(9), intSyub, intPcnt, bytType, sLineNo)
-                        strrtnPRINTCALCU = strrtnX
+                        strrtnPRINTCALCU = PF_PRINTOPTIONCALCU(strinpTxt, strinpSiki.Substring(9), intSyub, intPcnt, bytType, sLineNo)
                     Else
                         strrtnPRINTCALCU = strinpTxt
                     End If
