@@ -203,8 +203,7 @@ Partial Public Class fSCset
                         If oneShape.Name = wID Then
                             With DirectCast(oneShape, PowerPacks.RectangleShape)
                                 If .BorderColor = PD_TARGETCOLOR Then
-                                    Dim wPos As Point = Cursor.Position
-                                    popMenu.Show(wPos)
+                                    popMenu.Show(Cursor.Position)
                                     Exit For      '2020/03/12 For追加
                                 End If
                             End With
