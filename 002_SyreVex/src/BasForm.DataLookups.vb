@@ -88,12 +88,12 @@ Partial Module BasForm
     ''' </summary>
     Function PF_OVERLAP_GRID(ByVal bSave As Boolean, ByVal gSet As DataGridView, Optional ByVal getVal As String = vbNullString, Optional ByVal bRow As Boolean = False) As Integer
 
-        Dim rtnValue, sField, sValue As String
+        Dim sWhere, sField, sValue As String
 
         Dim iRow As Integer
         Dim iRet As Integer
         Dim pValues As New List(Of Object)
-        rtnValue = vbNullString
+        sWhere = vbNullString
 
         ' With no key fields configured, nothing can duplicate.
         If PD_ROWOVERLAP.Length = 0 Then
@@ -115,8 +115,8 @@ Partial Module BasForm
                 Next
             End If
             For I = 0 To IEnd_i
-                If Not rtnValue = vbNullString Then
-                    rtnValue = rtnValue & " And "
+                If Not sWhere = vbNullString Then
+                    sWhere = sWhere & " And "
                 End If
                 sField = "F" & CInt(PD_ROWOVERLAP(I)("F_No")).ToString("000")
                 ' getVal carries the edited cell's pending value, which is not yet in the grid.
@@ -129,41 +129,41 @@ Partial Module BasForm
                 Else
                     sValue = gSet.Rows(iRow).Cells(sField).Value.ToString
                 End If
-                rtnValue = rtnValue & sField
+                sWhere = sWhere & sField
                 ' An empty value is matched with Is Null, not with an empty string.
                 If sValue = vbNullString Then
-                    rtnValue = rtnValue & " Is Null"
+                    sWhere = sWhere & " Is Null"
                 Else
                     ' Check and numeric values go in as positional ? parameters, so pValues must
                     ' be added in the same order as the placeholders appear. Dates and text are
                     ' written into the SQL as literals, with quotes doubled.
                     Select Case PD_ROWOVERLAP(I)("F_Type").ToString
                         Case "チェック"
-                            rtnValue = rtnValue & " = ?"
+                            sWhere = sWhere & " = ?"
                             pValues.Add(CBool(sValue))
                         Case "日付"
-                            rtnValue = rtnValue & " = #" & CDate(sValue).ToString("yyyy/MM/dd") & "#"
+                            sWhere = sWhere & " = #" & CDate(sValue).ToString("yyyy/MM/dd") & "#"
                         Case "日時"
-                            rtnValue = rtnValue & " = #" & CDate(sValue).ToString("yyyy/MM/dd HH:mm:ss") & "#"
+                            sWhere = sWhere & " = #" & CDate(sValue).ToString("yyyy/MM/dd HH:mm:ss") & "#"
                         Case "メモ", "メモ画像", "文字列"
-                            rtnValue = rtnValue & " = '" & sValue.Replace("'", "''") & "'"
+                            sWhere = sWhere & " = '" & sValue.Replace("'", "''") & "'"
                         Case Else
-                            rtnValue = rtnValue & " = ?"
+                            sWhere = sWhere & " = ?"
                             pValues.Add(CDbl(sValue))
                     End Select
                 End If
             Next I
-            If rtnValue = vbNullString Then
+            If sWhere = vbNullString Then
                 Return 0
             End If
             ' D_No "0" marks an unsaved row. A saved row excludes itself so it does not match its
             ' own stored record.
             If gSet.Rows(iRow).Cells("D_No").Value.ToString <> "0" Then
-                rtnValue = rtnValue & " And D_No <> ?"
+                sWhere = sWhere & " And D_No <> ?"
                 pValues.Add(CInt(gSet.Rows(iRow).Cells("D_No").Value))
             End If
             Dim Dt As New DataTable
-            Dim Da As OleDbDataAdapter = PF_OVERLAP_ADAPTER(rtnValue, pValues)
+            Dim Da As OleDbDataAdapter = PF_OVERLAP_ADAPTER(sWhere, pValues)
             Da.Fill(Dt)
             If Dt.Rows.Count = 0 Then
                 iRet = 0
@@ -187,10 +187,10 @@ Partial Module BasForm
     ''' work-table row; otherwise they come from the card's text boxes.
     ''' </summary>
     Function PF_OVERLAP_CARD(ByVal bSave As Boolean, ByVal fSet As Form, Optional ByVal ctlName As String = vbNullString) As Integer
-        Dim rtnValue, sField, sValue As String
+        Dim sWhere, sField, sValue As String
         Dim iRet As Integer
         Dim pValues As New List(Of Object)
-        rtnValue = vbNullString
+        sWhere = vbNullString
 
         If PD_ROWOVERLAP.Length = 0 Then
             Return 0
@@ -199,42 +199,42 @@ Partial Module BasForm
         IEnd_i = PD_ROWOVERLAP.Length - 1
         If bSave = True Then '保存時
             For I = 0 To IEnd_i
-                If Not rtnValue = vbNullString Then
-                    rtnValue = rtnValue & " And "
+                If Not sWhere = vbNullString Then
+                    sWhere = sWhere & " And "
                 End If
                 sField = "F" & CInt(PD_ROWOVERLAP(I)("F_No")).ToString("000")
                 ' Column names pad F_No to three digits, e.g. 7 gives F007, while control names
                 ' below do not, e.g. textField7.
                 sValue = PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)(sField).ToString
-                rtnValue = rtnValue & sField
+                sWhere = sWhere & sField
                 If sValue = vbNullString Then
-                    rtnValue = rtnValue & " Is Null"
+                    sWhere = sWhere & " Is Null"
                 Else
                     Select Case PD_ROWOVERLAP(I)("F_Type").ToString
                         Case "チェック"
-                            rtnValue = rtnValue & " = ?"
+                            sWhere = sWhere & " = ?"
                             pValues.Add(CBool(sValue))
                         Case "日付"
-                            rtnValue = rtnValue & " = #" & CDate(PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)(sField)).ToString("yyyy/MM/dd") & "#"
+                            sWhere = sWhere & " = #" & CDate(PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)(sField)).ToString("yyyy/MM/dd") & "#"
                         Case "日時"
-                            rtnValue = rtnValue & " = #" & CDate(PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)(sField)).ToString("yyyy/MM/dd HH:mm:ss") & "#"
+                            sWhere = sWhere & " = #" & CDate(PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)(sField)).ToString("yyyy/MM/dd HH:mm:ss") & "#"
                         Case "メモ", "メモ画像", "文字列"
-                            rtnValue = rtnValue & " = '" & PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)(sField).ToString.Replace("'", "''") & "'"
+                            sWhere = sWhere & " = '" & PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)(sField).ToString.Replace("'", "''") & "'"
                         Case Else
-                            rtnValue = rtnValue & " = ?"
+                            sWhere = sWhere & " = ?"
                             pValues.Add(CDbl(PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)(sField).ToString))
                     End Select
                 End If
             Next I
-            If rtnValue = vbNullString Then
+            If sWhere = vbNullString Then
                 Return 0
             End If
             If PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)("D_No").ToString <> "0" Then
-                rtnValue = rtnValue & " And D_No <> ?"
+                sWhere = sWhere & " And D_No <> ?"
                 pValues.Add(CInt(PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)("D_No").ToString))
             End If
             Dim Dt As New DataTable
-            Dim Da As OleDbDataAdapter = PF_OVERLAP_ADAPTER(rtnValue, pValues)
+            Dim Da As OleDbDataAdapter = PF_OVERLAP_ADAPTER(sWhere, pValues)
             Da.Fill(Dt)
             If Dt.Rows.Count = 0 Then
                 iRet = 0
@@ -257,40 +257,40 @@ Partial Module BasForm
                 Next
             End If
             For I = 0 To IEnd_i
-                If Not rtnValue = vbNullString Then
-                    rtnValue = rtnValue & " And "
+                If Not sWhere = vbNullString Then
+                    sWhere = sWhere & " And "
                 End If
                 sValue = CType(fSet.Controls("textField" & PD_ROWOVERLAP(I)("F_No").ToString), CS_MaxByteTextBox).Text
-                rtnValue = rtnValue & "F" & CInt(PD_ROWOVERLAP(I)("F_No")).ToString("000")
+                sWhere = sWhere & "F" & CInt(PD_ROWOVERLAP(I)("F_No")).ToString("000")
                 If sValue = vbNullString Then
-                    rtnValue = rtnValue & " Is Null"
+                    sWhere = sWhere & " Is Null"
                 Else
                     Select Case PD_ROWOVERLAP(I)("F_Type").ToString
                         Case "チェック"
-                            rtnValue = rtnValue & " = ?"
+                            sWhere = sWhere & " = ?"
                             pValues.Add(CBool(sValue))
                         Case "日付"
-                            rtnValue = rtnValue & " = #" & CDate(sValue).ToString("yyyy/MM/dd") & "#"
+                            sWhere = sWhere & " = #" & CDate(sValue).ToString("yyyy/MM/dd") & "#"
                         Case "日時"
-                            rtnValue = rtnValue & " = #" & CDate(sValue).ToString("yyyy/MM/dd HH:mm:ss") & "#"
+                            sWhere = sWhere & " = #" & CDate(sValue).ToString("yyyy/MM/dd HH:mm:ss") & "#"
                         Case "メモ", "メモ画像", "文字列"
-                            rtnValue = rtnValue & " = '" & sValue.Replace("'", "''") & "'"
+                            sWhere = sWhere & " = '" & sValue.Replace("'", "''") & "'"
                         Case Else
-                            rtnValue = rtnValue & " = ?"
+                            sWhere = sWhere & " = ?"
                             ' Thousands separators are removed first, so "1,234" becomes 1234.
                             pValues.Add(CDbl(sValue.Replace(",", vbNullString)))
                     End Select
                 End If
             Next I
-            If rtnValue = vbNullString Then
+            If sWhere = vbNullString Then
                 Return 0
             End If
             If CType(fSet.Controls("textD_No"), CS_MaxByteTextBox).Text <> "0" Then
-                rtnValue = rtnValue & " And D_No <> ?"
+                sWhere = sWhere & " And D_No <> ?"
                 pValues.Add(CInt(CType(fSet.Controls("textD_No"), CS_MaxByteTextBox).Text))
             End If
             Dim Dt As New DataTable
-            Dim Da As OleDbDataAdapter = PF_OVERLAP_ADAPTER(rtnValue, pValues)
+            Dim Da As OleDbDataAdapter = PF_OVERLAP_ADAPTER(sWhere, pValues)
             Da.Fill(Dt)
             If Dt.Rows.Count = 0 Then
                 iRet = 0
