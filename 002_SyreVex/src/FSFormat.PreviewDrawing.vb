@@ -332,8 +332,8 @@ Partial Public Class FSFormat
                                 End Select
                             End If
                             ' Item origin on oGraphics, in millimetres times the display rate.
-                            posX = CSng((S_PAPERMARGIN_LEFT + DirectCast(dr(PD_IMAGEDATA_LEFT), Single)) * S_RATE)
-                            posY = CSng((S_PAPERMARGIN_TOP + DirectCast(dr(PD_IMAGEDATA_TOP), Single)) * S_RATE)
+                            posX = (S_PAPERMARGIN_LEFT + DirectCast(dr(PD_IMAGEDATA_LEFT), Single)) * S_RATE
+                            posY = (S_PAPERMARGIN_TOP + DirectCast(dr(PD_IMAGEDATA_TOP), Single)) * S_RATE
 
                             oGraphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
                             g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
@@ -1150,14 +1150,14 @@ Partial Public Class FSFormat
                 Case VP.CtlID.Image, VP.CtlID.Freename 'イメージかフリー枠なら
                     ' Images and free frames are framed at their stored position without the paper
                     ' margin; every other type has the margin added.
-                    posX = CSng(DirectCast(dr(PD_IMAGEDATA_LEFT), Single) * S_RATE)
-                    posY = CSng(DirectCast(dr(PD_IMAGEDATA_TOP), Single) * S_RATE)
+                    posX = DirectCast(dr(PD_IMAGEDATA_LEFT), Single) * S_RATE
+                    posY = DirectCast(dr(PD_IMAGEDATA_TOP), Single) * S_RATE
                 Case Else
-                    posX = CSng((S_PAPERMARGIN_LEFT + DirectCast(dr(PD_IMAGEDATA_LEFT), Single)) * S_RATE)
-                    posY = CSng((S_PAPERMARGIN_TOP + DirectCast(dr(PD_IMAGEDATA_TOP), Single)) * S_RATE)
+                    posX = (S_PAPERMARGIN_LEFT + DirectCast(dr(PD_IMAGEDATA_LEFT), Single)) * S_RATE
+                    posY = (S_PAPERMARGIN_TOP + DirectCast(dr(PD_IMAGEDATA_TOP), Single)) * S_RATE
             End Select
 
-            oGraphics.DrawRectangle(Pen01, posX, posY, CSng(DirectCast(dr(PD_IMAGEDATA_WIDTH), Single) * S_RATE), CSng(DirectCast(dr(PD_IMAGEDATA_HEIGHT), Single) * S_RATE)) '罫線
+            oGraphics.DrawRectangle(Pen01, posX, posY, DirectCast(dr(PD_IMAGEDATA_WIDTH), Single) * S_RATE, DirectCast(dr(PD_IMAGEDATA_HEIGHT), Single) * S_RATE) '罫線
             Pen01.Dispose()
             ' Clears NoClip so it does not carry over to the next item through the shared
             ' StringFormat.
