@@ -1108,7 +1108,7 @@ Partial Public Class FSFormat
                 Case 5, 8 : lColor = PD_PRINTIMAGE_COLOR_CONST         '印刷時固定文字,レイアウト時固定文字
                 Case 21 To 29 : lColor = PD_PRINTIMAGE_COLOR_OUTSIDE       '外装関連
                 ' Type 7 gets a transparent frame, so it is drawn but not visible.
-                Case 7 : lColor = System.Drawing.Color.Transparent
+                Case VP.CtlID.Graphic : lColor = System.Drawing.Color.Transparent
                 Case Else : lColor = System.Drawing.Color.Black
             End Select
             '----------------------------------------
