@@ -74,8 +74,8 @@ Partial Public Class FSFormat
                                          pic.Top + S_MAINPICTUREBOX.PointToClient(mousePosition).Y - sBasePnt.Y)
                         ' Types 11 and 12, and section 1 when S_LISTSETTING is off, may go up to
                         ' the paper edge. Everything else is held inside the top and left margins.
-                        If 11 = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) _
-                        OrElse 12 = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) _
+                        If VP.CtlID.Image = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) _
+                        OrElse VP.CtlID.Freename = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) _
                         OrElse (Not S_LISTSETTING _
                                 AndAlso 1 = CInt(sDataRow(BasConst.PD_IMAGEDATA_SECTION))) Then
                             If 0 > Mpnt.X Then
@@ -101,7 +101,7 @@ Partial Public Class FSFormat
                         sDataRow(BasConst.PD_IMAGEDATAwCtlTop) = pic.Top
                         sDataRow(BasConst.PD_IMAGEDATAwCtlLeft) = pic.Left
 
-                        If 7 = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) Then
+                        If VP.CtlID.Graphic = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) Then
                             If 0 = CByte(sDataRow(BasConst.PD_IMAGEDATA_GRAPHICTYPE)) _
                                 AndAlso 2 = CByte(sDataRow(BasConst.PD_IMAGEDATA_GRAPHICSLOPE)) Then
                                 ' Pixels become millimetres via PD_PIXELSMM / S_RATE, measured
@@ -121,8 +121,8 @@ Partial Public Class FSFormat
                                 sDataRow(BasConst.PD_IMAGEDATA_TOP) = (pic.Top - 1) * BasConst.PD_PIXELSMM_Y / S_RATE - S_PAPERMARGIN_TOP
                             End If
                         Else
-                            If 11 = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) _
-                                OrElse 12 = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) Then
+                            If VP.CtlID.Image = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) _
+                                OrElse VP.CtlID.Freename = CInt(sDataRow(BasConst.PD_IMAGEDATA_TYPE)) Then
                                 ' Types 11 and 12 are stored from the paper edge, not the margin.
                                 ' This matches their clamp to 0 above.
                                 sDataRow(BasConst.PD_IMAGEDATA_LEFT) = pic.Left * BasConst.PD_PIXELSMM_X / S_RATE
