@@ -240,7 +240,7 @@ Partial Public Class FSFormat
             ' with graphic type 0, which is dropped only when both are non-positive. For example,
             ' height 0 and width 5 is kept, while 0 and 0 is skipped.
             If CType(row(PD_IMAGEDATA_HEIGHT), Single) <= 0 OrElse CType(row(PD_IMAGEDATA_WIDTH), Single) <= 0 Then
-                If CType(row(PD_IMAGEDATA_TYPE), Integer) = 7 AndAlso CType(row(PD_IMAGEDATA_GRAPHICTYPE), Byte) = 0 Then
+                If CType(row(PD_IMAGEDATA_TYPE), Integer) = VP.CtlID.Graphic AndAlso CType(row(PD_IMAGEDATA_GRAPHICTYPE), Byte) = 0 Then
                     If CType(row(PD_IMAGEDATA_HEIGHT), Single) <= 0 AndAlso CType(row(PD_IMAGEDATA_WIDTH), Single) <= 0 Then
                         Continue For
                     End If
