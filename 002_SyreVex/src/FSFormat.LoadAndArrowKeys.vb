@@ -142,7 +142,7 @@ Partial Public Class FSFormat
                 For Each dr As DataRow In drs
                     Dim sngLeft As Single = Math.Max(0, DirectCast(dr(PD_IMAGEDATA_LEFT), Single) + S_SNGMOVEX)
                     Dim sngTop As Single = Math.Max(0, DirectCast(dr(PD_IMAGEDATA_TOP), Single) + S_SNGMOVEY)
-                    If DirectCast(dr(PD_IMAGEDATA_TYPE), Integer) <> 11 AndAlso DirectCast(dr(PD_IMAGEDATA_TYPE), Integer) <> 12 Then
+                    If DirectCast(dr(PD_IMAGEDATA_TYPE), Integer) <> VP.CtlID.Image AndAlso DirectCast(dr(PD_IMAGEDATA_TYPE), Integer) <> VP.CtlID.Freename Then
                         sngLeft += S_PAPERMARGIN_LEFT
                         sngTop += S_PAPERMARGIN_TOP
                     End If
