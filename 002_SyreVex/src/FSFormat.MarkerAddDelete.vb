@@ -127,7 +127,7 @@ Partial Public Class FSFormat
                     objCtls.Cursor = Cursors.SizeNWSE
                     strNameChain &= objCtls.Name & ";"
                 End If
-            Case 7
+            Case VP.CtlID.Graphic
                 ' Graphic type 0 gets "PtLn" names and any other value gets "PtBx". The eight
                 ' handle positions are the same in both.
                 Select Case CType(row.Item(BasConst.PD_IMAGEDATA_GRAPHICTYPE), Byte)
@@ -405,7 +405,7 @@ Partial Public Class FSFormat
                         End If
                     Next
                 End If
-            Case 7
+            Case VP.CtlID.Graphic
                 Select Case CType(row.Item(BasConst.PD_IMAGEDATA_GRAPHICTYPE), Byte)
                     Case 0
                         For i As Integer = 0 To 8 - 1
