@@ -361,7 +361,7 @@ Partial Public Class FSFormat
                     ' Types 7, 11 and 12 resize on both axes and, for graphic type 0, may also
                     ' rewrite the stored slope.
                     Case 7, 11, 12
-                        If 11 = CType(Dr(Op.PD_IMAGEDATA_TYPE), Integer) OrElse 12 = CType(Dr(Op.PD_IMAGEDATA_TYPE), Integer) Then
+                        If VP.CtlID.Image = CType(Dr(Op.PD_IMAGEDATA_TYPE), Integer) OrElse VP.CtlID.Freename = CType(Dr(Op.PD_IMAGEDATA_TYPE), Integer) Then
                             ' Types 11 and 12 always get alignment 6 when resized.
                             Dr(Op.PD_IMAGEDATA_ALIGN) = 6
                         End If
@@ -752,7 +752,7 @@ Partial Public Class FSFormat
 
                 ' Types 11 and 12 store their position without the paper margin offset. All other
                 ' types store it relative to the margins. Width and height never include a margin.
-                If 11 = CType(Dr(Op.PD_IMAGEDATA_TYPE), Integer) OrElse 12 = CType(Dr(Op.PD_IMAGEDATA_TYPE), Integer) Then
+                If VP.CtlID.Image = CType(Dr(Op.PD_IMAGEDATA_TYPE), Integer) OrElse VP.CtlID.Freename = CType(Dr(Op.PD_IMAGEDATA_TYPE), Integer) Then
                     Dr(Op.PD_IMAGEDATA_LEFT) = CtlPic.Left * ImgRate
                     Dr(Op.PD_IMAGEDATA_TOP) = CtlPic.Top * ImgRateY
                 Else
