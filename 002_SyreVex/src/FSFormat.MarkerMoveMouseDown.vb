@@ -115,7 +115,7 @@ Partial Public Class FSFormat
 					End If
 				' Type 7 uses the line handle set when GRAPHICTYPE is 0, and the box handle set
 				' otherwise.
-				Case 7
+				Case VP.CtlID.Graphic
 					Dim pictureStatusType As Byte = DirectCast(row(PD_IMAGEDATA_GRAPHICTYPE), Byte)
 					If (pictureStatusType = 0) Then
 						JoTopX = PicLeft + PicWidth \ 2
@@ -190,7 +190,7 @@ Partial Public Class FSFormat
 					End If
 				' Types 11 and 12 share the box handle names, so they need the PtBx handle
 				' controls.
-				Case 11, 12
+				Case VP.CtlID.Image, VP.CtlID.Freename
 					JoTopX = PicLeft + PicWidth \ 2
 					JoLeftY = PicTop + PicHeight \ 2
 					With DirectCast(S_MAINPICTUREBOX.Controls("PtBxTL" & CtlName), PictureBox)
