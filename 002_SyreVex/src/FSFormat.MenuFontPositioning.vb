@@ -341,7 +341,7 @@ Err_:
             ThisLeft = DirectCast(ThisROW.Item(PD_IMAGEDATA_LEFT), Single)
             ThisTop = DirectCast(ThisROW.Item(PD_IMAGEDATA_TOP), Single)
             Select Case DirectCast(ThisROW.Item(PD_IMAGEDATA_TYPE), Integer)
-                Case 11, 12  '背景扱いの種類
+                Case VP.CtlID.Image, VP.CtlID.Freename  '背景扱いの種類
                     singlePointBackImg = True
                 Case Else
             End Select
@@ -362,7 +362,7 @@ Err_:
             Else
                 ' Later rows are taken by the first row's rule, without the margin for a background
                 ' type or section 1 outside list setting. Any difference marks that axis as mixed.
-                Dim NoMargin As Boolean = 11 = DirectCast(ThisROW.Item(PD_IMAGEDATA_TYPE), Integer) OrElse 12 = DirectCast(ThisROW.Item(PD_IMAGEDATA_TYPE), Integer) _
+                Dim NoMargin As Boolean = VP.CtlID.Image = DirectCast(ThisROW.Item(PD_IMAGEDATA_TYPE), Integer) OrElse VP.CtlID.Freename = DirectCast(ThisROW.Item(PD_IMAGEDATA_TYPE), Integer) _
                     OrElse Not S_LISTSETTING AndAlso DirectCast(ThisROW.Item(PD_IMAGEDATA_SECTION), Integer) = 1
                 If PD_PRINTIMAGE_SET.sRECTTOP <> If(NoMargin, ThisTop, ThisTop + S_PAPERMARGIN_TOP) Then EcheckTop = False
                 If PD_PRINTIMAGE_SET.sRECTLEFT <> If(NoMargin, ThisLeft, ThisLeft + S_PAPERMARGIN_LEFT) Then EcheckLeft = False
@@ -412,8 +412,8 @@ Err_:
                 For Each thisROW As DataRow In ThisRows
                     ImgClass = DirectCast(thisROW.Item(PD_IMAGEDATAwCtlObj), PictureBox)
                     If PutTop <> -999 Then
-                        If 11 = DirectCast(thisROW.Item(PD_IMAGEDATA_TYPE), Integer) _
-                           OrElse 12 = DirectCast(thisROW.Item(PD_IMAGEDATA_TYPE), Integer) Then
+                        If VP.CtlID.Image = DirectCast(thisROW.Item(PD_IMAGEDATA_TYPE), Integer) _
+                           OrElse VP.CtlID.Freename = DirectCast(thisROW.Item(PD_IMAGEDATA_TYPE), Integer) Then
                             thisROW.Item(PD_IMAGEDATA_TOP) = PutTop + S_PAPERMARGIN_TOP
                         Else
                             thisROW.Item(PD_IMAGEDATA_TOP) = PutTop
@@ -422,8 +422,8 @@ Err_:
                         thisROW.Item(PD_IMAGEDATAwCtlTop) = VputTop
                     End If
                     If PutLeft <> -999 Then
-                        If 11 = DirectCast(thisROW.Item(PD_IMAGEDATA_TYPE), Integer) _
-                            OrElse 12 = DirectCast(thisROW.Item(PD_IMAGEDATA_TYPE), Integer) Then
+                        If VP.CtlID.Image = DirectCast(thisROW.Item(PD_IMAGEDATA_TYPE), Integer) _
+                            OrElse VP.CtlID.Freename = DirectCast(thisROW.Item(PD_IMAGEDATA_TYPE), Integer) Then
                             thisROW.Item(PD_IMAGEDATA_LEFT) = PutLeft + S_PAPERMARGIN_LEFT
                         Else
                             thisROW.Item(PD_IMAGEDATA_LEFT) = PutLeft
