@@ -250,8 +250,8 @@ Partial Public Class FSFormat
                 intImgKaKuDo = CInt(row(PD_IMAGEDATA_KAKUDO))
 
                 Select Case CInt(row(PD_IMAGEDATA_TYPE))
-                    Case 11, 12  'ビットマップファイル
-                        If CS_PRINTGO AndAlso 12 = CInt(row(PD_IMAGEDATA_TYPE)) Then
+                    Case VP.CtlID.Image, VP.CtlID.Freename  'ビットマップファイル
+                        If CS_PRINTGO AndAlso VP.CtlID.Freename = CInt(row(PD_IMAGEDATA_TYPE)) Then
                             '印刷指示（CS_PRINTGO＝True）の場合は、テスト印刷データのイメージ印刷はなし（ギャラリーイメージを示すだけ）
                             Continue For
                         End If
