@@ -50,7 +50,7 @@ Partial Public Class FSFormat
                 'デフォルト幅比較
                 If CSng(.Rows(iR)(BasConst.PD_IMAGEDATA_HEIGHT)) <= 0 OrElse _
                    CSng(.Rows(iR)(BasConst.PD_IMAGEDATA_WIDTH)) <= 0 Then      '幅が規定値未満
-                    If CInt(.Rows(iR)(BasConst.PD_IMAGEDATA_TYPE)) = 7 AndAlso _
+                    If CInt(.Rows(iR)(BasConst.PD_IMAGEDATA_TYPE)) = VP.CtlID.Graphic AndAlso _
                        CByte(.Rows(iR)(BasConst.PD_IMAGEDATA_GRAPHICTYPE)) = 0 Then
                         '罫線に対しては0を容認
                         If CSng(.Rows(iR)(BasConst.PD_IMAGEDATA_HEIGHT)) <= 0 AndAlso _
@@ -284,7 +284,7 @@ Partial Public Class FSFormat
                 With loCNTL
                     ' The thickness is divided by the scale and rounded by CInt, half to even.
                     ' Anything under 0.3 is forced to 1 pixel so the line stays visible.
-                    If iType = 7 AndAlso CByte(gRW(BasConst.PD_IMAGEDATA_GRAPHICTYPE)) = 0 AndAlso CByte(gRW(BasConst.PD_IMAGEDATA_GRAPHICSLOPE)) = 3 Then
+                    If iType = VP.CtlID.Graphic AndAlso CByte(gRW(BasConst.PD_IMAGEDATA_GRAPHICTYPE)) = 0 AndAlso CByte(gRW(BasConst.PD_IMAGEDATA_GRAPHICSLOPE)) = 3 Then
                         '縦罫線の場合
                         If CSng(gRW(BasConst.PD_IMAGEDATA_GRAPHICLINE)) < 0.3 Then
                             .Width = 1
@@ -292,7 +292,7 @@ Partial Public Class FSFormat
                             .Width = CInt(CSng(gRW(BasConst.PD_IMAGEDATA_GRAPHICLINE)) / BasConst.PD_PIXELSMM_Y)
                         End If
                         .Left = CInt((CSng(gRW(BasConst.PD_IMAGEDATA_LEFT)) + S_PAPERMARGIN_LEFT) / BasConst.PD_PIXELSMM_X) - 1
-                    ElseIf iType = 11 OrElse iType = 12 OrElse (S_LISTSETTING = False AndAlso CInt(gRW(BasConst.PD_IMAGEDATA_SECTION)) = 1) Then
+                    ElseIf iType = VP.CtlID.Image OrElse iType = VP.CtlID.Freename OrElse (S_LISTSETTING = False AndAlso CInt(gRW(BasConst.PD_IMAGEDATA_SECTION)) = 1) Then
                         '材料関連情報はリスト設定以外は存在しない
                         .Left = CInt(CSng(gRW(BasConst.PD_IMAGEDATA_LEFT)) / BasConst.PD_PIXELSMM_X)
                         .Width = CInt(CSng(gRW(BasConst.PD_IMAGEDATA_WIDTH)) / BasConst.PD_PIXELSMM_X)
@@ -300,7 +300,7 @@ Partial Public Class FSFormat
                         .Left = CInt((CSng(gRW(BasConst.PD_IMAGEDATA_LEFT)) + S_PAPERMARGIN_LEFT) / BasConst.PD_PIXELSMM_X)
                         .Width = CInt(CSng(gRW(BasConst.PD_IMAGEDATA_WIDTH)) / BasConst.PD_PIXELSMM_X)
                     End If
-                    If iType = 7 AndAlso CByte(gRW(BasConst.PD_IMAGEDATA_GRAPHICTYPE)) = 0 AndAlso CByte(gRW(BasConst.PD_IMAGEDATA_GRAPHICSLOPE)) = 2 Then
+                    If iType = VP.CtlID.Graphic AndAlso CByte(gRW(BasConst.PD_IMAGEDATA_GRAPHICTYPE)) = 0 AndAlso CByte(gRW(BasConst.PD_IMAGEDATA_GRAPHICSLOPE)) = 2 Then
                         '横罫線の場合
                         If CSng(gRW(BasConst.PD_IMAGEDATA_GRAPHICLINE)) < 0.3 Then
                             .Height = 1
@@ -308,7 +308,7 @@ Partial Public Class FSFormat
                             .Height = CInt(CSng(gRW(BasConst.PD_IMAGEDATA_GRAPHICLINE)) / BasConst.PD_PIXELSMM_Y)
                         End If
                         .Top = CInt((CSng(gRW(BasConst.PD_IMAGEDATA_TOP)) + S_PAPERMARGIN_TOP) / BasConst.PD_PIXELSMM_Y) - 1
-                    ElseIf iType = 11 OrElse iType = 12 OrElse (S_LISTSETTING = False AndAlso CInt(gRW(BasConst.PD_IMAGEDATA_SECTION)) = 1) Then
+                    ElseIf iType = VP.CtlID.Image OrElse iType = VP.CtlID.Freename OrElse (S_LISTSETTING = False AndAlso CInt(gRW(BasConst.PD_IMAGEDATA_SECTION)) = 1) Then
                         '材料関連情報はリスト設定以外は存在しない
                         .Top = CInt(CSng(gRW(BasConst.PD_IMAGEDATA_TOP)) / BasConst.PD_PIXELSMM_Y)
                         .Height = CInt(CSng(gRW(BasConst.PD_IMAGEDATA_HEIGHT)) / BasConst.PD_PIXELSMM_Y)
