@@ -266,10 +266,10 @@ Partial Public Class FSFormat
                     ' Stored values are pixels times PD_PIXELSMM divided by S_RATE, so S_RATE must
                     ' not be zero. For example, 40 pixels with a factor of 0.5 and a rate of 2
                     ' gives 10.
-                    dr.Item("ImgTop") = CSng(.Top * PD_PIXELSMM_Y / Me.S_RATE)
+                    dr.Item("ImgTop") = .Top * PD_PIXELSMM_Y / Me.S_RATE
                     dr.Item("ImgHeight") = 0
-                    dr.Item("ImgLeft") = CSng(.Left * PD_PIXELSMM_X / Me.S_RATE)
-                    dr.Item("ImgWidth") = CSng(.Width * PD_PIXELSMM_X / Me.S_RATE)
+                    dr.Item("ImgLeft") = .Left * PD_PIXELSMM_X / Me.S_RATE
+                    dr.Item("ImgWidth") = .Width * PD_PIXELSMM_X / Me.S_RATE
 
                 End With
 
@@ -279,10 +279,10 @@ Partial Public Class FSFormat
                     .Size = New Size(CInt(30 / PD_PIXELSMM_X), CInt(30 / PD_PIXELSMM_Y))
 
                     dr.Item("ImgGraphicType") = 2
-                    dr.Item("ImgTop") = CSng(.Top * PD_PIXELSMM_Y / Me.S_RATE)
-                    dr.Item("ImgHeight") = CSng(.Height * PD_PIXELSMM_Y / Me.S_RATE)
-                    dr.Item("ImgLeft") = CSng(.Left * PD_PIXELSMM_X / Me.S_RATE)
-                    dr.Item("ImgWidth") = CSng(.Width * PD_PIXELSMM_X / Me.S_RATE)
+                    dr.Item("ImgTop") = .Top * PD_PIXELSMM_Y / Me.S_RATE
+                    dr.Item("ImgHeight") = .Height * PD_PIXELSMM_Y / Me.S_RATE
+                    dr.Item("ImgLeft") = .Left * PD_PIXELSMM_X / Me.S_RATE
+                    dr.Item("ImgWidth") = .Width * PD_PIXELSMM_X / Me.S_RATE
 
                 End With
             Case Else
@@ -291,10 +291,10 @@ Partial Public Class FSFormat
                     .Size = New Size(CInt(30 / PD_PIXELSMM_X), CInt(30 / PD_PIXELSMM_Y))
 
                     dr.Item("ImgGraphicType") = 1
-                    dr.Item("ImgTop") = CSng(.Top * PD_PIXELSMM_Y / Me.S_RATE)
-                    dr.Item("ImgHeight") = CSng(.Height * PD_PIXELSMM_Y / Me.S_RATE)
-                    dr.Item("ImgLeft") = CSng(.Left * PD_PIXELSMM_X / Me.S_RATE)
-                    dr.Item("ImgWidth") = CSng(.Width * PD_PIXELSMM_X / Me.S_RATE)
+                    dr.Item("ImgTop") = .Top * PD_PIXELSMM_Y / Me.S_RATE
+                    dr.Item("ImgHeight") = .Height * PD_PIXELSMM_Y / Me.S_RATE
+                    dr.Item("ImgLeft") = .Left * PD_PIXELSMM_X / Me.S_RATE
+                    dr.Item("ImgWidth") = .Width * PD_PIXELSMM_X / Me.S_RATE
 
                 End With
         End Select
@@ -381,7 +381,7 @@ Partial Public Class FSFormat
         ' keep their selection.
         If msControlFirstMarker = False Then
 
-            If Not CBool(Control.ModifierKeys = Keys.Control) Then
+            If Not (Control.ModifierKeys = Keys.Control) Then
 
                 msDELETEdr = S_DATATABLE_FORMAT.Select("CtlDelete = False And ImgLock = False And CtlSelect = True And CtlName <> '" & S_MOUSEDOWN & "'")
                 If 0 < msDELETEdr.Length Then
