@@ -184,7 +184,7 @@ Partial Public Class FSFormat
                         ' A line thinner than 1 px at this zoom gets a fixed 2 px tall control.
                         If 1 > sLine Then
                             ctls.Top = CInt(((ptop + S_PAPERMARGIN_TOP) * pwYmm - 1) * S_RATE)
-                            ctls.Height = CInt(2)
+                            ctls.Height = 2
                         Else
                             ctls.Top = CInt((ptop + S_PAPERMARGIN_TOP) * pwYmm * S_RATE - sLine * 0.5)
                             ' The control is 2 px taller than the line thickness.
@@ -197,7 +197,7 @@ Partial Public Class FSFormat
                         ctls.Height = CInt(pheight * pwYmm * S_RATE)
                         If 1 > sLine Then
                             ctls.Left = CInt(((pleft + S_PAPERMARGIN_LEFT) * pwXmm - 1) * S_RATE)
-                            ctls.Width = CInt(2)
+                            ctls.Width = 2
                         Else
                             ctls.Left = CInt((pleft + S_PAPERMARGIN_LEFT) * pwXmm * S_RATE - sLine * 0.5)
                             ctls.Width = CInt(sLine + 2)
