@@ -308,10 +308,10 @@ Partial Public Class FSFormat
                     ' The element's Left and Top are offset by the screen position of the main
                     ' picture box client origin. DrawReversibleFrame works in screen coordinates,
                     ' not control coordinates.
-                    wRctP = New Rectangle(CInt(WintMovemntX1 + wMAIN_Screen_Point.X),
-                                          CInt(WintMovemntY1 + wMAIN_Screen_Point.Y),
-                                          CInt(WintMovemntW1),
-                                          CInt(WintMovemntH1))
+                    wRctP = New Rectangle(WintMovemntX1 + wMAIN_Screen_Point.X,
+                                          WintMovemntY1 + wMAIN_Screen_Point.Y,
+                                          WintMovemntW1,
+                                          WintMovemntH1)
 
                     'チェックの厳密化
                     If wRctP.X < SRctArea.X Then
@@ -452,10 +452,10 @@ Partial Public Class FSFormat
                             End If
                     End Select
 
-                    wRctP = New Rectangle(CInt(WintMovemntX1 + wMAIN_Screen_Point.X),
-                                          CInt(WintMovemntY1 + wMAIN_Screen_Point.Y),
-                                          CInt(WintMovemntW1),
-                                          CInt(WintMovemntH1))
+                    wRctP = New Rectangle(WintMovemntX1 + wMAIN_Screen_Point.X,
+                                          WintMovemntY1 + wMAIN_Screen_Point.Y,
+                                          WintMovemntW1,
+                                          WintMovemntH1)
 
                     'チェックの厳密化
                     If wRctP.X < SRctArea.X Then
