@@ -9,7 +9,6 @@ Partial Public Class FSFormat
     Private Sub SretCalculation()
         Dim WrCount As Integer
         Dim WdRows As DataRow()
-        Dim WrCalculation As Integer
         Dim Wskisu As String
 
 
@@ -42,11 +41,10 @@ Partial Public Class FSFormat
 
         dSCulcu.csImgTbl = CS_FormatTable
         dSCulcu.Tag = MyBase.Text
-        WrCalculation = dSCulcu.ShowDialog
 
         ' The undo state is recorded only after OK and before any row changes, so a cancelled
         ' dialog leaves no undo step.
-        If Windows.Forms.DialogResult.OK = WrCalculation Then
+        If Windows.Forms.DialogResult.OK = dSCulcu.ShowDialog Then
 
             'ステータス更新
             SrecUndoRedo()
@@ -278,7 +276,6 @@ Partial Public Class FSFormat
         Dim WblnSet5 As Boolean = True
         Dim WblnSet6 As Boolean = True
         Dim WblnSet7 As Boolean = True
-        Dim WrImgset As Integer
 
 
         WdRows = S_DATATABLE_FORMAT.Select("CtlDelete = False And ImgLock = False And CtlSelect = True")
@@ -350,9 +347,8 @@ Partial Public Class FSFormat
         'イメージ設定表示
         Dim dSImage As New dSImage
         dSImage.Tag = MyBase.Text
-        WrImgset = dSImage.ShowDialog
 
-        If Windows.Forms.DialogResult.OK = WrImgset Then
+        If Windows.Forms.DialogResult.OK = dSImage.ShowDialog Then
 
             'ステータス更新
             SrecUndoRedo()
@@ -412,7 +408,6 @@ Partial Public Class FSFormat
 
 #Region "バーコード設定"
     Private Sub SretBarcode()
-        Dim WrBarcodeSet As Integer
         Dim WdRows As DataRow()
 
         WdRows = S_DATATABLE_FORMAT.Select("CtlDelete = False And ImgLock = False And CtlSelect = True")
@@ -470,9 +465,8 @@ Partial Public Class FSFormat
         'バーコード設定表示
         Dim dSBarCode As New dSBarCode
         dSBarCode.Tag = Me.Text
-        WrBarcodeSet = dSBarCode.ShowDialog
 
-        If Windows.Forms.DialogResult.OK = WrBarcodeSet Then
+        If Windows.Forms.DialogResult.OK = dSBarCode.ShowDialog Then
             Dim WintWidth As Integer = 0
             Dim WintHeight As Integer = 0
             Dim WsngPIXELSMM_X As Single = PD_PIXELSMM_X / S_RATE
