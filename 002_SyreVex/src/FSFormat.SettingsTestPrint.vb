@@ -507,9 +507,7 @@ Partial Public Class FSFormat
 
         Dim dSTesrtPrintSet As New dSTestPrintSet
         ' Nothing is read or printed unless the dialog returns OK.
-        Dim jump As Boolean = System.Windows.Forms.DialogResult.OK = dSTesrtPrintSet.ShowDialog(Me)
-
-        If jump Then
+        If System.Windows.Forms.DialogResult.OK = dSTesrtPrintSet.ShowDialog(Me) Then
 
             CS_TESTPAGE = dSTesrtPrintSet.customPrintPage
 
