@@ -12,8 +12,7 @@ Partial Public Class FSFormat
 
             Case MouseButtons.Right
                 'メニューの表示
-                Dim POS As Point = Cursor.Position
-                Me.popMenu.Show(POS)
+                Me.popMenu.Show(Cursor.Position)
         End Select
     End Sub
     '*********************************************************************************
