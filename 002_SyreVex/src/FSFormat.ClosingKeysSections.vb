@@ -11,20 +11,20 @@ Partial Public Class FSFormat
 
         'Mdi 子画面を全て閉じたか確認し、閉じたのならMDI親画面を元に戻す（最小化などを解除） 
 
-        Dim dummy As Boolean = False
+        Dim otherDesignerOpen As Boolean = False
         ' This form can still be among the MDI children while FormClosed runs, so it is skipped by
         ' reference. Another open layout screen is recognised by its Name.
         For Each f As Form In FMMain.MdiChildren
             If f Is Me Then
             ElseIf f.Name = "fSFormat" Then
-                dummy = True
+                otherDesignerOpen = True
                 Exit For
             End If
         Next
 
         ' While another layout screen is still open, the parent's child windows and menu are left
         ' as they are.
-        If dummy = True Then
+        If otherDesignerOpen = True Then
             Exit Sub
         End If
 
@@ -91,15 +91,15 @@ Partial Public Class FSFormat
             ' Deleted rows are skipped, so a deleted but still-flagged selection does not count as
             ' a selection.
             Case Keys.C, Keys.X, Keys.Delete        '選択されたオブジェクトの存在チェック
-                Dim dummy As Boolean = False
+                Dim anySelected As Boolean = False
                 For Each sRow As DataRow In S_DATATABLE_FORMAT.Rows
                     If CBool(sRow("CtlDelete")) = True Then Continue For
                     If CBool(sRow("CtlSelect")) = True Then
-                        dummy = True
+                        anySelected = True
                         Exit For
                     End If
                 Next
-                If dummy Then
+                If anySelected Then
                     ' Delete is tested before the modifier check, so Delete works with or without
                     ' Ctrl, Shift or Alt.
                     If e.KeyCode = Keys.Delete Then     'Deleteキー
