@@ -31,7 +31,7 @@ Partial Public Class FSFormat
         End If
         Dim intImageTop As Integer = 0  'エリア上マージン
         Dim intImageLeft As Integer = 0 'エリア内側マージン
-        Dim intFontHeight As Single = 0.0F  'フォントの伸長率
+        Dim sngFontRate As Single = 0.0F  'フォントの伸長率
         Dim sngFontRateY As Single = 1.0F   'フォントのY方向の伸長率
         Dim sngFontRateX As Single = 1.0F   'フォントのX方向の伸長率
         ' HardMarginX/Y are in hundredths of an inch, and 0.254 turns them into millimetres. For
@@ -309,24 +309,24 @@ Partial Public Class FSFormat
                                 '縦横のフレームサイズに対する画像の縮小率を設定
                                 Select Case intImgKaKuDo
                                     ' The fit keeps the aspect ratio. The axis that gives the
-                                    ' smaller ratio limits the scale, and intFontHeight is reused
+                                    ' smaller ratio limits the scale, and sngFontRate is reused
                                     ' as that scale factor.
                                     Case 90, 270
                                         If sngImgHeightWork / doctImg.Width * PD_PIXELSMM_X <= sngImgWidthWork / doctImg.Height * PD_PIXELSMM_Y Then
-                                            intFontHeight = sngImgHeight / doctImg.Width * PD_PIXELSMM_X
+                                            sngFontRate = sngImgHeight / doctImg.Width * PD_PIXELSMM_X
                                         Else
-                                            intFontHeight = sngImgWidth / doctImg.Height * PD_PIXELSMM_Y
+                                            sngFontRate = sngImgWidth / doctImg.Height * PD_PIXELSMM_Y
                                         End If
                                     Case Else
                                         If sngImgHeightWork / doctImg.Height * PD_PIXELSMM_X <= sngImgWidthWork / doctImg.Width * PD_PIXELSMM_Y Then
-                                            intFontHeight = sngImgHeight / doctImg.Height * PD_PIXELSMM_Y
+                                            sngFontRate = sngImgHeight / doctImg.Height * PD_PIXELSMM_Y
                                         Else
-                                            intFontHeight = sngImgWidth / doctImg.Width * PD_PIXELSMM_X
+                                            sngFontRate = sngImgWidth / doctImg.Width * PD_PIXELSMM_X
                                         End If
                                 End Select
                                 '当該縮小率にて縮小・拡大後の幅と高さを取得
-                                Dim sngDrawWidth As Single = doctImg.Width * intFontHeight * PD_PIXELSMM_X
-                                Dim sngDrawHeight As Single = doctImg.Height * intFontHeight * PD_PIXELSMM_Y
+                                Dim sngDrawWidth As Single = doctImg.Width * sngFontRate * PD_PIXELSMM_X
+                                Dim sngDrawHeight As Single = doctImg.Height * sngFontRate * PD_PIXELSMM_Y
                                 Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                     Case 90, 270
                                         ' The leftover space is split evenly. For example, a 40 mm
@@ -339,8 +339,8 @@ Partial Public Class FSFormat
                                         objGra.TranslateTransform((sngImgWidth - sngDrawWidth) * 0.5F, (sngImgHeight - sngDrawHeight) * 0.5F)
                                         graGra.TranslateTransform((sngImgWidth - sngDrawWidth) * 0.5F, (sngImgHeight - sngDrawHeight) * 0.5F)
                                 End Select
-                                objGra.DrawImage(doctImg, 0, 0, doctImg.Width * PD_PIXELSMM_X * intFontHeight, doctImg.Height * PD_PIXELSMM_Y * intFontHeight)
-                                graGra.DrawImage(doctImg, 0, 0, doctImg.Width * PD_PIXELSMM_X * intFontHeight, doctImg.Height * PD_PIXELSMM_Y * intFontHeight)
+                                objGra.DrawImage(doctImg, 0, 0, doctImg.Width * PD_PIXELSMM_X * sngFontRate, doctImg.Height * PD_PIXELSMM_Y * sngFontRate)
+                                graGra.DrawImage(doctImg, 0, 0, doctImg.Width * PD_PIXELSMM_X * sngFontRate, doctImg.Height * PD_PIXELSMM_Y * sngFontRate)
                         End Select
                         '当該読み込みビットマップを開放
                         doctImg.Dispose()
@@ -463,19 +463,19 @@ Partial Public Class FSFormat
                                         Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                             Case 90, 270
                                                 If sngImgHeight / (doctImg.Width * PD_PIXELSMM_X) <= sngImgWidth / (doctImg.Height * PD_PIXELSMM_Y) Then
-                                                    intFontHeight = sngImgHeight / doctImg.Width * PD_PIXELSMM_X
+                                                    sngFontRate = sngImgHeight / doctImg.Width * PD_PIXELSMM_X
                                                 Else
-                                                    intFontHeight = sngImgWidth / doctImg.Height * PD_PIXELSMM_Y
+                                                    sngFontRate = sngImgWidth / doctImg.Height * PD_PIXELSMM_Y
                                                 End If
                                             Case Else
                                                 If sngImgHeight / (doctImg.Height * PD_PIXELSMM_X) <= sngImgWidth / (doctImg.Width * PD_PIXELSMM_Y) Then
-                                                    intFontHeight = sngImgHeight / doctImg.Height * PD_PIXELSMM_Y
+                                                    sngFontRate = sngImgHeight / doctImg.Height * PD_PIXELSMM_Y
                                                 Else
-                                                    intFontHeight = sngImgWidth / doctImg.Width * PD_PIXELSMM_X
+                                                    sngFontRate = sngImgWidth / doctImg.Width * PD_PIXELSMM_X
                                                 End If
                                         End Select
-                                        Dim sngBarDrawWidth As Single = doctImg.Width * intFontHeight * PD_PIXELSMM_X
-                                        Dim sngBarDrawHeight As Single = doctImg.Height * intFontHeight * PD_PIXELSMM_Y
+                                        Dim sngBarDrawWidth As Single = doctImg.Width * sngFontRate * PD_PIXELSMM_X
+                                        Dim sngBarDrawHeight As Single = doctImg.Height * sngFontRate * PD_PIXELSMM_Y
                                         Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                             Case 90, 270
                                                 objGra.TranslateTransform(((sngImgHeight - sngBarDrawWidth) * 0.5F), ((sngImgWidth - sngBarDrawHeight) * 0.5F))
@@ -485,8 +485,8 @@ Partial Public Class FSFormat
                                                 graGra.TranslateTransform(((sngImgWidth - sngBarDrawWidth) * 0.5F), ((sngImgHeight - sngBarDrawHeight) * 0.5F))
                                         End Select
                                         '印刷用スクリーン座標を移動してから印刷
-                                        objGra.DrawImage(doctImg, 0, 0, doctImg.Width * PD_PIXELSMM_X * intFontHeight, doctImg.Height * PD_PIXELSMM_Y * intFontHeight)
-                                        graGra.DrawImage(doctImg, 0, 0, doctImg.Width * PD_PIXELSMM_X * intFontHeight, doctImg.Height * PD_PIXELSMM_Y * intFontHeight)
+                                        objGra.DrawImage(doctImg, 0, 0, doctImg.Width * PD_PIXELSMM_X * sngFontRate, doctImg.Height * PD_PIXELSMM_Y * sngFontRate)
+                                        graGra.DrawImage(doctImg, 0, 0, doctImg.Width * PD_PIXELSMM_X * sngFontRate, doctImg.Height * PD_PIXELSMM_Y * sngFontRate)
                                 End Select
                                 doctImg.Dispose()
                                 objGra.RotateTransform(0.0F)
@@ -867,7 +867,7 @@ Partial Public Class FSFormat
                                     ' when ImgHenpei is below 1, so the change stays in
                                     ' S_DATATABLE_FORMAT for later pages. The percentage becomes a
                                     ' ratio, for example 80 becomes 0.8.
-                                    intFontHeight = CInt(row("ImgHenpei")) * 0.01F
+                                    sngFontRate = CInt(row("ImgHenpei")) * 0.01F
                                     objfontBrush = New SolidBrush(CType(row(PD_IMAGEDATAwFontColor), Color))
                                     ' The font and colour columns must hold Font and Color
                                     ' objects. CType fails on any other content.
@@ -983,9 +983,9 @@ Partial Public Class FSFormat
                                     If CInt(row(PD_IMAGEDATA_AUTOSET)) <> 0 Then
                                         sngAutoWidth = CSng(row(PD_IMAGEDATA_AUTOWIDTH))
                                         If sngAutoWidth = 0 Then
-                                            sngAutoWidthWork = CInt(doctImgSize.Width * intFontHeight)
+                                            sngAutoWidthWork = CInt(doctImgSize.Width * sngFontRate)
                                         Else
-                                            sngAutoWidthWork = CInt(doctImgSize.Width * intFontHeight / sngAutoWidth)
+                                            sngAutoWidthWork = CInt(doctImgSize.Width * sngFontRate / sngAutoWidth)
                                         End If
                                         Select Case CInt(row(PD_IMAGEDATA_AUTOSET))
                                             ' Automatic fitting only shrinks. The ratio becomes
@@ -1001,10 +1001,10 @@ Partial Public Class FSFormat
                                                     ' text. MeasureString returns millimetres here
                                                     ' because the page unit is millimetres.
                                                     sngVoidPaperLinesPixel = objGra.MeasureString(StrDup(intDigit, "0"), objfnt, 5000, objStringFormat).Width
-                                                    If sngAutoWidth < sngVoidPaperLinesPixel Then intFontHeight = sngAutoWidth / sngVoidPaperLinesPixel
+                                                    If sngAutoWidth < sngVoidPaperLinesPixel Then sngFontRate = sngAutoWidth / sngVoidPaperLinesPixel
                                                 Else
                                                     sngVoidPaperLinesPixel = objGra.MeasureString(strForBef & strD_No & strForAft, objfnt, 5000, objStringFormat).Width
-                                                    If sngAutoWidth < sngVoidPaperLinesPixel Then intFontHeight = sngAutoWidth / sngVoidPaperLinesPixel
+                                                    If sngAutoWidth < sngVoidPaperLinesPixel Then sngFontRate = sngAutoWidth / sngVoidPaperLinesPixel
                                                 End If
                                             Case 2
                                                 ' A zero AUTOLINES takes the line height from the
@@ -1086,9 +1086,9 @@ Partial Public Class FSFormat
                                             ' at 90 degrees becomes 10 x 30 in local space.
                                             doctImgSize = New Size(doctImgSize.Height, doctImgSize.Width)
                                             sngFontRateY = 1.0F
-                                            sngFontRateX = intFontHeight
+                                            sngFontRateX = sngFontRate
                                         Case Else
-                                            sngFontRateY = intFontHeight
+                                            sngFontRateY = sngFontRate
                                             sngFontRateX = 1.0F
                                     End Select
                                     objRectfZero = New RectangleF(0, 0, doctImgSize.Width, doctImgSize.Height)
@@ -1141,14 +1141,14 @@ Partial Public Class FSFormat
                                         objStringFormat.FormatFlags = StringFormatFlags.DirectionRightToLeft Or StringFormatFlags.DirectionVertical
                                         graBmpStr.RotateTransform(-90.0F)
                                         sngFontRateY = 1.0F
-                                        sngFontRateX = intFontHeight
+                                        sngFontRateX = sngFontRate
                                     Else
                                         ' FormatFlags and Alignment live on the shared
                                         ' objStringFormat. They must be reset for each item, or
                                         ' the vertical flags from an earlier item would carry over
                                         ' to a horizontal one.
                                         objStringFormat.FormatFlags = 0
-                                        sngFontRateY = intFontHeight
+                                        sngFontRateY = sngFontRate
                                         sngFontRateX = 1.0F
                                     End If
                                     Select Case CInt(row(PD_IMAGEDATA_AUTOSET))
@@ -1223,18 +1223,18 @@ Partial Public Class FSFormat
                                                         Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                                             Case 90, 270
                                                                 If objfnt.GdiVerticalFont Then
-                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, 0, S_BMP.Width / intFontHeight, objStringFormat)
+                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, 0, S_BMP.Width / sngFontRate, objStringFormat)
                                                                 Else
                                                                     ' With Far alignment, the string ends at the X
                                                                     ' given. S_BMP.Width divided by the ratio becomes
                                                                     ' the right edge of the bitmap after scaling.
-                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, S_BMP.Width / intFontHeight, 0, objStringFormat)
+                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, S_BMP.Width / sngFontRate, 0, objStringFormat)
                                                                 End If
                                                             Case Else
                                                                 If objfnt.GdiVerticalFont Then
-                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, 0, S_BMP.Width / intFontHeight, objStringFormat)
+                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, 0, S_BMP.Width / sngFontRate, objStringFormat)
                                                                 Else
-                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, S_BMP.Width / intFontHeight, 0, objStringFormat)
+                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, S_BMP.Width / sngFontRate, 0, objStringFormat)
                                                                 End If
                                                         End Select
                                                         objGra.DrawImage(S_BMP, objRectfZero)
@@ -1286,15 +1286,15 @@ Partial Public Class FSFormat
                                                         Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                                             Case 90, 270
                                                                 If objfnt.GdiVerticalFont Then
-                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, 0, S_BMP.Width * 0.5F / intFontHeight, objStringFormat)
+                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, 0, S_BMP.Width * 0.5F / sngFontRate, objStringFormat)
                                                                 Else
-                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, S_BMP.Width * 0.5F / intFontHeight, 0, objStringFormat)
+                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, S_BMP.Width * 0.5F / sngFontRate, 0, objStringFormat)
                                                                 End If
                                                             Case Else
                                                                 If objfnt.GdiVerticalFont Then
-                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, 0, S_BMP.Width * 0.5F / intFontHeight, objStringFormat)
+                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, 0, S_BMP.Width * 0.5F / sngFontRate, objStringFormat)
                                                                 Else
-                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, S_BMP.Width * 0.5F / intFontHeight, 0, objStringFormat)
+                                                                    graBmpStr.DrawString(strPrintWork, objfnt, objfontBrush, S_BMP.Width * 0.5F / sngFontRate, 0, objStringFormat)
                                                                 End If
                                                         End Select
                                                         objGra.DrawImage(S_BMP, objRectfZero)
@@ -1338,8 +1338,8 @@ Partial Public Class FSFormat
                                                                     ' characters, the gap is 50 and the average is 40.
                                                                     ' The characters land at 0, 90, 180, 270 and 360,
                                                                     ' and the last one ends at 400.
-                                                                    sngLinesPixel = (S_BMP.Width - sngrowleftend * intFontHeight) / (strPrintWork.Length - 1) / intFontHeight
-                                                                    sngrowleftend = sngrowleftend * intFontHeight / strPrintWork.Length / intFontHeight
+                                                                    sngLinesPixel = (S_BMP.Width - sngrowleftend * sngFontRate) / (strPrintWork.Length - 1) / sngFontRate
+                                                                    sngrowleftend = sngrowleftend * sngFontRate / strPrintWork.Length / sngFontRate
                                                                     If objfnt.GdiVerticalFont Then
                                                                         For intX = 0 To strPrintWork.Length - 1
                                                                             graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, 0, strPrintWork.Substring(0, intX).Length * sngLinesPixel + sngrowleftend * intX, objStringFormat)
@@ -1350,8 +1350,8 @@ Partial Public Class FSFormat
                                                                         Next
                                                                     End If
                                                                 Case Else
-                                                                    sngLinesPixel = (S_BMP.Width - sngrowleftend * intFontHeight) / (strPrintWork.Length - 1) / intFontHeight
-                                                                    sngrowleftend = sngrowleftend * intFontHeight / strPrintWork.Length / intFontHeight
+                                                                    sngLinesPixel = (S_BMP.Width - sngrowleftend * sngFontRate) / (strPrintWork.Length - 1) / sngFontRate
+                                                                    sngrowleftend = sngrowleftend * sngFontRate / strPrintWork.Length / sngFontRate
                                                                     If objfnt.GdiVerticalFont Then
                                                                         For intX = 0 To strPrintWork.Length - 1
                                                                             graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, 0, strPrintWork.Substring(0, intX).Length * sngLinesPixel + sngrowleftend * intX, objStringFormat)
@@ -1372,11 +1372,11 @@ Partial Public Class FSFormat
                                                 ' In fixed-pitch mode, each byte of text advances by
                                                 ' PICH converted to bitmap pixels with the same
                                                 ' factors as the bitmap size. The result is divided
-                                                ' by intFontHeight so the scale transform restores
+                                                ' by sngFontRate so the scale transform restores
                                                 ' the configured pitch. For example, if 24 pixels
                                                 ' are wanted at a ratio of 0.8, the pre-scale step
                                                 ' is 30.
-                                                sngLinesPixel = CSng(row(PD_IMAGEDATA_PICH)) / PD_PIXELSMM_X * (intDpiX / PD_SIZE_DPIX) / intFontHeight
+                                                sngLinesPixel = CSng(row(PD_IMAGEDATA_PICH)) / PD_PIXELSMM_X * (intDpiX / PD_SIZE_DPIX) / sngFontRate
                                                 Select Case CInt(row(PD_IMAGEDATA_ALIGN))
                                                     Case 0  '左寄せ
                                                         If S_TEST Then
@@ -1443,7 +1443,7 @@ Partial Public Class FSFormat
                                                         Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                                             Case 90, 270
                                                                 If objfnt.GdiVerticalFont Then
-                                                                    graBmpStr.TranslateTransform(0, S_BMP.Width / intFontHeight - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel)
+                                                                    graBmpStr.TranslateTransform(0, S_BMP.Width / sngFontRate - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel)
                                                                     For intX = 0 To strPrintWork.Length - 1
                                                                         graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, 0, P_SJis.GetByteCount(strPrintWork.Substring(0, intX)) * sngLinesPixel, objStringFormat)
                                                                     Next
@@ -1454,19 +1454,19 @@ Partial Public Class FSFormat
                                                                     ' 400-pixel bitmap, a ratio of 0.8 and 10 bytes at a
                                                                     ' 30 pre-scale step, the shift is 500 - 300 = 200,
                                                                     ' which becomes 160 pixels on the bitmap.
-                                                                    graBmpStr.TranslateTransform(S_BMP.Width / intFontHeight - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel, 0)
+                                                                    graBmpStr.TranslateTransform(S_BMP.Width / sngFontRate - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel, 0)
                                                                     For intX = 0 To strPrintWork.Length - 1
                                                                         graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, P_SJis.GetByteCount(strPrintWork.Substring(0, intX)) * sngLinesPixel, 0, objStringFormat)
                                                                     Next
                                                                 End If
                                                             Case Else
                                                                 If objfnt.GdiVerticalFont Then
-                                                                    graBmpStr.TranslateTransform(0, S_BMP.Width / intFontHeight - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel)
+                                                                    graBmpStr.TranslateTransform(0, S_BMP.Width / sngFontRate - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel)
                                                                     For intX = 0 To strPrintWork.Length - 1
                                                                         graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, 0, P_SJis.GetByteCount(strPrintWork.Substring(0, intX)) * sngLinesPixel, objStringFormat)
                                                                     Next
                                                                 Else
-                                                                    graBmpStr.TranslateTransform(S_BMP.Width / intFontHeight - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel, 0)
+                                                                    graBmpStr.TranslateTransform(S_BMP.Width / sngFontRate - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel, 0)
                                                                     For intX = 0 To strPrintWork.Length - 1
                                                                         graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, P_SJis.GetByteCount(strPrintWork.Substring(0, intX)) * sngLinesPixel, 0, objStringFormat)
                                                                     Next
@@ -1499,26 +1499,26 @@ Partial Public Class FSFormat
                                                         Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                                             Case 90, 270
                                                                 If objfnt.GdiVerticalFont Then
-                                                                    graBmpStr.TranslateTransform(0, (S_BMP.Width / intFontHeight - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel) * 0.5F)
+                                                                    graBmpStr.TranslateTransform(0, (S_BMP.Width / sngFontRate - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel) * 0.5F)
                                                                     For intX = 0 To strPrintWork.Length - 1
                                                                         graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, 0, P_SJis.GetByteCount(strPrintWork.Substring(0, intX)) * sngLinesPixel, objStringFormat)
                                                                     Next
                                                                 Else
                                                                     ' Centring uses half of the same leftover space that
                                                                     ' right alignment uses.
-                                                                    graBmpStr.TranslateTransform((S_BMP.Width / intFontHeight - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel) * 0.5F, 0)
+                                                                    graBmpStr.TranslateTransform((S_BMP.Width / sngFontRate - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel) * 0.5F, 0)
                                                                     For intX = 0 To strPrintWork.Length - 1
                                                                         graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, P_SJis.GetByteCount(strPrintWork.Substring(0, intX)) * sngLinesPixel, 0, objStringFormat)
                                                                     Next
                                                                 End If
                                                             Case Else
                                                                 If objfnt.GdiVerticalFont Then
-                                                                    graBmpStr.TranslateTransform(0, (S_BMP.Width / intFontHeight - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel) * 0.5F)
+                                                                    graBmpStr.TranslateTransform(0, (S_BMP.Width / sngFontRate - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel) * 0.5F)
                                                                     For intX = 0 To strPrintWork.Length - 1
                                                                         graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, 0, P_SJis.GetByteCount(strPrintWork.Substring(0, intX)) * sngLinesPixel, objStringFormat)
                                                                     Next
                                                                 Else
-                                                                    graBmpStr.TranslateTransform((S_BMP.Width / intFontHeight - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel) * 0.5F, 0)
+                                                                    graBmpStr.TranslateTransform((S_BMP.Width / sngFontRate - P_SJis.GetByteCount(strPrintWork) * sngLinesPixel) * 0.5F, 0)
                                                                     For intX = 0 To strPrintWork.Length - 1
                                                                         graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, P_SJis.GetByteCount(strPrintWork.Substring(0, intX)) * sngLinesPixel, 0, objStringFormat)
                                                                     Next
@@ -1528,7 +1528,7 @@ Partial Public Class FSFormat
                                                         graGra.DrawImage(S_BMP, objRectfZero)
                                                     Case 3  '均等割付
                                                         strPrintWork = strForBef & strD_No & strForAft
-                                                        sngrowleftend = graBmpStr.MeasureString(strPrintWork, objfnt).Width * intFontHeight
+                                                        sngrowleftend = graBmpStr.MeasureString(strPrintWork, objfnt).Width * sngFontRate
                                                         If 1 = strPrintWork.Length Then
                                                             Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                                                 Case 90, 270
@@ -1547,7 +1547,7 @@ Partial Public Class FSFormat
                                                                     End If
                                                             End Select
                                                         Else
-                                                            sngrowleftend = sngrowleftend / strPrintWork.Length * intFontHeight
+                                                            sngrowleftend = sngrowleftend / strPrintWork.Length * sngFontRate
                                                             Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                                                 Case 90, 270
                                                                     sngLinesPixel = (S_BMP.Height - sngrowleftend) / (strPrintWork.Length - 1)
@@ -1603,7 +1603,7 @@ Partial Public Class FSFormat
                                                 ' returned piece covers the rest of the text.
                                                 ' Continuation lines are prefixed with ImgAutoBegin.
                                                 While strPrintWork <> ""
-                                                    strAutoLine = PF_GETAUTOWIDTH_STRING(objfnt, strPrintWork, sngAutoWidthMax, intFontHeight, graBmpStr)
+                                                    strAutoLine = PF_GETAUTOWIDTH_STRING(objfnt, strPrintWork, sngAutoWidthMax, sngFontRate, graBmpStr)
                                                     ' CR and LF are removed only from the drawn line.
                                                     ' The length that is removed from strPrintWork still
                                                     ' counts them.
@@ -1650,12 +1650,12 @@ Partial Public Class FSFormat
                                                         intLno = intAutoBeginByte
                                                     End If
                                                     If objfnt.GdiVerticalFont Then
-                                                        graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, 0, intLno * sngLinesPixel / intFontHeight, objStringFormat)
+                                                        graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, 0, intLno * sngLinesPixel / sngFontRate, objStringFormat)
                                                     Else
                                                         ' The X position is the byte column times the pitch
                                                         ' in millimetres, divided by the ratio so that the
                                                         ' scale transform gives back the true pitch.
-                                                        graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, intLno * sngLinesPixel / intFontHeight, 0, objStringFormat)
+                                                        graBmpStr.DrawString(strPrintWork.Substring(intX, 1), objfnt, objfontBrush, intLno * sngLinesPixel / sngFontRate, 0, objStringFormat)
                                                     End If
                                                     intLno = intLno + P_SJis.GetByteCount(strPrintWork.Substring(intX, 1))
                                                 Next
