@@ -88,10 +88,9 @@ Module basMask
     Public Sub PS_FURIKANA(ByVal getTextBox As CS_MaxByteTextBox, ByRef setTextBox As CS_MaxByteTextBox)
         Dim backTextBox As CS_MaxByteTextBox = setTextBox
         If getTextBox.Text = "" Then setTextBox.Text = ""
-        Dim backTextLen As Integer = Len(backTextBox.Text)
         ' The caret is at the end with nothing selected, so SelectedText inserts there. A Nothing
         ' reading inserts nothing.
-        backTextBox.SelectionStart = backTextLen
+        backTextBox.SelectionStart = Len(backTextBox.Text)
         backTextBox.SelectedText = LsGetPhonetic()
         ' That fixed half-width katakana word is removed wherever it appears. The text is then cut
         ' to MaxByteLength with PF_STRINGMID2.
@@ -688,16 +687,12 @@ Module basMask
             'データサイズチェックを追加
             '1.000.000.000（1GB）を超えたら案内を表示
 
-            Dim PD_variableSize1 As Long
-
             Dim dataFileinfo As New IO.FileInfo(PD_FILENAME_DATAMDB)
             Dim dataFileSize As Long = dataFileinfo.Length
 
-            PD_variableSize1 = dataFileSize
-
             ' The threshold is 1,000,000,000 bytes, decimal, so a 0.95 GiB file (about 1.02
             ' billion bytes) already shows the advice. Loading continues afterwards.
-            If PD_variableSize1 > 1000000000 Then
+            If dataFileSize > 1000000000 Then
                 Dim Test_massage As String = "ファイルサイズが大きくなっています。最適化を行うことを推奨いたします。" & vbCrLf &
                                      "手順" & vbCrLf &
                                      "設定メニュー → ファイル管理 → 対象ファイルを選択 → 最適化"
