@@ -693,10 +693,10 @@ Module basMask
             ' The threshold is 1,000,000,000 bytes, decimal, so a 0.95 GiB file (about 1.02
             ' billion bytes) already shows the advice. Loading continues afterwards.
             If dataFileSize > 1000000000 Then
-                Dim Test_massage As String = "ファイルサイズが大きくなっています。最適化を行うことを推奨いたします。" & vbCrLf &
+                Dim sizeAdvice As String = "ファイルサイズが大きくなっています。最適化を行うことを推奨いたします。" & vbCrLf &
                                      "手順" & vbCrLf &
                                      "設定メニュー → ファイル管理 → 対象ファイルを選択 → 最適化"
-                System.Windows.Forms.MessageBox.Show(Test_massage, PD_APPTITLE)
+                System.Windows.Forms.MessageBox.Show(sizeAdvice, PD_APPTITLE)
             End If
             System.Console.WriteLine(dataFileSize.ToString())
 
