@@ -68,7 +68,7 @@ Module basMask
         Else
             ' NUL characters are removed. Then every space is removed, which strips the padding,
             ' unless the whole text is exactly one space.
-            lsR = ls.Replace(Chr(0), "")
+            lsR = ls.Replace(vbNullChar, "")
             If Not lsR = " " Then
                 lsR = lsR.Replace(" ", "")
             End If
