@@ -505,11 +505,11 @@ Partial Public Class FSFormat
 
     Private Sub SretTestprint()
 
-        Dim dSTesrtPrintSet As New dSTestPrintSet
+        Dim dSTestPrintSet As New dSTestPrintSet
         ' Nothing is read or printed unless the dialog returns OK.
-        If System.Windows.Forms.DialogResult.OK = dSTesrtPrintSet.ShowDialog(Me) Then
+        If System.Windows.Forms.DialogResult.OK = dSTestPrintSet.ShowDialog(Me) Then
 
-            CS_TESTPAGE = dSTesrtPrintSet.customPrintPage
+            CS_TESTPAGE = dSTestPrintSet.customPrintPage
 
             ' Only the layout's default printer row is used.
             PD_SQLWORK = "Select * From PPPrinter Where PFormNo=" & CS_FormNo & " And DefaultCheck=True"
