@@ -140,15 +140,15 @@ Partial Public Class FSFormat
     End Sub
     '●よく使用する項目
     Private Sub SretItemadd()
-        Dim objOhter As New dSFieldAdd
-        objOhter.Custom_FORM = Me
-        objOhter.Custom_PictureBox = Me.S_MAINPICTUREBOX
-        objOhter.Custom_PANL = Me.picBox
-        objOhter.Text = Me.Text
-        objOhter.csMarginLeft = Me.S_PAPERMARGIN_LEFT_P
-        objOhter.csMarginTop = Me.S_PAPERMARGIN_TOP_P
-        objOhter.csDATATABLE_ADDITEM = Me.S_DATATABLE_FORMAT
-        With objOhter
+        Dim objOther As New dSFieldAdd
+        objOther.Custom_FORM = Me
+        objOther.Custom_PictureBox = Me.S_MAINPICTUREBOX
+        objOther.Custom_PANL = Me.picBox
+        objOther.Text = Me.Text
+        objOther.csMarginLeft = Me.S_PAPERMARGIN_LEFT_P
+        objOther.csMarginTop = Me.S_PAPERMARGIN_TOP_P
+        objOther.csDATATABLE_ADDITEM = Me.S_DATATABLE_FORMAT
+        With objOther
             .ShowDialog(Me)
             ' The picture strings are redrawn and the form marked edited only when the dialog
             ' returns OK.
