@@ -35,8 +35,8 @@ Partial Public Class FSFormat
 		With DirectCast(row(PD_IMAGEDATAwCtlObj), PictureBox)
 			' Every handle position is based on a point 2 px up and left of the element. An
 			' element at (100,50) sized 80x20 puts TL at (98,48), BR at (178,68) and TC at x=138.
-			PicLeft = .Left - 2
-			PicTop = .Top - 2
+			PicLeft = .Left - C_MARKHALFWIDTH
+			PicTop = .Top - C_MARKHALFHEIGHT
 			PicHeight = .Height
 			PicWidth = .Width
 		End With
