@@ -105,7 +105,7 @@ Partial Public Class Drprogres
             Next
 
             '戻り値設定
-            Me.CustomSet = 0
+            Me.CustomSet = clsdRProgres.CustomSet.Complete
             ' NumberStart is handed back as the next unused number so a later run continues the
             ' sequence.
             Me.NumberStart = cnt
@@ -117,7 +117,7 @@ Partial Public Class Drprogres
 
         Catch ex As Exception
             '戻り値設定
-            Me.CustomSet = 1
+            Me.CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         ' DialogResult is OK even after an exception; callers must read CustomSet, 0 for success
         ' and 1 for failure.
@@ -229,7 +229,7 @@ Partial Public Class Drprogres
                     End If
                 End If
             Next
-            Me.CustomSet = 0
+            Me.CustomSet = clsdRProgres.CustomSet.Complete
             'テーブル更新
             Call adaptWORK.Update(tblWORK)
             comWORK.Dispose()
@@ -250,7 +250,7 @@ Partial Public Class Drprogres
 
         Catch ex As Exception
             '戻り値設定
-            Me.CustomSet = 1
+            Me.CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         Me.DialogResult = DialogResult.OK
         Me.Close()
@@ -308,10 +308,10 @@ Partial Public Class Drprogres
                     End If
                 Next
             End If
-            Me.CustomSet = 0
+            Me.CustomSet = clsdRProgres.CustomSet.Complete
         Catch ex As Exception
             '戻り値設定
-            Me.CustomSet = 1
+            Me.CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         Me.DialogResult = DialogResult.OK
         Me.Close()
@@ -395,11 +395,11 @@ Partial Public Class Drprogres
             Next
             If PDCONNECTION_POST.State = ConnectionState.Open Then PDCONNECTION_POST.Close()
 
-            Me.CustomSet = 0
+            Me.CustomSet = clsdRProgres.CustomSet.Complete
 
         Catch ex As Exception
             '戻り値設定
-            Me.CustomSet = 1
+            Me.CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         Me.DialogResult = DialogResult.OK
         Me.Close()
@@ -430,10 +430,10 @@ Partial Public Class Drprogres
                 'ステータスバーインクリメント
                 progressBar1.Value += 1
             Next
-            Me.CustomSet = 0
+            Me.CustomSet = clsdRProgres.CustomSet.Complete
         Catch ex As Exception
             '戻り値設定
-            Me.CustomSet = 1
+            Me.CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         Me.DialogResult = DialogResult.OK
         Me.Close()
@@ -557,11 +557,11 @@ Partial Public Class Drprogres
                 Dim tmpMESSAGE As PD_XML_MSGBOX_TYPE = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("ErrSortingCodeTo"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                 MsgBox(tmpMESSAGE.sMSGTEXT.Replace("_COUNTTO_", pCOUNT2.ToString), tmpMESSAGE.sMSGSTYLE, tmpMESSAGE.sMSGTITLE)
             End If
-            Me.CustomSet = 0
+            Me.CustomSet = clsdRProgres.CustomSet.Complete
 
         Catch ex As Exception
             '戻り値設定
-            Me.CustomSet = 1
+            Me.CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         Me.DialogResult = DialogResult.OK
         Me.Close()
@@ -629,7 +629,7 @@ Partial Public Class Drprogres
                 'ステータスバーインクリメント
                 progressBar1.Value += 1
             Next
-            Me.CustomSet = 0
+            Me.CustomSet = clsdRProgres.CustomSet.Complete
             ' After the loop intNOWNO equals the row count, so this is the last row. With no
             ' DMData rows the index is -1, the catch runs and CustomSet ends as 1 despite the line
             ' above.
@@ -644,7 +644,7 @@ Partial Public Class Drprogres
             Call PF_EXECUTENONQUERY(sSQL, 0, True)
             If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
         Catch ex As Exception
-            Me.CustomSet = 1
+            Me.CustomSet = clsdRProgres.CustomSet.Stop_
             If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
         End Try
         Me.DialogResult = DialogResult.OK
