@@ -108,7 +108,7 @@ Partial Public Class Drprogres
             Application.DoEvents()
             '中断ボタンチェック
                 If S_CANCEL = True Then
-                    CustomSet = 1
+                    CustomSet = clsdRProgres.CustomSet.Stop_
                     PD_DATATABLE_WORK.Dispose()
                     If PD_connection_WORK.State = ConnectionState.Open Then PD_connection_WORK.Close()
                     DialogResult = System.Windows.Forms.DialogResult.Cancel
@@ -406,10 +406,10 @@ Partial Public Class Drprogres
             PD_command_WORK.ExecuteNonQuery() '送り状読込みテーブルの更新
         End If
             If PD_connection_WORK.State = ConnectionState.Open Then PD_connection_WORK.Close()
-            CustomSet = 0
+            CustomSet = clsdRProgres.CustomSet.Complete
         Catch e As Exception
             MsgBox(e.Message)
-            CustomSet = 1
+            CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         DialogResult = System.Windows.Forms.DialogResult.OK
         Close()
