@@ -129,7 +129,7 @@ Partial Public Class Drprogres
                 dsDataSet.Dispose()
                 adapter.Dispose()
                 oConnectionE.Dispose()
-                CustomSet = 1
+                CustomSet = clsdRProgres.CustomSet.Stop_
                 GoTo PG_EXIT
             End If
 
@@ -144,7 +144,7 @@ Partial Public Class Drprogres
                         dsDataSet.Dispose()
                         adapter.Dispose()
                         oConnectionE.Dispose()
-                        CustomSet = 1
+                        CustomSet = clsdRProgres.CustomSet.Stop_
                         GoTo PG_EXIT
                     End If
 
@@ -470,7 +470,7 @@ PCheck:
                                         SMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & basXML.PF_XMLSTRING_INDEX("CheckErrUpdateSet"))
                                         MsgBox(SMsg.sMSGTEXT & vbNewLine & "※ " & gCnt + 1 & "行目の値をご確認ください。", SMsg.sMSGSTYLE, SMsg.sMSGTITLE)
 
-                                        CustomSet = 1
+                                        CustomSet = clsdRProgres.CustomSet.Stop_
                                         Try
                                         Catch ex As Exception
 
@@ -933,7 +933,7 @@ QQCheck:
                                         SMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & basXML.PF_XMLSTRING_INDEX("CheckErrUpdateSet"))
                                         MsgBox(SMsg.sMSGTEXT & vbNewLine & "※ " & gCnt + 1 & "行目の値をご確認ください。", SMsg.sMSGSTYLE, SMsg.sMSGTITLE)
 
-                                        CustomSet = 1
+                                        CustomSet = clsdRProgres.CustomSet.Stop_
                                         Try
                                         Catch ex As Exception
 
@@ -1245,7 +1245,7 @@ QQCheck:
                     SMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & basXML.PF_XMLSTRING_INDEX("CheckErrOverlap"))
                     MsgBox(SMsg.sMSGTEXT & sExcelAllName, SMsg.sMSGSTYLE, SMsg.sMSGTITLE)
 
-                    CustomSet = 1
+                    CustomSet = clsdRProgres.CustomSet.Stop_
 
                     Try
                         oDTWInport.Dispose()
@@ -1266,7 +1266,7 @@ QQCheck:
                     SMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & basXML.PF_XMLSTRING_INDEX("CheckErrType"))
                     If MsgBoxResult.Yes = MsgBox(SMsg.sMSGTEXT & sExcelAllName, SMsg.sMSGSTYLE, SMsg.sMSGTITLE) Then
 
-                        CustomSet = 1
+                        CustomSet = clsdRProgres.CustomSet.Stop_
 
                         Try
                             oDTWInport.Dispose()
