@@ -248,7 +248,7 @@ Partial Public Class Drprogres
         S_TOKENSOURCE.Cancel()
         S_CANCEL = True
 
-        CustomSet = 1
+        CustomSet = clsdRProgres.CustomSet.Stop_
 
     End Sub
 
