@@ -197,7 +197,7 @@ Partial Public Class Drprogres
             Next
         Catch ex As Exception
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX(If(bExcel, "ErrExcelFileOpen", "ErrTextFileOpen")))
-            CustomSet = 1
+            CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         Me.Close()
     End Sub
@@ -234,7 +234,7 @@ Partial Public Class Drprogres
             Next
         Catch ex As Exception
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("ErrBackUp"))
-            CustomSet = 1
+            CustomSet = clsdRProgres.CustomSet.Stop_
         Finally
             Me.Close()
         End Try
@@ -302,7 +302,7 @@ Partial Public Class Drprogres
             End Using
         Catch ex As Exception
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("ErrExcelFileSave"))
-            CustomSet = 1
+            CustomSet = clsdRProgres.CustomSet.Stop_
         Finally
             Me.Close()
         End Try
