@@ -359,10 +359,10 @@ calc:                   wkf_flgCheck = False
             ' CustomSet is the only success signal, because the dialog always closes with OK. An
             ' exception stops the remaining records, and rows already changed stay changed in
             ' memory.
-            CustomSet = 0
+            CustomSet = clsdRProgres.CustomSet.Complete
         Catch ex As Exception
             MsgBox("一括再計算中にエラーが発生しました。")
-            CustomSet = 1
+            CustomSet = clsdRProgres.CustomSet.Stop_
         End Try
         Me.DialogResult = DialogResult.OK
         Me.Close()
