@@ -100,7 +100,7 @@ Partial Public Class Drprogres
                     Case Else
                         Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("FileOpenErr"))
                         OBJCSVReader.Close()
-                        CustomSet = 1
+                        CustomSet = clsdRProgres.CustomSet.Stop_
 
                         GoTo SRET_END
 
@@ -114,7 +114,7 @@ Partial Public Class Drprogres
                         'データテーブル項目数
                         If lineData.Length <> CustomDatatable.Rows.Count Then
                             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("ColumnsErr"))
-                            CustomSet = 1
+                            CustomSet = clsdRProgres.CustomSet.Stop_
                             OBJCSVReader.Close()
                             GoTo SRET_END
                         End If
@@ -129,14 +129,14 @@ Partial Public Class Drprogres
             lines = 1
             If objRData.Count < 2 Then
                 Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("RecordNothing"))
-                CustomSet = 1
+                CustomSet = clsdRProgres.CustomSet.Stop_
                 GoTo SRET_END
             End If
         Else
             lines = 1
             If objRData.Count < 1 Then
                 Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("RecordNothing"))
-                CustomSet = 1
+                CustomSet = clsdRProgres.CustomSet.Stop_
                 GoTo SRET_END
             End If
         End If
@@ -150,7 +150,7 @@ Partial Public Class Drprogres
                 'データテーブル項目数
                 If lineData.Length <> CustomDatatable.Rows.Count Then
                     Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("ColumnsErr"))
-                    CustomSet = 1
+                    CustomSet = clsdRProgres.CustomSet.Stop_
                     GoTo SRET_END
                 End If
             End If
@@ -406,7 +406,7 @@ Partial Public Class Drprogres
                                     SMsg = basXML.PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("CheckErrUpdateSet"))
                                     MsgBox(SMsg.sMSGTEXT & vbCrLf & "※ " & (sCnt + 1).ToString & "行目の値をご確認ください。", SMsg.sMSGSTYLE, SMsg.sMSGTITLE)
 
-                                    CustomSet = 1
+                                    CustomSet = clsdRProgres.CustomSet.Stop_
                                     GoTo SRET_END
                                 End If
                                 Exit Select
@@ -786,7 +786,7 @@ Partial Public Class Drprogres
                                     SMsg = basXML.PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("CheckErrUpdateSet"))
                                     MsgBox(SMsg.sMSGTEXT & vbCrLf & "※ " & (sCnt + 1).ToString & "行目の値をご確認ください。", SMsg.sMSGSTYLE, SMsg.sMSGTITLE)
 
-                                    CustomSet = 1
+                                    CustomSet = clsdRProgres.CustomSet.Stop_
                                     GoTo SRET_END
                                 End If
                                 Exit Select
@@ -1063,7 +1063,7 @@ Partial Public Class Drprogres
             SMsg = basXML.PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("CheckErrOverlap"))
             MsgBox(SMsg.sMSGTEXT & FilePath, SMsg.sMSGSTYLE, SMsg.sMSGTITLE)
 
-            CustomSet = 1
+            CustomSet = clsdRProgres.CustomSet.Stop_
 
             Try
                 DtbW.Dispose()
@@ -1078,7 +1078,7 @@ Partial Public Class Drprogres
                 SMsg = basXML.PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("CheckErrType"))
 
                 If MsgBoxResult.Yes = MsgBox(SMsg.sMSGTEXT & FilePath, SMsg.sMSGSTYLE, SMsg.sMSGTITLE) Then
-                    CustomSet = 1
+                    CustomSet = clsdRProgres.CustomSet.Stop_
                     Try
                         DtbW.Dispose()
                         Adp.Dispose()
