@@ -81,7 +81,7 @@ Partial Public Class Drprogres
 
                     ' CustomSet is cleared only here, after the loop, so a failure in the final
                     ' writes below still sets it to 1 in the Catch.
-                    Me.CustomSet = 0
+                    Me.CustomSet = clsdRProgres.CustomSet.Complete
                     daData.Update(dtData)
                     .Dispose()
                     dtData = Nothing
@@ -96,7 +96,7 @@ Partial Public Class Drprogres
                     PD_connection_DATA.Close()
                 End If
         Catch ex As Exception
-            Me.CustomSet = 1
+            Me.CustomSet = clsdRProgres.CustomSet.Stop_
             If BasConst.PD_connection_DATA.State = System.Data.ConnectionState.Open Then
                 BasConst.PD_connection_DATA.Close()
             End If
