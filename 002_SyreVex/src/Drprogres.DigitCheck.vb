@@ -35,7 +35,7 @@ Partial Public Class Drprogres
         If 0 < dtbl.Rows.Count Then
             With progressBar1
                 .Minimum = 0
-                .Maximum = CInt(dtbl.Rows.Count)
+                .Maximum = dtbl.Rows.Count
                 .Value = 0
                 .Visible = True
             End With
@@ -185,7 +185,7 @@ Partial Public Class Drprogres
                                                                Nothing, Nothing, Nothing, Nothing, Nothing, Nothing).InnerText
                 With progressBar1
                     .Minimum = 0
-                    .Maximum = CInt(dtbl.Rows.Count)
+                    .Maximum = dtbl.Rows.Count
                     .Value = 0
                     .Visible = True
                 End With
