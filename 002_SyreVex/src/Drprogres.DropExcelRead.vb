@@ -214,7 +214,7 @@ L_BLANKLINEOFF:
                                     Else
                                         If True = BlnPost Then
                                             S_Value(IPst) = strValue
-                                            If P_SJis.GetByteCount(CStr(sGetExcelData(IPst))) < P_SJis.GetByteCount(CStr(S_PostalNo)) Then
+                                            If P_SJis.GetByteCount(sGetExcelData(IPst)) < P_SJis.GetByteCount(S_PostalNo) Then
                                                 sGetExcelData(IPst) = S_PostalNo
                                             End If
                                             S_PostalNo = PF_POSTALNORMAL(S_PostalNo)
@@ -282,7 +282,7 @@ L_BLANKLINEOFF:
                                         S_Value(mintCurCol) = strValue
                                     End If
                                 End If
-                                If P_SJis.GetByteCount(CStr(sGetExcelData(mintCurCol))) < P_SJis.GetByteCount(CStr(strValue)) Then '文字チェック
+                                If P_SJis.GetByteCount(sGetExcelData(mintCurCol)) < P_SJis.GetByteCount(strValue) Then '文字チェック
                                     '文字数比較①
                                     sGetExcelData(mintCurCol) = strValue
                                 End If
@@ -296,7 +296,7 @@ L_BLANKLINEOFF:
                                 If S_PostalNo <> Nothing Then
                                     S_Value(IBar) = basKeisan.PF_YBCODERET(S_PostalNo, sAddress)
                                     If S_Value(IBar) IsNot Nothing Then
-                                        If CType(sGetExcelData(IBar), String).Length < S_Value(IBar).Length Then
+                                        If sGetExcelData(IBar).Length < S_Value(IBar).Length Then
                                             sGetExcelData(IBar) = S_Value(IBar)
                                         End If
                                     End If
@@ -319,14 +319,14 @@ L_BLANKLINEOFF:
                                 If S_ZF1.Length < iAtoLen Then
                                     S_ZF1 = S_ZF1 & "  " & S_KEISTRING
                                     S_Value(IKnm2) = S_ZF1
-                                    If P_SJis.GetByteCount(S_ZF1.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IKnm2))) Then
+                                    If P_SJis.GetByteCount(S_ZF1.ToString) > P_SJis.GetByteCount(sGetExcelData(IKnm2)) Then
                                         sGetExcelData(IKnm2) = S_ZF1
                                     End If
                                 Else
                                     If S_KEISTRING <> S_ZF1.Substring(S_ZF1.Length - iAtoLen) Then
                                         S_ZF1 = S_ZF1 & "  " & S_KEISTRING
                                         S_Value(IKnm2) = S_ZF1
-                                        If P_SJis.GetByteCount(S_ZF1.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IKnm2))) Then
+                                        If P_SJis.GetByteCount(S_ZF1.ToString) > P_SJis.GetByteCount(sGetExcelData(IKnm2)) Then
                                             sGetExcelData(IKnm2) = S_ZF1
                                         End If
                                     End If
@@ -338,14 +338,14 @@ L_BLANKLINEOFF:
                                     If S_JG1.Length < iAtoLen Then
                                         S_JG1 = S_JG1 & "  " & S_KEISTRING
                                         S_Value(IKnm1) = S_JG1
-                                        If P_SJis.GetByteCount(S_JG1.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IKnm1).ToString)) Then
+                                        If P_SJis.GetByteCount(S_JG1.ToString) > P_SJis.GetByteCount(sGetExcelData(IKnm1).ToString) Then
                                             sGetExcelData(IKnm1) = S_JG1
                                         End If
                                     Else
                                         If S_KEISTRING <> S_JG1.Substring(S_JG1.Length - iAtoLen) Then
                                             S_JG1 = S_JG1 & "  " & S_KEISTRING
                                             S_Value(IKnm1) = S_JG1
-                                            If P_SJis.GetByteCount(S_JG1.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IKnm1).ToString)) Then
+                                            If P_SJis.GetByteCount(S_JG1.ToString) > P_SJis.GetByteCount(sGetExcelData(IKnm1).ToString) Then
                                                 sGetExcelData(IKnm1) = S_JG1
                                             End If
                                         End If
@@ -356,14 +356,14 @@ L_BLANKLINEOFF:
                                     If S_GW4.Length < iAtoLen Then
                                         S_GW4 = S_GW4 & "  " & S_KEISTRING
                                         S_Value(IHnm4) = S_GW4
-                                        If P_SJis.GetByteCount(S_GW4.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IHnm4).ToString)) Then
+                                        If P_SJis.GetByteCount(S_GW4.ToString) > P_SJis.GetByteCount(sGetExcelData(IHnm4).ToString) Then
                                             sGetExcelData(IHnm4) = S_GW4
                                         End If
                                     Else
                                         If S_KEISTRING <> S_GW4.Substring(S_GW4.Length - iAtoLen) Then
                                             S_GW4 = S_GW4 & "  " & S_KEISTRING
                                             S_Value(IHnm4) = S_GW4
-                                            If P_SJis.GetByteCount(S_GW4.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IHnm4).ToString)) Then
+                                            If P_SJis.GetByteCount(S_GW4.ToString) > P_SJis.GetByteCount(sGetExcelData(IHnm4).ToString) Then
                                                 sGetExcelData(IHnm4) = S_GW4
                                             End If
                                         End If
@@ -374,14 +374,14 @@ L_BLANKLINEOFF:
                                     If S_GW3.Length < iMaeLen Then
                                         S_GW3 = S_GW3 & "  " & S_KEI
                                         S_Value(IHnm3) = S_GW3
-                                        If P_SJis.GetByteCount(S_GW3.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IHnm3).ToString)) Then
+                                        If P_SJis.GetByteCount(S_GW3.ToString) > P_SJis.GetByteCount(sGetExcelData(IHnm3).ToString) Then
                                             sGetExcelData(IHnm3) = S_GW3
                                         End If
                                     Else
                                         If S_KEI <> S_GW3.Substring(S_GW3.Length - iMaeLen) Then
                                             S_GW3 = S_GW3 & "  " & S_KEI
                                             S_Value(IHnm3) = S_GW3
-                                            If P_SJis.GetByteCount(S_GW3.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IHnm3).ToString)) Then
+                                            If P_SJis.GetByteCount(S_GW3.ToString) > P_SJis.GetByteCount(sGetExcelData(IHnm3).ToString) Then
                                                 sGetExcelData(IHnm3) = S_GW3
                                             End If
                                         End If
@@ -392,14 +392,14 @@ L_BLANKLINEOFF:
                                     If S_GW2.Length < iMaeLen Then
                                         S_GW2 = S_GW2 & "  " & S_KEI
                                         S_Value(IHnm2) = S_GW2
-                                        If P_SJis.GetByteCount(S_GW2.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IHnm2).ToString)) Then
+                                        If P_SJis.GetByteCount(S_GW2.ToString) > P_SJis.GetByteCount(sGetExcelData(IHnm2).ToString) Then
                                             sGetExcelData(IHnm2) = S_GW2
                                         End If
                                     Else
                                         If S_KEI <> S_GW2.Substring(S_GW2.Length - iMaeLen) Then
                                             S_GW2 = S_GW2 & "  " & S_KEI
                                             S_Value(IHnm2) = S_GW2
-                                            If P_SJis.GetByteCount(S_GW2.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IHnm2).ToString)) Then
+                                            If P_SJis.GetByteCount(S_GW2.ToString) > P_SJis.GetByteCount(sGetExcelData(IHnm2).ToString) Then
                                                 sGetExcelData(IHnm2) = S_GW2
                                             End If
                                         End If
@@ -410,14 +410,14 @@ L_BLANKLINEOFF:
                                     If S_GW1.Length < iMaeLen Then
                                         S_GW1 = S_GW1 & "  " & S_KEI
                                         S_Value(IHnm1) = S_GW1
-                                        If P_SJis.GetByteCount(S_GW1.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IHnm1).ToString)) Then
+                                        If P_SJis.GetByteCount(S_GW1.ToString) > P_SJis.GetByteCount(sGetExcelData(IHnm1).ToString) Then
                                             sGetExcelData(IHnm1) = S_GW1
                                         End If
                                     Else
                                         If S_KEI <> S_GW1.Substring(S_GW1.Length - iMaeLen) Then
                                             S_GW1 = S_GW1 & "  " & S_KEI
                                             S_Value(IHnm1) = S_GW1
-                                            If P_SJis.GetByteCount(S_GW1.ToString) > P_SJis.GetByteCount(CStr(sGetExcelData(IHnm1).ToString)) Then
+                                            If P_SJis.GetByteCount(S_GW1.ToString) > P_SJis.GetByteCount(sGetExcelData(IHnm1).ToString) Then
                                                 sGetExcelData(IHnm1) = S_GW1
                                             End If
                                         End If
@@ -451,7 +451,7 @@ L_BLANKLINEOFF:
                 iFileCnt += 1
             Loop
             Dim Xi, Mx As Integer
-            Mx = CInt(0)
+            Mx = 0
             S_I = "Insert into WInportMAXDIGIT ( D_No"
             InSql = " Values ( 0"
             For Xi = 0 To iColCnt - 1
@@ -461,7 +461,7 @@ L_BLANKLINEOFF:
                 Else
                     InSql = InSql & ", '" & sGetExcelData(Xi).Replace("'", "''") & "'"
                 End If
-                Dim it As Integer = CInt(P_SJis.GetByteCount(sGetExcelData(Xi)))
+                Dim it As Integer = P_SJis.GetByteCount(sGetExcelData(Xi))
                 CustomDatatable.Rows(Xi).Item("Digit") = it
                 If Mx < it Then
                     Mx = it
