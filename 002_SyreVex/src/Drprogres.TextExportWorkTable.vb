@@ -158,7 +158,7 @@ Partial Public Class Drprogres
 
                             ' フィールド出力
                             If 0 > FieldNum Then
-                                Select Case CStr(.Rows(j).Item("FType").ToString)
+                                Select Case .Rows(j).Item("FType").ToString
                                     Case "日付"
                                         If IsDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString) Then
                                             ' Values that parse as dates are reformatted. Anything
@@ -182,7 +182,7 @@ Partial Public Class Drprogres
                                 If lineRows.Length < FieldNum + 1 Then
                                     strRow = strRow + strQuotation + strQuotation
                                 Else
-                                    Select Case CStr(.Rows(j).Item("FType").ToString)
+                                    Select Case .Rows(j).Item("FType").ToString
                                         Case "日付"
                                             If IsDate(lineRows(FieldNum).Item(strSource).ToString) Then
                                                 strRow = strRow + strQuotation + Format(CDate(lineRows(FieldNum).Item(strSource).ToString), "yyyy/MM/dd") + strQuotation
@@ -215,7 +215,7 @@ Partial Public Class Drprogres
 
 
                             ' マップ設定に存在のないフィールド出力
-                            Select Case CStr(.Rows(j).Item("FType").ToString)
+                            Select Case .Rows(j).Item("FType").ToString
                                 Case "日付"
                                     If IsDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString) Then
                                         strRow = strRow + strQuotation + Format(CDate(BasConst.PD_DATATABLE_DATA.Rows(i).Item(strSource).ToString), "yyyy/MM/dd") + strQuotation
@@ -297,7 +297,7 @@ Partial Public Class Drprogres
             If "Skip" <> iRow(iCnt).Item("FName").ToString Then
                 strCreateTemp = strCreateTemp + ", " + iRow(iCnt).Item("FName").ToString
 
-                Select Case CStr(iRow(iCnt).Item("FType").ToString)
+                Select Case iRow(iCnt).Item("FType").ToString
                     Case "数値"
                         strCreateTemp = strCreateTemp + " FLOAT NULL"
                     Case "チェック"
@@ -405,7 +405,7 @@ Partial Public Class Drprogres
                     If Not strCreateTemp.Contains(", " & iRow(iCnt).Item("FName").ToString & " ") Then
                         strCreateTemp = strCreateTemp + ", " + iRow(iCnt).Item("FName").ToString
 
-                        Select Case CStr(iRow(iCnt).Item("FType").ToString)
+                        Select Case iRow(iCnt).Item("FType").ToString
                             Case "数値"
                                 strCreateTemp = strCreateTemp + " FLOAT NULL"
                             Case "チェック"
