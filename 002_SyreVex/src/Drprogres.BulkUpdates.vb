@@ -14,7 +14,7 @@ Partial Public Class Drprogres
         ' AllInputSQL is only the Set list; with no Where, every DWData row is updated.
         If "" <> Me.AllInputSQL Then
             sSQL = "Update DWData Set " & Me.AllInputSQL
-            Call basOledb.PF_EXECUTENONQUERY(sSQL, 1, False)
+            Call basOledb.PF_EXECUTENONQUERY(sSQL, giGR, False)
         End If
 
         'SQL一括入力(計上)
@@ -53,7 +53,7 @@ Partial Public Class Drprogres
                 If sSQL <> "" Then
                     ' One Update runs per AllInputLine row, matched on its L_No.
                     sSQL = "Update DWDataLines Set " & sSQL & " Where L_No=" & Me.AllInputLine.Rows(nL)("L_No").ToString
-                    Call basOledb.PF_EXECUTENONQUERY(sSQL, 1, False)
+                    Call basOledb.PF_EXECUTENONQUERY(sSQL, giGR, False)
                 End If
             Next
         End If
@@ -576,12 +576,12 @@ Partial Public Class Drprogres
             Dim sSQL As String = ""
             ' DRData and DRDataLines are emptied only when DRData exists; DRDataLines is not
             ' checked on its own.
-            If PF_TABLEEXISTS("DRData", 1, Nothing, False) = True Then
+            If PF_TABLEEXISTS("DRData", giGR, Nothing, False) = True Then
                 sSQL = "Delete * From DRData"
-                Call PF_EXECUTENONQUERY(sSQL, 1, False)
+                Call PF_EXECUTENONQUERY(sSQL, giGR, False)
                 If PD_SYSTEM_SETTING.sLinesCheck = True Then
                     sSQL = "Delete * From DRDataLines"
-                    Call PF_EXECUTENONQUERY(sSQL, 1, False)
+                    Call PF_EXECUTENONQUERY(sSQL, giGR, False)
                 End If
             End If
 
@@ -616,7 +616,7 @@ Partial Public Class Drprogres
                         ' 1, the new number never exceeds the old one, so this update cannot land
                         ' on lines of a record not yet renumbered.
                         sSQL = "Update DMDataLines Set D_No=" & CStr(intNOWNO + 1) & " Where D_No=" & CStr(intTEMPNO)
-                        Call PF_EXECUTENONQUERY(sSQL, 0, True)
+                        Call PF_EXECUTENONQUERY(sSQL, giNM, True)
                     End If
                 End If
                 MT1.Rows(intNOWNO)("D_No") = intNOWNO + 1
@@ -641,7 +641,7 @@ Partial Public Class Drprogres
 
             ' DATANO_COUNT is stored as the next free number, e.g. 250 renumbered rows give 251.
             sSQL = "Update SSSetting Set DATANO_COUNT=" & CStr(intNOWNO + 1)
-            Call PF_EXECUTENONQUERY(sSQL, 0, True)
+            Call PF_EXECUTENONQUERY(sSQL, giNM, True)
             If PD_connection_DATA.State = ConnectionState.Open Then PD_connection_DATA.Close()
         Catch ex As Exception
             Me.CustomSet = clsdRProgres.CustomSet.Stop_
