@@ -40,15 +40,15 @@ Partial Public Class Drprogres
                 .Visible = True
             End With
             'DigitData に新規登録（DigitData を全消去して１行のみ作成する）
-            If (basOledb.PF_TABLEEXISTS("DigitData", 0, Nothing, False)) Then
+            If (basOledb.PF_TABLEEXISTS("DigitData", giNM, Nothing, False)) Then
                 BasConst.PD_SQLWORK = "Drop Table DigitData"
-                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giNM, False)
             End If
-            If (basOledb.PF_TABLEEXISTS("DigitDataLines", 0, Nothing, False)) Then
+            If (basOledb.PF_TABLEEXISTS("DigitDataLines", giNM, Nothing, False)) Then
                 BasConst.PD_SQLWORK = "Drop Table DigitDataLines"
-                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giNM, False)
             End If
-            If (basOledb.PF_TABLEEXISTS("DigitData", 0, Nothing, False) = False) Then
+            If (basOledb.PF_TABLEEXISTS("DigitData", giNM, Nothing, False) = False) Then
                 BasConst.PD_SQLWORK = ""
                 For i As Integer = 0 To dtbl.Columns.Count - 1
                     If BasConst.PD_SQLWORK <> "" Then
@@ -68,11 +68,11 @@ Partial Public Class Drprogres
                     End Select
                 Next
                 BasConst.PD_SQLWORK = "CREATE TABLE DigitData(" & BasConst.PD_SQLWORK & ")"
-                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giNM, False)
                 ' This is the one seed row, with D_No = 1 and every other column null; the scan
                 ' writes each maximum into it.
                 BasConst.PD_SQLWORK = "INSERT INTO DigitData ( D_No ) Values (1) "
-                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giNM, False)
             End If
 
             BasConst.PD_SQLWORK = "Select * From DigitData"
@@ -87,7 +87,7 @@ Partial Public Class Drprogres
             ' Makes sure Rows(0) exists before the scan indexes it.
             If st.Rows.Count = 0 Then
                 BasConst.PD_SQLWORK = "INSERT INTO DigitData ( D_No ) Values (1)"
-                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giNM, False)
 
                 BasConst.PD_SQLWORK = "Select * From DigitData"
                 comin = New OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_DATA)
@@ -156,11 +156,11 @@ Partial Public Class Drprogres
         Dim flg As Boolean = False
         Select Case BasConst.PD_SYORI.sMenuRet
             Case "MS0201"
-                flg = basOledb.PF_TABLEEXISTS("DWDataLines", 0, Nothing, False)
+                flg = basOledb.PF_TABLEEXISTS("DWDataLines", giNM, Nothing, False)
             Case "MS0301"
-                flg = basOledb.PF_TABLEEXISTS("DHDataLines", 0, Nothing, False)
+                flg = basOledb.PF_TABLEEXISTS("DHDataLines", giNM, Nothing, False)
             Case Else
-                flg = basOledb.PF_TABLEEXISTS("DMDataLines", 0, Nothing, False)
+                flg = basOledb.PF_TABLEEXISTS("DMDataLines", giNM, Nothing, False)
         End Select
         If flg Then
             dtbl = New DataTable
@@ -189,12 +189,12 @@ Partial Public Class Drprogres
                     .Value = 0
                     .Visible = True
                 End With
-                If (basOledb.PF_TABLEEXISTS("DigitDataLines", 0, Nothing, False)) Then
+                If (basOledb.PF_TABLEEXISTS("DigitDataLines", giNM, Nothing, False)) Then
                     BasConst.PD_SQLWORK = "Drop Table DigitDataLines"
-                    basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                    basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giNM, False)
                 End If
                 'DigitDataLines が無ければ作成する
-                If (basOledb.PF_TABLEEXISTS("DigitDataLines", 0, Nothing, False) = False) Then
+                If (basOledb.PF_TABLEEXISTS("DigitDataLines", giNM, Nothing, False) = False) Then
                     BasConst.PD_SQLWORK = ""
                     For i As Integer = 0 To dtbl.Columns.Count - 1
                         If BasConst.PD_SQLWORK <> "" Then
@@ -212,7 +212,7 @@ Partial Public Class Drprogres
                         End Select
                     Next
                     BasConst.PD_SQLWORK = "CREATE TABLE DigitDataLines(" & BasConst.PD_SQLWORK & ")"
-                    basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                    basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, giNM, False)
                 End If
 
                 BasConst.PD_SQLWORK = "Select * From DigitDataLines"
