@@ -19,9 +19,9 @@ Partial Public Class Drprogres
         SQL_WORK &= ",F" & (sDatatable.Rows.Count + 1).ToString("000") & " Nvarchar(255) NULL"
         PD_SQLWORK = "CREATE TABLE WInport (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY," & SQL_WORK & ")"
 
-        Call PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
+        Call PF_EXECUTENONQUERY(PD_SQLWORK, giGR, False)
         PD_SQLWORK = "CREATE TABLE WInportMAXDIGIT (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY," & SQL_WORK & ")"
-        Call PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
+        Call PF_EXECUTENONQUERY(PD_SQLWORK, giGR, False)
         Dim cnt As Integer
         cnt = 1
         If CustomSyori = "DropAdd" Then
