@@ -47,10 +47,10 @@ Partial Public Class Drprogres
             S_I = S_I & ",F" & (.Rows.Count + 1).ToString("000") & " Nvarchar(255) NULL"
 
             PD_SQLWORK = "CREATE TABLE WInport (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY," & S_I & ")"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giGR, False)
 
             PD_SQLWORK = "CREATE TABLE WInportMAXDIGIT (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY," & S_I & ")"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giGR, False)
 
             'MDB取込時のNO採番
             If CustomSyori = "DropAdd" OrElse CustomSyori = "DropAddTo" Then
