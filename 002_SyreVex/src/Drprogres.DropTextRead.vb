@@ -108,8 +108,8 @@ Partial Public Class Drprogres
 
         ' Both tables share one layout. WInportMAXDIGIT receives a single row holding the longest
         ' value of each column.
-        PF_EXECUTENONQUERY(String.Format(sSQL_Create, "WInport"), 1, False)
-        PF_EXECUTENONQUERY(String.Format(sSQL_Create, "WInportMAXDIGIT"), 1, False)
+        PF_EXECUTENONQUERY(String.Format(sSQL_Create, "WInport"), giGR, False)
+        PF_EXECUTENONQUERY(String.Format(sSQL_Create, "WInportMAXDIGIT"), giGR, False)
 
         If sArrayList.Count = 0 Then Return 0
         progressBar1.Minimum = 1
