@@ -68,11 +68,11 @@ Partial Public Class Drprogres
 
         PD_command_DATA.CommandText = "SELECT count(AutoNo) as Rcd FROM DHData"
         WiDHDSU = DirectCast(PD_command_DATA.ExecuteScalar, Integer)
-        If PF_TABLEEXISTS("DMDataLines", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("DMDataLines", giNM, Nothing, True) = True Then
             PD_command_DATA.CommandText = "SELECT count(AutoNo) as Rcd FROM DMDataLines"
             WiDMDLine = DirectCast(PD_command_DATA.ExecuteScalar, Integer)
         End If
-        If PF_TABLEEXISTS("DHDataLines", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("DHDataLines", giNM, Nothing, True) = True Then
             PD_command_DATA.CommandText = "SELECT count(AutoNo) FROM DHDataLines"
             WiDHDLine = DirectCast(PD_command_DATA.ExecuteScalar, Integer)
         End If
@@ -168,11 +168,11 @@ Partial Public Class Drprogres
                 Dim WiFieldLen As Integer = CInt(grd.Rows(WiRecCNT).Cells("F_Leng").FormattedValue.ToString)
                 If Not DirectCast(grd.Rows(WiRecCNT).Cells("F_Dnp").Value, Boolean) Then
                     PD_SQLWORK = "SELECT Count(AutoNo)  FROM DMData Where Len(F" & WsKeyDataNO & ")>" & WiFieldLen
-                    WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
+                    WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, giNM, True)
 
                     If WiKeyDataNO > 0 Then GoTo Goto_FDataMsgOUT
                     PD_SQLWORK = "SELECT Count(AutoNo)  FROM DHData Where Len(F" & WsKeyDataNO & ")>" & WiFieldLen
-                    WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
+                    WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, giNM, True)
 
                     If WiKeyDataNO > 0 Then GoTo Goto_FDataMsgOUT
                 Else
@@ -180,14 +180,14 @@ Partial Public Class Drprogres
                     ' away from a missing table.
                     If WiDMDLine > 0 Then
                         PD_SQLWORK = "SELECT Count(AutoNo)  FROM DMDataLines Where Len(F" & WsKeyDataNO & ")>" & WiFieldLen
-                        WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
+                        WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, giNM, True)
 
                         If WiKeyDataNO > 0 Then GoTo Goto_FDataMsgOUT
                     End If
 
                     If WiDHDLine > 0 Then
                         PD_SQLWORK = "SELECT Count(AutoNo)  FROM DHDataLines Where Len(F" & WsKeyDataNO & ")>" & WiFieldLen
-                        WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
+                        WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, giNM, True)
 
                         If WiKeyDataNO > 0 Then GoTo Goto_FDataMsgOUT
                     End If
@@ -289,7 +289,7 @@ Goto_FDataContinue:
             ' Drops the leading comma.
             wsSecKomoku = wsSecKomoku.Substring(1)
             PD_SQLWORK = "Select Count(AutoNo) As Cnt From DMData Group By " & wsSecKomoku & " HAVING Count(AutoNo)>1;"
-            If Nothing <> PF_EXECUTESCALAR(PD_SQLWORK, 0, True) Then GoTo Goto_OverlapMsgOUT
+            If Nothing <> PF_EXECUTESCALAR(PD_SQLWORK, giNM, True) Then GoTo Goto_OverlapMsgOUT
         End If
 
         ' From here the database is changed one statement at a time.
@@ -305,32 +305,32 @@ Goto_FDataContinue:
         If "" = WsSetPrintField Then WsSetPrintField = "Null"
         ' "Null" clears a setting that no row carries any more.
         PD_SQLWORK = "Update SSSetting Set LAYOUT_FIELD = " & WsSetPrintField
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         ' PRINT_FIELD 設定
         If "" = WsSetPrintCountField Then WsSetPrintCountField = "Null"
         PD_SQLWORK = "Update SSSetting Set PRINT_FIELD = " & WsSetPrintCountField
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         ' DA_NO_FIELD 設定
         If "" = WsSetSCDandoField Then WsSetSCDandoField = "Null"
         PD_SQLWORK = "Update SSSetting Set DA_NO_FIELD = " & WsSetSCDandoField
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         'DA_CD_FIELD 設定
         If "" = WsSetSCCdField Then WsSetSCCdField = "Null"
         PD_SQLWORK = "Update SSSetting Set DA_CD_FIELD = " & WsSetSCCdField
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         'PrintDateField 設定
         If "" = WsSetPrintDateField Then WsSetPrintDateField = "Null"
         PD_SQLWORK = "Update SSSetting Set PrintDateField = " & WsSetPrintDateField
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         'PrintCountField 設定
         If "" = WsSetPrintCountField2 Then WsSetPrintCountField2 = "Null"
         PD_SQLWORK = "Update SSSetting Set PrintCountField = " & WsSetPrintCountField2
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         ' An empty box stores 0. CByte throws for text that is not a number from 0 to 255, after
         ' the earlier settings are written and before this one is.
@@ -341,7 +341,7 @@ Goto_FDataContinue:
             PD_SQLWORK = "Update SSSetting Set DBLTABLE_LINE = " & CType(CustomOwnerForm.Controls("txt_Line"), TextBox).Text
             PD_SYSTEM_SETTING.sLinesCount = CByte(CType(CustomOwnerForm.Controls("txt_Line"), TextBox).Text)
         End If
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         ' DBL_DSPY 設定
         If "" = CType(CustomOwnerForm.Controls("txt_Top"), TextBox).Text Then
@@ -353,7 +353,7 @@ Goto_FDataContinue:
             PD_SQLWORK = "Update SSSetting Set DBL_DSPY = " & CStr(CInt(CType(CustomOwnerForm.Controls("txt_Top"), TextBox).Text) * 10)
             PD_SYSTEM_SETTING.sLinesLocationY = CInt(CType(CustomOwnerForm.Controls("txt_Top"), TextBox).Text) * 10
         End If
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         ' DBL_DSPX 設定
         If "" = CType(CustomOwnerForm.Controls("txt_Left"), TextBox).Text Then
@@ -363,27 +363,27 @@ Goto_FDataContinue:
             PD_SQLWORK = "Update SSSetting Set DBL_DSPX = " & CStr(CInt(CType(CustomOwnerForm.Controls("txt_Left"), TextBox).Text) * 10)
             PD_SYSTEM_SETTING.sLinesLocationX = CInt(CType(CustomOwnerForm.Controls("txt_Left"), TextBox).Text) * 10
         End If
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         ' FIND_SET 設定
         PD_SQLWORK = "Update SSSetting Set FIND_SET = " & CsFieldFindMethod
         PD_SYSTEM_SETTING.sFindMethod = CsFieldFindMethod
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         ' 旧項目マスターテーブルのコピー
-        If PF_TABLEEXISTS("Old_SMMask", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("Old_SMMask", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Drop Table Old_SMMask"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         PD_SQLWORK = "Select * Into Old_SMMask From SMMask"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         PD_SQLWORK = "Drop Table SMMask"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         ' Copies the table structure with no rows, provided no field is numbered 0.
         PD_SQLWORK = "SELECT * INTO SMMask FROM Old_SMMask Where F_NO=0 ORDER BY F_No"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         Application.DoEvents()
 
@@ -424,7 +424,7 @@ Goto_FDataContinue:
                 Next
                 Col_Name = "INSERT INTO SMMask (" & Col_Name & ") "
                 Col_Data = "VALUES(" & Col_Data & ")"
-                PF_EXECUTENONQUERY(Col_Name & Col_Data, 0, True)
+                PF_EXECUTENONQUERY(Col_Name & Col_Data, giNM, True)
             End If
         Next
         Dim WsNewFields As String = ""
@@ -485,28 +485,28 @@ Goto_FDataContinue:
         Me.Refresh()
         System.Windows.Forms.Application.DoEvents()
 
-        If PF_TABLEEXISTS("Old_DMData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("Old_DMData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Drop Table Old_DMData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         ' The old table is kept as Old_DMData as the source of the copy below, and remains until
         ' the next save drops it.
         PD_SQLWORK = "Select * Into Old_DMData From DMData"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         PD_SQLWORK = "Drop Table DMData"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         ' AutoNo is not copied, so rows are renumbered from 1 in D_No order.
         WsCreateSql = "CREATE TABLE DMData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,D_No INTEGER" & WsNewFields & ")"
-        PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+        PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX D_No ON DMData (D_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
         PD_SQLWORK = "INSERT INTO DMData (D_No" & WsOldFields & ") Select D_No" & WsSelectOldFields & " From Old_DMData ORDER BY D_No"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         '==============================================================================
         ' DMDataテーブルを再作成する
         '==============================================================================
@@ -522,19 +522,19 @@ Goto_FDataContinue:
 
         ' DWData is recreated empty; its rows are not carried over, and the same holds for DRData
         ' and DSData.
-        If PF_TABLEEXISTS("DWData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("DWData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Drop Table DWData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         WsCreateSql = "CREATE TABLE DWData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,W_No INTEGER,D_No INTEGER" & WsNewFields & ")"
-        PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+        PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX W_No ON DWData (W_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX D_No ON DWData (D_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
         '==============================================================================
         ' DWDataの再作成(カスタマイズ登録後は完全再作成)
         '==============================================================================
@@ -547,32 +547,32 @@ Goto_FDataContinue:
         Me.labelBackup.Text = "項目設定保存処理中  (" & WiBackField.ToString & "/" & tBackAllField.ToString & ")"
         Me.labelFileName.Text = "テーブル作成(DHData)"
 
-        If PF_TABLEEXISTS("Old_DHData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("Old_DHData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Drop Table Old_DHData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         PD_SQLWORK = "Select * Into Old_DHData From DHData"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         PD_SQLWORK = "Drop Table DHData"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         WsCreateSql = "CREATE TABLE DHData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,Print_Date DATETIME Null DEFAULT Now(),W_No INTEGER,D_No INTEGER" & WsNewFields & ")"
-        PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+        PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX Print_Date ON DHData (Print_Date)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX W_No ON DHData (W_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX D_No ON DHData (D_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
         ' History rows are copied in W_No order with the same column pairing.
         PD_SQLWORK = "INSERT INTO DHData (Print_Date,W_No,D_No" & WsOldFields & ") Select Print_Date,W_No,D_No" & WsSelectOldFields & " From Old_DHData ORDER BY W_No"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         '==============================================================================
         ' DHData(履歴データ)の再作成
         '==============================================================================
@@ -584,18 +584,18 @@ Goto_FDataContinue:
         WiBackField += 1
         Me.labelBackup.Text = "項目設定保存処理中  (" & WiBackField.ToString & "/" & tBackAllField.ToString & ")"
         Me.labelFileName.Text = "テーブル作成(DRData)"
-        If PF_TABLEEXISTS("DRData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("DRData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Drop Table DRData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
         WsCreateSql = "CREATE TABLE DRData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,W_No INTEGER,D_No INTEGER" & WsNewFields & ")"
-        PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+        PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX W_No ON DRData (W_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX D_No ON DRData (D_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
         '==============================================================================
         ' テンポラリーテーブル(再発行)を作成する
         '==============================================================================
@@ -607,23 +607,23 @@ Goto_FDataContinue:
         WiBackField += 1
         Me.labelBackup.Text = "項目設定保存処理中  (" & WiBackField.ToString & "/" & tBackAllField.ToString & ")"
         Me.labelFileName.Text = "テーブル作成(DSData)"
-        If PF_TABLEEXISTS("DSData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("DSData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Drop Table DSData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         WsCreateSql = "CREATE TABLE DSData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,W_No INTEGER,D_No INTEGER" & WsNewFields & ")"
-        PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+        PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
         ' Only DSData gets PrintCheck.
         PD_SQLWORK = "ALTER TABLE DSData ADD COLUMN PrintCheck NVARCHAR(10) NULL"
-        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
         WsIndexSql = "CREATE INDEX W_No ON DSData (W_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX D_No ON DSData (D_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
         '==============================================================================
         ' テンポラリー(詳細データ)テーブルの作成
         '==============================================================================
@@ -638,44 +638,44 @@ Goto_FDataContinue:
         Me.labelFileName.Text = "テーブル作成(DYData)"
         Me.Refresh()
 
-        If PF_TABLEEXISTS("Old_DYData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("Old_DYData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Drop Table Old_DYData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         ' When DYData is absent, it is created empty.
-        If PF_TABLEEXISTS("DYData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("DYData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Select * Into Old_DYData From DYData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             PD_SQLWORK = "Drop Table DYData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         ' The update columns follow the field columns.
         WsCreateSql = "CREATE TABLE DYData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,D_No INTEGER" & WsNewFields & ",Update_No Integer default 0,Update_Date DATETIME NULL,Update_Text NVARCHAR(100) NULL,Set_Date DATETIME NULL,Update_Check BIT DEFAULT 0)"
-        PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+        PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX D_No ON DYData (D_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX Update_No ON DYData (Update_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
-        If PF_TABLEEXISTS("Old_DYData", 0, Nothing, True) = True Then
-            If CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As Cnt From Old_DYData", 0, True)) > 0 Then
+        If PF_TABLEEXISTS("Old_DYData", giNM, Nothing, True) = True Then
+            If CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As Cnt From Old_DYData", giNM, True)) > 0 Then
                 ' Older DYData tables without Update_No get each row numbered by its new AutoNo, 1
                 ' to n in D_No order. Otherwise Update_No is copied as stored.
                 If PF_TABLE_FIELDCHECK("Old_DYData", "Update_No", 0, Nothing) = False Then
                     PD_SQLWORK = "INSERT INTO DYData (D_No" & WsOldFields & ",Update_Date,Update_Text,Set_Date,Update_Check) Select D_No" _
                         & WsSelectOldFields & ",Update_Date,Update_Text,Set_Date,Update_Check From Old_DYData ORDER BY D_No"
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
                     PD_SQLWORK = "UPDATE DYData SET DYData.Update_No = [DYData].[AutoNo];"
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
                 Else
                     PD_SQLWORK = "INSERT INTO DYData (D_No" & WsOldFields & ",Update_No,Update_Date,Update_Text,Set_Date,Update_Check) Select D_No" _
                         & WsSelectOldFields & ",Update_No,Update_Date,Update_Text,Set_Date,Update_Check From Old_DYData ORDER BY D_No"
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
                 End If
             End If
         End If
@@ -686,30 +686,30 @@ Goto_FDataContinue:
         '==============================================================================
         ' DigitData(項目チェックデータ)
         '==============================================================================
-        If PF_TABLEEXISTS("Old_DigitData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("Old_DigitData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Drop Table Old_DigitData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
-        If PF_TABLEEXISTS("DigitData", 0, Nothing, True) = True Then
+        If PF_TABLEEXISTS("DigitData", giNM, Nothing, True) = True Then
             PD_SQLWORK = "Select * Into Old_DigitData From DigitData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             PD_SQLWORK = "Drop Table DigitData"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         ' DigitData keeps every field as NVARCHAR(255) text.
         WsCreateSql = "CREATE TABLE DigitData (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,D_No INTEGER" & WsSelectFields & ")"
-        PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+        PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
         WsIndexSql = "CREATE INDEX D_No ON DigitData (D_No)"
-        PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+        PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
-        If PF_TABLEEXISTS("Old_DigitData", 0, Nothing, True) = True Then
-            If CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As Cnt From Old_DigitData", 0, True)) > 0 Then
+        If PF_TABLEEXISTS("Old_DigitData", giNM, Nothing, True) = True Then
+            If CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As Cnt From Old_DigitData", giNM, True)) > 0 Then
                 PD_SQLWORK = "INSERT INTO DigitData (D_No" & WsOldFields & ") Select D_No" _
                     & WsSelectOldFields & " From Old_DigitData ORDER BY D_No"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
         End If
         '==============================================================================
@@ -722,7 +722,7 @@ Goto_FDataContinue:
         WsNewFields = ""
         WsSelectFields = ""
         PD_SQLWORK = "SELECT Count(*) FROM SMMask Where F_Dnp = True"
-        WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, 0, True)
+        WiKeyDataNO = PF_EXECUTESCALAR(PD_SQLWORK, giNM, True)
         If WiKeyDataNO > 0 Then
             PD_SQLWORK = "SELECT * FROM SMMask Where F_Dnp = True ORDER BY F_NO"
             daSMMask = New System.Data.OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
@@ -765,29 +765,29 @@ Goto_FDataContinue:
             Me.labelFileName.Text = "テーブル作成(DMDataLines)"
             Me.Refresh()
 
-            If PF_TABLEEXISTS("Old_DMDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("Old_DMDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Drop Table Old_DMDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
 
             PD_SQLWORK = "Select * Into Old_DMDataLines From DMDataLines"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
             PD_SQLWORK = "Drop Table DMDataLines"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
             ' Same column rules as the main tables, with L_No added after D_No.
             WsCreateSql = "CREATE TABLE DMDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,D_No INTEGER,L_No INTEGER" & WsNewFields & ")"
-            PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+            PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX D_No ON DMDataLines (D_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX L_No ON DMDataLines (L_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             PD_SQLWORK = "INSERT INTO DMDataLines (D_No,L_No" & WsOldFields & ") Select D_No,L_No" & WsSelectOldFields & " From Old_DMDataLines ORDER BY D_No,L_No"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
             '==============================================================================
             ' DMDataLinesテーブルを再作成する
@@ -802,21 +802,21 @@ Goto_FDataContinue:
             Me.labelFileName.Text = "テーブル作成(DWDataLines)"
             Me.Refresh()
 
-            If PF_TABLEEXISTS("DWDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("DWDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Drop Table DWDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
             WsCreateSql = "CREATE TABLE DWDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,W_No INTEGER,D_No INTEGER,L_No INTEGER" & WsNewFields & ")"
-            PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+            PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX W_No ON DWDataLines (W_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX D_No ON DWDataLines (D_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX L_No ON DWDataLines (L_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
             '==============================================================================
             ' テンポラリーテーブル(再発行)を作成する
             '==============================================================================
@@ -829,31 +829,31 @@ Goto_FDataContinue:
             Me.labelBackup.Text = "項目設定保存処理中  (" & WiBackField.ToString & "/" & tBackAllField.ToString & ")"
             Me.labelFileName.Text = "テーブル作成(DHDataLines)"
 
-            If PF_TABLEEXISTS("Old_DHDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("Old_DHDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Drop Table Old_DHDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
 
             PD_SQLWORK = "Select * Into Old_DHDataLines From DHDataLines"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
             PD_SQLWORK = "Drop Table DHDataLines"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
             WsCreateSql = "CREATE TABLE DHDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,W_No INTEGER,D_No INTEGER,L_No INTEGER" & WsNewFields & ")"
-            PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+            PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX W_No ON DHDataLines (W_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX D_No ON DHDataLines (D_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX L_No ON DHDataLines (L_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             PD_SQLWORK = "INSERT INTO DHDataLines (W_No,D_No,L_No" & WsOldFields & ") Select W_No,D_No,L_No" & WsSelectOldFields & " From Old_DHDataLines ORDER BY W_No,L_No"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             '==============================================================================
             ' DHDataLinesテーブルを再作成する
             '==============================================================================
@@ -866,22 +866,22 @@ Goto_FDataContinue:
             Me.labelBackup.Text = "項目設定保存処理中  (" & WiBackField.ToString & "/" & tBackAllField.ToString & ")"
             Me.labelFileName.Text = "テーブル作成(DRDataLines)"
             Me.Refresh()
-            If PF_TABLEEXISTS("DRDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("DRDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Drop Table DRDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
 
             WsCreateSql = "CREATE TABLE DRDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,W_No INTEGER,D_No INTEGER,L_No INTEGER" & WsNewFields & ")"
-            PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+            PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX W_No ON DRDataLines (W_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX D_No ON DRDataLines (D_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX L_No ON DRDataLines (L_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
             '==============================================================================
             ' テンポラリーテーブル(再発行)を作成する
             '==============================================================================
@@ -894,21 +894,21 @@ Goto_FDataContinue:
             Me.labelBackup.Text = "項目設定保存処理中  (" & WiBackField.ToString & "/" & tBackAllField.ToString & ")"
             Me.labelFileName.Text = "テーブル作成(DSDataLines)"
             Me.Refresh()
-            If PF_TABLEEXISTS("DSDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("DSDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Drop Table DSDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
             WsCreateSql = "CREATE TABLE DSDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,W_No INTEGER,D_No INTEGER,L_No INTEGER" & WsNewFields & ")"
-            PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+            PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX W_No ON DSDataLines (W_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX D_No ON DSDataLines (D_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX L_No ON DSDataLines (L_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
             '==============================================================================
             ' テンポラリー(詳細データ)テーブルの作成
             '==============================================================================
@@ -921,32 +921,32 @@ Goto_FDataContinue:
             Me.labelBackup.Text = "項目設定保存処理中  (" & WiBackField.ToString & "/" & tBackAllField.ToString & ")"
             Me.labelFileName.Text = "テーブル作成(DYDataLines)"
             Me.Refresh()
-            If PF_TABLEEXISTS("Old_DYDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("Old_DYDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Drop Table Old_DYDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
 
-            If PF_TABLEEXISTS("DYDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("DYDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Select * Into Old_DYDataLines From DYDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
                 PD_SQLWORK = "Drop Table DYDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
             WsCreateSql = "CREATE TABLE DYDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,D_No INTEGER,L_No INTEGER" & WsNewFields & ",Update_No Integer Default 0)"
-            PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+            PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
             WsIndexSql = "CREATE INDEX D_No ON DYDataLines (D_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
             WsIndexSql = "CREATE INDEX L_No ON DYDataLines (L_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
             WsIndexSql = "CREATE INDEX Update_No ON DYDataLines (Update_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
-            If PF_TABLEEXISTS("Old_DYDataLines", 0, Nothing, True) = True Then
-                If CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As Cnt From Old_DYDataLines", 0, True)) > 0 Then
+            If PF_TABLEEXISTS("Old_DYDataLines", giNM, Nothing, True) = True Then
+                If CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As Cnt From Old_DYDataLines", giNM, True)) > 0 Then
                     ' Update_No is copied as stored for detail update rows.
                     PD_SQLWORK = "INSERT INTO DYDataLines (D_No,L_No" & WsOldFields & ",Update_No) Select D_No,L_No" & WsSelectOldFields & ",Update_No From Old_DYDataLines ORDER BY D_No,L_No"
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
                 End If
             End If
             '==============================================================================
@@ -956,32 +956,32 @@ Goto_FDataContinue:
             '==============================================================================
             ' DigitDataLines(項目チェックデータ)
             '==============================================================================
-            If PF_TABLEEXISTS("Old_DigitDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("Old_DigitDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Drop Table Old_DigitDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
 
-            If PF_TABLEEXISTS("DigitDataLines", 0, Nothing, True) = True Then
+            If PF_TABLEEXISTS("DigitDataLines", giNM, Nothing, True) = True Then
                 PD_SQLWORK = "Select * Into Old_DigitDataLines From DigitDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
                 PD_SQLWORK = "Drop Table DigitDataLines"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             End If
 
             WsCreateSql = "CREATE TABLE DigitDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY,D_No INTEGER,L_No INTEGER" & WsSelectFields & ")"
-            PF_EXECUTENONQUERY(WsCreateSql, 0, True)
+            PF_EXECUTENONQUERY(WsCreateSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX D_No ON DigitDataLines (D_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
             WsIndexSql = "CREATE INDEX L_No ON DigitDataLines (L_No)"
-            PF_EXECUTENONQUERY(WsIndexSql, 0, True)
+            PF_EXECUTENONQUERY(WsIndexSql, giNM, True)
 
-            If PF_TABLEEXISTS("Old_DigitDataLines", 0, Nothing, True) = True Then
-                If CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As Cnt From Old_DigitDataLines", 0, True)) > 0 Then
+            If PF_TABLEEXISTS("Old_DigitDataLines", giNM, Nothing, True) = True Then
+                If CInt(PF_EXECUTESCALAR("Select Count(AutoNo) As Cnt From Old_DigitDataLines", giNM, True)) > 0 Then
                     PD_SQLWORK = "INSERT INTO DigitDataLines (D_No,L_No" & WsOldFields & ") Select D_No,L_No" _
                         & WsSelectOldFields & " From Old_DigitDataLines ORDER BY D_No,L_No"
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
                 End If
             End If
         End If
@@ -993,7 +993,7 @@ Goto_FDataContinue:
         ' Saved list layouts are deleted only when sGridLayout is set.
         If PD_SYSTEM_SETTING.sGridLayout = True Then
             PD_SQLWORK = "Delete * From SMGridLayout"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
         End If
 
         Application.DoEvents()
@@ -1034,7 +1034,7 @@ Goto_FDataContinue:
             tbSMKeisan.Dispose()
             daSMKeisan.Dispose()
             PD_SQLWORK = "ALTER TABLE SMKeisan ADD CONSTRAINT SumID PRIMARY KEY(SumID)"
-            PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+            PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             PD_SQLWORK = "Select * From SMKeisan"
             daSMKeisan = New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
             daSMKeisan.MissingSchemaAction = MissingSchemaAction.AddWithKey
@@ -1194,10 +1194,10 @@ Goto_FDataContinue:
                     ' either way.
                     If False = blCell Then
                         PD_SQLWORK = "ALTER TABLE PPImg" & DirectCast(tbSMKeisan.Rows(WiKeyXCNT)("FormNo"), Short).ToString("00000") & " ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
-                        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
                     End If
                     PD_SQLWORK = "ALTER TABLE PPImg" & DirectCast(tbSMKeisan.Rows(WiKeyXCNT)("FormNo"), Short).ToString("00000") & " ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
                     PD_SQLWORK = "Select * From PPImg" & DirectCast(tbSMKeisan.Rows(WiKeyXCNT)("FormNo"), Short).ToString("00000")
                     daSMKeisan = New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
@@ -1336,7 +1336,7 @@ Goto_FDataContinue:
                 End If
                 ' Runs for every form, including one with no items.
                 PD_SQLWORK = "Delete * From PPImg" & DirectCast(tbSMKeisan.Rows(WiKeyXCNT)("FormNo"), Short).ToString("00000") & " Where ImgType=-1"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             Next
         End If
 
@@ -1370,10 +1370,10 @@ Goto_FDataContinue:
                     daSMKeisan.Dispose()
                     If False = blCell Then
                         PD_SQLWORK = "ALTER TABLE PLImg" & DirectCast(tbSMKeisan.Rows(WiKeyXCNT)("FormNo"), Short).ToString("00000") & " ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
-                        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                        PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
                     End If
                     PD_SQLWORK = "ALTER TABLE PLImg" & DirectCast(tbSMKeisan.Rows(WiKeyXCNT)("FormNo"), Short).ToString("00000") & " ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
                     PD_SQLWORK = "Select * From PLImg" & DirectCast(tbSMKeisan.Rows(WiKeyXCNT)("FormNo"), Short).ToString("00000")
                     daSMKeisan = New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
@@ -1483,11 +1483,11 @@ Goto_FDataContinue:
                     Cb.Dispose()
                 End If
                 PD_SQLWORK = "Delete * From PLImg" & DirectCast(tbSMKeisan.Rows(WiKeyXCNT)("FormNo"), Short).ToString("00000") & " Where ImgType=-1"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
             Next
         End If
         ' SMCARDFORM is optional.
-        If True = PF_TABLEEXISTS("SMCARDFORM", 0, Nothing, True) Then
+        If True = PF_TABLEEXISTS("SMCARDFORM", giNM, Nothing, True) Then
             PS_SETSTATUS(0, "項目変更後処理(カードフォーム設定更新)")
             Me.labelBackup.Text = "項目設定後処理中"
             Me.labelFileName.Text = "カードフォーム設定更新"
@@ -1510,10 +1510,10 @@ Goto_FDataContinue:
                 daSMKeisan.Dispose()
                 If False = blCell Then
                     PD_SQLWORK = "ALTER TABLE SMCARDFORM ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
                 End If
                 PD_SQLWORK = "ALTER TABLE SMCARDFORM ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
-                PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                PF_EXECUTENONQUERY(PD_SQLWORK, giNM, True)
 
                 PD_SQLWORK = "Select * From SMCARDFORM Order By CtlDataNo,CtlType"
                 daSMKeisan = New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
