@@ -117,7 +117,7 @@ Partial Public Class Drprogres
                             wkf_res = wkf_res.Replace("(", "").Replace(")", "")
                             wkf_sql = "SELECT Sum(" & wkf_res & ") AS Total From DMDataLines Where D_No=" + PD_DATATABLE_DATA.Rows(wkf_set)("D_No").ToString
                             PD_command_DATA.CommandText = wkf_sql
-                            wkf_fieldData = PF_EXECUTESCALAR(wkf_sql, 0, False)
+                            wkf_fieldData = PF_EXECUTESCALAR(wkf_sql, giNM, False)
                             If wkf_fieldData = Nothing Then
                                 wkf_res = "0"
                             Else
