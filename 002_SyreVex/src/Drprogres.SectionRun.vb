@@ -65,7 +65,7 @@ Partial Public Class Drprogres
         End If
         Dim pintCnt As Integer = 0
         PD_SQLWORK = "Select Count([D_No]) As 件数 From DWData Where ([" & ybno_field & "] Is Null)"
-        pintCnt = CInt(basOledb.PF_EXECUTESCALAR(PD_SQLWORK, 1, True))
+        pintCnt = CInt(basOledb.PF_EXECUTESCALAR(PD_SQLWORK, giGR, True))
 
         Me.Cursor = Cursors.WaitCursor
         Me.progressBar1.Minimum = 1
@@ -74,47 +74,47 @@ Partial Public Class Drprogres
         Me.progressBar1.Visible = True
 
         '-----テーブル存在チェック
-        If basOledb.PF_TABLEEXISTS("MailData", 1, Nothing, True) = True Then
+        If basOledb.PF_TABLEEXISTS("MailData", giGR, Nothing, True) = True Then
             '削除
             PD_SQLWORK = "Drop Table MailData"
-            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, 1, True)
+            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, giGR, True)
         End If
 
         '-----テーブル存在チェック
-        If basOledb.PF_TABLEEXISTS("MailTotal", 1, Nothing, True) = True Then
+        If basOledb.PF_TABLEEXISTS("MailTotal", giGR, Nothing, True) = True Then
             '削除
             PD_SQLWORK = "Drop Table MailTotal"
-            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, 1, True)
+            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, giGR, True)
         End If
 
         '-----テーブル存在チェック
-        If basOledb.PF_TABLEEXISTS("MailDataSort", 1, Nothing, True) = True Then
+        If basOledb.PF_TABLEEXISTS("MailDataSort", giGR, Nothing, True) = True Then
             '削除
             PD_SQLWORK = "Drop Table MailDataSort"
-            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, 1, True)
+            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, giGR, True)
 
         End If
 
         '-----テーブル存在チェック
-        If basOledb.PF_TABLEEXISTS("MailTotalSort", 1, Nothing, True) = True Then
+        If basOledb.PF_TABLEEXISTS("MailTotalSort", giGR, Nothing, True) = True Then
             '削除
             PD_SQLWORK = "Drop Table MailTotalSort"
-            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, 1, True)
+            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, giGR, True)
 
         End If
 
         '-----テーブル存在チェック
-        If basOledb.PF_TABLEEXISTS("wKuwakeNoSet", 1, Nothing, True) = True Then
+        If basOledb.PF_TABLEEXISTS("wKuwakeNoSet", giGR, Nothing, True) = True Then
             '削除
             PD_SQLWORK = "Drop Table wKuwakeNoSet"
-            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, 1, True)
+            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, giGR, True)
 
         End If
         '-----テーブル存在チェック
-        If basOledb.PF_TABLEEXISTS("wPageSet", 1, Nothing, True) = True Then
+        If basOledb.PF_TABLEEXISTS("wPageSet", giGR, Nothing, True) = True Then
             '削除
             PD_SQLWORK = "Drop Table wPageSet"
-            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, 1, True)
+            basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, giGR, True)
 
         End If
 
@@ -264,12 +264,12 @@ Partial Public Class Drprogres
                 If True = basOledb.PF_TABLE_FIELDCHECK("DWData", "PrintNo", 1, Nothing) Then
                 Else
                     PD_SQLWORK = "Alter Table DWData Add Column PrintNo Integer Null"
-                    basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
+                    basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, giGR, False)
                 End If
                 ' Only DWData rows with a matching MailData row get a new PrintNo. The others keep
                 ' their earlier value.
                 PD_SQLWORK = "UPDATE DWData INNER JOIN MailData ON DWData.D_No = MailData.Mail_D_No SET DWData.PrintNo = [MailData].[PrintNo]"
-                basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, 1, False)
+                basOledb.PF_EXECUTENONQUERY(PD_SQLWORK, giGR, False)
                 Dim kugiriTxt1 As String = ""
                 Dim kugiriTxt2 As String = ""
                 Dim kugiriflag As String = "+"
