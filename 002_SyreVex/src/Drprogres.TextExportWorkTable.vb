@@ -381,7 +381,7 @@ Partial Public Class Drprogres
         '-------------------------------------------
         '　【作業用】ﾜｰｸﾃｰﾌﾞﾙ作成
 
-        If basOledb.PF_TABLEEXISTS("WInport", 1, Nothing, True) Then             '既存のテーブルの確認
+        If basOledb.PF_TABLEEXISTS("WInport", giGR, Nothing, True) Then             '既存のテーブルの確認
             '            既存のテーブルを削除する
             BasConst.PD_command_WORK.CommandText = "Drop Table WInport"
             BasConst.PD_command_WORK.ExecuteNonQuery()
@@ -434,7 +434,7 @@ Partial Public Class Drprogres
                     strCreateTemp = strCreateTemp + ",Update_No" + " INTEGER"
             End Select
 
-            If basOledb.PF_TABLEEXISTS("WInportLines", 1, Nothing, True) Then             '既存のテーブルの確認
+            If basOledb.PF_TABLEEXISTS("WInportLines", giGR, Nothing, True) Then             '既存のテーブルの確認
                 BasConst.PD_command_WORK.CommandText = "Drop Table WInportLines"
                 BasConst.PD_command_WORK.ExecuteNonQuery()
             End If
@@ -455,7 +455,7 @@ Partial Public Class Drprogres
                         strCreateTemp = strCreateTemp + ",Update_No" + " INTEGER"
                 End Select
 
-                If basOledb.PF_TABLEEXISTS("WInportLines", 1, Nothing, True) Then             '既存のテーブルの確認
+                If basOledb.PF_TABLEEXISTS("WInportLines", giGR, Nothing, True) Then             '既存のテーブルの確認
                     BasConst.PD_command_WORK.CommandText = "Drop Table WInportLines"
                     BasConst.PD_command_WORK.ExecuteNonQuery()
                 End If
