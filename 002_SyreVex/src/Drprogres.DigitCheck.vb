@@ -9,7 +9,7 @@ Partial Public Class Drprogres
     Private Sub Sretdigitcheck()
         Dim comin As System.Data.OleDb.OleDbDataAdapter
         Dim dtbl As New DataTable
-        Dim kcoBDr As System.Data.OleDb.OleDbCommandBuilder
+        Dim cbDigit As System.Data.OleDb.OleDbCommandBuilder
         Dim st As DataTable
         Dim tRow As DataRow
         ' The menu code picks the source: MS0201 reads DWData through the work connection, MS0301
@@ -79,9 +79,9 @@ Partial Public Class Drprogres
             ' The summary is always read through PD_connection_DATA, even when MS0201 reads its
             ' records through PD_connection_WORK.
             comin = New OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_DATA)
-            ' The builder supplies the UPDATE that comin.Update(st) uses below; kcoBDr is not read
+            ' The builder supplies the UPDATE that comin.Update(st) uses below; cbDigit is not read
             ' otherwise.
-            kcoBDr = New OleDbCommandBuilder(comin)
+            cbDigit = New OleDbCommandBuilder(comin)
             st = New DataTable
             Call comin.Fill(st)
             ' Makes sure Rows(0) exists before the scan indexes it.
@@ -91,7 +91,7 @@ Partial Public Class Drprogres
 
                 BasConst.PD_SQLWORK = "Select * From DigitData"
                 comin = New OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_DATA)
-                kcoBDr = New OleDbCommandBuilder(comin)
+                cbDigit = New OleDbCommandBuilder(comin)
                 st = New DataTable
                 Call comin.Fill(st)
             End If
@@ -217,7 +217,7 @@ Partial Public Class Drprogres
 
                 BasConst.PD_SQLWORK = "Select * From DigitDataLines"
                 comin = New OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_DATA)
-                kcoBDr = New OleDbCommandBuilder(comin)
+                cbDigit = New OleDbCommandBuilder(comin)
                 st = New DataTable
                 Call comin.Fill(st)
                 If st.Rows.Count = 0 Then
@@ -232,7 +232,7 @@ Partial Public Class Drprogres
 
                     BasConst.PD_SQLWORK = "Select * From DigitDataLines"
                     comin = New OleDbDataAdapter(BasConst.PD_SQLWORK, BasConst.PD_connection_DATA)
-                    kcoBDr = New OleDbCommandBuilder(comin)
+                    cbDigit = New OleDbCommandBuilder(comin)
                     st = New DataTable
                     Call comin.Fill(st)
                 End If
