@@ -50,7 +50,7 @@ Partial Public Class Drprogres
         CustomSetToMDB = "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & PD_SYSTEM_SETTING.sDataFolder & CustomMDBNAME & ".mdb"
 
         Dim FiledLength As Integer
-        Dim DataLength As Integer
+        Dim iKeyNo As Integer
 
         '属性テーブルに更新転送
         Dim ICommand As OleDb.OleDbCommand
@@ -64,14 +64,14 @@ Partial Public Class Drprogres
         Dim ISpACS As String = Nothing
         Dim ISpAC As Integer = 1
 
-        Dim BtIKC As Integer
+        Dim iFieldSpan As Integer
         iCol = DiaTable.Rows.Count - 1
         ' The F_Leng < {0} condition only widens a field and never shrinks it; the 変換コメント row is
         ' left alone.
         Dim UpdateSQL1 As String = "Update SMMask Set F_Leng = {0} Where (F_No = {1}) And (F_Leng < {0}) And (F_Name<>'変換コメント')"
         For iRow = 0 To iCol
             FiledLength = DirectCast(DiaTable.Rows(iRow)("Digit"), Integer)
-            DataLength = DirectCast(DiaTable.Rows(iRow)("KeyNo"), Integer)
+            iKeyNo = DirectCast(DiaTable.Rows(iRow)("KeyNo"), Integer)
 
             ' DataCnt is reused here as the rounded width, since the row count is no longer
             ' needed. Widths round up to the next 10 up to 100, then to 150, 200, and at most 250:
@@ -107,10 +107,10 @@ Partial Public Class Drprogres
             ' KeyNo 15 or 16 spans KeyNo - 13 mask fields, so 15 uses two fields and 16 uses
             ' three. Their field numbers are collected in ISpACS for the width recording later on.
             ' Any other KeyNo uses one field.
-            Select Case DataLength
+            Select Case iKeyNo
                 Case 15, 16
-                    BtIKC = DataLength - 13
-                    For IC As Integer = 1 To BtIKC
+                    iFieldSpan = iKeyNo - 13
+                    For IC As Integer = 1 To iFieldSpan
                         ' VB compares a Nothing string as empty, so the comma goes in only after
                         ' the first number, giving for example "3,4".
                         If ISpACS <> Nothing Then
