@@ -605,10 +605,9 @@ PCheck:
                                         sValue = ""
                                         Dim slFDSP As String = .Rows(iCnt)("FDSP").ToString
                                         Dim slLng As Integer = slFDSP.Length
-                                        Dim slLngSize As Integer = slLng - 1
                                         '2022/05/25
                                         '数式型の取込
-                                        For i As Integer = 0 To slLngSize
+                                        For i As Integer = 0 To slLng - 1
                                             ' bNext skips the second character of a two-character
                                             ' marker (&" or "&) that was already handled at the
                                             ' previous position.
@@ -668,8 +667,7 @@ PCheck:
                                                             sValue = sValue & slFDSP.Substring(i, 1)
                                                         Else
                                                             'セルの選択中でなければ列番号を読む
-                                                            Dim sStr2 As String = slFDSP.Substring(i, 1)
-                                                            Select Case sStr2
+                                                            Select Case slFDSP.Substring(i, 1)
                                                                 Case "["
                                                                     ' The reference must be [, three digits, then ]. [1]
                                                                     ' or [0001] is not read as a column. A [ with fewer
