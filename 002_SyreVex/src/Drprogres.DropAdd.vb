@@ -433,7 +433,7 @@ Partial Public Class Drprogres
                 Dim iColCnt As Integer = SWKDT.Columns.Count - 1
                 For i = 0 To iRecCnt
                     For j = 0 To iColCnt
-                        If -1 = sDigitCol.IndexOf(SWKDT.Columns(j).ColumnName.ToString) Then Continue For
+                        If -1 = sDigitCol.IndexOf(SWKDT.Columns(j).ColumnName) Then Continue For
                         ' The first record seeds each value. Later records replace it only when
                         ' they have more bytes under P_SJis.
                         If i = 0 Then
