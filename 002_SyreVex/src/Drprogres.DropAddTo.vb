@@ -455,7 +455,7 @@ Partial Public Class Drprogres
             ICol2 = DWDatatable2.Columns.Count - 1
             For iRow = 0 To iCol
                 For iColumn As Integer = 0 To ICol2
-                    If DigitsNames.IndexOf(DWDatatable2.Columns(iColumn).ColumnName.ToString) = -1 Then
+                    If DigitsNames.IndexOf(DWDatatable2.Columns(iColumn).ColumnName) = -1 Then
                         Continue For
                     End If
                     ' The first row sets the value outright; later rows replace it only when
