@@ -573,7 +573,7 @@ Partial Public Class Drprogres
                     ' strField is the F names run together without separators, such as
                     ' "F003F004F005". Only the split address columns match, so AutoNo, D_No and
                     ' all other columns are skipped.
-                    If strField.IndexOf(dttablecreate.Columns(intT).ColumnName.ToString) = -1 Then
+                    If strField.IndexOf(dttablecreate.Columns(intT).ColumnName) = -1 Then
                         Continue For
                     End If
 
@@ -925,7 +925,7 @@ Partial Public Class Drprogres
                         For iCol = 2 To MaxRow
 
 
-                            sTbl1 = sTbl1 & IIf(sTbl1 = "", "", ",").ToString() & dttable.Columns(iCol).ColumnName.ToString
+                            sTbl1 = sTbl1 & IIf(sTbl1 = "", "", ",").ToString() & dttable.Columns(iCol).ColumnName
                         Next iCol
                         dttable.Dispose()
                         dattable.Dispose()
@@ -945,7 +945,7 @@ Partial Public Class Drprogres
                         For iCol = 2 To MaxRow
 
 
-                            sTbl1 = sTbl1 & IIf(sTbl1 = "", "", ",").ToString() & dttable.Columns(iCol).ColumnName.ToString
+                            sTbl1 = sTbl1 & IIf(sTbl1 = "", "", ",").ToString() & dttable.Columns(iCol).ColumnName
                         Next iCol
                         dttable.Dispose()
                         dattable.Dispose()
