@@ -1183,7 +1183,7 @@ Goto_FDataContinue:
                 If 0 = dsSMMask.PrimaryKey.Length Then
                     Dim blCell As Boolean = False
                     For WiKeyYCNT As Integer = 0 To dsSMMask.Columns.Count - 1
-                        If "AutoNo" = dsSMMask.Columns(WiKeyYCNT).ColumnName.ToString Then
+                        If "AutoNo" = dsSMMask.Columns(WiKeyYCNT).ColumnName Then
                             blCell = True
                             Exit For
                         End If
@@ -1361,7 +1361,7 @@ Goto_FDataContinue:
                 If 0 = dsSMMask.PrimaryKey.Length Then
                     Dim blCell As Boolean = False
                     For WiKeyYCNT As Integer = 0 To dsSMMask.Columns.Count - 1
-                        If "AutoNo" = dsSMMask.Columns(WiKeyYCNT).ColumnName.ToString Then
+                        If "AutoNo" = dsSMMask.Columns(WiKeyYCNT).ColumnName Then
                             blCell = True
                             Exit For
                         End If
@@ -1501,7 +1501,7 @@ Goto_FDataContinue:
             If 0 = dsSMMask.PrimaryKey.Length Then
                 Dim blCell As Boolean = False
                 For WiKeyYCNT As Integer = 0 To dsSMMask.Columns.Count - 1
-                    If "AutoNo" = dsSMMask.Columns(WiKeyYCNT).ColumnName.ToString Then
+                    If "AutoNo" = dsSMMask.Columns(WiKeyYCNT).ColumnName Then
                         blCell = True
                         Exit For
                     End If
