@@ -264,8 +264,8 @@ Partial Public Class Drprogres
         Try
             Me.labelBackup.Text = "一括変更・一括置換処理"
             Dim sFLDBAS As String = ""
-            Dim s As String = Me.MassBefore
-            Dim s1 As String = Me.MassAfter
+            Dim sBefore As String = Me.MassBefore
+            Dim sAfter As String = Me.MassAfter
             'フィールド設定チェック
             Dim i As Int32
             For i = 0 To PD_DATATABLE_MASKBAS.Rows.Count - 1
@@ -289,11 +289,11 @@ Partial Public Class Drprogres
             ' stores DBNull rather than an empty string.
             If "Change" = Me.MassSyori Then
                 For r As Int32 = 0 To PD_DATATABLE_DATA.Rows.Count - 1
-                    If "" = s Then
+                    If "" = sBefore Then
                         'ブランク指定ならnullを入れる
                         PD_DATATABLE_DATA.Rows(r)(sFLDBAS) = DBNull.Value
                     Else
-                        PD_DATATABLE_DATA.Rows(r)(sFLDBAS) = s
+                        PD_DATATABLE_DATA.Rows(r)(sFLDBAS) = sBefore
                     End If
                 Next
             Else
@@ -303,7 +303,7 @@ Partial Public Class Drprogres
                     ' case-sensitive.
                     If "" = PD_DATATABLE_DATA.Rows(r)(sFLDBAS).ToString Then
                     Else
-                        PD_DATATABLE_DATA.Rows(r)(sFLDBAS) = Replace(PD_DATATABLE_DATA.Rows(r)(sFLDBAS).ToString, s, s1)
+                        PD_DATATABLE_DATA.Rows(r)(sFLDBAS) = Replace(PD_DATATABLE_DATA.Rows(r)(sFLDBAS).ToString, sBefore, sAfter)
                         progressBar1.Value += 1
                     End If
                 Next
