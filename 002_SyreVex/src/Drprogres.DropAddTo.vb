@@ -320,7 +320,7 @@ Partial Public Class Drprogres
             Dim IAddr2 As String
             Dim DRows() As DataRow
 
-            Dim Address23 As String = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, _
+            Dim sSplitMessage As String = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, _
              "DspMessage", Me.Name, _
              "Message" & PF_XMLSTRING_INDEX("AddressSplit"), _
              Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
@@ -347,7 +347,7 @@ Partial Public Class Drprogres
                     ' in the address is used.
                     Select Case DRows.Length
                         Case 0
-                            DWDataT.Rows(iRow)(PICOMNO) = Address23
+                            DWDataT.Rows(iRow)(PICOMNO) = sSplitMessage
                         Case 1
                             IAddr2 = DWDataT.Rows(iRow)(SBushoNo + 2).ToString
                             If IAddr2.Contains(DRows(0)("Fadr").ToString) = True Then
@@ -374,7 +374,7 @@ Partial Public Class Drprogres
                                     End If
                                 End If
                             Else
-                                DWDataT.Rows(iRow)(PICOMNO) = Address23
+                                DWDataT.Rows(iRow)(PICOMNO) = sSplitMessage
                             End If
                         Case Else
                             IAddr2 = DWDataT.Rows(iRow)(SBushoNo + 2).ToString
@@ -402,12 +402,12 @@ Partial Public Class Drprogres
                                 End If
                             Next
                             If AddrFound = False Then
-                                DWDataT.Rows(iRow)(PICOMNO) = Address23
+                                DWDataT.Rows(iRow)(PICOMNO) = sSplitMessage
                             End If
                     End Select
                 Else
                     ' A row with an empty postal code gets the unmatched message too.
-                    DWDataT.Rows(iRow)(PICOMNO) = Address23
+                    DWDataT.Rows(iRow)(PICOMNO) = sSplitMessage
                 End If
             Next
 
