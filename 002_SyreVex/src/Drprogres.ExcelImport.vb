@@ -616,10 +616,7 @@ PCheck:
                                                 bNext = False
                                             Else
                                                 '数式中の文字を随時取り出す
-                                                Dim sStr As String
-                                                sStr = slFDSP.Substring(i, 1)
-
-                                                Select Case sStr
+                                                Select Case slFDSP.Substring(i, 1)
                                                     Case "&"
                                                         'セルの選択が終っていない場合
                                                         If False = bCell Then
