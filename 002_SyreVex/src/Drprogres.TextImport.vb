@@ -519,14 +519,12 @@ Partial Public Class Drprogres
                                         StrGetMaster = ""
                                         Dim strFDsp As String = .Rows(iCnt)("FDSP").ToString
                                         Dim intFDspLen As Integer = strFDsp.Length
-                                        Dim strChar As String
                                         Dim intColNo As Integer
                                         For intPos = 0 To intFDspLen - 1
                                             If blnSkip Then
                                                 blnSkip = False
                                             Else
-                                                strChar = strFDsp.Substring(intPos, 1)
-                                                Select Case strChar
+                                                Select Case strFDsp.Substring(intPos, 1)
                                                     Case "&"
                                                         If Not blnQuote Then
                                                             'テキスト区切りの開始
