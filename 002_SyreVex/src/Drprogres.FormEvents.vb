@@ -3,7 +3,7 @@ Imports System.Threading
 Partial Public Class Drprogres
     Inherits System.Windows.Forms.Form
 
-    Private Sub Drbackup_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Drprogres_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' The resource lookups below use Me.Name as the form key, so this name must be set before
         ' any of them run.
