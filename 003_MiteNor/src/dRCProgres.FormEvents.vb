@@ -1,7 +1,7 @@
 Partial Public Class dRCProgres
     Inherits System.Windows.Forms.Form
 
-    Private Sub dRBackup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub dRCProgres_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The XML lookups below use Me.Name as the node key, so it must be set before them.
         Me.Name = "dRProgres"
         Me.KeyPreview = True
