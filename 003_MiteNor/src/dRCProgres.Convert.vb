@@ -1306,10 +1306,10 @@ Partial Public Class dRCProgres
                                             ' gets 501 with the text 作業連番. The list-layout group
                                             ' fields use the same 501 for PublNo.
                                             Case 0  '登録番号
-                                                sSQL = sSQL & "1," & CInt(0) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "1," & 0 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """登録番号"","
                                             Case 999 '作業連番
-                                                sSQL = sSQL & "1," & CInt(501) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "1," & 501 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """作業連番"","
                                             Case Else
                                                 Dim magFound As Boolean = False
@@ -1353,7 +1353,7 @@ Partial Public Class dRCProgres
                                                         End If
 
                                                     Catch ex As Exception
-                                                        sSQL = sSQL & "1," & CInt(501) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                        sSQL = sSQL & "1," & 501 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                         sSQL = sSQL & """作業連番"","
                                                     End Try
                                                 End If
@@ -1367,10 +1367,10 @@ Partial Public Class dRCProgres
 
                                         Select Case CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Mod 1000
                                             Case 0  '登録番号
-                                                sSQL = sSQL & "3," & CInt(0) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "3," & 0 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """登録番号"","
                                             Case 999 '作業連番
-                                                sSQL = sSQL & "3," & CInt(501) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "3," & 501 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """作業連番"","
                                             Case Else
                                                 Dim magFound As Boolean = False
@@ -1455,10 +1455,10 @@ Partial Public Class dRCProgres
                                         iSaisho = CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Mod 1000
                                         Select Case iSaisho
                                             Case 0  '登録番号
-                                                sSQL = sSQL & "2," & CInt(0) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "2," & 0 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """登録番号"","
                                             Case 999 '作業連番
-                                                sSQL = sSQL & "2," & CInt(501) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "2," & 501 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """作業連番"","
                                             Case Else
                                                 Dim magFound As Boolean = False
@@ -1971,10 +1971,10 @@ Partial Public Class dRCProgres
                                         iSaisho = CInt(S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False)) Mod 1000
                                         Select Case iSaisho
                                             Case 0  '登録番号
-                                                sSQL = sSQL & "1," & CInt(0) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "1," & 0 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """登録番号"","
                                             Case 999 '作業連番
-                                                sSQL = sSQL & "1," & CInt(501) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "1," & 501 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """作業連番"","
                                             Case Else
                                                 Dim magFound As Boolean = False
@@ -2006,7 +2006,7 @@ Partial Public Class dRCProgres
                                                         End If
 
                                                     Catch ex As Exception
-                                                        sSQL = sSQL & "1," & CInt(501) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                        sSQL = sSQL & "1," & 501 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                         sSQL = sSQL & """作業連番"","
                                                     End Try
 
@@ -2021,10 +2021,10 @@ Partial Public Class dRCProgres
 
                                         Select Case iSaisho
                                             Case 0  '登録番号
-                                                sSQL = sSQL & "3," & CInt(0) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "3," & 0 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """登録番号"","
                                             Case 999 '作業連番
-                                                sSQL = sSQL & "3," & CInt(501) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "3," & 501 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """作業連番"","
                                             Case Else
                                                 Dim magFound As Boolean = False
@@ -2098,10 +2098,10 @@ Partial Public Class dRCProgres
                                         iSaisho = S_VAL(dbdTbl.Rows(iFor).Item("ImgDataNo").ToString(), False) Mod 1000
                                         Select Case iSaisho
                                             Case 0  '登録番号
-                                                sSQL = sSQL & "2," & CInt(0) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "2," & 0 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """登録番号"","
                                             Case 999 '作業連番
-                                                sSQL = sSQL & "2," & CInt(501) & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
+                                                sSQL = sSQL & "2," & 501 & "," & S_VAL(dbdTbl.Rows(iFor).Item("ImgAlign").ToString(), False) & ","
                                                 sSQL = sSQL & """作業連番"","
                                             Case Else
                                                 Dim magFound As Boolean = False
