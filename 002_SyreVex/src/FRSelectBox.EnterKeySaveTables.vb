@@ -54,8 +54,8 @@ Partial Public Class FRSelectBox
         End If
 
 
-        ' State 0 is ConnectionState.Closed. Only a closed connection is opened here.
-        If PD_connection_DATA.State = 0 Then                                                'コネクションが閉じられている場合
+        ' Only a closed connection is opened here.
+        If PD_connection_DATA.State = ConnectionState.Closed Then                                                'コネクションが閉じられている場合
             PD_connection_DATA.Open()
         End If
 
