@@ -411,10 +411,10 @@ Partial Public Class FRSelectBox
                             Exit For
                         End If
 
-                        If "KuwakeNo" = .Columns(ii).Name.ToString Then chKuwakeNo = True
-                        If "KuwakeKubun" = .Columns(ii).Name.ToString Then chKuwakeKubun = True
-                        If "PrintNo" = .Columns(ii).Name.ToString Then chPrintNo = True
-                        If "YamatoCode" = .Columns(ii).Name.ToString Then chVLC = True
+                        If "KuwakeNo" = .Columns(ii).Name Then chKuwakeNo = True
+                        If "KuwakeKubun" = .Columns(ii).Name Then chKuwakeKubun = True
+                        If "PrintNo" = .Columns(ii).Name Then chPrintNo = True
+                        If "YamatoCode" = .Columns(ii).Name Then chVLC = True
 
                     Next
                 End With
