@@ -76,7 +76,7 @@ Partial Public Class FRSelectBox
                     Case "Close", "ConditionRec", "Other"
                         itm.Enabled = True
                     Case Else
-                        Debug.Print(itm.Name.ToString)
+                        Debug.Print(itm.Name)
                         itm.Enabled = False
                 End Select
                 For j As Integer = 0 To itm.DropDownItems.Count - 1
@@ -296,9 +296,9 @@ Partial Public Class FRSelectBox
                     PD_SQLWORK = ""
                     For k As Integer = 0 To PD_DATATABLE_DATA.Columns.Count - 1
 
-                        Select Case PD_DATATABLE_DATA.Columns(k).ColumnName.ToString
+                        Select Case PD_DATATABLE_DATA.Columns(k).ColumnName
                             Case "KuwakeNo", "KuwakeKubun", "YamatoCode"
-                                PD_SQLWORK &= "MailData." & PD_DATATABLE_DATA.Columns(k).ColumnName.ToString & ","
+                                PD_SQLWORK &= "MailData." & PD_DATATABLE_DATA.Columns(k).ColumnName & ","
                             Case "Kugiri"
                                 If "0" <> PD_DATATABLE_SECTIONSET.Rows(0).Item("SectionKugiriPos").ToString Then
                                     PD_SQLWORK &= "IIF(TB1.kuwakeNo = MailData.kuwakeNo, '', '" & PD_DATATABLE_SECTIONSET.Rows(0).Item("SectionKugiriMoji").ToString & "') As Kugiri,"
@@ -307,7 +307,7 @@ Partial Public Class FRSelectBox
                                 End If
 
                             Case Else
-                                PD_SQLWORK &= "DWData." & PD_DATATABLE_DATA.Columns(k).ColumnName.ToString & ","
+                                PD_SQLWORK &= "DWData." & PD_DATATABLE_DATA.Columns(k).ColumnName & ","
                         End Select
 
                     Next
