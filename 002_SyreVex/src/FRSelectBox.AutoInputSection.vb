@@ -321,10 +321,10 @@ Partial Public Class FRSelectBox
         For H As Integer = 0 To cb.ColumnCount - 1
             ' The scan stops once all four columns have been found.
             If prWordCondition AndAlso prSnoCondition AndAlso prHaCondition AndAlso prKbCondition Then Exit For
-            If "KuwakeNo" = cb.Columns(H).Name.ToString Then prSnoCondition = True
-            If "KuwakeKubun" = cb.Columns(H).Name.ToString Then prHaCondition = True
-            If "PrintNo" = cb.Columns(H).Name.ToString Then prWordCondition = True
-            If "YamatoCode" = cb.Columns(H).Name.ToString Then prKbCondition = True
+            If "KuwakeNo" = cb.Columns(H).Name Then prSnoCondition = True
+            If "KuwakeKubun" = cb.Columns(H).Name Then prHaCondition = True
+            If "PrintNo" = cb.Columns(H).Name Then prWordCondition = True
+            If "YamatoCode" = cb.Columns(H).Name Then prKbCondition = True
         Next
         cb = Nothing
         ' Sectioning counts as done only when the grid has a PrintNo column. Without it (no run, or
