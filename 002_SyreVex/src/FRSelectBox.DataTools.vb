@@ -177,7 +177,7 @@ Partial Public Class FRSelectBox
         ' Stops at the first KuwakeNo or PrintNo column, and Continue For skips the exit for every
         ' other column.
         For cnt As Integer = 0 To dgvSelect.ColumnCount - 1
-            Select Case dgvSelect.Columns(cnt).DataPropertyName.ToString
+            Select Case dgvSelect.Columns(cnt).DataPropertyName
                 Case "KuwakeNo", "PrintNo"
                     Kuwake = True
                 Case Else
