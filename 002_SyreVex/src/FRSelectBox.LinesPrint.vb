@@ -118,7 +118,7 @@ Partial Public Class FRSelectBox
             Try
                 Me.Text = "LinesOpen"
                 Dim LINES As New FRLines With {
-                    .CustomOwnerName = Me.Name.ToString,
+                    .CustomOwnerName = Me.Name,
                     .CustomOwnerForm = Me,
                     .CustomOwnerIndex = PD_DATATABLE_DATA.Rows.IndexOf(CType(CType(Me.Controls(CDGV), CS_DATAGRIDVIEW).CurrentRow.DataBoundItem, DataRowView).Row),
                     .Owner = Me
