@@ -360,7 +360,7 @@ Partial Public Class FRSelectBox
             Select Case e.KeyCode
                 Case Keys.Up, Keys.Down
 
-                    sConName = Me.ActiveControl.Name.ToString
+                    sConName = Me.ActiveControl.Name
                     If Nothing = sConName Then Return
 
                     sConType = sConName.TrimEnd("0123456789".ToCharArray())
