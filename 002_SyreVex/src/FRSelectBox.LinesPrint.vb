@@ -209,8 +209,7 @@ Partial Public Class FRSelectBox
             .CustomSyori = "DataNoSet"
         }
         DRPROGRESS.ShowDialog()
-        Dim IRET As Integer = DRPROGRESS.CustomSet
-        If IRET = 0 Then
+        If DRPROGRESS.CustomSet = 0 Then
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX(SMENU), "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataNoSet"), "MsgBox" & PF_XMLSTRING_INDEX("Complet"), Nothing, Nothing, Nothing, Nothing, Nothing)
         Else
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX(SMENU), "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataNoSet"), "MsgBox" & PF_XMLSTRING_INDEX("Err"), Nothing, Nothing, Nothing, Nothing, Nothing)
@@ -251,8 +250,7 @@ Partial Public Class FRSelectBox
             .CustomSyori = "WorkNoSet"
         }
         DRPROGRESS.ShowDialog()
-        Dim IRET As Integer = DRPROGRESS.CustomSet
-        If IRET = 0 Then
+        If DRPROGRESS.CustomSet = 0 Then
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX(SMENU), "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("WorkNoSet"), "MsgBox" & PF_XMLSTRING_INDEX("Complet"), Nothing, Nothing, Nothing, Nothing, Nothing)
         Else
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX(SMENU), "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("WorkNoSet"), "MsgBox" & PF_XMLSTRING_INDEX("Err"), Nothing, Nothing, Nothing, Nothing, Nothing)
