@@ -209,7 +209,7 @@ Partial Public Class FRSelectBox
             .CustomSyori = "DataNoSet"
         }
         DRPROGRESS.ShowDialog()
-        If DRPROGRESS.CustomSet = 0 Then
+        If DRPROGRESS.CustomSet = clsdRProgres.CustomSet.Complete Then
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX(SMENU), "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataNoSet"), "MsgBox" & PF_XMLSTRING_INDEX("Complet"), Nothing, Nothing, Nothing, Nothing, Nothing)
         Else
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX(SMENU), "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataNoSet"), "MsgBox" & PF_XMLSTRING_INDEX("Err"), Nothing, Nothing, Nothing, Nothing, Nothing)
@@ -250,7 +250,7 @@ Partial Public Class FRSelectBox
             .CustomSyori = "WorkNoSet"
         }
         DRPROGRESS.ShowDialog()
-        If DRPROGRESS.CustomSet = 0 Then
+        If DRPROGRESS.CustomSet = clsdRProgres.CustomSet.Complete Then
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX(SMENU), "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("WorkNoSet"), "MsgBox" & PF_XMLSTRING_INDEX("Complet"), Nothing, Nothing, Nothing, Nothing, Nothing)
         Else
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function" & PF_XMLSTRING_INDEX(SMENU), "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("WorkNoSet"), "MsgBox" & PF_XMLSTRING_INDEX("Err"), Nothing, Nothing, Nothing, Nothing, Nothing)
