@@ -215,7 +215,7 @@ Partial Public Class FRSelectBox
                 ' A CustomSet of 0 from the progress dialog counts as success. Only then are the
                 ' grid edits saved and the completion message shown. Any other value leaves the
                 ' table unsaved.
-                If MyCP.CustomSet = 0 Then
+                If MyCP.CustomSet = clsdRProgres.CustomSet.Complete Then
                     ' DataGridView の編集終了を通知していないため変更が反映されないケースに対応する.
                     '-------------------------------------------------------------------------------
                     Dim P As Integer
@@ -264,7 +264,7 @@ Partial Public Class FRSelectBox
         MyCP.Ybad3Field = Form.customAdr3
         MyCP.ShowDialog(Me)
         Try
-            If MyCP.CustomSet = 0 Then
+            If MyCP.CustomSet = clsdRProgres.CustomSet.Complete Then
                 ' DataGridView の編集終了を通知していないため変更が反映されないケースに対応する.
                 '-------------------------------------------------------------------------------
                 Dim P As Integer
@@ -306,7 +306,7 @@ Partial Public Class FRSelectBox
         MyCP.YbnoOrigin = Form.customOrigin
         MyCP.ShowDialog(Me)
         Try
-            If MyCP.CustomSet = 0 Then
+            If MyCP.CustomSet = clsdRProgres.CustomSet.Complete Then
                 ' DataGridView の編集終了を通知していないため変更が反映されないケースに対応する.
                 '-------------------------------------------------------------------------------
                 Dim P As Integer
@@ -382,7 +382,7 @@ Partial Public Class FRSelectBox
         MyCP.MassAfter = Form.customAfter
         MyCP.ShowDialog(Me)
         Try
-            If MyCP.CustomSet = 0 Then
+            If MyCP.CustomSet = clsdRProgres.CustomSet.Complete Then
                 ' DataGridView の編集終了を通知していないため変更が反映されないケースに対応する.
                 '-------------------------------------------------------------------------------
                 Dim P As Integer
