@@ -284,7 +284,7 @@ Partial Public Class FRSelectBox
                 Try
                     ' The counter is saved and the completion message shown only when the progress
                     ' dialog reports CustomSet 0.
-                    If .CustomSet = 0 Then
+                    If .CustomSet = clsdRProgres.CustomSet.Complete Then
                         StartWork = CInt(.NumberStart)
                         '更新後の開始値が最大値より大きいとき、最小値側からループするように調整
                         If MaxWork > 0 Then     '0は無制限
