@@ -299,8 +299,8 @@ Partial Public Class FRSelectBox
 #End Region
 
                 If Not .Columns.Contains("KuwakeNo") Then
-                    Dim wPrintNo1 As New DataGridViewTextBoxColumn
-                    With wPrintNo1
+                    Dim wKuwakeNo1 As New DataGridViewTextBoxColumn
+                    With wKuwakeNo1
                         .Name = "KuwakeNo"
                         .HeaderText = "区分番号"
                         .DataPropertyName = "KuwakeNo"
@@ -309,15 +309,15 @@ Partial Public Class FRSelectBox
                         .ReadOnly = True
                         .SortMode = DataGridViewColumnSortMode.Automatic
                     End With
-                    .Columns.Insert(1, wPrintNo1)
+                    .Columns.Insert(1, wKuwakeNo1)
 
                 End If
 
                 ' Position "0" produces empty marks, so no Kugiri column is shown.
                 If "0" <> PD_DATATABLE_SECTIONSET.Rows(0)("SectionKugiriPos").ToString Then
                     If Not .Columns.Contains("Kugiri") Then
-                        Dim wPrintNo1 As New DataGridViewTextBoxColumn
-                        With wPrintNo1
+                        Dim wKugiri1 As New DataGridViewTextBoxColumn
+                        With wKugiri1
                             .Name = "Kugiri"
                             .HeaderText = "区分区切"
                             .DataPropertyName = "Kugiri"
@@ -326,13 +326,13 @@ Partial Public Class FRSelectBox
                             .ReadOnly = True
                             .SortMode = DataGridViewColumnSortMode.Automatic
                         End With
-                        .Columns.Insert(2, wPrintNo1)
+                        .Columns.Insert(2, wKugiri1)
                     End If
                 End If
 
                 If Not .Columns.Contains("KuwakeKubun") Then
-                    Dim wPrintNo1 As New DataGridViewTextBoxColumn
-                    With wPrintNo1
+                    Dim wKuwakeKubun1 As New DataGridViewTextBoxColumn
+                    With wKuwakeKubun1
                         .Name = "KuwakeKubun"
                         .HeaderText = "区分分類"
                         .DataPropertyName = "KuwakeKubun"
@@ -342,17 +342,17 @@ Partial Public Class FRSelectBox
                         .SortMode = DataGridViewColumnSortMode.Automatic
                     End With
                     If Not .Columns.Contains("Kugiri") Then
-                        .Columns.Insert(2, wPrintNo1)
+                        .Columns.Insert(2, wKuwakeKubun1)
                     Else
-                        .Columns.Insert(3, wPrintNo1)
+                        .Columns.Insert(3, wKuwakeKubun1)
                     End If
                 End If
 
                 ' The YamatoCode column appears only for the "MailYamato" rule.
                 If "MailYamato" = PD_DATATABLE_SECTIONSET.Rows(0)("SectionRule").ToString Then
                     If Not .Columns.Contains("YamatoCode") Then
-                        Dim wPrintNo1 As New DataGridViewTextBoxColumn
-                        With wPrintNo1
+                        Dim wYamatoCode1 As New DataGridViewTextBoxColumn
+                        With wYamatoCode1
                             .Name = "YamatoCode"
                             .HeaderText = "着店/仕分CD"
                             .DataPropertyName = "YamatoCode"
@@ -362,9 +362,9 @@ Partial Public Class FRSelectBox
                             .SortMode = DataGridViewColumnSortMode.Automatic
                         End With
                         If Not .Columns.Contains("Kugiri") Then
-                            .Columns.Insert(3, wPrintNo1)
+                            .Columns.Insert(3, wYamatoCode1)
                         Else
-                            .Columns.Insert(4, wPrintNo1)
+                            .Columns.Insert(4, wYamatoCode1)
                         End If
                     End If
                 End If
