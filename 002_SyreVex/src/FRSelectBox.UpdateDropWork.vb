@@ -34,9 +34,9 @@ Partial Public Class FRSelectBox
                     PDADAPTER_LINES = New System.Data.OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_WORK)
                     PDADAPTER_LINES.Fill(PD_DATATABLE_LINES)
                     If 0 < PD_DATATABLE_LINES.Rows.Count Then
-                        Dim DBUONEL As String = "DMDataLines"
+                        Dim SLINESTABLE As String = "DMDataLines"
                         If PD_SYORI.sMenuRet = "MS0301" Then
-                            DBUONEL = "DHDataLines"
+                            SLINESTABLE = "DHDataLines"
                         End If
                         SUPDATE = ""
                         Dim CLOOP As Integer
@@ -48,7 +48,7 @@ Partial Public Class FRSelectBox
                                 Case "AutoNo", "D_No", "W_No"
                                 Case Else
                                     If SUPDATE <> "" Then SUPDATE &= ","
-                                    SUPDATE &= DBUONEL & "." & PD_DATATABLE_LINES.Columns(CLOOP).ColumnName &
+                                    SUPDATE &= SLINESTABLE & "." & PD_DATATABLE_LINES.Columns(CLOOP).ColumnName &
                                              " = [DWDataLines].[" & PD_DATATABLE_LINES.Columns(CLOOP).ColumnName & "]"
                             End Select
                         Next
@@ -140,9 +140,9 @@ Partial Public Class FRSelectBox
                     PD_DATATABLE_LINES = New System.Data.DataTable
                     PDADAPTER_LINES.Fill(PD_DATATABLE_LINES)
                     If 0 < PD_DATATABLE_LINES.Rows.Count Then
-                        Dim DBUONEL As String = "DMDataLines"
+                        Dim SLINESTABLE As String = "DMDataLines"
                         If PD_SYORI.sMenuRet = "MS0301" Then
-                            DBUONEL = "DHDataLines"
+                            SLINESTABLE = "DHDataLines"
                         End If
                         SUPDATE = ""
                         For CLOOP = 0 To PD_DATATABLE_LINES.Columns.Count - 1
@@ -153,7 +153,7 @@ Partial Public Class FRSelectBox
                                 Case "AutoNo", "D_No", "W_No", "L_No", StrConv("W_No", VbStrConv.Uppercase)
                                 Case Else
                                     If SUPDATE <> "" Then SUPDATE &= ","
-                                    SUPDATE &= DBUONEL & "." & PD_DATATABLE_LINES.Columns(CLOOP).ColumnName &
+                                    SUPDATE &= SLINESTABLE & "." & PD_DATATABLE_LINES.Columns(CLOOP).ColumnName &
                                         " = [DWDataLines].[" & PD_DATATABLE_LINES.Columns(CLOOP).ColumnName & "]"
                             End Select
                         Next
