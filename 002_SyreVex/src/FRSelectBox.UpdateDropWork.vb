@@ -291,10 +291,10 @@ Partial Public Class FRSelectBox
 
         Me.Cursor = Cursors.Default
         ' _SELECTCOUNT_ becomes 1, or 0 when SSECTIONCHECK is set.
-        Dim DsNormal As Integer = 1
-        If SSECTIONCHECK Then DsNormal -= 1
+        Dim SELECTCOUNT As Integer = 1
+        If SSECTIONCHECK Then SELECTCOUNT -= 1
         BasForm.PS_SETSTATUS(0, SSTATUSTEXT.Replace("_ROWCOUNT_", PD_DATATABLE_DATA.Rows.Count.ToString) _
-              .Replace("_SELECTCOUNT_", DsNormal.ToString))
+              .Replace("_SELECTCOUNT_", SELECTCOUNT.ToString))
         PD_SYORI.sSelectOperator = ""
         SFuncEnabled()
         With DirectCast(Me.Controls.Item(CDGV), CS_DATAGRIDVIEW)
