@@ -281,29 +281,29 @@ Partial Public Class FRSelectBox
         SDATASELECT()
 
         'データグリッドビュー表示
-        Dim FBOX_GDVs As CS_DATAGRIDVIEW = Controls.Item(CDGV)
+        Dim FBOX_DGV As CS_DATAGRIDVIEW = Controls.Item(CDGV)
         'データグリッドビュー更新
-        FBOX_GDVs.DataSource = PD_DATATABLE_DATA
-        For IL = 0 To FBOX_GDVs.ColumnCount - 1
+        FBOX_DGV.DataSource = PD_DATATABLE_DATA
+        For IL = 0 To FBOX_DGV.ColumnCount - 1
             ' Print_Date stays in the data but is hidden from the grid.
-            If "Print_Date" = FBOX_GDVs.Columns(IL).DataPropertyName Then
-                FBOX_GDVs.Columns(IL).Visible = False
+            If "Print_Date" = FBOX_DGV.Columns(IL).DataPropertyName Then
+                FBOX_DGV.Columns(IL).Visible = False
             End If
         Next
         ' 行数表示幅調整
         Select Case PD_DATATABLE_DATA.Rows.Count
             Case Is < 100
-                FBOX_GDVs.RowHeadersWidth = PF_STRINGWIDTH(FBOX_GDVs.Font, "", 4)
+                FBOX_DGV.RowHeadersWidth = PF_STRINGWIDTH(FBOX_DGV.Font, "", 4)
             Case Is < 1000
-                FBOX_GDVs.RowHeadersWidth = PF_STRINGWIDTH(FBOX_GDVs.Font, "", 5)
+                FBOX_DGV.RowHeadersWidth = PF_STRINGWIDTH(FBOX_DGV.Font, "", 5)
             Case Is < 10000
-                FBOX_GDVs.RowHeadersWidth = PF_STRINGWIDTH(FBOX_GDVs.Font, "", 6)
+                FBOX_DGV.RowHeadersWidth = PF_STRINGWIDTH(FBOX_DGV.Font, "", 6)
             Case Else
         End Select
 
         'スクロールバーの表示
-        FBOX_GDVs.ScrollBars = ScrollBars.Both
-        FBOX_GDVs = Nothing
+        FBOX_DGV.ScrollBars = ScrollBars.Both
+        FBOX_DGV = Nothing
 
         '処理中表示解除
         Cursor = Cursors.Default
