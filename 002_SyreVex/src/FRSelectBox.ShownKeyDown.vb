@@ -400,11 +400,11 @@ Partial Public Class FRSelectBox
                     End If
 
                     If bMove AndAlso sConName = "textWhere" Then
-                        Dim ctText As ComboBox = CType(Me.Controls.Item("comboField" & iConVal), ComboBox)
+                        Dim ctField As ComboBox = CType(Me.Controls.Item("comboField" & iConVal), ComboBox)
                         Dim ctWhere As ComboBox = CType(Me.Controls.Item("comboWhere" & iConVal), ComboBox)
                         ' This also applies to Up. From a text box, no move happens until this row
                         ' has both a field (index 1 or more) and an operator selected.
-                        If ctText.SelectedIndex < 1 OrElse ctWhere.SelectedIndex = -1 Then bMove = False
+                        If ctField.SelectedIndex < 1 OrElse ctWhere.SelectedIndex = -1 Then bMove = False
 
                     End If
 
