@@ -240,7 +240,7 @@ Partial Public Class DrPrintMenu
         Dim fcnt As Integer = 0
         For Each fmly As FontFamily In Farray
             'ArrayListに追加
-            PD_FONTARRAY.Add(fmly.Name.ToString)
+            PD_FONTARRAY.Add(fmly.Name)
         Next
         PD_FONTNOTHING = ""
         '
