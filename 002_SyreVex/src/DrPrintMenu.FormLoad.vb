@@ -183,7 +183,7 @@ Partial Public Class DrPrintMenu
         Dim InsCol As InstalledFontCollection
         Dim Farray() As FontFamily
         Dim ParentFont As System.Drawing.Font
-        Dim SYOBI As String
+        Dim SYORI As String
 
         '実行前フォームを無効に
         If CS_OwnerForm.Name = "FRLines" Then
@@ -270,16 +270,16 @@ Partial Public Class DrPrintMenu
         End Select
         '
         'XMLで設定された文言に変更する
-        SYOBI = ""
+        SYORI = ""
         Select Case CS_Syori
             Case "List"
-                SYOBI = "List"
+                SYORI = "List"
             Case "All"
-                SYOBI = "All"
+                SYORI = "All"
             Case Else
-                SYOBI = "Single"
+                SYORI = "Single"
         End Select
-        Me.Text = basXML.PF_GETXMLSELECTNODES(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Text" & PF_XMLSTRING_INDEX(SYOBI)).InnerText
+        Me.Text = basXML.PF_GETXMLSELECTNODES(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "Text" & PF_XMLSTRING_INDEX(SYORI)).InnerText
 
         If SListCheck Then
             PF_FORMCONTROLSET(PD_SYSTEM_SETTING.sRunMessageXML, Me.Name, Me, ToolTip1, "List")
@@ -321,8 +321,8 @@ Partial Public Class DrPrintMenu
         Try
             ' Anything other than List or All is treated as Single. Single and List lose the range
             ' and page items, and All keeps them.
-            If SYOBI <> "Single" AndAlso SYOBI <> "List" Then
-                If SYOBI = "All" Then
+            If SYORI <> "Single" AndAlso SYORI <> "List" Then
+                If SYORI = "All" Then
                     'ページレイアウトで有効化
                     CType(FncMenu.Items("textPage"), ToolStripTextBox).Width = PF_STRINGWIDTH(Me.Font, "", 8)
                     ' Shows the first page over CS_TOTALPAGE, so 12 pages gives "1/12". The box is
