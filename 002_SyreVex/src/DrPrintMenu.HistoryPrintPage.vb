@@ -252,7 +252,7 @@ Partial Public Class DrPrintMenu
                         dataTableDHData.Rows(iRowIndex).BeginEdit()
                         IEnd_ii = dataTablePrint.Columns.Count - 1
                         For II = 0 To IEnd_ii
-                            Select Case dataTablePrint.Columns(II).ColumnName.ToString()
+                            Select Case dataTablePrint.Columns(II).ColumnName
                                 ' These columns are never copied into history. A column named
                                 ' sRecField receives sRecString instead of the print value, unless
                                 ' it is one of these excluded names.
@@ -267,7 +267,7 @@ Partial Public Class DrPrintMenu
                                     ' Unlike the insert path, this writes by column name, so every
                                     ' print column outside the cases above must exist in DHData or
                                     ' the row raises.
-                                    dataTableDHData.Rows(iRowIndex).Item(dataTablePrint.Columns(II).ColumnName.ToString()) = dataTablePrint.Rows(I).Item(II)
+                                    dataTableDHData.Rows(iRowIndex).Item(dataTablePrint.Columns(II).ColumnName) = dataTablePrint.Rows(I).Item(II)
                             End Select
                         Next
                         dataTableDHData.Rows(iRowIndex).EndEdit()
@@ -424,13 +424,13 @@ Partial Public Class DrPrintMenu
         If TextStart.Text = Nothing Then
             SPrintRenban = 0
         Else
-            Integer.TryParse(TextStart.Text.ToString, SPrintRenban)                                       '単状印字連番開始No
+            Integer.TryParse(TextStart.Text, SPrintRenban)                                                '単状印字連番開始No
         End If
 
         If TextStep.Text = Nothing Then
             SRenbanStep = 0
         Else
-            Integer.TryParse(TextStep.Text.ToString, SRenbanStep)                                         '単状印字連番増分
+            Integer.TryParse(TextStep.Text, SRenbanStep)                                                  '単状印字連番増分
         End If
 
         SFileCheck = True                                                                       'ファイルチェック初期化
