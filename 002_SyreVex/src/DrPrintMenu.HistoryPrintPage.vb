@@ -437,9 +437,7 @@ Partial Public Class DrPrintMenu
         PD_FONTNOTHING = ""
         ' A current grid row is required. It supplies the running-number format, with "000" as the
         ' default when the row has none.
-        Dim rowIndex As Integer = GridFormList.CurrentRow.Index
-
-        SRenbanStart = PD_DATATABLE_PRINTMENU.Rows(rowIndex).Item("Renban").ToString
+        SRenbanStart = PD_DATATABLE_PRINTMENU.Rows(GridFormList.CurrentRow.Index).Item("Renban").ToString
         If SRenbanStart = "" Then
             SRenbanStart = "000"
         End If
