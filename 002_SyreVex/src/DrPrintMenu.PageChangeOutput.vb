@@ -155,10 +155,10 @@ Partial Public Class DrPrintMenu
 
         If CS_Syori = "All" Then
             ' The label must be "current/total". Without a "/", s(1) throws.
-            Dim s() As String = DirectCast(FncMenu.Items("textPage"), ToolStripItem).Text.Split("/"c)
-            DirectCast(FncMenu.Items("textPage"), ToolStripItem).Text = SPageCount.ToString & "/" & s(1).ToString
+            Dim s() As String = FncMenu.Items("textPage").Text.Split("/"c)
+            FncMenu.Items("textPage").Text = SPageCount.ToString & "/" & s(1)
 
-            If SPageCount < CInt(s(1).ToString) Then
+            If SPageCount < CInt(s(1)) Then
                 DirectCast(FncMenu.Items("PageDown"), ToolStripMenuItem).Enabled = True
             Else
                 DirectCast(FncMenu.Items("PageDown"), ToolStripMenuItem).Enabled = False
@@ -214,9 +214,9 @@ Partial Public Class DrPrintMenu
 
         If Nothing = TextFormNo.Text Then Exit Sub
         If IsNumeric(TextFormNo.Text) = False Then Exit Sub
-        If ComboPrinter.Text.ToString = "" Then Exit Sub
+        If ComboPrinter.Text = "" Then Exit Sub
         ' A bound combo shows this type name until a value is chosen. It is not a setting number.
-        If ComboPrinter.Text.ToString = "System.Data.DataRowView" Then Exit Sub
+        If ComboPrinter.Text = "System.Data.DataRowView" Then Exit Sub
 
         ' The combo text is the SettingNo. CInt below throws if it is not numeric.
         Dim iNO As String = ComboPrinter.Text
