@@ -62,7 +62,7 @@ Partial Public Class DrPrintMenu
             If IRowIndex <> GridFormList.CurrentRow.Index Then GridFormList.CurrentCell = GridFormList.Rows(IRowIndex).Cells(0)
             SFormNo = CShort(PD_DATATABLE_PRINTMENU.Rows(IRowIndex)("FormNo"))
             ' CInt throws if the printer combo text is not numeric.
-            SSettingNo = CInt(ComboPrinter.Text.ToString)
+            SSettingNo = CInt(ComboPrinter.Text)
 
             ' The page range is only recalculated for Kushizashi output outside "Single"
             ' processing.
