@@ -259,9 +259,7 @@ Partial Public Class DrPrintMenu
         Dim col As System.Drawing.Color = Color.Black
         ' Rows(0) throws if no record matches the form and setting number. Only the first record
         ' is checked.
-        Dim ret As Boolean = BasInsatu.PF_PRINTERCHECK(SPrinterTable.Rows(0).Item("PrinterName").ToString)
-
-        If ret = False Then
+        If BasInsatu.PF_PRINTERCHECK(SPrinterTable.Rows(0).Item("PrinterName").ToString) = False Then
             'プリンターが存在しません
             basXML.PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("PrinterNot"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             col = Color.Red
