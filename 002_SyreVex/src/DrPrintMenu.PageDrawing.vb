@@ -299,7 +299,7 @@ Partial Public Class DrPrintMenu
                             ' Align values 4, 5 and 6 mark image items. All other values go to
                             ' barcode or text by ImgBarType.
                             Select Case DirectCast(dr.Item(PD_IMAGEDATA_ALIGN), Byte)
-                                Case 4, 5, 6 '画像
+                                Case IMAGEALIGN_TYPE.IMAGE_CENTER, IMAGEALIGN_TYPE.IMAGE_CENTER_MIDDLE, IMAGEALIGN_TYPE.IMAGE_MIDDLE '画像
                                     PS_PRINTIMAGE(grpwrk, dr, DstPrintSiki, SglPrintLeft + DblPrintLeft, SglPrintTop + DblPrintTop, SPrintOrPreview, Nothing, 0, 0, SDotCheck, True, True)
                                 Case Else 'バーコード、その他
                                     If DirectCast(dr.Item(PD_IMAGEDATA_BARTYPE), Byte) <> 0 Then
@@ -641,7 +641,7 @@ Partial Public Class DrPrintMenu
                     Case Else '文字列、網線処理
 
                         Select Case CInt(DrPrint(IntPrintPages).Item("ImgAlign"))
-                            Case 4, 5, 6 '画像
+                            Case IMAGEALIGN_TYPE.IMAGE_CENTER, IMAGEALIGN_TYPE.IMAGE_CENTER_MIDDLE, IMAGEALIGN_TYPE.IMAGE_MIDDLE '画像
                                 PS_PRINTIMAGE(grpwrk, DrPrint(IntPrintPages), DstPrintSiki, SglPrintLeft + DblPrintLeft, SglPrintTop + dblPrintTop, True, Nothing, 0, 0, False, True, True)
                             Case Else 'バーコード、その他
                                 If Nothing <> DrPrint(IntPrintPages).Item("ImgBarType").ToString Then
