@@ -363,7 +363,7 @@ Partial Public Class DrPrintMenuSimp
                             ' Align values 4 to 6 are drawn as images. All other values go to
                             ' barcode or text, depending on the bar type.
                             Select Case DirectCast(IaigroTab.Item(PD_IMAGEDATA_ALIGN), Byte)
-                                Case 4, 5, 6
+                                Case IMAGEALIGN_TYPE.IMAGE_CENTER, IMAGEALIGN_TYPE.IMAGE_CENTER_MIDDLE, IMAGEALIGN_TYPE.IMAGE_MIDDLE
                                     PS_PRINTIMAGE(grpwrk,
                                    IaigroTab,
                                    sREVAL,
