@@ -45,10 +45,10 @@ Partial Public Class DrPrintMenuSimp
                         ' an inch: X is HardMarginX plus PrintableArea.X plus PrintableArea.Width.
                         ' For example 16 + 16 + 794 gives 826. CInt rounds halves to even, so
                         ' 826.5 also gives 826.
-                        dblpaperXOrg = CDbl(dblpaperXOrg) + CDbl(.PrintableArea.Width)
+                        dblpaperXOrg = dblpaperXOrg + CDbl(.PrintableArea.Width)
 
                         dblpaperYOrg = CDbl(.HardMarginY) + CDbl(.PrintableArea.Y)
-                        dblpaperYOrg = CDbl(dblpaperYOrg) + CDbl(.PrintableArea.Height)
+                        dblpaperYOrg = dblpaperYOrg + CDbl(.PrintableArea.Height)
 
                         ' RawKind 256 gets a fixed name. 257 is kept only when Kind is Custom.
                         ' Every other Custom size keeps its name but is given RawKind 258.
@@ -115,10 +115,10 @@ NAMEDSETTING:
                     With S_PRINTDOC.DefaultPageSettings
                         'Long型→Double  2019/04/01
                         dblpaperXOrg = CDbl(.HardMarginX) + CDbl(.PrintableArea.X)
-                        dblpaperXOrg = CDbl(dblpaperXOrg) + CDbl(.PrintableArea.Width)
+                        dblpaperXOrg = dblpaperXOrg + CDbl(.PrintableArea.Width)
 
                         dblpaperYOrg = CDbl(.HardMarginY) + CDbl(.PrintableArea.Y)
-                        dblpaperYOrg = CDbl(dblpaperYOrg) + CDbl(.PrintableArea.Height)
+                        dblpaperYOrg = dblpaperYOrg + CDbl(.PrintableArea.Height)
 
                         If .PaperSize.RawKind = 256 Then
                             .PaperSize =
@@ -424,7 +424,7 @@ NAMEDSETTING:
 
                         tbl.Rows(useIndex).BeginEdit()
                         For j As Integer = 0 To tblRead.Columns.Count - 1
-                            Dim strTemp As String = tblRead.Columns(j).ColumnName.ToString
+                            Dim strTemp As String = tblRead.Columns(j).ColumnName
 
                             ' These bookkeeping columns are never copied from the print table.
                             ' PrintCheck is skipped only for an existing row; a new row takes it
@@ -445,7 +445,7 @@ NAMEDSETTING:
                                 ' Columns are assigned by name here, so a print column missing
                                 ' from DHData throws and ends the whole run in the ErrHistoryRec
                                 ' message. The new-row path below skips such columns instead.
-                                tbl.Rows(useIndex).Item(tblRead.Columns(j).ColumnName.ToString) =
+                                tbl.Rows(useIndex).Item(tblRead.Columns(j).ColumnName) =
                                      tblRead.Rows(i).Item(j)
                             End If
                         Next
