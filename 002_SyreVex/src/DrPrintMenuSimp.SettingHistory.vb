@@ -541,9 +541,8 @@ NAMEDSETTING:
         ' only this page.
         S_FILECHECK = True
         PD_FONTNOTHING = ""
-        Dim intRow As Integer = S_FORMIDX
 
-        S_PRNRENSTR = PD_DATATABLE_PRINTMENU.Rows.Item(intRow).Item("Renban").ToString
+        S_PRNRENSTR = PD_DATATABLE_PRINTMENU.Rows.Item(S_FORMIDX).Item("Renban").ToString
         ' An empty Renban falls back to "000".
         If S_PRNRENSTR = "" Then S_PRNRENSTR = "000"
 
