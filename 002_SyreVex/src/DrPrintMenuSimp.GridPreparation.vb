@@ -341,7 +341,7 @@ Partial Public Class DrPrintMenuSimp
             S_FORMNO = Integer.Parse(textFormNo.Text)
 
             'プリンターコンボの設定値からプリント設定を呼び出し
-            S_SETTINGNO = Integer.Parse(comboPrinter.Text.ToString)
+            S_SETTINGNO = Integer.Parse(comboPrinter.Text)
 
             '印刷準備変数
             S_PRINTCHECK = False
