@@ -51,7 +51,7 @@ Partial Public Class DrPrintMenuSimp
 
         S_FORMNO = CShort(PD_DATATABLE_PRINTMENU.Rows(intIndex).Item("FormNo"))
         ' The combo text together with S_FORMNO selects the PPPrinter row.
-        S_SETTINGNO = Me.comboPrinter.Text.ToString
+        S_SETTINGNO = Me.comboPrinter.Text
 
         '必須入力チェック
         If PD_DATATABLE_PRINTMENU.Rows(intIndex).Item("Required") IsNot System.DBNull.Value Then
