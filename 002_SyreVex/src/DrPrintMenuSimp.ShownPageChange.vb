@@ -389,10 +389,10 @@ Partial Public Class DrPrintMenuSimp
     Private Sub comboPrinter_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles comboPrinter.Validated
         If textFormNo.Text = Nothing Then Exit Sub
         If IsNumeric(textFormNo.Text) = False Then Exit Sub
-        If comboPrinter.Text.ToString = "" Then Exit Sub
+        If comboPrinter.Text = "" Then Exit Sub
         ' This text appears when the combo shows a bound row object instead of a value, so there
         ' is no usable setting number yet.
-        If comboPrinter.Text.ToString = "System.Data.DataRowView" Then Exit Sub
+        If comboPrinter.Text = "System.Data.DataRowView" Then Exit Sub
         Dim wSettingNo As String = comboPrinter.Text
         Dim wComboTable As DataTable = CType(comboPrinter.DataSource, DataTable)
         iEnd_i = wComboTable.Rows.Count - 1
