@@ -137,7 +137,7 @@ Partial Public Class DrPrintMenuSimp
         Dim sngINY As Single = 0.0                                                      '位置ヨコ移動量  
         Dim sngOUTX As Single = 0.0                                                     '項目幅（横）    
         Dim sngOUTY As Single = 0.0                                                     '項目高さ（縦）
-        Dim IaigroTab As DataRow = Nothing
+        Dim layoutRow As DataRow = Nothing
 
         ' The extents start from 999 for the minimums and 0 for the maximums. They are updated
         ' only while drawing the first slot (see intOUTCNT = 1 below).
@@ -196,7 +196,7 @@ Partial Public Class DrPrintMenuSimp
             For intROW = 0 To Me.S_LAYOUTTABLE.Rows.Count - 1
 
                 '行数取得
-                IaigroTab = Me.S_LAYOUTTABLE.Rows(intROW)
+                layoutRow = Me.S_LAYOUTTABLE.Rows(intROW)
                 sngINY = 0.0
                 sngINX = 0.0
                 sngOUTY = 0.0
@@ -205,30 +205,30 @@ Partial Public Class DrPrintMenuSimp
                 intPRNLINE = 0
                 'ヘッダー(FixedSection=1)は、1個目だけ、通常セクションはその都度印刷
                 If intOUTCNT <> 1 Then
-                    If IaigroTab.Item(PD_IMAGEDATA_SECTION).ToString = "1" Then
+                    If layoutRow.Item(PD_IMAGEDATA_SECTION).ToString = "1" Then
                         Continue For
                     End If
                 End If
                 '２．印刷データテーブルよりデータを取得
                 Try
                     'データNO
-                    If IaigroTab.Item(PD_IMAGEDATA_DATANO).ToString <> "" Then
-                        intDATANO = DirectCast(IaigroTab.Item(PD_IMAGEDATA_DATANO), Integer)
+                    If layoutRow.Item(PD_IMAGEDATA_DATANO).ToString <> "" Then
+                        intDATANO = DirectCast(layoutRow.Item(PD_IMAGEDATA_DATANO), Integer)
                     End If
                     '行
-                    If IaigroTab.Item(PD_IMAGEDATA_LINENO).ToString <> "" Then
+                    If layoutRow.Item(PD_IMAGEDATA_LINENO).ToString <> "" Then
                         Try
                             ' LINENO may be stored as Single. CInt then rounds to the nearest even
                             ' value, so 2.5 becomes 2.
-                            intPRNLINE = DirectCast(IaigroTab.Item(PD_IMAGEDATA_LINENO), Integer)
+                            intPRNLINE = DirectCast(layoutRow.Item(PD_IMAGEDATA_LINENO), Integer)
                         Catch ex As Exception
-                            intPRNLINE = CInt(DirectCast(IaigroTab.Item(PD_IMAGEDATA_LINENO), Single))
+                            intPRNLINE = CInt(DirectCast(layoutRow.Item(PD_IMAGEDATA_LINENO), Single))
                         End Try
                     End If
                     '印刷文字を取得
                     sREVAL = Nothing
 
-                    sREVAL = PF_PRINTDATAGET(IaigroTab,
+                    sREVAL = PF_PRINTDATAGET(layoutRow,
                                              intDATANO,
                                              intPRNLINE,       '単キーソースＩ行（元帳用）
                                              Me.S_PRNRENBAN,                 '印刷開始連番
@@ -253,16 +253,16 @@ Partial Public Class DrPrintMenuSimp
                 Try
                     ' An item with no formula is skipped when it has no data. An item with a
                     ' formula is skipped only when the result is empty.
-                    If IaigroTab.Item(PD_IMAGEDATA_SIKI).ToString = "" Then
+                    If layoutRow.Item(PD_IMAGEDATA_SIKI).ToString = "" Then
                         If sREVAL = Nothing Then
                             Continue For
                         End If
                     Else
-                        Select Case DirectCast(IaigroTab.Item("ImgType"), Integer)
+                        Select Case DirectCast(layoutRow.Item("ImgType"), Integer)
                             Case 1, 2, 3, 5, 8, 21 To 29
                                 sREVAL = PF_PRINTCALCU(sREVAL,
-                                                                  DirectCast(IaigroTab.Item(PD_IMAGEDATA_SIKI), String),
-                                                                  IaigroTab.Item("ImgType").ToString,
+                                                                  DirectCast(layoutRow.Item(PD_IMAGEDATA_SIKI), String),
+                                                                  layoutRow.Item("ImgType").ToString,
                                                                   Me.S_NUMBERLING,
                                                                   0,
                                                                   intPRNLINE,
@@ -270,7 +270,7 @@ Partial Public Class DrPrintMenuSimp
 
                                 '演算エラーの時は式をセットする 090219
                                 If "Torbenor-CalcuErr" = sREVAL Then
-                                    sREVAL = DirectCast(IaigroTab.Item(PD_IMAGEDATA_SIKI), String)
+                                    sREVAL = DirectCast(layoutRow.Item(PD_IMAGEDATA_SIKI), String)
                                 End If
 
                                 If sREVAL = Nothing Then
@@ -290,20 +290,20 @@ Partial Public Class DrPrintMenuSimp
                 '１．項目位置の取得
                 Try
                     '印刷項目位置 
-                    If IaigroTab.Item(PD_IMAGEDATA_LEFT).ToString <> "" Then
-                        sngINY = DirectCast(IaigroTab.Item(PD_IMAGEDATA_LEFT), Single)
+                    If layoutRow.Item(PD_IMAGEDATA_LEFT).ToString <> "" Then
+                        sngINY = DirectCast(layoutRow.Item(PD_IMAGEDATA_LEFT), Single)
                     End If
                     '
-                    If IaigroTab.Item(PD_IMAGEDATA_TOP).ToString <> "" Then
-                        sngINX = DirectCast(IaigroTab.Item(PD_IMAGEDATA_TOP), Single)
+                    If layoutRow.Item(PD_IMAGEDATA_TOP).ToString <> "" Then
+                        sngINX = DirectCast(layoutRow.Item(PD_IMAGEDATA_TOP), Single)
                     End If
                     '印刷項目大きさ（高さ）
-                    If IaigroTab.Item(PD_IMAGEDATA_HEIGHT).ToString <> "" Then
-                        sngOUTY = DirectCast(IaigroTab.Item(PD_IMAGEDATA_HEIGHT), Single)
+                    If layoutRow.Item(PD_IMAGEDATA_HEIGHT).ToString <> "" Then
+                        sngOUTY = DirectCast(layoutRow.Item(PD_IMAGEDATA_HEIGHT), Single)
                     End If
                     '印刷項目大きさ（幅）
-                    If IaigroTab.Item(PD_IMAGEDATA_WIDTH).ToString <> "" Then
-                        sngOUTX = DirectCast(IaigroTab.Item(PD_IMAGEDATA_WIDTH), Single)
+                    If layoutRow.Item(PD_IMAGEDATA_WIDTH).ToString <> "" Then
+                        sngOUTX = DirectCast(layoutRow.Item(PD_IMAGEDATA_WIDTH), Single)
                     End If
 
                     If intOUTCNT = 1 Then
@@ -317,13 +317,13 @@ Partial Public Class DrPrintMenuSimp
                 End Try
 
                 '４．印刷項目タイプの取得
-                Dim intIMGTYPE As Integer = DirectCast(IaigroTab.Item(PD_IMAGEDATA_TYPE), Integer)
+                Dim intIMGTYPE As Integer = DirectCast(layoutRow.Item(PD_IMAGEDATA_TYPE), Integer)
                 Try
                     Select Case intIMGTYPE
                         '描画グラフィック(6・7)
                         Case 6, 7
                             PS_PRINTGRAPHIC(grpwrk,
-                                            IaigroTab,
+                                            layoutRow,
                                             sREVAL,
                                             sngOPERATIONY_WK + sngINY,
                                             sngOPERATIONX_WK + sngINX,
@@ -341,7 +341,7 @@ Partial Public Class DrPrintMenuSimp
                             End If
 
                             PS_PRINTIMAGE(grpwrk,
-                                      IaigroTab,
+                                      layoutRow,
                                       sREVAL,
                                       sngOPERATIONY_WK + sngINY,
                                       sngOPERATIONX_WK + sngINX,
@@ -355,17 +355,17 @@ Partial Public Class DrPrintMenuSimp
                         Case Else
                             'プレビューチェック 
                             If Me.S_PRINTCHECK = True Then
-                                If DirectCast(IaigroTab.Item(PD_IMAGEDATA_TRANSPARENT), Boolean) = True Then
+                                If DirectCast(layoutRow.Item(PD_IMAGEDATA_TRANSPARENT), Boolean) = True Then
                                     '透過の時、印刷しない
                                     Continue For
                                 End If
                             End If
                             ' Align values 4 to 6 are drawn as images. All other values go to
                             ' barcode or text, depending on the bar type.
-                            Select Case DirectCast(IaigroTab.Item(PD_IMAGEDATA_ALIGN), Byte)
+                            Select Case DirectCast(layoutRow.Item(PD_IMAGEDATA_ALIGN), Byte)
                                 Case IMAGEALIGN_TYPE.IMAGE_CENTER, IMAGEALIGN_TYPE.IMAGE_CENTER_MIDDLE, IMAGEALIGN_TYPE.IMAGE_MIDDLE
                                     PS_PRINTIMAGE(grpwrk,
-                                   IaigroTab,
+                                   layoutRow,
                                    sREVAL,
                                    sngOPERATIONY_WK + sngINY,
                                    sngOPERATIONX_WK + sngINX,
@@ -378,12 +378,12 @@ Partial Public Class DrPrintMenuSimp
                                    True)
 
                                 Case Else
-                                    If DirectCast(IaigroTab.Item(PD_IMAGEDATA_BARTYPE), Byte) <> 0 Then
+                                    If DirectCast(layoutRow.Item(PD_IMAGEDATA_BARTYPE), Byte) <> 0 Then
 
                                         'バーコードの印刷
 
                                         BarcodeApi.PS_PRINTBARCODE(grpwrk,
-                                                   IaigroTab,
+                                                   layoutRow,
                                                    sREVAL,
                                                    sngOPERATIONY_WK + sngINY,
                                                    sngOPERATIONX_WK + sngINX,
@@ -395,7 +395,7 @@ Partial Public Class DrPrintMenuSimp
                                     Else
                                         'テキストボックスの印刷
                                         PS_PRINTSTRING(grpwrk,
-                                                       IaigroTab,
+                                                       layoutRow,
                                                        sREVAL,
                                                        sngOPERATIONY_WK + sngINY,
                                                        sngOPERATIONX_WK + sngINX,
