@@ -172,7 +172,7 @@ Partial Public Class FRSelectBox
                     SW &= "," & PD_ROWOVERLAP(i)("F_Name").ToString
                 Next
                 SW = "(" & SW.Substring(1) & ")"
-                MsgBox(sMsg.sMSGTEXT.Replace("_NO_", iret.ToString).Replace("_FIELD_", SW), CType(sMsg.sMSGSTYLE, MsgBoxStyle), sMsg.sMSGTITLE)
+                MsgBox(sMsg.sMSGTEXT.Replace("_NO_", iret.ToString).Replace("_FIELD_", SW), sMsg.sMSGSTYLE, sMsg.sMSGTITLE)
                 e.Cancel = True
             End If
         End If
