@@ -40,7 +40,7 @@ Partial Public Class FRSelectBox
             pbFILENAME = CsDropFile
         End If
         ' In VB an empty string compares equal to Nothing, so a blank file name is caught here.
-        If pbFILENAME.ToString = Nothing Then
+        If pbFILENAME = Nothing Then
             Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("FileNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             Exit Sub
         End If
@@ -104,7 +104,7 @@ Partial Public Class FRSelectBox
         clsdrProgres = New dRProgres
         clsdrProgres.CustomOwnerForm = Me
         clsdrProgres.CustomHeaderCheck = CBool(pbINOUT.Rows(0)("InOutHeader"))
-        clsdrProgres.CustomSetFileName = pbFILENAME.ToString
+        clsdrProgres.CustomSetFileName = pbFILENAME
         clsdrProgres.CustomSetSheetName = pbINOUT.Rows(0)("InOutSheet").ToString
         If CsDropSheet <> Nothing Then
             clsdrProgres.CustomSetSheetName = CsDropSheet
