@@ -1699,9 +1699,9 @@ Public Class FRLines
             PD_DATATABLE_PRINT = New DataTable
             Select Case PD_SYORI.sMenuRet
                 Case "MS0201"
-                    PDADAPTER_PRINT = New OleDbDataAdapter(PD_command_WORK)
+                    PD_ADAPTER_PRINT = New OleDbDataAdapter(PD_command_WORK)
                     PD_command_WORK.CommandText = SsqlWork
-                    PDADAPTER_PRINT.Fill(PD_DATATABLE_PRINT)
+                    PD_ADAPTER_PRINT.Fill(PD_DATATABLE_PRINT)
                 Case "MS0301", "MS0401"
                     PDADAPTER_DATA = New OleDbDataAdapter(PD_command_DATA)
                     PD_command_DATA.CommandText = SsqlWork
