@@ -654,7 +654,7 @@ Partial Public Class DsPrintFormNew
                                              Me.ToolTip1, Nothing) = False Then
             sMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sErrMessageXML, "ErrMessage",
                         "MsgBox" & basXML.PF_XMLSTRING_INDEX("FormControlSetErr"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-            MsgBox(Me.sMsg.sMSGTEXT, CType(sMsg.sMSGSTYLE, MsgBoxStyle), sMsg.sMSGTITLE & "(" & Me.Name & ")")
+            MsgBox(Me.sMsg.sMSGTEXT, sMsg.sMSGSTYLE, sMsg.sMSGTITLE & "(" & Me.Name & ")")
         End If
         ' textbox,Groupulのイベントセット
         For Each uC1 As Control In Controls
@@ -710,12 +710,12 @@ Partial Public Class DsPrintFormNew
                     Me.comboPrinter.SelectedItem = Me.CS_DataRows.Item("PrinterName").ToString
                     ' プリンタを設定
                     ' プリンタの存在チェック
-                    If Not BasInsatu.PF_PRINTERCHECK(CType(Me.CS_DataRows.Item("PrinterName").ToString, String)) Then
+                    If Not BasInsatu.PF_PRINTERCHECK(Me.CS_DataRows.Item("PrinterName").ToString) Then
                         ' 無い場合
                         basXML.PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name,
                                             "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("PrinterNothing"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                     Else
-                        Me.S_Doc.PrinterSettings.PrinterName = CStr(Me.CS_DataRows.Item("PrinterName").ToString)
+                        Me.S_Doc.PrinterSettings.PrinterName = Me.CS_DataRows.Item("PrinterName").ToString
                         Dim DevMode As IntPtr = LoadPrinterSetting(Me.S_Doc)
                         If DevMode <> IntPtr.Zero Then System.Runtime.InteropServices.Marshal.FreeHGlobal(DevMode)
                     End If
@@ -1061,7 +1061,7 @@ Partial Public Class DsPrintFormNew
                                 Me.textPaperWidth.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Right) * 0.254!).ToString("0.0")
                             Else
                                 If .PaperSize.Kind = PaperKind.Custom Then
-                                    Me.textPaperHeight.Text = (.PaperSize.Height * CDbl(0.254)).ToString("0.0")
+                                    Me.textPaperHeight.Text = (.PaperSize.Height * 0.254).ToString("0.0")
                                     Me.textPaperWidth.Text = (.PaperSize.Width * 0.254!).ToString("0.0")
                                 Else
                                     Me.textPaperWidth.Text = (.PaperSize.Width * 0.254!).ToString("0.0")
@@ -1115,7 +1115,7 @@ Partial Public Class DsPrintFormNew
                     Else
                         sMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sErrMessageXML, "ErrMessage",
                                 "Item" & basXML.PF_XMLSTRING_INDEX("textFormNo"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("NotNumeric"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-                        MsgBox(Me.sMsg.sMSGTEXT, CType(sMsg.sMSGSTYLE, MsgBoxStyle), sMsg.sMSGTITLE & "(" & Me.Name & ")")
+                        MsgBox(Me.sMsg.sMSGTEXT, sMsg.sMSGSTYLE, sMsg.sMSGTITLE & "(" & Me.Name & ")")
                         textbox1.Text = ""
                     End If
                 End If
@@ -1183,7 +1183,7 @@ Partial Public Class DsPrintFormNew
                 sMsg = basXML.PF_GETXMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage",
                        Me.Name, "Control", "Item" & basXML.PF_XMLSTRING_INDEX("textFormNo"),
                        "MsgBox" & basXML.PF_XMLSTRING_INDEX("NotNumeric"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
-                MsgBox(Me.sMsg.sMSGTEXT, CType(sMsg.sMSGSTYLE, MsgBoxStyle), sMsg.sMSGTITLE & "(" & Me.Name & ")")
+                MsgBox(Me.sMsg.sMSGTEXT, sMsg.sMSGSTYLE, sMsg.sMSGTITLE & "(" & Me.Name & ")")
                 Me.textFormNo.Text = ""
                 e.Cancel = True
             Else
