@@ -1286,17 +1286,17 @@ EndExit:
     Public Function PF_ROUND(ByVal dValue As Double, ByVal iDigits As Integer) As Double
         Dim dCoef As Double = System.Math.Pow(10, iDigits)
 
-        Return CDbl(System.Math.Round(dValue * dCoef, MidpointRounding.AwayFromZero) / dCoef)
+        Return System.Math.Round(dValue * dCoef, MidpointRounding.AwayFromZero) / dCoef
     End Function
     Public Function PF_FLOOR(ByVal dValue As Double, ByVal iDigits As Integer) As Double
         Dim dCoef As Double = System.Math.Pow(10, iDigits)
 
-        Return CDbl(System.Math.Floor(dValue * dCoef) / dCoef)
+        Return System.Math.Floor(dValue * dCoef) / dCoef
     End Function
     Public Function PF_CEIL(ByVal dValue As Double, ByVal iDigits As Integer) As Double
         Dim dCoef As Double = System.Math.Pow(10, iDigits)
 
-        Return CDbl(System.Math.Ceiling(dValue * dCoef) / dCoef)
+        Return System.Math.Ceiling(dValue * dCoef) / dCoef
     End Function
     Public Function PF_CHECKDIGIT7(ByVal prmStr As String) As String
 
