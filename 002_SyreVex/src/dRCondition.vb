@@ -177,7 +177,7 @@ Public Class dRCondition
         Dim dgvQueryList As DataGridView = CType(Me.Controls("dgvCondition"), DataGridView)
         ' Cells 2 and 3 are positions set by the order of Field elements in the message XML, not
         ' by name.
-        Dim intRowIndex As Integer = CType(dgvQueryList.CurrentRow.Index, Integer)
+        Dim intRowIndex As Integer = dgvQueryList.CurrentRow.Index
         Dim strItemName As String = dgvQueryList.Rows(intRowIndex).Cells(2).Value.ToString & vbCrLf & _
                    dgvQueryList.Rows(intRowIndex).Cells(3).Value.ToString
         strMSG.sMSGTEXT = "番号 = " & strItemName + strMSG.sMSGTEXT
