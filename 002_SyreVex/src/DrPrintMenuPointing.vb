@@ -136,7 +136,7 @@ Public Class DrPrintMenuPointing
         End If
         Dim sAryPointing() As String
         ' Empty pieces from ",," or a trailing comma are skipped below.
-        sAryPointing = TextPointing.Text.Split(CChar(CStr(",")))
+        sAryPointing = TextPointing.Text.Split(CChar(","))
         Dim bRet As Boolean = False
         Dim CS_SelectID As ArrayList
         CS_SelectID = New ArrayList
@@ -160,7 +160,7 @@ Public Class DrPrintMenuPointing
             If vbNullString <> sAryPointing(i) Then
                 ' Only the first hyphen splits the entry, so "3-5-7" gives an upper part of "5-7",
                 ' which fails IsNumeric and is dropped.
-                kugiri = sAryPointing(i).IndexOf(CChar(CStr("-")))
+                kugiri = sAryPointing(i).IndexOf(CChar("-"))
                 If -1 <> kugiri Then
                     ' An entry starting with a hyphen is skipped without setting the out-of-range
                     ' flag.
