@@ -946,7 +946,7 @@ Public Class FRLines
                                             .sIMEMODE = "2"
                                             .sINPUTMASK = 4
                                         Case "ｶｽﾀﾏ"
-                                            PD_SYSTEM_SETTING.sYbCdCk = Format(CStr(DTMask.Rows(I).Item("F_No").ToString), "00") & Replace(SWork, "ｶｽﾀﾏ", vbNullString)
+                                            PD_SYSTEM_SETTING.sYbCdCk = Format(DTMask.Rows(I).Item("F_No").ToString, "00") & Replace(SWork, "ｶｽﾀﾏ", vbNullString)
 
                                         Case Else
                                             Select Case SWork.PadRight(2).Substring(0, 2)
