@@ -294,7 +294,7 @@ L2:
             dr.ShowDialog()
             ' A CustomSet of 0 means the export succeeded, so the backup is discarded.
             Select Case dr.CustomSet
-                Case 0
+                Case clsdRProgres.CustomSet.Complete
                     ' 正常終了
                     IO.File.Delete(PD_SYSTEM_SETTING.sWorkFolder & "___temp")
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("OutputComplete"))
