@@ -304,7 +304,7 @@ SetImageButeful:
 
                 ' A non-zero CustomSet from dRProgres means the backup did not finish normally.
                 Select Case .CustomSet
-                    Case 0
+                    Case clsdRProgres.CustomSet.Complete
                     Case Else
                         '処理を中断しますか？
                         PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "FRBackup", "Control", "Item" + PF_XMLSTRING_INDEX("buttonRun"), "MsgBox" + PF_XMLSTRING_INDEX("Cancel"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
