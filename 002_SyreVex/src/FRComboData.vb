@@ -219,7 +219,7 @@ ERR_FUNCTIONRET:
             ' CustomSet 0 means the export finished, so the backup is dropped. Any other value
             ' restores the old file or deletes the partial new one.
             Select Case dr.CustomSet
-                Case 0
+                Case clsdRProgres.CustomSet.Complete
                     System.IO.File.Delete(PD_SYSTEM_SETTING.sWorkFolder & "___temp")
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataOutput"), "MsgBox" & PF_XMLSTRING_INDEX("Complet"), Nothing, Nothing, Nothing, Nothing, Nothing)
 
@@ -284,7 +284,7 @@ ERR_FUNCTIONRET:
             dr.ShowDialog(Me)
 
             Select Case dr.CustomSet
-                Case 0
+                Case clsdRProgres.CustomSet.Complete
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataInput"), "MsgBox" & PF_XMLSTRING_INDEX("Complet"), Nothing, Nothing, Nothing, Nothing, Nothing)
 
                 Case Else    'キャンセル
