@@ -804,7 +804,7 @@ PE_ERROR_PROC:
         ' CustomSet 0 means the import completed. If any records are pending, the screen moves to
         ' FRReserve.
         Select Case OBJ_DRProgres.CustomSet
-            Case 0
+            Case clsdRProgres.CustomSet.Complete
                 If PD_connection_WORK.State = ConnectionState.Closed Then
                     PD_connection_WORK.Open()
                 End If
