@@ -1201,7 +1201,7 @@ L0:
         Dim intResult As Integer = DrS.CustomSet
 
         ' CustomSet 0 is taken as a completed import. Any other value is reported as cancelled.
-        If intResult = 0 Then
+        If intResult = clsdRProgres.CustomSet.Complete Then
             If "AUTO" <> PD_AUTORUN_SETTING.sAutoMode Then
                 Call PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "dRDataReadWrite", "MsgBox" & PF_XMLSTRING_INDEX("InputComplete"))
             End If
