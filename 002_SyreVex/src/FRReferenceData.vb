@@ -314,7 +314,7 @@ L0:
             ' backup is put back over the partial output, or the new file is deleted when no file
             ' existed before.
             Select Case dgs.CustomSet
-                Case 0
+                Case clsdRProgres.CustomSet.Complete
                     System.IO.File.Delete(PD_SYSTEM_SETTING.sWorkFolder & "___temp")
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataOutput"), "MsgBox" & PF_XMLSTRING_INDEX("Complet"))
 
@@ -380,7 +380,7 @@ L0:
             End Select
             dgs.ShowDialog(Me)
             Select Case dgs.CustomSet
-                Case 0
+                Case clsdRProgres.CustomSet.Complete
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataInput"), "MsgBox" & PF_XMLSTRING_INDEX("Complet"))
                 Case Else
                     PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Other"), "DropDownItem" & PF_XMLSTRING_INDEX("DataInput"), "MsgBox" & PF_XMLSTRING_INDEX("Cancel"))
