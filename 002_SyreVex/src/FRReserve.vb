@@ -941,7 +941,7 @@ PROC_ERR:
 
         '全件再計算終了しました
         Try
-            If 0 = FRMDATA.CustomSet Then
+            If clsdRProgres.CustomSet.Complete = FRMDATA.CustomSet Then
                 'CurrentCellがセットされていないと、GRIDが更新されない
                 Dim iCELL As Integer = CType(Controls("GridData"), CS_DATAGRIDVIEW).CurrentCell.RowIndex
                 CType(Controls("GridData"), CS_DATAGRIDVIEW).EndEdit()
