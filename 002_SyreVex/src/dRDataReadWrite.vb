@@ -84,7 +84,7 @@ Partial Friend Class Drdatareadwrite
         ' CustomSet 0 means the progress form finished normally. Any other value is treated as a
         ' cancel.
         Select Case migrationForm.CustomSet
-            Case 0
+            Case clsdRProgres.CustomSet.Complete
                 ' 進捗表示が正常に終了した場合
 
             Case Else
@@ -194,7 +194,7 @@ EndSub:
         End With
         Dim DResult = migrationForm.ShowDialog
         Select Case migrationForm.CustomSet
-            Case 0
+            Case clsdRProgres.CustomSet.Complete
                 ' 進捗表示が正常に終了した場合
 
             Case Else
@@ -309,10 +309,10 @@ EndSub:
         ' CustomSet 0 means check completed and 1 means the user cancelled (no message). Any other
         ' value reports the check as cancelled.
         Select Case migrationForm.CustomSet
-            Case 0
+            Case clsdRProgres.CustomSet.Complete
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("CheckComplete"))
 
-            Case 1
+            Case clsdRProgres.CustomSet.Stop_
                 ' 処理をキャンセルした場合
                 Exit Sub
             Case Else
@@ -392,7 +392,7 @@ EndSub:
         Cursor = Cursors.WaitCursor
 
         Select Case migrationForm.CustomSet
-            Case 0
+            Case clsdRProgres.CustomSet.Complete
                 ' Both connections are opened because MS0201 reloads from the work database and
                 ' MS0401 from the data database.
                 If PD_connection_WORK.State <> ConnectionState.Open Then PD_connection_WORK.Open()
@@ -462,7 +462,7 @@ EndSub:
                     End With
                 End If
 
-            Case 1
+            Case clsdRProgres.CustomSet.Stop_
                 ' 処理をキャンセルした場合
                 Cursor = Cursors.Default
                 Exit Sub
@@ -520,9 +520,9 @@ EndSub:
         Dim strWhere As String = ""
 
         Select Case migrationForm.CustomSet
-            Case 0
+            Case clsdRProgres.CustomSet.Complete
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("CheckComplete"))
-            Case 1
+            Case clsdRProgres.CustomSet.Stop_
                 ' 処理をキャンセルした場合
                 Exit Sub
             Case Else
@@ -576,7 +576,7 @@ EndSub:
         Dim strWhere As String = ""
 
         Select Case migrationForm.CustomSet
-            Case 0
+            Case clsdRProgres.CustomSet.Complete
                 ' For MS0101 a completed import can continue straight to FRReserve. Yes closes
                 ' FRFind and this dialog and returns. No ends without the completion message.
                 If PD_SYORI.sMenuRet = "MS0101" Then
@@ -645,7 +645,7 @@ EndSub:
                     End If
                 End If
 
-            Case 1
+            Case clsdRProgres.CustomSet.Stop_
                 ' 処理をキャンセルした場合
                 Exit Sub
             Case Else
