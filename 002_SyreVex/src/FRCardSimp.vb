@@ -1973,7 +1973,7 @@ Partial Friend Class FRCardSimp
                     .Items.RemoveByKey("Lines")
                 End If
             End If
-            If 110 = PD_CARD_CONTROL(999).sTYPE Then
+            If USERTYPE.PYOS = PD_CARD_CONTROL(999).sTYPE Then
                 If .Items.ContainsKey("Lines") Then
                     .Items.RemoveByKey("Lines")
                 End If
@@ -2418,7 +2418,7 @@ Partial Friend Class FRCardSimp
                     '画像の場合・画像を印刷・（フォーマットは将来的に指定）
                     'グラフィックの場合（回転処理に対応）
                     'TYPEコードによるグラフィック作成に対応
-                    Case 6, 7
+                    Case VP.CtlID.LineObj, VP.CtlID.Graphic
                         'グラフィックの場合（回転処理に対応）
                         'グラフィック作成処理
 
@@ -2430,7 +2430,7 @@ Partial Friend Class FRCardSimp
                                         imgHigh,
                                         grImgPrint,
                                         False)
-                    Case 11, 12
+                    Case VP.CtlID.Image, VP.CtlID.Freename
 
                         'イメージの場合画像情報のみの抽出
                         PS_PRINTIMAGE(grpwrk, DtRowLayout, sOut, gmleft + imgLeft, gmtop + imgTop, SPRINTCHECK, grImgPrint, gmleft2, gmtop2, False, True, True)
