@@ -187,7 +187,7 @@ Partial Module BasConst
         Public Const sSTYLE As String = CN_XML_ELEMENT_CONTROLSTYLE
     End Class
 
-    ' The card's grid control (sTYPE 110); FRCardSimp tests the same literal.
+    ' The card's grid control (sTYPE 110).
     Enum USERTYPE
         PYOS = 110
     End Enum
