@@ -66,9 +66,9 @@ Public Class DrSection
         buttonNumberSet.AutoSize = True : buttonNumberSet.Height = buttonNumberSet.PreferredSize.Height
         ' Only text fields 8 to 20 characters long are offered as the postal code field.
         PD_SQLWORK = "SELECT F_No,F_Name FROM SMMask Where F_Type='文字列' And F_Leng Between 8 and 20 ORDER BY F_NO"
-        Dim deader As New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
+        Dim adapter As New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
         Dim dataSource As New DataSet
-        deader.Fill(dataSource, "SMMask")
+        adapter.Fill(dataSource, "SMMask")
         Dim intZipPkt As Integer = 0
         PD_SQLWORK = "Select Count(F_No) As 件数 From SMMask Where F_Setting Like '郵便番号%'"
         ' The F_No is looked up only when some field's setting starts with 郵便番号. Otherwise
