@@ -571,9 +571,9 @@ ExitFor:
                     .csSyori = "Ybcode"
                     .StartPosition = FormStartPosition.CenterParent
                     If .ShowDialog(Me) = DialogResult.OK Then
-                        Dim rak As FRPostalcode = New FRPostalcode
-                        rak.ShowDialog()
-                        rak.Dispose()
+                        Dim postalForm As FRPostalcode = New FRPostalcode
+                        postalForm.ShowDialog()
+                        postalForm.Dispose()
                     End If
                     .Dispose()
                 End With
