@@ -292,7 +292,7 @@ ErrorProc:
         }
 
         '格納するスプレッドコントロールと名称を決める
-        Me.Controls.Add(DirectCast(GridMemory, Control))
+        Me.Controls.Add(GridMemory)
 
         '初期化設定
         With GridMemory
