@@ -922,7 +922,7 @@ Partial Public Class DsPrintFormNew
         textPaperSource.Text = S_Doc.DefaultPageSettings.PaperSource.SourceName.ToString
 
         Dim subD As Double = 0
-        Double.TryParse(textMarginTop.Text.ToString, subD)
+        Double.TryParse(textMarginTop.Text, subD)
         ' Hard margins are in hundredths of an inch and are kept here in millimetres. For example,
         ' 25 becomes 6.35. If the margin text does not parse, subD stays 0, so the box is raised
         ' to the hard margin whenever that margin is above zero.
@@ -932,7 +932,7 @@ Partial Public Class DsPrintFormNew
             Me.textMarginTop.Text = S_HardMarginY.ToString("0.00")
         End If
         subD = 0
-        Double.TryParse(textMarginLeft.Text.ToString, subD)
+        Double.TryParse(textMarginLeft.Text, subD)
         S_HardMarginX = S_Doc.DefaultPageSettings.HardMarginX * 0.254
 
         If subD < S_HardMarginX Then
