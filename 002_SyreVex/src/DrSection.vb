@@ -792,7 +792,7 @@ L2:
         '区切文字チェック
         If ComboKugiriPos.SelectedIndex <> 0 Then
             ' The second separator position requires separator text.
-            If "" = TextKugiriMoji.Text.ToString Then
+            If "" = TextKugiriMoji.Text Then
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonSectionRun"), "MsgBox" & PF_XMLSTRING_INDEX("NotKugiriMoji"))
                 Exit Sub
             End If
