@@ -439,7 +439,7 @@ Partial Friend Class FRCardSimp
         PD_FONTARRAY = New ArrayList()
         Dim iFont As Integer = 0
         For Each f As Drawing.FontFamily In ff
-            PD_FONTARRAY.Add(f.Name.ToString)
+            PD_FONTARRAY.Add(f.Name)
         Next
         PD_FONTNOTHING = ""
 
@@ -498,7 +498,7 @@ Partial Friend Class FRCardSimp
             PS_CARDDEFAULT(Me, False)
         Else
             For Each oCtl As Control In Me.Controls
-                Select Case oCtl.GetType.Name.ToString
+                Select Case oCtl.GetType.Name
                     Case "CS_MaxByteTextBox"
                         With CType(oCtl, CS_MaxByteTextBox)
                             iCtl = CType(.Tag, Integer)
@@ -618,7 +618,7 @@ Partial Friend Class FRCardSimp
         Dim iWidth As Integer = 0
         Dim iHeight As Integer = 0
         For Each oCtl As Control In Me.Controls
-            Dim sCtlName As String = oCtl.GetType.Name.ToString
+            Dim sCtlName As String = oCtl.GetType.Name
             Select Case sCtlName
                 Case "CS_MaxByteTextBox"
                     Dim textCTL = CType(oCtl, TextBox)
@@ -1241,7 +1241,7 @@ Partial Friend Class FRCardSimp
             Try
                 Me.Text = "LinesOpen"
                 frmLines = New FRLines With {
-                    .CustomOwnerName = Me.Name.ToString,
+                    .CustomOwnerName = Me.Name,
                     .CustomOwnerForm = Me
                 }
                 'コントロール名を入力タグから取得する
@@ -2102,7 +2102,7 @@ Partial Friend Class FRCardSimp
     Private Sub FRCardSimp_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         '■█■█■█■█■█■██■█■█■█■█■█■█■█■█■█■█■
         For Each oCtl As Control In Me.Controls
-            Dim sCtlName As String = oCtl.GetType.Name.ToString
+            Dim sCtlName As String = oCtl.GetType.Name
             Select Case sCtlName
                 Case "CS_MaxByteTextBox"
                     Dim textCTL = CType(oCtl, TextBox)
