@@ -1304,7 +1304,7 @@ Public Class FRLines
                                     DaT.Rows(0).Item(stritem2) = .Rows(ICrow).Item(I)
                                 Else
 
-                                    Select Case .Columns(I).DataType.Name.ToString
+                                    Select Case .Columns(I).DataType.Name
                                         Case "String"
                                             If P_SJis.GetByteCount(DaT.Rows(0).Item(stritem2).ToString) < P_SJis.GetByteCount(.Rows(ICrow).Item(I).ToString) Then
                                                 DaT.Rows(0).Item(stritem2) = .Rows(ICrow).Item(I)
@@ -1520,7 +1520,7 @@ Public Class FRLines
                                                 If DaT.Rows(0).Item(stritem2) Is DBNull.Value Then
                                                     DaT.Rows(0).Item(stritem2) = .Rows(I).Item(Ii)
                                                 Else
-                                                    Select Case .Columns(Ii).DataType.Name.ToString
+                                                    Select Case .Columns(Ii).DataType.Name
                                                         Case "String"
                                                             If P_SJis.GetByteCount(DaT.Rows(0).Item(stritem2).ToString) < P_SJis.GetByteCount(.Rows(I).Item(Ii).ToString) Then
                                                                 DaT.Rows(0).Item(stritem2) = .Rows(I).Item(Ii)
