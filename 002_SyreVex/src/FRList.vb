@@ -483,7 +483,7 @@ L23:
         PD_FONTARRAY = New ArrayList()
         Dim i As Integer = 0
         For Each ff As System.Drawing.FontFamily In ffAry
-            PD_FONTARRAY.Add(ff.Name.ToString())
+            PD_FONTARRAY.Add(ff.Name)
         Next
         PD_FONTNOTHING = ""
 
@@ -599,7 +599,7 @@ L23:
             'フォント名を追加
             PD_FONTARRAY = New ArrayList()
             For Each ff As System.Drawing.FontFamily In ffAry
-                PD_FONTARRAY.Add(ff.Name.ToString())
+                PD_FONTARRAY.Add(ff.Name)
             Next
             PD_FONTNOTHING = ""
             Call PRINTDATA()
@@ -771,7 +771,7 @@ L23:
             End With
             Try
                 Me.Text = "LinesOpen"
-                frmDbl.CustomOwnerName = Me.Name.ToString
+                frmDbl.CustomOwnerName = Me.Name
                 frmDbl.CustomOwnerForm = Me
                 frmDbl.ShowDialog()
                 '終了で移動マスタに戻る
