@@ -219,7 +219,7 @@ Friend Class FRReserve
         Try
             Dim frmLinesOpen As FRLines = New FRLines()
             With frmLinesOpen
-                .CustomOwnerName = Me.Name.ToString
+                .CustomOwnerName = Me.Name
                 .CustomOwnerForm = Me
                 .Owner = Me
             End With
