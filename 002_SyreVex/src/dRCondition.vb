@@ -87,7 +87,7 @@ Public Class dRCondition
                     ' so far.
                     For i As Integer = 1 To 10
                         strWK_WHERE = i.ToString
-                        strWK_CONTROL = CType(customOwnerForm.Controls("comboField" + strWK_WHERE), ComboBox).Text.ToString
+                        strWK_CONTROL = CType(customOwnerForm.Controls("comboField" + strWK_WHERE), ComboBox).Text
 
                         ' In VB, comparing a string with Nothing treats Nothing as "", so an empty
                         ' combo means an unused slot. All three columns of that slot are then
@@ -98,14 +98,14 @@ Public Class dRCondition
                             ' the same order.
                             .Rows(myrow).Item("ItemNo" + strWK_WHERE) = CType(customOwnerForm.Controls("comboField" + strWK_WHERE), ComboBox).SelectedIndex
 
-                            strWK_CONTROL = CType(customOwnerForm.Controls("textWhere" + strWK_WHERE), TextBox).Text.ToString
+                            strWK_CONTROL = CType(customOwnerForm.Controls("textWhere" + strWK_WHERE), TextBox).Text
                             If strWK_CONTROL <> Nothing Then
                                 .Rows(myrow).Item("SelectWord" + strWK_WHERE) = strWK_CONTROL
                             Else
                                 .Rows(myrow).Item("SelectWord" + strWK_WHERE) = DBNull.Value
                             End If
 
-                            strWK_CONTROL = CType(customOwnerForm.Controls("comboWhere" + strWK_WHERE), ComboBox).Text.ToString
+                            strWK_CONTROL = CType(customOwnerForm.Controls("comboWhere" + strWK_WHERE), ComboBox).Text
                             If strWK_CONTROL <> Nothing Then
                                 .Rows(myrow).Item("Operator" + CType(i, String)) = strWK_CONTROL
                             Else
@@ -240,18 +240,18 @@ Public Class dRCondition
 
                 Try
                     For i As Integer = 1 To 10
-                        strWK_WHERE = CType(customOwnerForm.Controls("comboField" + CType(i, String)), ComboBox).Text.ToString
+                        strWK_WHERE = CType(customOwnerForm.Controls("comboField" + CType(i, String)), ComboBox).Text
                         If strWK_WHERE <> Nothing Then
                             .Rows(myrow).Item("ItemNo" + CType(i, String)) = CType(customOwnerForm.Controls("comboField" + CType(i, String)), ComboBox).SelectedIndex
 
-                            strWK_WHERE = CType(customOwnerForm.Controls("textWhere" + CType(i, String)), TextBox).Text.ToString
+                            strWK_WHERE = CType(customOwnerForm.Controls("textWhere" + CType(i, String)), TextBox).Text
                             If strWK_WHERE <> Nothing Then
                                 .Rows(myrow).Item("SelectWord" + CType(i, String)) = strWK_WHERE
                             Else
                                 .Rows(myrow).Item("SelectWord" + CType(i, String)) = DBNull.Value
                             End If
 
-                            strWK_WHERE = CType(customOwnerForm.Controls("comboWhere" + CType(i, String)), ComboBox).Text.ToString
+                            strWK_WHERE = CType(customOwnerForm.Controls("comboWhere" + CType(i, String)), ComboBox).Text
                             If strWK_WHERE <> Nothing Then
                                 .Rows(myrow).Item("Operator" + CType(i, String)) = strWK_WHERE
                             Else
