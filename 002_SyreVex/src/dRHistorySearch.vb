@@ -281,8 +281,7 @@ Public Class dRHistorySearch
 
     Private Sub S_FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
 
-        Dim SYORI_BUFF As String = strRetSyori
-        Select Case SYORI_BUFF
+        Select Case strRetSyori
             Case "Copy" : S_RET_COPY()
             Case "Lines" : S_RET_LINES()
             Case "Search" : S_RET_SEARCH()
