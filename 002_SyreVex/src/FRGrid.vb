@@ -309,8 +309,7 @@ FUNCTION_ERR:
 
 	End Sub
 	Private Sub FRGrid_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-		Dim eKeyCode As System.Windows.Forms.Keys = e.KeyCode
-		Select Case eKeyCode
+		Select Case e.KeyCode
 			Case System.Windows.Forms.Keys.Return
 				e.Handled = True
 				Call RET_DATARET()
