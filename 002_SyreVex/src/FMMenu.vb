@@ -1105,7 +1105,7 @@ Partial Friend Class FMMenu
             Dim Str As String = "レディースクリニック"
 
 
-            MsgBox(Str.ToString & vbNewLine & PF_YouonChange(Str))
+            MsgBox(Str & vbNewLine & PF_YouonChange(Str))
         Catch ex As Exception
             MsgBox(Err.Description)
         End Try
