@@ -69,12 +69,9 @@ Public Class FRComboData
     ''' error raised by an action is ignored by the On Error jump.
     ''' </summary>
     Private Sub FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
-        Dim wkstr As String
         On Error GoTo ERR_FUNCTIONRET
 
-        wkstr = strRetSyori
-
-        Select Case wkstr
+        Select Case strRetSyori
             Case "NewRecord"
                 RET_NEWRECORD()
 
