@@ -113,10 +113,7 @@ Friend Class FRReserve
         dgc.Height = Me.ClientSize.Height - dgc.Top
         dgc.Width = Me.ClientSize.Width - dgc.Left - 20
 
-        Dim CSDATAGRID As CS_DATAGRIDVIEW
-        CSDATAGRID = dgc
-
-        Me.Controls.Add(CSDATAGRID)
+        Me.Controls.Add(dgc)
         Call PS_GRIDLOAD(Me, CType(Controls("gridData"), CS_DATAGRIDVIEW), PD_DATATABLE_MASKBAS)
 
         With CType(Controls("gridData"), CS_DATAGRIDVIEW)
