@@ -100,7 +100,6 @@ Public Class DrReference
         ' gives "080120". No "W" gives Nothing, and "W" followed by a non-digit gives "".
         Dim I As Integer
         Dim StrData As String
-        Dim StrRet As String
 
         If -1 = StrIn.ToUpper.IndexOf("W") Then
             Return Nothing
@@ -114,8 +113,7 @@ Public Class DrReference
                     Exit For
             End Select
         Next
-        StrRet = StrData.Substring(0, I)
-        Return StrRet
+        Return StrData.Substring(0, I)
     End Function
 
     '----------------------------------------------------------------------
@@ -129,7 +127,6 @@ Public Class DrReference
         ' "I", but any earlier "I" wins.
         Dim I As Integer
         Dim StrData As String
-        Dim StrRet As String
 
         If -1 = StrIn.ToUpper.IndexOf("I") Then
             Return Nothing
@@ -142,8 +139,7 @@ Public Class DrReference
                     Exit For
             End Select
         Next
-        StrRet = StrData.Substring(0, I)
-        Return StrRet
+        Return StrData.Substring(0, I)
 
     End Function
 
