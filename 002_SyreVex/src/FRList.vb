@@ -186,11 +186,11 @@ L0:
                     Dim xR As Integer = .CurrentCell.RowIndex
                     Dim xC As Integer = .CurrentCell.ColumnIndex
                     ' A DBNull cell gives an empty search text.
-                    Dim intSearchText As String = .Rows(xR).Cells(xC).Value.ToString
+                    Dim strSearchText As String = .Rows(xR).Cells(xC).Value.ToString
 
                     Dim fDialog As DrReference = New DrReference With {
                             .CustomSansyo = PD_CARD_CONTROL(ix).sINPUTSUPPORT,
-                            .CustomSearch = intSearchText,
+                            .CustomSearch = strSearchText,
                             .CustomRowIndex = xR,
                             .CustomOwnerForm = Me,
                             .CustomCardCheck = False,
