@@ -2447,13 +2447,13 @@ Partial Friend Class FRCardSimp
 
                         '描画位置を指定する場所（基本は左上）
                         Select Case DtRowLayout.Item(PD_IMAGEDATA_ALIGN)
-                            Case 4, 5, 6
+                            Case IMAGEALIGN_TYPE.IMAGE_CENTER, IMAGEALIGN_TYPE.IMAGE_CENTER_MIDDLE, IMAGEALIGN_TYPE.IMAGE_MIDDLE
                                 PS_PRINTIMAGE(grpwrk, DtRowLayout, sOut, gmleft + imgLeft, gmtop + imgTop, SPRINTCHECK, grImgPrint, 0, 0, False, True, True)
 
                             Case Else
                                 ' A non-zero BarType prints the text as a barcode at the row's
                                 ' size.
-                                If Not DtRowLayout.Item(PD_IMAGEDATA_BARTYPE) = 0 Then
+                                If Not DtRowLayout.Item(PD_IMAGEDATA_BARTYPE) = VP.BARTYPE.VolPict Then
                                     BarcodeApi.PS_PRINTBARCODE(grpwrk, DtRowLayout, sOut, gmleft + imgLeft, gmtop + imgTop, imgWidh, imgHigh, SPRINTERRESOLUTIONX, SPRINTERRESOLUTIONY, grImgPrint, False, 0, 0, True, True)
                                 Else
                                     PS_PRINTSTRING(grpwrk,
