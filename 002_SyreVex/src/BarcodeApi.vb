@@ -198,56 +198,55 @@ Module BarcodeApi
             ' ﾊﾞｰｺｰﾄﾞｻｲｽﾞ
             EbarType = CByte(LayoutRow(PD_IMAGEDATA_BARTYPE))
 
-            ' The literals 1–16 must stay in step with the CNBAR_TYPE constants, since only type
-            ' 12 is matched by name in the value step. Codes outside 1–16 leave _Type unchanged.
+            ' Codes other than the CNBAR_TYPE constants (1–16) leave _Type unchanged.
             Select Case EbarType
-                Case 1
+                Case CNBAR_TYPEJAN8
                     ._Type = BarCodeType.JAN8
-                Case 2
+                Case CNBAR_TYPEJAN13
                     ._Type = BarCodeType.JAN13
-                Case 3
+                Case CNBAR_TYPEUPCA
                     ._Type = BarCodeType.UPCA
-                Case 4
+                Case CNBAR_TYPEUPCE
                     ._Type = BarCodeType.UPCE
-                Case 5
+                Case CNBAR_TYPEITF6
                     ._Type = BarCodeType.ITF6
-                Case 6
+                Case CNBAR_TYPEITF14
                     ._Type = BarCodeType.ITF14
-                Case 7
+                Case CNBAR_TYPEITF16
                     ._Type = BarCodeType.ITF16
-                Case 8
+                Case CNBAR_TYPEITF
                     ._Type = BarCodeType.ITF
-                Case 9
+                Case CNBAR_TYPECODABAR
                     ._Type = BarCodeType.CODABAR
-                Case 10
+                Case CNBAR_TYPECODE39
                     ._Type = BarCodeType.CODE39
-                Case 11
+                Case CNBAR_TYPECODE128
                     ._Type = BarCodeType.CODE128
-                Case 12
+                Case CNBAR_TYPEYBCODE
                     ._Type = BarCodeType.YUBIN
-                Case 13
+                Case CNBAR_TYPEQRCODE
                     ._Type = BarCodeType.QRCODE
-                Case 14
+                Case CNBAR_TYPEPDF417
                     ._Type = BarCodeType.PDF417
-                Case 15
+                Case CNBAR_TYPEGS1
                     ._Type = BarCodeType.GS1_128
-                Case 16
+                Case CNBAR_TYPEGS1FIXED
                     ._Type = BarCodeType.GS1_128FIXED
             End Select
 
             ' A type of 0 matches no Case above, so _Type keeps the control's default. The value
             ' then comes from the layout row's own text instead of SText.
-            If EbarType = 0 Then
+            If EbarType = VP.BARTYPE.VolPict Then
                 .Value = LayoutRow(PD_IMAGEDATA_TEXT).ToString
             Else
                 Select Case EbarType
-                    Case 1
+                    Case CNBAR_TYPEJAN8
                         ' Padding before Substring keeps short input from throwing, and the result
                         ' is at most 8 characters with the padding trimmed off. "123456789"
                         ' becomes "12345678" and "1234" stays "1234". Leading spaces are trimmed
                         ' too. SText must not be Nothing for types 1, 2 and 12.
                         .Value = SText.PadRight(8).Substring(0, 8).Trim
-                    Case 2
+                    Case CNBAR_TYPEJAN13
                         ' Same rule with 13 characters for JAN-13.
                         .Value = SText.PadRight(13).Substring(0, 13).Trim
                     ' Postal values are cut to 20 characters. When PF_POSTALBARCHECK returns
@@ -270,13 +269,13 @@ Module BarcodeApi
                 ' Each setting block below reads its column with CByte, so every column must hold
                 ' a number from 0 to 255. A code with no matching Case leaves that property at the
                 ' control's default. Code 0 draws with no rotation.
-                Case 0                              '0：自動回転
+                Case CNBAR_ROTATE0                  '0：自動回転
                     .Rotate = Rotate.Rotate0
-                Case 1                              '1：90°回転
+                Case CNBAR_ROTATE90                 '1：90°回転
                     .Rotate = Rotate.Rotate90
-                Case 2                              '2：180°回転
+                Case CNBAR_ROTATE180                '2：180°回転
                     .Rotate = Rotate.Rotate180
-                Case 3                              '3：270°回転
+                Case CNBAR_ROTATE270                '3：270°回転
                     .Rotate = Rotate.Rotate270
             End Select
 
@@ -649,49 +648,49 @@ Module BarcodeApi
             EbarType = CByte(LayoutRow(PD_IMAGEDATA_BARTYPE))
 
             Select Case EbarType
-                Case 1
+                Case CNBAR_TYPEJAN8
                     ._Type = BarCodeType.JAN8
-                Case 2
+                Case CNBAR_TYPEJAN13
                     ._Type = BarCodeType.JAN13
-                Case 3
+                Case CNBAR_TYPEUPCA
                     ._Type = BarCodeType.UPCA
-                Case 4
+                Case CNBAR_TYPEUPCE
                     ._Type = BarCodeType.UPCE
-                Case 5
+                Case CNBAR_TYPEITF6
                     ._Type = BarCodeType.ITF6
-                Case 6
+                Case CNBAR_TYPEITF14
                     ._Type = BarCodeType.ITF14
-                Case 7
+                Case CNBAR_TYPEITF16
                     ._Type = BarCodeType.ITF16
-                Case 8
+                Case CNBAR_TYPEITF
                     ._Type = BarCodeType.ITF
-                Case 9
+                Case CNBAR_TYPECODABAR
                     ._Type = BarCodeType.CODABAR
-                Case 10
+                Case CNBAR_TYPECODE39
                     ._Type = BarCodeType.CODE39
-                Case 11
+                Case CNBAR_TYPECODE128
                     ._Type = BarCodeType.CODE128
-                Case 12
+                Case CNBAR_TYPEYBCODE
                     ._Type = BarCodeType.YUBIN
-                Case 13
+                Case CNBAR_TYPEQRCODE
                     ._Type = BarCodeType.QRCODE
-                Case 14
+                Case CNBAR_TYPEPDF417
                     ._Type = BarCodeType.PDF417
-                Case 15
+                Case CNBAR_TYPEGS1
                     ._Type = BarCodeType.GS1_128
-                Case 16
+                Case CNBAR_TYPEGS1FIXED
                     ._Type = BarCodeType.GS1_128FIXED
             End Select
 
-            If EbarType = 0 Then
+            If EbarType = VP.BARTYPE.VolPict Then
                 .Value = LayoutRow(PD_IMAGEDATA_TEXT).ToString
             Else
                 Select Case EbarType
-                    Case 1
+                    Case CNBAR_TYPEJAN8
                         ' Same truncation rules as the print routine: 8 characters for JAN-8, 13
                         ' for JAN-13 and 20 for postal codes.
                         .Value = SText.PadRight(8).Substring(0, 8).Trim
-                    Case 2
+                    Case CNBAR_TYPEJAN13
                         .Value = SText.PadRight(13).Substring(0, 13).Trim
                     Case CNBAR_TYPEYBCODE
                         .Value = SText.PadRight(20).Substring(0, 20).Trim
@@ -706,13 +705,13 @@ Module BarcodeApi
 
             ' ﾊﾞｰｺｰﾄﾞ 回転角度
             Select Case CByte(LayoutRow(PD_IMAGEDATA_BARROTATET))
-                Case 0                          '0：自動回転
+                Case CNBAR_ROTATE0              '0：自動回転
                     .Rotate = Rotate.Rotate0
-                Case 1                          '1：90°回転
+                Case CNBAR_ROTATE90             '1：90°回転
                     .Rotate = Rotate.Rotate90
-                Case 2                          '2：180°回転
+                Case CNBAR_ROTATE180            '2：180°回転
                     .Rotate = Rotate.Rotate180
-                Case 3                          '3：270°回転
+                Case CNBAR_ROTATE270            '3：270°回転
                     .Rotate = Rotate.Rotate270
             End Select
 
