@@ -105,7 +105,7 @@ Public Class dSLabel
         Dim iPosX As Integer = csMarginLeft
         Dim iPosY As Integer = csMarginTop
 
-        Dim strLAEvENTS As String = Nothing
+        Dim strLabelString As String = Nothing
         Dim iLength As Integer = 0
 
         Dim iFILDSSU As Integer = -1
@@ -141,16 +141,16 @@ Public Class dSLabel
         iFILDSSU = 0
 
         ' 文字数チェック
-        strLAEvENTS = textLabelString.Text
+        strLabelString = textLabelString.Text
         ' The length is counted in encoded bytes, not characters.
-        iLength = P_SJis.GetByteCount(strLAEvENTS)
+        iLength = P_SJis.GetByteCount(strLabelString)
 
         Dim RowADDITEM As DataRow = csDATATABLE_ADDITEM.NewRow
 
         RowADDITEM(PD_IMAGEDATA_TYPE) = 0
         RowADDITEM(PD_IMAGEDATA_DATANO) = iFILDSSU
 
-        RowADDITEM(PD_IMAGEDATA_TEXT) = strLAEvENTS
+        RowADDITEM(PD_IMAGEDATA_TEXT) = strLabelString
         RowADDITEM(PD_IMAGEDATAwDigit) = iLength
         RowADDITEM(PD_IMAGEDATAwFieldDigit) = iLength
         RowADDITEM(PD_IMAGEDATAwFont) = DrawFONT
@@ -170,7 +170,7 @@ Public Class dSLabel
         RowADDITEM(PD_IMAGEDATAwCtlTop) = ctlLABEL.Top
         RowADDITEM(PD_IMAGEDATAwCtlLeft) = ctlLABEL.Left
 
-        ctlLABEL.Size = PF_PRINTOBJSIZE(DrawFONT, 0, strLAEvENTS)
+        ctlLABEL.Size = PF_PRINTOBJSIZE(DrawFONT, 0, strLabelString)
         RowADDITEM(PD_IMAGEDATAwCtlHeight) = ctlLABEL.Height
         RowADDITEM(PD_IMAGEDATAwCtlWidth) = ctlLABEL.Width
 
@@ -219,7 +219,7 @@ Public Class dSLabel
         Dim bFirstflg As Boolean = False
 
 
-        Dim strLAEvENTS As String = Nothing
+        Dim strLabelString As String = Nothing
         Dim iLength As Integer = 0
 
         Dim iFILDSSU_VAL As Integer = -1
@@ -238,12 +238,12 @@ Public Class dSLabel
         ' コンテキストに文字列の情報を保存
         iFILDSSU_VAL = 0
 
-        strLAEvENTS = textLabelString.Text
-        iLength = P_SJis.GetByteCount(strLAEvENTS)
+        strLabelString = textLabelString.Text
+        iLength = P_SJis.GetByteCount(strLabelString)
 
         PrintImageLog.sDATATYPE = 0
         PrintImageLog.sFILDSNO = iFILDSSU_VAL
-        PrintImageLog.sTEXT = strLAEvENTS
+        PrintImageLog.sTEXT = strLabelString
         PrintImageLog.sLENG = iLength
         PrintImageLog.sFONT = DrawFONT
         PrintImageLog.sFONTCOLOR = Color.FromArgb("-16777216")
@@ -312,7 +312,7 @@ Public Class dSLabel
         End If
 
         rectLABEL.Size = New Drawing.Size(100, 25)
-        rectLABEL.Size = PF_STRINGSIZE(rectLABEL, DrawFONT, 0, strLAEvENTS)
+        rectLABEL.Size = PF_STRINGSIZE(rectLABEL, DrawFONT, 0, strLabelString)
         rectLABEL.BackColor = Color.Transparent
         rectLABEL.BorderStyle = DashStyle.Dash
         rectLABEL.BorderColor = PD_PRINTIMAGE_COLOR_LABEL
