@@ -1316,8 +1316,8 @@ Public Class dSFFunction
 
         Dim intC1 As Integer = 0
         Dim intC2 As Integer = 0
-        Dim intC3 As Integer = 0
-        Dim strC4 As String = ""
+        Dim intDigit As Integer = 0
+        Dim strTitle As String = ""
 
         Dim nodeChildNodes As System.Xml.XmlNodeList
         With objList
@@ -1338,12 +1338,12 @@ Public Class dSFFunction
                 For intC2 = 0 To nodeChildNodes(intC1).ChildNodes.Count - 1
                     Select Case nodeChildNodes(intC1).ChildNodes(intC2).Name
                         Case "Text"
-                            strC4 = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
+                            strTitle = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
                         Case "Digit"
-                            intC3 = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
+                            intDigit = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
                     End Select
                 Next
-                .Columns.Add(strC4, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intC3).Width)
+                .Columns.Add(strTitle, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intDigit).Width)
             Next
 
         End With
@@ -1412,8 +1412,8 @@ Public Class dSFFunction
 
         Dim intC1 As Integer = 0
         Dim intC2 As Integer = 0
-        Dim intC3 As Integer = 0
-        Dim strC4 As String = ""
+        Dim intDigit As Integer = 0
+        Dim strTitle As String = ""
 
         Dim nodeChildNodes As System.Xml.XmlNodeList
         With objList
@@ -1434,12 +1434,12 @@ Public Class dSFFunction
                 For intC2 = 0 To nodeChildNodes(intC1).ChildNodes.Count - 1
                     Select Case nodeChildNodes(intC1).ChildNodes(intC2).Name
                         Case "Text"
-                            strC4 = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
+                            strTitle = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
                         Case "Digit"
-                            intC3 = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
+                            intDigit = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
                     End Select
                 Next
-                .Columns.Add(strC4, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intC3).Width)
+                .Columns.Add(strTitle, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intDigit).Width)
             Next
 
         End With
@@ -1512,8 +1512,8 @@ Public Class dSFFunction
 
             Dim intC1 As Integer = 0
             Dim intC2 As Integer = 0
-            Dim intC3 As Integer = 0
-            Dim strC4 As String = ""
+            Dim intDigit As Integer = 0
+            Dim strTitle As String = ""
 
 
             ' Only fields with F_Dnp False become columns.
@@ -1635,8 +1635,8 @@ Public Class dSFFunction
 
         Dim intC1 As Integer = 0
         Dim intC2 As Integer = 0
-        Dim intC3 As Integer = 0
-        Dim strC4 As String = ""
+        Dim intDigit As Integer = 0
+        Dim strTitle As String = ""
 
         Dim nodeChildNodes As System.Xml.XmlNodeList
         With objList
@@ -1658,14 +1658,14 @@ Public Class dSFFunction
                 For intC2 = 0 To nodeChildNodes(intC1).ChildNodes.Count - 1
                     Select Case nodeChildNodes(intC1).ChildNodes(intC2).Name
                         Case "Text"
-                            strC4 = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
+                            strTitle = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
                         Case "Digit"
-                            intC3 = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
+                            intDigit = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
                     End Select
                 Next
-                .Columns.Add(strC4, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intC3).Width)
+                .Columns.Add(strTitle, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intDigit).Width)
                 '項目No非表示
-                If 0 = intC3 Then
+                If 0 = intDigit Then
                     ' A Digit of 0 hides the column by giving it width 0.
                     .Columns(.Columns.Count - 1).Width = 0
                 End If
@@ -1737,8 +1737,8 @@ Public Class dSFFunction
 
             Dim intC1 As Integer = 0
             Dim intC2 As Integer = 0
-            Dim intC3 As Integer = 0
-            Dim strC4 As String = ""
+            Dim intDigit As Integer = 0
+            Dim strTitle As String = ""
 
 
             Dim connection As System.Data.OleDb.OleDbConnection = New System.Data.OleDb.OleDbConnection("PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & BasConst.PD_SYSTEM_SETTING.sDataFolder & strOutsideMDB & ".mdb")
@@ -1855,8 +1855,8 @@ Public Class dSFFunction
 
         Dim intC1 As Integer = 0
         Dim intC2 As Integer = 0
-        Dim intC3 As Integer = 0
-        Dim strC4 As String = ""
+        Dim intDigit As Integer = 0
+        Dim strTitle As String = ""
 
         Dim nodeChildNodes As System.Xml.XmlNodeList
         With objList
@@ -1878,14 +1878,14 @@ Public Class dSFFunction
                 For intC2 = 0 To nodeChildNodes(intC1).ChildNodes.Count - 1
                     Select Case nodeChildNodes(intC1).ChildNodes(intC2).Name
                         Case "Text"
-                            strC4 = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
+                            strTitle = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
                         Case "Digit"
-                            intC3 = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
+                            intDigit = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
                     End Select
                 Next
-                .Columns.Add(strC4, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intC3).Width)
+                .Columns.Add(strTitle, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intDigit).Width)
                 '項目No非表示
-                If 0 = intC3 Then
+                If 0 = intDigit Then
                     .Columns(.Columns.Count - 1).Width = 0
                 End If
 
@@ -1990,8 +1990,8 @@ Public Class dSFFunction
 
         Dim intC1 As Integer = 0
         Dim intC2 As Integer = 0
-        Dim intC3 As Integer = 0
-        Dim strC4 As String = ""
+        Dim intDigit As Integer = 0
+        Dim strTitle As String = ""
 
         Dim nodeChildNodes As System.Xml.XmlNodeList
         With objList
@@ -2013,12 +2013,12 @@ Public Class dSFFunction
                 For intC2 = 0 To nodeChildNodes(intC1).ChildNodes.Count - 1
                     Select Case nodeChildNodes(intC1).ChildNodes(intC2).Name
                         Case "Text"
-                            strC4 = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
+                            strTitle = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
                         Case "Digit"
-                            intC3 = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
+                            intDigit = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
                     End Select
                 Next
-                .Columns.Add(strC4, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intC3).Width)
+                .Columns.Add(strTitle, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intDigit).Width)
             Next
 
         End With
@@ -2087,8 +2087,8 @@ Public Class dSFFunction
 
             Dim intC1 As Integer = 0
             Dim intC2 As Integer = 0
-            Dim intC3 As Integer = 0
-            Dim strC4 As String = ""
+            Dim intDigit As Integer = 0
+            Dim strTitle As String = ""
 
 
             Dim connectionStringHojyo As String = "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" & BasConst.PD_SYSTEM_SETTING.sDataFolder & "_hojyo.mdb"
@@ -2272,8 +2272,8 @@ Public Class dSFFunction
 
             Dim intC1 As Integer = 0
             Dim intC2 As Integer = 0
-            Dim intC3 As Integer = 0
-            Dim strC4 As String = ""
+            Dim intDigit As Integer = 0
+            Dim strTitle As String = ""
 
             With grid
                 .Font = Me.Font
@@ -2307,8 +2307,8 @@ Public Class dSFFunction
             pnl.Controls.Add(grid)
 
             '参照項目を求める
-            Dim strC5 As String = basXML.PF_GETXMLSTRING(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", "fSFset", "DataGridView", "Name")
-            With DirectCast(My.Forms.fSFset.Controls(strC5), CS_DATAGRIDVIEW)
+            Dim strControlName As String = basXML.PF_GETXMLSTRING(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", "fSFset", "DataGridView", "Name")
+            With DirectCast(My.Forms.fSFset.Controls(strControlName), CS_DATAGRIDVIEW)
                 ' Rows are taken from the second column of the fSFset grid, up to the first empty
                 ' one.
                 For i As Integer = 0 To .Rows.Count - 1
@@ -2900,8 +2900,8 @@ Public Class dSFFunction
         ' no longer fit the 3-digit slots.
         Dim intC1 As Integer = 0
         Dim intC2 As Integer = 0
-        Dim intC3 As Integer = 0
-        Dim strC4 As String = ""
+        Dim intDigit As Integer = 0
+        Dim strTitle As String = ""
 
 
         Dim objLabel As Label = CType(Controls(C_HINTTEXT), Label)
@@ -2938,12 +2938,12 @@ Public Class dSFFunction
                 For intC2 = 0 To nodeChildNodes(intC1).ChildNodes.Count - 1
                     Select Case nodeChildNodes(intC1).ChildNodes(intC2).Name
                         Case "Text"
-                            strC4 = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
+                            strTitle = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
                         Case "Digit"
-                            intC3 = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
+                            intDigit = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
                     End Select
                 Next
-                .Columns.Add(strC4, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intC3).Width)
+                .Columns.Add(strTitle, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intDigit).Width)
             Next
 
         End With
@@ -3230,8 +3230,8 @@ Public Class dSFFunction
         ' node needs its Name child before its ToolTip child.
         Dim intC1 As Integer = 0
         Dim intC2 As Integer = 0
-        Dim intC3 As Integer = 0
-        Dim strC4 As String = ""
+        Dim intDigit As Integer = 0
+        Dim strTitle As String = ""
 
         Dim objList As ListView
         Dim objListItem As ListViewItem
@@ -3272,17 +3272,17 @@ Public Class dSFFunction
                 For intC2 = 0 To nodeChildNodes(intC1).ChildNodes.Count - 1
                     Select Case nodeChildNodes(intC1).ChildNodes(intC2).Name
                         Case "Text"
-                            strC4 = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
+                            strTitle = nodeChildNodes(intC1).ChildNodes(intC2).InnerText
                         Case "Digit"
-                            intC3 = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
+                            intDigit = CInt(nodeChildNodes(intC1).ChildNodes(intC2).InnerText)
                     End Select
                 Next
 
                 ' A Digit of 0 gives a hidden column.
-                If intC3 = 0 Then
-                    .Columns.Add(strC4, 0)
+                If intDigit = 0 Then
+                    .Columns.Add(strTitle, 0)
                 Else
-                    .Columns.Add(strC4, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intC3).Width)
+                    .Columns.Add(strTitle, BasForm.PF_FORM_STRINGSIZE(Me, Me.Font, intDigit).Width)
                 End If
 
             Next
