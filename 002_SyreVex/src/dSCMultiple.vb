@@ -200,7 +200,7 @@ ERR_RET:
     ''' </summary>
     Private Sub S_RET_REFERENCE(ByVal intDataNo As Integer)
         Dim intPointer = 0
-        Dim dSBH As dSCMultiple
+        Dim frmDial As dSCMultiple
 
         For cnt = 0 To 999 Step 1
             If PD_CARD_CONTROL(cnt).sDATANO = intDataNo Then
@@ -210,18 +210,18 @@ ERR_RET:
         Next
         If intPointer = 0 Then Exit Sub
         With PD_CARD_CONTROL(intPointer)
-            dSBH = New dSCMultiple
-            dSBH.customSyori = 1
-            dSBH.customTag = intPointer
-            dSBH.FormOwnerForm = FormOwnerForm
-            dSBH.intDataNo = .sDATANO
-            dSBH.intWindowTop = .sREFERENCETOP / PD_PIXELSMM_Y
-            dSBH.intWindowLeft = .sREFERENCELEFT / PD_PIXELSMM_X
-            dSBH.FontSet = .sREFERENCEFONT
-            dSBH.intWindowHeight = .sREFERENCEHEIGHT / PD_PIXELSMM_Y
-            dSBH.intWindowWidth = .sREFERENCEWIDTH / PD_PIXELSMM_X
-            dSBH.ShowDialog(Me)
-            dSBH.Dispose()
+            frmDial = New dSCMultiple
+            frmDial.customSyori = 1
+            frmDial.customTag = intPointer
+            frmDial.FormOwnerForm = FormOwnerForm
+            frmDial.intDataNo = .sDATANO
+            frmDial.intWindowTop = .sREFERENCETOP / PD_PIXELSMM_Y
+            frmDial.intWindowLeft = .sREFERENCELEFT / PD_PIXELSMM_X
+            frmDial.FontSet = .sREFERENCEFONT
+            frmDial.intWindowHeight = .sREFERENCEHEIGHT / PD_PIXELSMM_Y
+            frmDial.intWindowWidth = .sREFERENCEWIDTH / PD_PIXELSMM_X
+            frmDial.ShowDialog(Me)
+            frmDial.Dispose()
         End With
 
     End Sub
@@ -236,11 +236,11 @@ ERR_RET:
         Dim POINT_LOCATION As Point
         Dim CN_RETLOCATION_Y As Single
         Dim CN_RETLOCATION_X As Single
-        Dim FORMOTIGHT As Integer
+        Dim FORMRIGHT As Integer
         dgvMulti = CType(Controls(0), CS_DATAGRIDVIEW)
-        FORMOTIGHT = FormOwnerForm.ClientSize.Width
+        FORMRIGHT = FormOwnerForm.ClientSize.Width
         ' Right-aligned with a 40 px margin, e.g. owner width 800 and grid 300 give 460.
-        CN_RETLOCATION_X = FORMOTIGHT - dgvMulti.Width - 40
+        CN_RETLOCATION_X = FORMRIGHT - dgvMulti.Width - 40
 
         CN_RETLOCATION_Y = 0
         INT_TAGNO = 999
