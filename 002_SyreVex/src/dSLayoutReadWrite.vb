@@ -581,26 +581,26 @@ Friend Class dSLayoutReadWrite
 
         Dim sTitle As String = Nothing                           ' タイトル保管
         Dim iSize As Integer = 0                                ' サイズ保管
-        Dim xlModes As Xml.XmlNodeList
+        Dim xmlFields As Xml.XmlNodeList
 
         If "Linkage" = customMenu Then
-            xlModes = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "ListView" & PF_XMLSTRING_INDEX("LinkageTarget"), "Field",
+            xmlFields = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "ListView" & PF_XMLSTRING_INDEX("LinkageTarget"), "Field",
                                            Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
         Else
-            xlModes = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "ListView" & PF_XMLSTRING_INDEX("listTarget"), "Field",
+            xmlFields = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "ListView" & PF_XMLSTRING_INDEX("listTarget"), "Field",
                                            Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
         End If
         ' Field nodes map by position onto the list columns, so there must be at most two of them.
-        If 0 < xlModes.Count Then
-            For iCN1 As Integer = 0 To xlModes.Count - 1
-                For iCN2 As Integer = 0 To xlModes(iCN1).ChildNodes.Count - 1
-                    Select Case xlModes(iCN1).ChildNodes(iCN2).Name
+        If 0 < xmlFields.Count Then
+            For iCN1 As Integer = 0 To xmlFields.Count - 1
+                For iCN2 As Integer = 0 To xmlFields(iCN1).ChildNodes.Count - 1
+                    Select Case xmlFields(iCN1).ChildNodes(iCN2).Name
                         Case "Text"
                             ' A node without Text or Digit keeps the previous field's value,
                             ' because sTitle and iSize are not reset.
-                            sTitle = xlModes(iCN1).ChildNodes(iCN2).InnerText
+                            sTitle = xmlFields(iCN1).ChildNodes(iCN2).InnerText
                         Case "Digit"
-                            iSize = CInt(xlModes(iCN1).ChildNodes(iCN2).InnerText)
+                            iSize = CInt(xmlFields(iCN1).ChildNodes(iCN2).InnerText)
                     End Select
                 Next iCN2
 
@@ -612,20 +612,20 @@ Friend Class dSLayoutReadWrite
         End If
 
         If "Linkage" = customMenu Then
-            xlModes = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "ListView" & PF_XMLSTRING_INDEX("LinkageInuse"), "Field",
+            xmlFields = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "ListView" & PF_XMLSTRING_INDEX("LinkageInuse"), "Field",
                                            Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
         Else
-            xlModes = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "ListView" & PF_XMLSTRING_INDEX("listInuse"), "Field",
+            xmlFields = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "ListView" & PF_XMLSTRING_INDEX("listInuse"), "Field",
                                                     Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
         End If
-        If 0 < xlModes.Count Then
-            For iCN1 As Integer = 0 To xlModes.Count - 1
-                For iCN2 As Integer = 0 To xlModes(iCN1).ChildNodes.Count - 1
-                    Select Case xlModes(iCN1).ChildNodes(iCN2).Name
+        If 0 < xmlFields.Count Then
+            For iCN1 As Integer = 0 To xmlFields.Count - 1
+                For iCN2 As Integer = 0 To xmlFields(iCN1).ChildNodes.Count - 1
+                    Select Case xmlFields(iCN1).ChildNodes(iCN2).Name
                         Case "Text"
-                            sTitle = xlModes(iCN1).ChildNodes(iCN2).InnerText
+                            sTitle = xmlFields(iCN1).ChildNodes(iCN2).InnerText
                         Case "Digit"
-                            iSize = CInt(xlModes(iCN1).ChildNodes(iCN2).InnerText)
+                            iSize = CInt(xmlFields(iCN1).ChildNodes(iCN2).InnerText)
                     End Select
                 Next iCN2
 
