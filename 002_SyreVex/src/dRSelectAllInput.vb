@@ -156,14 +156,14 @@ Public Class dRSelectAllInput
     ''' it to Items lets the stored text display and stay editable.
     ''' </summary>
     Private Sub GridView_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs)
-        Dim strGAM As String = ""
+        Dim strValue As String = ""
         Dim dgv As DataGridView = CType(sender, DataGridView)
 
         If TypeOf dgv.Columns(e.ColumnIndex) Is DataGridViewComboBoxColumn Then
             Dim cb As DataGridViewComboBoxColumn = CType(dgv.Columns(e.ColumnIndex), DataGridViewComboBoxColumn)
-            strGAM = dgv.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
-            cb.Items.Add(strGAM)
-            dgv(e.ColumnIndex, e.RowIndex).Value = strGAM
+            strValue = dgv.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString
+            cb.Items.Add(strValue)
+            dgv(e.ColumnIndex, e.RowIndex).Value = strValue
         End If
     End Sub
 
