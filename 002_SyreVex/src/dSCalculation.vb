@@ -33,7 +33,7 @@ Public Class dSCalculation
         Dim intSakujo As Integer
         Dim psCalculation As String
         Dim psCalculationClear As String
-        Dim psSchaQ As String
+        Dim psSpecial As String
 
         '未入力の場合
         If comboSelect.Text = "" Then
@@ -43,33 +43,33 @@ Public Class dSCalculation
             '特殊式の場合
             If "特殊" = comboSelect.Text Then
                 '文字切り出し用
-                psSchaQ = textSpecial.Text
+                psSpecial = textSpecial.Text
                 psCalculationClear = Nothing
                 intSakujo = 0
                 Dim intSakujo2 As Integer = 0
 
 
                 '指定されていない場合
-                If Nothing = psSchaQ Then
+                If Nothing = psSpecial Then
                     psCalculationClear = Nothing
                 Else
                     '文字の切り出し
                     psCalculationClear = Nothing
 
-                    For intI = 0 To psSchaQ.Length - 1
+                    For intI = 0 To psSpecial.Length - 1
                         '[]検索
-                        If "[" = psSchaQ.Substring(intI, 1) Then
+                        If "[" = psSpecial.Substring(intI, 1) Then
                             ' Length of the text between the brackets. With no closing "]",
                             ' IndexOf returns -1 and the result is negative.
-                            intSakujo = psSchaQ.IndexOf("]"c, intI + 1) - intI - 1
+                            intSakujo = psSpecial.IndexOf("]"c, intI + 1) - intI - 1
                             '後ろに]が無かった場合
                             If 0 > intSakujo Then
                                 psCalculationClear = Nothing
                                 Exit For
                             Else
                                 '項目番号の場合
-                                If IsNumeric(psSchaQ.Substring(intI + 1, intSakujo)) Then
-                                    intSakujo2 = CInt(psSchaQ.Substring(intI + 1, intSakujo))
+                                If IsNumeric(psSpecial.Substring(intI + 1, intSakujo)) Then
+                                    intSakujo2 = CInt(psSpecial.Substring(intI + 1, intSakujo))
 
                                     '帳票No、ファイルNoの判断
                                     If (0 <= intSakujo2 AndAlso ((intSakujo2 <= 200) OrElse (501 <= intSakujo2)) AndAlso ((intSakujo2 <= 501) OrElse (511 <= intSakujo2))) AndAlso intSakujo2 <= 515 Then
@@ -86,11 +86,11 @@ Public Class dSCalculation
                                     '項目番号以外の場合
                                 Else
                                     '「PC」「MR」「SR」「DR」のみ登録可能
-                                    Select Case psSchaQ.Substring(intI + 1, intSakujo).ToUpper
+                                    Select Case psSpecial.Substring(intI + 1, intSakujo).ToUpper
                                         Case "PC", "MR", "SR", "DR"
                                             ' Names match case-insensitively but are kept as
                                             ' typed.
-                                            psCalculationClear = psCalculationClear & "[" & psSchaQ.Substring(intI + 1, intSakujo) & "]"
+                                            psCalculationClear = psCalculationClear & "[" & psSpecial.Substring(intI + 1, intSakujo) & "]"
                                         Case Else
                                             psCalculationClear = Nothing
                                             Exit For
@@ -101,7 +101,7 @@ Public Class dSCalculation
                             ' "[12]+1" at 0 resumes at 4.
                             intI = intI + (intSakujo + 1)
                         Else
-                            psCalculationClear = psCalculationClear & psSchaQ.Substring(intI, 1)
+                            psCalculationClear = psCalculationClear & psSpecial.Substring(intI, 1)
                         End If
                     Next
                 End If
