@@ -665,15 +665,15 @@ Public Class dSPrintFunction
 
         PD_PRINTIMAGE_SET = WK_PrintImage
 
-        Dim X_Pic3 As New TextBox
+        Dim dmyPic As New TextBox
 
-        X_Pic3.Name = "DmyPic" & CStr(csIMGMAX + 1)
+        dmyPic.Name = "DmyPic" & CStr(csIMGMAX + 1)
 
         ' Adding and at once removing the TextBox raises the container's ControlAdded and
         ' ControlRemoved events, and the TextBox is not kept. Controls.Item matches the key
         ' without regard to case, so "picbox" finds "picBox".
-        csOwnForm.Controls.Item("picbox").Controls.Add(X_Pic3)
-        csOwnForm.Controls.Item("picbox").Controls.Remove(X_Pic3)
+        csOwnForm.Controls.Item("picbox").Controls.Add(dmyPic)
+        csOwnForm.Controls.Item("picbox").Controls.Remove(dmyPic)
     End Sub
 
     Private Sub labelRequired_Click(sender As Object, e As EventArgs) Handles labelRequired.Click
