@@ -949,7 +949,7 @@ COMOUT16:
     ''' </summary>
     Public Sub PS_VERUPYBFILE()
         Dim strSQL As String = Nothing
-        Dim oldzz As Exception
+        Dim exIgnored As Exception
         If PDCONNECTION_POST.State = ConnectionState.Closed Then PDCONNECTION_POST.Open()
         If Not PF_TABLEEXISTS("PrintJob", 3, PDCONNECTION_POST, True) Then
             strSQL = "CREATE TABLE PrintJob (ID INTEGER IDENTITY(1,1) PRIMARY KEY," & _
@@ -962,7 +962,7 @@ COMOUT16:
             Catch ex As Exception
                 ' The exception is kept in a local variable and not raised, so callers never see a
                 ' failed CREATE.
-                oldzz = ex
+                exIgnored = ex
             End Try
         End If
         ' The connection is closed even if it was open before this call.
