@@ -794,19 +794,19 @@ Public Class dSFFunction
                         ' Keeps the chosen number so the list reselects it when this step is
                         ' reached again.
                         With CType(Me.Controls(C_PANEL1).Controls(C_LISTSENTAKU), ListView)
-                            If CType(.SelectedItems.Count, Integer) > 0 Then
+                            If .SelectedItems.Count > 0 Then
                                 strFunction2 = Format(CType(.SelectedItems.Item(0).Text, Integer), "000")
                             End If
                         End With
                     Case 11, 12 '選択、外部、荷主参照 すでに選択してある項目を取得しておく
                         With CType(Me.Controls(C_PANEL1).Controls(C_LISTSENTAKU), ListView)
-                            If CType(.SelectedItems.Count, Integer) > 0 Then
+                            If .SelectedItems.Count > 0 Then
                                 strFunction2 = Format(CType(.SelectedItems.Item(0).Text, Integer), "000")
                             End If
                         End With
                     Case 8 '選択、外部、荷主参照 すでに選択してある項目を取得しておく
                         With CType(Me.Controls(C_PANEL1).Controls(C_LISTYUUBIN), ListView)
-                            If CType(.Items.Count, Integer) > 0 Then
+                            If .Items.Count > 0 Then
                                 strFunction2 = Format(CType(.Items.Item(0).SubItems.Item(1).Text, Integer), "000")
                             End If
                         End With
@@ -2994,7 +2994,7 @@ Public Class dSFFunction
         Me.Font = BasConst.PD_FONT_POPUP
         ' The title keeps the designer's text in angle brackets; each step appends the function
         ' name and the step count to this base.
-        strMyText = CType(basXML.PF_GETXMLSTRING(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "Form", "Text"), String) & " <" & Me.Text & "> "
+        strMyText = basXML.PF_GETXMLSTRING(BasConst.PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "Form", "Text") & " <" & Me.Text & "> "
         Me.Text = strMyText
 
         ' Me.Tag carries the cell's current setting code and must not be Nothing. An empty tag
