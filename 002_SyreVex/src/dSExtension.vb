@@ -603,7 +603,7 @@ Public Class dSExtension
         If PD_PRINTIMAGE_SET.sAUTOBEGIN <> "" Then
             ' An empty start character leaves the box empty. The box is disabled unless wrapping
             ' is on.
-            textBegin.Text = CStr(PD_PRINTIMAGE_SET.sAUTOBEGIN)
+            textBegin.Text = PD_PRINTIMAGE_SET.sAUTOBEGIN
         End If
 
         '------------------
