@@ -554,16 +554,16 @@ Public Class dSListSection
         Dim combo As ComboBox = Nothing
         Select Case comboIndex
             Case "1"
-                combo = DirectCast(comboTotal1, ComboBox)
+                combo = comboTotal1
             Case "2"
-                combo = DirectCast(comboTotal2, ComboBox)
+                combo = comboTotal2
             Case "3"
-                combo = DirectCast(comboTotal3, ComboBox)
+                combo = comboTotal3
             Case "4"
-                combo = DirectCast(comboTotal4, ComboBox)
+                combo = comboTotal4
             ' Any other suffix, including "5", falls through to comboTotal5.
             Case Else
-                combo = DirectCast(comboTotal5, ComboBox)
+                combo = comboTotal5
         End Select
 
         ' A blank total cannot be placed. A message is shown and nothing is created.
@@ -613,15 +613,15 @@ Public Class dSListSection
         For P_i = 0 To imgRow.Table.Columns.Count - 1
             Select Case imgRow.Table.Columns(P_i).DataType.ToString()
                 Case "System.Single"
-                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName.ToString) = CSng(0)
+                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName) = CSng(0)
                 Case "System.String"
-                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName.ToString) = CStr("")
+                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName) = ""
                 Case "System.Byte"
-                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName.ToString) = 0
+                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName) = 0
                 Case "System.Boolean"
-                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName.ToString) = CBool(0)
+                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName) = CBool(0)
                 Case "System.Int32"
-                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName.ToString) = CLng(0)
+                    imgRow.Item(imgRow.Table.Columns(P_i).ColumnName) = CLng(0)
             End Select
         Next P_i
         'フォームコントロール作成
