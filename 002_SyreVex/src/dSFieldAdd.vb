@@ -392,7 +392,7 @@ sPopMenu_Click_Err:
         ' the index.
         If "MS8201" = PD_SYORI.sMenuRet Then
             For P_Count = 0 To lstDFld5.Items.Count - 1
-                If "18" = lstDFld5.Items(P_Count).SubItems(5).Text.ToString Then
+                If "18" = lstDFld5.Items(P_Count).SubItems(5).Text Then
                     ' Exit For is needed because RemoveAt shifts later rows down while the loop
                     ' bound stays fixed. Only the first row whose subitem 5 is "18" is removed.
                     lstDFld5.Items.RemoveAt(P_Count)
@@ -602,7 +602,7 @@ sPopMenu_Click_Err:
         Else
             ' Constant rows take their data number from subitem 5, not from the displayed
             ' position.
-            If lstD.Name.ToString = "lstDFld5" Then
+            If lstD.Name = "lstDFld5" Then
                 iPosition = CType(lstD.Items.Item(lstD.SelectedItems.Item(0).Index).SubItems(5).Text, Integer)
             Else
                 '定数，作業連番以外の選択時は行選択
@@ -614,7 +614,7 @@ sPopMenu_Click_Err:
                 End If
             End If
             '入力項目(Const取得)
-            Select Case lstD.Name.ToString
+            Select Case lstD.Name
                 Case "lstDFld4"
                     t_TEXT = lstD.Items(lstD.SelectedItems.Item(0).Index).SubItems(1).Text
                     ' An empty memo text shows the "NoMemory" message and adds nothing.
@@ -686,15 +686,15 @@ sPopMenu_Click_Err:
             For P_i = 0 To drNew.Table.Columns.Count - 1
                 Select Case drNew.Table.Columns(P_i).DataType.ToString
                     Case "System.Single"
-                        drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = CType(0, Single)
+                        drNew(drNew.Table.Columns(P_i).ColumnName) = CType(0, Single)
                     Case "System.String"
-                        drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = ""
+                        drNew(drNew.Table.Columns(P_i).ColumnName) = ""
                     Case "System.Byte"
-                        drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = CType(0, Byte)
+                        drNew(drNew.Table.Columns(P_i).ColumnName) = CType(0, Byte)
                     Case "System.Boolean"
-                        drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = False
+                        drNew(drNew.Table.Columns(P_i).ColumnName) = False
                     Case "System.Int32"
-                        drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = CType(0, Int32)
+                        drNew(drNew.Table.Columns(P_i).ColumnName) = CType(0, Int32)
                 End Select
             Next
             pic = New PictureBox
@@ -717,10 +717,10 @@ sPopMenu_Click_Err:
                     ' position, for example "複行(12)", rather than the field name.
                     If iTyp = 4 Then
                         If iTimes = 1 Then
-                            drNew("ImgText") = tabPage2.Text.ToString & "(" & iPosition.ToString & ")"
+                            drNew("ImgText") = tabPage2.Text & "(" & iPosition.ToString & ")"
                             drNew("ImgLine") = 0
                         Else
-                            drNew("ImgText") = tabPage2.Text.ToString & "(" & iPosition.ToString & ")" & "[" & intCnt.ToString & "]"
+                            drNew("ImgText") = tabPage2.Text & "(" & iPosition.ToString & ")" & "[" & intCnt.ToString & "]"
                             drNew("ImgLine") = intCnt
                         End If
                     Else
@@ -735,10 +735,10 @@ sPopMenu_Click_Err:
                 Case 3
                     If iTyp = 4 Then
                         If iTimes = 1 Then
-                            drNew("ImgText") = tabPage3.Text.ToString & "(" & iPosition.ToString & ")"
+                            drNew("ImgText") = tabPage3.Text & "(" & iPosition.ToString & ")"
                             drNew("ImgLine") = 0
                         Else
-                            drNew("ImgText") = tabPage3.Text.ToString & "(" & iPosition.ToString & ")" & "[" & intCnt.ToString & "]"
+                            drNew("ImgText") = tabPage3.Text & "(" & iPosition.ToString & ")" & "[" & intCnt.ToString & "]"
                             drNew("ImgLine") = intCnt
                         End If
                     Else
@@ -909,7 +909,7 @@ sPopMenu_Click_Err:
 
         End Select
         With lstD
-            If lstD.Name.ToString = "lstDFld5" Then
+            If lstD.Name = "lstDFld5" Then
                 iFielNo = CType(.Items(.SelectedItems.Item(0).Index).SubItems(5).Text, Integer)
             Else
                 If .Items(.SelectedItems.Item(0).Index).SubItems(1).Text = "作業連番" Then
@@ -919,7 +919,7 @@ sPopMenu_Click_Err:
                 End If
             End If
         End With
-        Select Case lstD.Name.ToString
+        Select Case lstD.Name
             Case "lstDFld4"
                 With lstD
                     t_TEXT = .Items(.SelectedItems.Item(0).Index).SubItems(1).Text
@@ -983,10 +983,10 @@ sPopMenu_Click_Err:
                 Case 1
                     If 4 = intForCnt Then
                         If 1 = iTimes Then
-                            MappingInfomation.sTEXT = tabPage1.Text.ToString & "(" & MappingInfomation.sFILDSNO & ")"
+                            MappingInfomation.sTEXT = tabPage1.Text & "(" & MappingInfomation.sFILDSNO & ")"
                             MappingInfomation.sLinesCountE = 0
                         Else
-                            MappingInfomation.sTEXT = tabPage1.Text.ToString & "(" & MappingInfomation.sFILDSNO & ")" & "[" & intNX & "]"
+                            MappingInfomation.sTEXT = tabPage1.Text & "(" & MappingInfomation.sFILDSNO & ")" & "[" & intNX & "]"
                             MappingInfomation.sLinesCountE = intNX
                         End If
                     Else
@@ -1001,10 +1001,10 @@ sPopMenu_Click_Err:
                 Case 2
                     If 4 = intForCnt Then
                         If 1 = iTimes Then
-                            MappingInfomation.sTEXT = tabPage2.Text.ToString & "(" & MappingInfomation.sFILDSNO & ")"
+                            MappingInfomation.sTEXT = tabPage2.Text & "(" & MappingInfomation.sFILDSNO & ")"
                             MappingInfomation.sLinesCountE = 0
                         Else
-                            MappingInfomation.sTEXT = tabPage2.Text.ToString & "(" & MappingInfomation.sFILDSNO & ")" & "[" & intNX & "]"
+                            MappingInfomation.sTEXT = tabPage2.Text & "(" & MappingInfomation.sFILDSNO & ")" & "[" & intNX & "]"
                             MappingInfomation.sLinesCountE = intNX
                         End If
                     Else
@@ -1019,10 +1019,10 @@ sPopMenu_Click_Err:
                 Case 3
                     If 4 = intForCnt Then
                         If 1 = iTimes Then
-                            MappingInfomation.sTEXT = tabPage3.Text.ToString & "(" & MappingInfomation.sFILDSNO & ")"
+                            MappingInfomation.sTEXT = tabPage3.Text & "(" & MappingInfomation.sFILDSNO & ")"
                             MappingInfomation.sLinesCountE = 0
                         Else
-                            MappingInfomation.sTEXT = tabPage3.Text.ToString & "(" & MappingInfomation.sFILDSNO & ")" & "[" & intNX & "]"
+                            MappingInfomation.sTEXT = tabPage3.Text & "(" & MappingInfomation.sFILDSNO & ")" & "[" & intNX & "]"
                             MappingInfomation.sLinesCountE = intNX
                         End If
                     Else
@@ -1097,8 +1097,8 @@ sPopMenu_Click_Err:
                     End If
                 Next
             End With
-            br.Name = "picImg" & CType(i + 1, Integer)
-            br.Tag = CType(i + 1, Integer)
+            br.Name = "picImg" & (i + 1)
+            br.Tag = i + 1
             If -1 = i Then
                 br.Location = New System.Drawing.Point(csMarginLeft, csMarginTop)
             Else
@@ -1162,7 +1162,7 @@ sPopMenu_Click_Err:
             ' events below fire.
             PD_PRINTIMAGE_SET = MappingInfomation
             DmyPic = New TextBox
-            DmyPic.Name = "DmyPic" & CType(i + 1, Integer)
+            DmyPic.Name = "DmyPic" & (i + 1)
             Custom_PANL.Controls.Add(DmyPic)
             Custom_PANL.Controls.Remove(DmyPic)
         Next
@@ -1247,15 +1247,15 @@ PF_RET_IMAGE_FIELDADD_OLD_Err:
         For P_i = 0 To drNew.Table.Columns.Count - 1
             Select Case drNew.Table.Columns(P_i).DataType.ToString
                 Case "System.Single"
-                    drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = CType(0, Single)
+                    drNew(drNew.Table.Columns(P_i).ColumnName) = CType(0, Single)
                 Case "System.String"
-                    drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = ""
+                    drNew(drNew.Table.Columns(P_i).ColumnName) = ""
                 Case "System.Byte"
-                    drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = CType(0, Byte)
+                    drNew(drNew.Table.Columns(P_i).ColumnName) = CType(0, Byte)
                 Case "System.Boolean"
-                    drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = False
+                    drNew(drNew.Table.Columns(P_i).ColumnName) = False
                 Case "System.Int32"
-                    drNew(drNew.Table.Columns(P_i).ColumnName.ToString) = CType(0, Int32)
+                    drNew(drNew.Table.Columns(P_i).ColumnName) = CType(0, Int32)
             End Select
         Next
         ' ImgType 0 marks a caption label. ImgDataNo still records the field it names.
@@ -1402,9 +1402,9 @@ PF_RET_IMAGE_FIELDADD_OLD_Err:
                 End If
             Next
         End With
-        br.Name = "picImg" & CType(i + 1, Integer)
-        br.Tag = CType(i + 1, Integer)
-        If 0 = CType(i, Integer) Then
+        br.Name = "picImg" & (i + 1)
+        br.Tag = i + 1
+        If 0 = i Then
             br.Location = New System.Drawing.Point(csMarginLeft, csMarginTop)
         Else
             br.Location = New System.Drawing.Point(t_LEFT, t_TOP)
@@ -1428,7 +1428,7 @@ PF_RET_IMAGE_FIELDADD_OLD_Err:
         MappingInfomation.sRECTWIDTH = br.Width * PD_PIXELSMM_X
         PD_PRINTIMAGE_SET = MappingInfomation
         DmyPic = New TextBox
-        DmyPic.Name = "DmyPic" & CType(i + 1, Integer)
+        DmyPic.Name = "DmyPic" & (i + 1)
         Custom_PANL.Controls.Add(DmyPic)
         Custom_PANL.Controls.Remove(DmyPic)
         S_ADD = True
