@@ -109,10 +109,10 @@ Friend Class fSLinkageList
         WindowState = FormWindowState.Normal   '通常の表示・・・FormWindowState.Normal
         ' The width fits all columns plus the row header and a 50 margin. For example, columns of
         ' 100, 200 and 150 with a 41 header give 541. The height is fixed at 600.
-        Size = New Size(intWidth + CType(50, Integer), 600)
+        Size = New Size(intWidth + 50, 600)
         ' A form wider than the main window's client area is cut to that width minus 100.
         If Width > FMMain.ClientSize.Width Then
-            Width = CType(FMMain.ClientSize.Width - 100, Integer)
+            Width = FMMain.ClientSize.Width - 100
         End If
         Location = New Point(10, 10)
 
@@ -152,7 +152,7 @@ Friend Class fSLinkageList
             fsInput.CS_LINKAGENO = intNO
             fsInput.StartPosition = FormStartPosition.CenterParent
             fsInput.ShowDialog()
-            intNO = CType(fsInput.CS_LINKAGENO, Integer)
+            intNO = fsInput.CS_LINKAGENO
             fsInput.Dispose()
             S_GRIDUPDATE(intNO)
         Catch ex As Exception
@@ -338,7 +338,7 @@ Friend Class fSLinkageList
     ''' Unknown tags and "Other" do nothing.
     ''' </summary>
     Private Sub S_FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
-        Select Case CType(strRetSyori, String)
+        Select Case strRetSyori
             Case "AddNew"
                 S_RET_ADDNEW()
             Case "Edit"
