@@ -507,8 +507,7 @@ Friend Class fSFCalcu
         With gridCalcu
             ' With no row selected through the row headers, only the current row is deleted.
             If 0 = .SelectedRows.Count Then
-                Dim lngCurrent As Integer = CInt(.CurrentRow.Index)
-                .Rows.RemoveAt(lngCurrent)
+                .Rows.RemoveAt(.CurrentRow.Index)
             Else
                 Dim DrwSel As DataGridViewRow
                 Dim blkTemp As DataTable
