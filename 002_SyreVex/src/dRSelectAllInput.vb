@@ -880,7 +880,7 @@ Public Class dRSelectAllInput
                                 Case 501
                                     data_key = "W_No"
                                 Case Else
-                                    data_key = "F" & Format(CInt(tbl_data), "000")
+                                    data_key = "F" & Format(tbl_data, "000")
                             End Select
                             If .Name.PadRight(5).Substring(0, 5) = "check" Then
                                 ' A stored Boolean renders as "True", which maps to the check
@@ -934,7 +934,7 @@ Public Class dRSelectAllInput
                                 Case 501
                                     data_key = "W_No"
                                 Case Else
-                                    data_key = "F" & Format(CInt(tbl_data), "000")
+                                    data_key = "F" & Format(tbl_data, "000")
                             End Select
                             .Text = PD_DATATABLE_ALLINPUT.Rows(data_row).Item(data_key).ToString
                         End With
