@@ -1363,8 +1363,8 @@ Syori_Error:
             ' The dialog gets the current row's name as its title, its F_Setting text in Tag, and
             ' the grid itself.
             Dim dFunction As New dSFFunction()
-            dFunction.Text = .Rows(CInt(.CurrentRow.Index)).Cells("F_Name").Value.ToString
-            dFunction.Tag = .Rows(CInt(.CurrentRow.Index)).Cells("F_Setting").Value.ToString
+            dFunction.Text = .Rows(.CurrentRow.Index).Cells("F_Name").Value.ToString
+            dFunction.Tag = .Rows(.CurrentRow.Index).Cells("F_Setting").Value.ToString
             dFunction.csMskGrid = dgv
             ' Moving the current cell to column 1 ends any edit in progress before the dialog
             ' opens.
