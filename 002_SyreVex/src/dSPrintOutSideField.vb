@@ -664,9 +664,9 @@ ErrorHandle:
 
                     sNewItem = New ListViewItem()
                     With sNewItem
-                        .Text = CType(sSetNo, String)
-                        .SubItems.Add(CType(sFname, String))
-                        .SubItems.Add(CType(sFLeng, String))
+                        .Text = sSetNo
+                        .SubItems.Add(sFname)
+                        .SubItems.Add(sFLeng)
                         .SubItems.Add(sFType)
                     End With
                     listOutSide.Items.Add(sNewItem)
