@@ -67,14 +67,14 @@ Friend Class dSLayoutReadWrite
 
             ' The item text is the FormNo or LinkageNo shown in the list, and it is used as the
             ' source key.
-            iRetNo = CInt(listInuse.SelectedItems(iCnt2).Text.ToString)
+            iRetNo = CInt(listInuse.SelectedItems(iCnt2).Text)
 
             ' Scans the whole file-side list for the highest number. iForm is not reset between
             ' selections and each written entry is appended to listTarget below, so it keeps
             ' growing. For example, with 3 and 7 in the list, the first copy gets 8 and the next
             ' gets 9. With an empty list it starts at 1.
             For iCnt3 As Integer = 0 To listTarget.Items.Count - 1
-                If iForm < CInt(listTarget.Items(iCnt3).Text.ToString) Then iForm = CInt(listTarget.Items(iCnt3).Text.ToString)
+                If iForm < CInt(listTarget.Items(iCnt3).Text) Then iForm = CInt(listTarget.Items(iCnt3).Text)
             Next iCnt3
             iForm += 1
 
@@ -134,13 +134,13 @@ Friend Class dSLayoutReadWrite
                         ' ID is left out so the copied row does not carry the source key. What key
                         ' the target row receives depends on how the target's ID column is
                         ' defined.
-                        If "ID" = Dt_Table.Columns(iCnt).ColumnName.ToString Then Continue For
-                        If "FormNo" = Dt_Table.Columns(iCnt).ColumnName.ToString Then
+                        If "ID" = Dt_Table.Columns(iCnt).ColumnName Then Continue For
+                        If "FormNo" = Dt_Table.Columns(iCnt).ColumnName Then
                             DRow("FormNo") = iForm
                         Else
                             ' Columns are taken from the destination table, so the source row must
                             ' have every one of them or this lookup throws.
-                            DRow(Dt_Table.Columns(iCnt).ColumnName.ToString) = Dt_Tbl.Rows(0)(Dt_Table.Columns(iCnt).ColumnName.ToString)
+                            DRow(Dt_Table.Columns(iCnt).ColumnName) = Dt_Tbl.Rows(0)(Dt_Table.Columns(iCnt).ColumnName)
                         End If
                     Next iCnt
                     Dt_Table.Rows.Add(DRow)
@@ -166,11 +166,11 @@ Friend Class dSLayoutReadWrite
                     For iRow As Integer = 0 To Dt_Tbl.Rows.Count - 1
                         DRow = Dt_Table.NewRow
                         For iCnt As Integer = 0 To Dt_Table.Columns.Count - 1
-                            If "ID" = Dt_Table.Columns(iCnt).ColumnName.ToString Then Continue For
-                            If "PFormNo" = Dt_Table.Columns(iCnt).ColumnName.ToString Then
+                            If "ID" = Dt_Table.Columns(iCnt).ColumnName Then Continue For
+                            If "PFormNo" = Dt_Table.Columns(iCnt).ColumnName Then
                                 DRow("PFormNo") = iForm
                             Else
-                                DRow(Dt_Table.Columns(iCnt).ColumnName.ToString) = Dt_Tbl.Rows(iRow)(Dt_Table.Columns(iCnt).ColumnName.ToString)
+                                DRow(Dt_Table.Columns(iCnt).ColumnName) = Dt_Tbl.Rows(iRow)(Dt_Table.Columns(iCnt).ColumnName)
                             End If
                         Next iCnt
                         Dt_Table.Rows.Add(DRow)
@@ -269,12 +269,12 @@ Friend Class dSLayoutReadWrite
                     Continue For
             End Select
 
-            iRetNo = CInt(listTarget.SelectedItems(iCnt2).Text.ToString)
+            iRetNo = CInt(listTarget.SelectedItems(iCnt2).Text)
 
             ' Same numbering as the export, taken from the application-side list. iForm keeps
             ' growing across selections because each read entry is added to listInuse.
             For iCnt3 As Integer = 0 To listInuse.Items.Count - 1
-                If iForm < CInt(listInuse.Items(iCnt3).Text.ToString) Then iForm = CInt(listInuse.Items(iCnt3).Text.ToString)
+                If iForm < CInt(listInuse.Items(iCnt3).Text) Then iForm = CInt(listInuse.Items(iCnt3).Text)
             Next iCnt3
             iForm += 1
 
@@ -327,11 +327,11 @@ Friend Class dSLayoutReadWrite
                 If Dt_Table.Rows.Count > 0 Then
                     DRow = Dt_Tbl.NewRow
                     For iCnt As Integer = 0 To Dt_Table.Columns.Count - 1
-                        If "ID" = Dt_Table.Columns(iCnt).ColumnName.ToString Then Continue For
-                        If "FormNo" = Dt_Table.Columns(iCnt).ColumnName.ToString Then
+                        If "ID" = Dt_Table.Columns(iCnt).ColumnName Then Continue For
+                        If "FormNo" = Dt_Table.Columns(iCnt).ColumnName Then
                             DRow("FormNo") = iForm
                         Else
-                            DRow(Dt_Table.Columns(iCnt).ColumnName.ToString) = Dt_Table.Rows(0)(Dt_Table.Columns(iCnt).ColumnName.ToString)
+                            DRow(Dt_Table.Columns(iCnt).ColumnName) = Dt_Table.Rows(0)(Dt_Table.Columns(iCnt).ColumnName)
                         End If
                     Next iCnt
                     Dt_Tbl.Rows.Add(DRow)
@@ -355,11 +355,11 @@ Friend Class dSLayoutReadWrite
                     For iRow As Integer = 0 To Dt_Table.Rows.Count - 1
                         DRow = Dt_Tbl.NewRow
                         For iCnt As Integer = 0 To Dt_Table.Columns.Count - 1
-                            If "ID" = Dt_Table.Columns(iCnt).ColumnName.ToString Then Continue For
-                            If "PFormNo" = Dt_Table.Columns(iCnt).ColumnName.ToString Then
+                            If "ID" = Dt_Table.Columns(iCnt).ColumnName Then Continue For
+                            If "PFormNo" = Dt_Table.Columns(iCnt).ColumnName Then
                                 DRow("PFormNo") = iForm
                             Else
-                                DRow(Dt_Table.Columns(iCnt).ColumnName.ToString) = Dt_Table.Rows(iRow)(Dt_Table.Columns(iCnt).ColumnName.ToString)
+                                DRow(Dt_Table.Columns(iCnt).ColumnName) = Dt_Table.Rows(iRow)(Dt_Table.Columns(iCnt).ColumnName)
                             End If
                         Next iCnt
                         Dt_Tbl.Rows.Add(DRow)
@@ -429,7 +429,7 @@ Friend Class dSLayoutReadWrite
             Return
         End If
 
-        Dim file_Name As String = ofd.FileName.ToString
+        Dim file_Name As String = ofd.FileName
 
         If PF_FILEEXISTS(file_Name) = False Then '対象mdbファイルが存在しない場合、作成する
             sMsg = PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonFile"), "MsgBox" & PF_XMLSTRING_INDEX("FileNothing"),
