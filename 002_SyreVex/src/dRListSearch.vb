@@ -37,8 +37,7 @@ Public Class dRListSearch
             If TypeOf Me.ActiveControl Is TextBox Then
                 Dim TextBoxTemp As TextBox = Me.Controls(Me.ActiveControl.Name)
 
-                Dim wData As String = TextBoxTemp.Text.ToString
-                Select Case wData
+                Select Case TextBoxTemp.Text
                     ' In VB an empty string equals Nothing, so empty text takes this branch
                     ' instead of running the search.
                     Case Nothing
