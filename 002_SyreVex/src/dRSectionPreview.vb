@@ -1698,9 +1698,8 @@ Public Class dRSectionPreview
         End With
 
         '余白を設定
-        Dim MyMargins As Printing.Margins = New Margins(19, 19, 19, 19) '左/右/上/下
         ' Margins of 19 hundredths of an inch are about 4.8 mm on each side.
-        S_PRINTDOC.DefaultPageSettings.Margins = MyMargins
+        S_PRINTDOC.DefaultPageSettings.Margins = New Margins(19, 19, 19, 19) '左/右/上/下
 
         If Me.customFormatName = "radioSingle" Then
             ' The postcard slip gets 79 more hundredths of an inch on the left: 19 + 79 = 98,
