@@ -664,8 +664,7 @@ Public Class fSFset
                 If Not CBool(.CurrentCell.Value) Then
                     Return
                 End If
-                Dim strColumnName As String = .Columns(e.ColumnIndex).Name.ToString
-                Select Case strColumnName
+                Select Case .Columns(e.ColumnIndex).Name
                     ' A row may not combine F_Dnp with F_Overlap, F_Section, a non-empty F_Find,
                     ' or F_Simplicity set to 表示 or 編集. CellValidating keeps the same rules for
                     ' edits that are not check box clicks.
@@ -1388,10 +1387,9 @@ Syori_Error:
 
         Dim fi As New System.IO.FileInfo(PD_FILENAME_DATAMDB)
 
-        Dim Size As Long = fi.Length
         ' Editing is refused for a data file over 1,000,000,000 bytes, and the form stays
         ' read-only.
-        If Size > 1000000000 Then
+        If fi.Length > 1000000000 Then
             Dim message As String = "ファイルサイズが大きくなっています。項目編集を行うには最適化を実行してください。" & vbCrLf &
                 "手順" & vbCrLf &
                 "設定メニュー → ファイル管理 → 対象ファイルを選択 → 最適化"
@@ -1404,8 +1402,7 @@ Syori_Error:
             For Each ctl In Me.Controls
                 ctl.Enabled = True
                 If ctl.Name.ToString = "dgvSetting" Then
-                    Dim dgv As DataGridView = CType(Me.Controls("dgvSetting"), DataGridView)
-                    With dgv
+                    With CType(Me.Controls("dgvSetting"), DataGridView)
                         .ColumnHeadersDefaultCellStyle.ForeColor = Color.Black
                         .RowHeadersDefaultCellStyle.ForeColor = Color.Black
                         .ForeColor = Color.Black
