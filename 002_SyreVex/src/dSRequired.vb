@@ -76,9 +76,7 @@ Public Class dSRequired
 
     Private Sub buttonOK_Click(sender As System.Object, e As System.EventArgs) Handles buttonOK.Click
 
-        Dim iCount As Integer = listField.SelectedIndices.Count
-
-        Select Case iCount
+        Select Case listField.SelectedIndices.Count
             Case 0
 
                 csRequired = ""
