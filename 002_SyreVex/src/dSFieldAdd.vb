@@ -433,9 +433,7 @@ sPopMenu_Click_Err:
     Private Sub fncMenu_Click(ByVal Sender As System.Object, ByVal e As System.EventArgs)
         ' Every item wired in Load needs a non-null Tag, or ToString throws here. Tags other than
         ' "LabelAdd" and "Close" do nothing.
-        Dim strTAG As String = CType(Sender, ToolStripMenuItem).Tag.ToString
-
-        Select Case strTAG
+        Select Case CType(Sender, ToolStripMenuItem).Tag.ToString
             Case "LabelAdd"
                 S_RET_IMAGE_LABELNEW()
             Case "Close"
@@ -459,8 +457,7 @@ sPopMenu_Click_Err:
         End Select
 
         'ポップアップメニューの表示
-        Dim mPoint As Point = Cursor.Position
-        popMenu.Show(mPoint)
+        popMenu.Show(Cursor.Position)
 
     End Sub
 
