@@ -225,8 +225,7 @@ Public Class dSFieldChange
 				For columnLoop As Integer = 0 To xmlNodeList.Count - 1
 					For subColumnLoop As Integer = 0 To xmlNodeList(columnLoop).ChildNodes.Count - 1
 						Dim xmlNd As Xml.XmlNode = xmlNodeList(columnLoop)
-						Dim xmlText As String = xmlNd.ChildNodes(subColumnLoop).Name.ToString()
-						Select Case xmlText
+						Select Case xmlNd.ChildNodes(subColumnLoop).Name
 							Case "Text"
 								strText = xmlNd.ChildNodes(subColumnLoop).InnerText
 							Case "Digit"
