@@ -90,8 +90,7 @@ Public Class dSPrintOutSideField
                                 DropItem.Tag = DropItem.Name
 
                                 For ia = 0 To Node.ChildNodes.Count - 1
-                                    Dim setting As String = Node.ChildNodes(ia).Name
-                                    Select Case setting
+                                    Select Case Node.ChildNodes(ia).Name
                                         Case "Text"
                                             DropItem.Text = Node.ChildNodes(ia).InnerText
                                         Case "ToolTip"
@@ -182,8 +181,7 @@ Public Class dSPrintOutSideField
             Case MouseButtons.Left    '左ボタンがクリックされたとき
             Case MouseButtons.Right   '右ボタンがクリックされたとき
                 ' Cursor.Position is in screen coordinates, which is what Show(Point) expects.
-                Dim p As System.Drawing.Point = System.Windows.Forms.Cursor.Position
-                popMenu.Show(p)
+                popMenu.Show(System.Windows.Forms.Cursor.Position)
         End Select
 
     End Sub
