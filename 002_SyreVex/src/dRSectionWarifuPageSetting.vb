@@ -395,9 +395,7 @@ Public Class dRSectionWarifuPageSetting
     End Sub
 
     Private Sub textControl_KeyPress(sender As Object, e As KeyPressEventArgs)
-        Dim strName As String = DirectCast(sender, TextBox).Name
-
-        Select Case strName
+        Select Case DirectCast(sender, TextBox).Name
             Case "textMarginTop", "textMarginLeft"
                 ' When PF_KEYPRESS returns True, the key is swallowed.
                 If PF_KEYPRESS(3, e.KeyChar) Then e.Handled = True '数値に特化
@@ -411,8 +409,7 @@ Public Class dRSectionWarifuPageSetting
     'RETURN(戻り): "なし"
     '****************************************************************************
     Private Sub txtBox_LostFocus(sender As Object, e As EventArgs)
-        Dim strName As String = DirectCast(sender, TextBox).Name
-        Select Case strName
+        Select Case DirectCast(sender, TextBox).Name
             Case "textMarginTop"
                 ' Input below the printer's hardware margin is replaced by that margin, e.g.
                 ' HardMarginY 17 → "4.32". Empty text skips this check and becomes "0.00".
