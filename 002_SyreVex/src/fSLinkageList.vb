@@ -308,8 +308,7 @@ Friend Class fSLinkageList
 
                 PD_SQLWORK = "Delete * From SWDataLinkageField Where LinkageNo = " & intKey.ToString
                 PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
-                Dim dgr As DataGridViewRow = S_DGV.CurrentRow
-                S_DGV.Rows.Remove(dgr)
+                S_DGV.Rows.Remove(S_DGV.CurrentRow)
             Catch ex As Exception
 
             End Try
