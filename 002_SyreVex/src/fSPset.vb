@@ -1025,8 +1025,7 @@ Friend Class fSPset
             PD_SQLWORK = "Delete * From " & sTABLENAM & " Where FormNo=" & iRENBAN
             PF_EXECUTENONQUERY(PD_SQLWORK)
 
-            Dim dgwRow As DataGridViewRow = dgvGrid.CurrentRow
-            dgvGrid.Rows.Remove(dgwRow)
+            dgvGrid.Rows.Remove(dgvGrid.CurrentRow)
         End If
 
     End Sub
@@ -1334,9 +1333,7 @@ Friend Class fSPset
                                 .Item(5, intDGCount).Style.ForeColor = Color.Red
                             Else
 
-                                Dim printCheck As Boolean = PF_PRINTERCHECK(tblSCD.Rows(iCount).Item("PrinterName").ToString)
-
-                                If printCheck = False Then
+                                If PF_PRINTERCHECK(tblSCD.Rows(iCount).Item("PrinterName").ToString) = False Then
 
                                     .Item(4, intDGCount).Style.ForeColor = Color.Red
                                     .Item(5, intDGCount).Style.ForeColor = Color.Red
