@@ -437,8 +437,7 @@ Friend Class fSLinkageField
 		' padding is never stored.
 		If S_TBL.Rows.Count < 200 Then
 			For i As Integer = S_TBL.Rows.Count To 199
-				Dim drRow As DataRow = S_TBL.NewRow
-				S_TBL.Rows.Add(drRow)
+				S_TBL.Rows.Add(S_TBL.NewRow)
 			Next
 		End If
 		
