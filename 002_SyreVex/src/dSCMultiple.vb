@@ -168,8 +168,7 @@ Public Class dSCMultiple
     Private Sub ctl_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
         Select Case e.Button
             Case Windows.Forms.MouseButtons.Right '右クリック
-                Dim location As Point = Cursor.Position
-                popMenu.Show(location)
+                popMenu.Show(Cursor.Position)
         End Select
     End Sub
     Private Sub fncMenu_Click(ByVal Sender As Object, ByVal e As System.EventArgs)
@@ -606,8 +605,7 @@ ERR_RET:
     Private Sub dSCMultiple_MouseUp(sender As Object, e As MouseEventArgs) Handles Me.MouseUp
         Select Case e.Button
             Case Windows.Forms.MouseButtons.Right '右クリック
-                Dim location As Point = Cursor.Position
-                popMenu.Show(location)
+                popMenu.Show(Cursor.Position)
         End Select
     End Sub
 
