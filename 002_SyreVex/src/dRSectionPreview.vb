@@ -180,7 +180,7 @@ Public Class dRSectionPreview
             End Select
 
             '区分表示
-            StringFormatKuwakeKubun.Alignment = 2
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Far
             .DrawString(strKuwakeKubun, fontKuwakeKubun, Brushes.Black, sngLeft + 3, sngTop + 20)
 
             '件数表示
@@ -198,17 +198,17 @@ Public Class dRSectionPreview
             ' at +28 mm, and PageEnd is left-aligned from +34 mm, so the digits grow away from the
             ' tilde.
             .DrawString("～", fontKuwakeKubun, Brushes.Black, sngLeft + 28, sngTop + 60)
-            StringFormatKuwakeKubun.Alignment = 0
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Near
             .DrawString(Integer.Parse(S_DATATABLE_MAILTOTAL.Rows(S_DATATABLE_ROWS)("PageEnd").ToString).ToString("#,##0"), fontKuwakeKubun, Brushes.Black, sngLeft + 34, sngTop + 60, StringFormatKuwakeKubun)
 
             '割符最終ページ印刷
-            StringFormatKuwakeKubun.Alignment = 2
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Far
             ' intKuwakePage is this slip's own Pages value. After the expansion in Load that is
             ' the bundle size, or the remainder on the last bundle.
             .DrawString(intKuwakePage.ToString("#,##0") & "通", fontKuwakeKubun, Brushes.Black, sngLeft + 38, sngTop + 70, StringFormatKuwakeKubun)
 
             '郵便物件数表示
-            StringFormatKuwakeKubun.Alignment = 0
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Near
             fontKuwakeKubun = New Font("ＭＳ ゴシック", 10)
             If Me.csFileName Then
                 .DrawString("データ名:" & PD_SYSTEM_SETTING.sMdbName.ToString, fontKuwakeKubun, Brushes.Black, sngLeft + 5, sngTop + 80, StringFormatKuwakeKubun)
@@ -268,7 +268,7 @@ Public Class dRSectionPreview
             End Select
 
             '区分表示
-            StringFormatKuwakeKubun.Alignment = 2
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Far
             .DrawString(strKuwakeKubun, fontKuwakeKubun, Brushes.Black, sngLeft + 3, sngTop + 20)
 
             '件数表示
@@ -280,17 +280,17 @@ Public Class dRSectionPreview
 
             '区分範囲印刷
             .DrawString(Integer.Parse(S_DATATABLE_MAILTOTAL.Rows(S_DATATABLE_ROWS)("PageStart").ToString).ToString("#,##0"), fontKuwakeKubun, Brushes.Black, sngLeft + 27, sngTop + 60, StringFormatKuwakeKubun)
-            StringFormatKuwakeKubun.Alignment = 0
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Near
             .DrawString("～", fontKuwakeKubun, Brushes.Black, sngLeft + 28, sngTop + 60)
             .DrawString(Integer.Parse(S_DATATABLE_MAILTOTAL.Rows(S_DATATABLE_ROWS)("PageEnd").ToString).ToString("#,##0"), fontKuwakeKubun, Brushes.Black, sngLeft + 34, sngTop + 60, StringFormatKuwakeKubun)
 
             '割符最終ページ印刷
             fontKuwakeKubun = New Font("ＭＳ ゴシック", 20)
-            StringFormatKuwakeKubun.Alignment = 2
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Far
             .DrawString(intKuwakePage.ToString("#,##0") & "通", fontKuwakeKubun, Brushes.Black, sngLeft + 38, sngTop + 70, StringFormatKuwakeKubun)
 
             '郵便物件数表示
-            StringFormatKuwakeKubun.Alignment = 0
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Near
             fontKuwakeKubun = New Font("ＭＳ ゴシック", 10)
             If Me.csFileName Then
                 .DrawString("データ名:" & PD_SYSTEM_SETTING.sMdbName.ToString, fontKuwakeKubun, Brushes.Black, sngLeft + 5, sngTop + 80, StringFormatKuwakeKubun)
@@ -339,7 +339,7 @@ Public Class dRSectionPreview
             End Select
 
             '区分表示
-            StringFormatKuwakeKubun.Alignment = 2
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Far
             .DrawString(strKuwakeKubun, fontKuwakeKubun, Brushes.Black, sngLeft + 3, sngTop + 20)
 
             '件数表示
@@ -352,17 +352,17 @@ Public Class dRSectionPreview
             '区分範囲印刷
             .DrawString(Integer.Parse(S_DATATABLE_MAILTOTAL.Rows(S_DATATABLE_ROWS)("PageStart").ToString).ToString("#,##0"), fontKuwakeKubun, Brushes.Black, sngLeft + 27, sngTop + 60, StringFormatKuwakeKubun)
             .DrawString("～", fontKuwakeKubun, Brushes.Black, sngLeft + 28, sngTop + 60)
-            StringFormatKuwakeKubun.Alignment = 0
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Near
             .DrawString(Integer.Parse(S_DATATABLE_MAILTOTAL.Rows(S_DATATABLE_ROWS)("PageEnd").ToString).ToString("#,##0"), fontKuwakeKubun, Brushes.Black, sngLeft + 34, sngTop + 60, StringFormatKuwakeKubun)
 
             '割符最終ページ印刷
-            StringFormatKuwakeKubun.Alignment = 2
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Far
             fontKuwakeKubun = New Font("ＭＳ ゴシック", 16)
             .DrawString(intKuwakePage.ToString("#,##0") & "通", fontKuwakeKubun, Brushes.Black, sngLeft + 38, sngTop + 70, StringFormatKuwakeKubun)
 
             '郵便物件数表示
             fontKuwakeKubun = New Font("ＭＳ ゴシック", 10)
-            StringFormatKuwakeKubun.Alignment = 0
+            StringFormatKuwakeKubun.Alignment = StringAlignment.Near
             If Me.csFileName Then
                 .DrawString("データ名:" & PD_SYSTEM_SETTING.sMdbName.ToString, fontKuwakeKubun, Brushes.Black, sngLeft + 5, sngTop + 80, StringFormatKuwakeKubun)
             End If
@@ -414,9 +414,9 @@ Public Class dRSectionPreview
                     Case "1"
                         ' ImgAlign "1" right-aligns text inside the element box; any other value
                         ' left-aligns it.
-                        StringFormatKuwakeKubun.Alignment = 2
+                        StringFormatKuwakeKubun.Alignment = StringAlignment.Far
                     Case Else
-                        StringFormatKuwakeKubun.Alignment = 0
+                        StringFormatKuwakeKubun.Alignment = StringAlignment.Near
                 End Select
                 StringFormatKuwakeKubun.Trimming = StringTrimming.None
                 ' NoWrap and NoClip keep the text on one line even when it overruns the ImgWidth ×
@@ -690,7 +690,7 @@ Public Class dRSectionPreview
 
         'テキストフォーマット定義
         Dim strFormatKuwakeKubun As StringFormat = New StringFormat
-        strFormatKuwakeKubun.Alignment = 2
+        strFormatKuwakeKubun.Alignment = StringAlignment.Far
 
         '標準部分の定義
         Dim intKuwakePage As Integer = 0
@@ -808,7 +808,7 @@ Public Class dRSectionPreview
 
         'テキストフォーマット定義
         Dim strFormatKuwakeKubun As StringFormat = New StringFormat
-        strFormatKuwakeKubun.Alignment = 2
+        strFormatKuwakeKubun.Alignment = StringAlignment.Far
 
         '標準部分の定義
         Dim intKuwakePage As Integer = 0
@@ -956,8 +956,8 @@ Public Class dRSectionPreview
         Dim UserPen As Pen = New Pen(Brushes.Black, 0.25)
         Dim StringFormat As StringFormat = New StringFormat
         Dim rectData As RectangleF = Nothing
-        StringFormat.Alignment = 1
-        StringFormat.LineAlignment = 1
+        StringFormat.Alignment = StringAlignment.Center
+        StringFormat.LineAlignment = StringAlignment.Center
 
         '行数定義
         Dim intRowCount As Integer = 0      '行カウント
@@ -988,7 +988,7 @@ Public Class dRSectionPreview
 
                     '郵便物件数表示
                     sngMailMainTitle = sngMailMainTitle + 6
-                    StringFormat.Alignment = 0
+                    StringFormat.Alignment = StringAlignment.Near
                     rectData = New RectangleF(sngMailListLeft, sngMailMainTitle, 30, 4)
                     .DrawString("郵便物：" & S_DATATABLE_MAILTOTAL.Rows(i)("MailSize").ToString, fontMainTitle, Brushes.Black, rectData, StringFormat)
                     rectData = New RectangleF(sngMailListLeft + 30, sngMailMainTitle, 30, 4)
@@ -997,7 +997,7 @@ Public Class dRSectionPreview
                     .DrawString("選択通数： " & customNumberOfUnity.ToString("#,##0") & "通", fontMainTitle, Brushes.Black, rectData, StringFormat)
 
                     '出力日時表示
-                    StringFormat.Alignment = 2
+                    StringFormat.Alignment = StringAlignment.Far
                     rectData = New RectangleF(sngMailListLeft + 214, sngMailMainTitle, 54, 4)
                     E_GRAPHICS.DrawString("出力日時： " & Now.ToString("yyyy/MM/dd HH:mm"), fontMainTitle, Brushes.Black, rectData, StringFormat)
                     sngMailMainTitle = sngMailMainTitle + 4
@@ -1014,7 +1014,7 @@ Public Class dRSectionPreview
 
                     fontMainTitle = New Font("ＭＳ ゴシック", 9)
 
-                    StringFormat.Alignment = 1
+                    StringFormat.Alignment = StringAlignment.Center
                     rectData = New RectangleF(sngMailListLeft, sngMailMainTitle, 30, 8)
                     .DrawString("分類名", fontMainTitle, Brushes.Black, rectData, StringFormat)
                     rectData = New RectangleF(sngMailListLeft + 30, sngMailMainTitle, 125, 8)
@@ -1045,15 +1045,15 @@ Public Class dRSectionPreview
                 .DrawLine(UserPen, sngMailListLeft + 229, sngMailMainTitle, sngMailListLeft + 229, sngMailMainTitle + 8)    '合計金額
                 .DrawRectangle(UserPen, sngMailListLeft + 253, sngMailMainTitle, 15, 8)                 '割引率
 
-                StringFormat.Alignment = 1
+                StringFormat.Alignment = StringAlignment.Center
                 rectData = New RectangleF(sngMailListLeft, sngMailMainTitle, 30, 8)
                 .DrawString(S_DATATABLE_MAILTOTAL.Rows(i)("DiscountName").ToString, fontMainTitle, Brushes.Black, rectData, StringFormat)
-                StringFormat.Alignment = 0
-                StringFormat.LineAlignment = 1
+                StringFormat.Alignment = StringAlignment.Near
+                StringFormat.LineAlignment = StringAlignment.Center
                 rectData = New RectangleF(sngMailListLeft + 31, sngMailMainTitle, 124, 8)
                 .DrawString(S_DATATABLE_MAILTOTAL.Rows(i)("DiscountTerms1").ToString, fontMainTitle, Brushes.Black, rectData, StringFormat)
 
-                StringFormat.Alignment = 1
+                StringFormat.Alignment = StringAlignment.Center
                 If S_DATATABLE_MAILTOTAL.Rows(i)("DeliveryTimes").ToString <> "" Then
                     rectData = New RectangleF(sngMailListLeft + 155, sngMailMainTitle, 17, 8)
                     .DrawString(S_DATATABLE_MAILTOTAL.Rows(i)("DeliveryTimes").ToString & "日", fontMainTitle, Brushes.Black, rectData, StringFormat)
@@ -1062,7 +1062,7 @@ Public Class dRSectionPreview
                 rectData = New RectangleF(sngMailListLeft + 172, sngMailMainTitle, 17, 8)
                 .DrawString(S_DATATABLE_MAILTOTAL.Rows(i)("BarCode").ToString, fontMainTitle, Brushes.Black, rectData, StringFormat)
 
-                StringFormat.Alignment = 2
+                StringFormat.Alignment = StringAlignment.Far
                 If S_DATATABLE_MAILTOTAL.Rows(i)("Submissions").ToString <> "" Then
                     rectData = New RectangleF(sngMailListLeft + 189, sngMailMainTitle, 24, 8)
                     .DrawString(Integer.Parse(S_DATATABLE_MAILTOTAL.Rows(i)("Submissions").ToString).ToString("#,##0") & "通以上", fontMainTitle, Brushes.Black, rectData, StringFormat)
@@ -1156,7 +1156,7 @@ Public Class dRSectionPreview
         Dim fontListTitle As Font = New Font("ＭＳ ゴシック", 18)
         Dim UserPen As Pen = New Pen(Brushes.Black, 0.2)
         Dim StringFormatKuwakeNo As StringFormat = New StringFormat
-        StringFormatKuwakeNo.Alignment = 2
+        StringFormatKuwakeNo.Alignment = StringAlignment.Far
 
         '標準部分の定義
         Dim intSize As Integer = 0
@@ -1271,7 +1271,7 @@ Public Class dRSectionPreview
         Dim fontListTitle As Font = New Font("ＭＳ ゴシック", 18)
         Dim UserPen As Pen = New Pen(Brushes.Black, 0.2)
         Dim StringFormatKuwakeNo As StringFormat = New StringFormat
-        StringFormatKuwakeNo.Alignment = 2
+        StringFormatKuwakeNo.Alignment = StringAlignment.Far
 
         '標準部分の定義
         Dim intSize As Integer = 0
@@ -1316,10 +1316,10 @@ Public Class dRSectionPreview
                     ' −4 is the grand total. Every marker still uses one of the 35 lines on the
                     ' page.
                     Case -1
-                        StringFormatKuwakeNo.Alignment = 0
+                        StringFormatKuwakeNo.Alignment = StringAlignment.Near
                         strMessage = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Label" & PF_XMLSTRING_INDEX("SubTotal"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                         .DrawString(S_DATATABLE_MAILTOTAL.Rows(i)("MailNo").ToString & strMessage, fontListTitle, Brushes.Black, sngMarginLeft + 2, sngDetaMainTitle, StringFormatKuwakeNo)
-                        StringFormatKuwakeNo.Alignment = 2
+                        StringFormatKuwakeNo.Alignment = StringAlignment.Far
                         intSize = Integer.Parse(S_DATATABLE_MAILTOTAL.Rows(i)("Pages").ToString)
                         .DrawString(intSize.ToString("#,##0"), fontListTitle, Brushes.Black, sngMarginLeft + 80, sngDetaMainTitle, StringFormatKuwakeNo)
                     ' Nothing is drawn for −2; the line and y advance below leave a blank gap
@@ -1335,10 +1335,10 @@ Public Class dRSectionPreview
 
                         .DrawLine(UserPen, sngMarginLeft, sngDetaMainTitle + 5, sngMarginLeft + 190, sngDetaMainTitle + 5)
                     Case -4
-                        StringFormatKuwakeNo.Alignment = 0
+                        StringFormatKuwakeNo.Alignment = StringAlignment.Near
                         strMessage = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Label" & PF_XMLSTRING_INDEX("Total"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                         .DrawString(strMessage, fontListTitle, Brushes.Black, sngMarginLeft + 2, sngDetaMainTitle, StringFormatKuwakeNo)
-                        StringFormatKuwakeNo.Alignment = 2
+                        StringFormatKuwakeNo.Alignment = StringAlignment.Far
                         intSize = Integer.Parse(S_DATATABLE_MAILTOTAL.Rows(i)("Pages").ToString)
                         .DrawString(intSize.ToString("#,##0"), fontListTitle, Brushes.Black, sngMarginLeft + 80, sngDetaMainTitle, StringFormatKuwakeNo)
                     Case Else
@@ -1420,8 +1420,8 @@ Public Class dRSectionPreview
         Dim UserPen As Pen = New Pen(Brushes.Black, 0.2)
         Dim StringFormatKuwakeKubun As StringFormat = New StringFormat
         Dim StringFormatKuwakeNo As StringFormat = New StringFormat
-        StringFormatKuwakeKubun.Alignment = 2
-        StringFormatKuwakeNo.Alignment = 1
+        StringFormatKuwakeKubun.Alignment = StringAlignment.Far
+        StringFormatKuwakeNo.Alignment = StringAlignment.Center
 
         '標準部分の定義
         Dim intSize As Integer = 0
