@@ -245,7 +245,7 @@ ERR_RET:
         INT_TAGNO = 999
         With PD_CARD_CONTROL(INT_TAGNO)
             .sUSE = True
-            .sTYPE = 110
+            .sTYPE = USERTYPE.PYOS
             .sFONT = dgvMulti.Font
             .sFORECOLOR = Color.Black
             .sREFERENCEFONT = dgvMulti.Font
