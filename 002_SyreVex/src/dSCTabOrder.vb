@@ -217,7 +217,7 @@ Public Class dSCTabOrder
                 Case Is > 120
                 Case Else
                     dr = dt.NewRow()
-                    If BasConst.PD_CARD_CONTROL(iidx).sTYPE = 110 Then
+                    If BasConst.PD_CARD_CONTROL(iidx).sTYPE = BasConst.USERTYPE.PYOS Then
                         dr.Item("項目名") = "複数行項目"
                     Else
                         dr.Item("項目名") = BasConst.PD_CARD_CONTROL(iidx).sTEXT
