@@ -398,7 +398,7 @@ Public Class dRSectionWarifuPageSetting
         Select Case DirectCast(sender, TextBox).Name
             Case "textMarginTop", "textMarginLeft"
                 ' When PF_KEYPRESS returns True, the key is swallowed.
-                If PF_KEYPRESS(3, e.KeyChar) Then e.Handled = True '数値に特化
+                If PF_KEYPRESS(PD_TYPECHECK.DEC_NO, e.KeyChar) Then e.Handled = True '数値に特化
 
         End Select
     End Sub
