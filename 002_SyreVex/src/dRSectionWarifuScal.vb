@@ -49,6 +49,6 @@ Public Class dRSectionWarifuScal
 	''' </summary>
 	Private Sub textScal_KeyPress(sender As Object, e As KeyPressEventArgs) _
 		Handles textScal.KeyPress
-		PF_KEYPRESS(2, e.KeyChar)
+		PF_KEYPRESS(PD_TYPECHECK.NUM, e.KeyChar)
 	End Sub
 End Class
