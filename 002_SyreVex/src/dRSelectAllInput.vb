@@ -220,12 +220,12 @@ Public Class dRSelectAllInput
         Select Case S_CARD_CONTROL(S_ACTIVECONTROLID).sINPUTMASK
             Case 1, 4   '数値
                 '数値チェック
-                If PF_KEYPRESS(2, e.KeyChar) Then
+                If PF_KEYPRESS(PD_TYPECHECK.NUM, e.KeyChar) Then
                     e.Handled = True
                 End If
             Case 2      '日付
                 '数値チェック
-                If PF_KEYPRESS(3, e.KeyChar) Then
+                If PF_KEYPRESS(PD_TYPECHECK.DEC_NO, e.KeyChar) Then
                     e.Handled = True
                 End If
             Case 3      '日時
