@@ -49,7 +49,7 @@ Public Class dSCMultiLine
 
     ' テキストボックスのキー制御
     Private Sub txtBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        e.Handled = PF_KEYPRESS(2, e.KeyChar)
+        e.Handled = PF_KEYPRESS(PD_TYPECHECK.NUM, e.KeyChar)
     End Sub
 
     Private Sub dSCMultiLine_Load(sender As Object, e As EventArgs) Handles MyBase.Load
