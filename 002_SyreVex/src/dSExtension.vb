@@ -123,7 +123,7 @@ Public Class dSExtension
 
     ' テキストボックスにキー入力があった場合の処理
     Private Sub TxtBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        e.Handled = PF_KEYPRESS(3, e.KeyChar)
+        e.Handled = PF_KEYPRESS(PD_TYPECHECK.DEC_NO, e.KeyChar)
     End Sub
 
     ' テキストボックスがフォーカスを失った場合の処理
