@@ -230,7 +230,7 @@ Public Class dSGraphic
     ' キープレス
     Private Sub txtBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         '数値のみ
-        e.Handled = PF_KEYPRESS(3, e.KeyChar)
+        e.Handled = PF_KEYPRESS(PD_TYPECHECK.DEC_NO, e.KeyChar)
     End Sub
 
     ' 色設定クリック
