@@ -167,7 +167,7 @@ Public Class dSImage
 
     'キープレス
     Private Sub txtBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        e.Handled = PF_KEYPRESS(3, e.KeyChar)
+        e.Handled = PF_KEYPRESS(PD_TYPECHECK.DEC_NO, e.KeyChar)
     End Sub
 
     'フォーカスが外れた場合
