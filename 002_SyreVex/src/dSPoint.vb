@@ -107,7 +107,7 @@ Public Class dSPoint
     End Sub
 
     Private Sub txtBox_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
-        e.Handled = PF_KEYPRESS(3, e.KeyChar)
+        e.Handled = PF_KEYPRESS(PD_TYPECHECK.DEC_NO, e.KeyChar)
     End Sub
 
     Private Sub textAfterTop_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles textAfterTop.Validating
