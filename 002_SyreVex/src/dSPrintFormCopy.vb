@@ -87,11 +87,11 @@ Public Class dSPrintFormCopy
         Select Case CType(sender, TextBox).Name
             Case "textFormNo"
                 ' A True result means the key is refused, and setting Handled drops the character.
-                If PF_KEYPRESS(2, e.KeyChar) = True Then        '１：漢字　２：半角数字　３：半角英数（記号含む）
+                If PF_KEYPRESS(PD_TYPECHECK.NUM, e.KeyChar) = True Then        '１：漢字　２：半角数字　３：半角英数（記号含む）
                     e.Handled = True
                 End If
             Case Else
-                If PF_KEYPRESS(3, e.KeyChar) = True Then        '１：漢字　２：半角数字　３：半角英数（記号含む）
+                If PF_KEYPRESS(PD_TYPECHECK.DEC_NO, e.KeyChar) = True Then        '１：漢字　２：半角数字　３：半角英数（記号含む）
                     e.Handled = True
                 End If
         End Select
