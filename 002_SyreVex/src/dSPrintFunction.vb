@@ -433,7 +433,7 @@ Public Class dSPrintFunction
     '''<remarks></remarks>
     '''=====================================================================================================
     Private Sub txtBox_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles textSerialDigit.KeyPress
-        e.Handled = BasForm.PF_KEYPRESS(2, e.KeyChar)
+        e.Handled = BasForm.PF_KEYPRESS(BasConst.PD_TYPECHECK.NUM, e.KeyChar)
     End Sub
 
     '''=====================================================================================================
