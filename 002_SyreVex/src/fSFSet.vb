@@ -1957,6 +1957,6 @@ eipErr:
     End Function
 
     Private Sub txtBox_KeyPress(sender As Object, e As KeyPressEventArgs)
-        e.Handled = PF_KEYPRESS(2, e.KeyChar)
+        e.Handled = PF_KEYPRESS(PD_TYPECHECK.NUM, e.KeyChar)
     End Sub
 End Class
