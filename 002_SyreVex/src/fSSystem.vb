@@ -491,7 +491,7 @@ Friend Class fSSystem
     'バックアップ数　コントロールイベント
     '****************************************************************************************************
     Private Sub textBackupCount_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles textBackupCount.KeyPress
-        e.Handled = PF_KEYPRESS(6, e.KeyChar) '0:半角数字、小数点、日付、年月月のみ　　3-半角数字+backspace、小数点不可(年月)　　4-数字項目　backspace有　小数点可(年入力/月入力)　　6-処理数　1-10   2-数字項目のみ
+        e.Handled = PF_KEYPRESS(DefKeypress.ToNumberCorrection, e.KeyChar) '0:半角数字、小数点、日付、年月月のみ　　3-半角数字+backspace、小数点不可(年月)　　4-数字項目　backspace有　小数点可(年入力/月入力)　　6-処理数　1-10   2-数字項目のみ
     End Sub
     ''' <summary>
     ''' Empty text, or a value outside 0 to 10 inclusive, cancels validation and keeps focus in the
