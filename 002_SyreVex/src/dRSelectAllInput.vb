@@ -868,7 +868,7 @@ Public Class dRSelectAllInput
             For Each c As Control In Me.Controls
                 ' Types are matched by exact name. Check boxes are also CS_MaxByteTextBox, and
                 ' labels match neither case.
-                Select Case c.GetType.Name.ToString
+                Select Case c.GetType.Name
                     Case "CS_MaxByteTextBox"
                         With CType(c, CS_MaxByteTextBox)
                             tbl_data = S_CARD_CONTROL(CInt(.Tag)).sDATANO
