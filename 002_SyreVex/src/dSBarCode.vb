@@ -81,7 +81,7 @@ Public Class dSBarCode
             If Nothing = textElmWidth.Text Then
                 .sBARELEMENTWIDTH = 0
             Else
-                If Double.TryParse(textElmWidth.Text.ToString(), wdbData) Then
+                If Double.TryParse(textElmWidth.Text, wdbData) Then
                     ' Element width is stored in hundredths as a whole number, so "0.35" is saved
                     ' as 35. Load multiplies by 0.01 to show it again as "0.35". Text that does
                     ' not parse is saved as 0, not rejected.
