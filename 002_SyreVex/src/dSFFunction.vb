@@ -3298,7 +3298,7 @@ Public Class dSFFunction
             nodeChildElement = CType(nodeItem.Item(intC1), System.Xml.XmlElement)
             ' With sSyskbn 2, the items with Index 0, 1 and 10 are left out.
             If BasConst.PD_SYSTEM_SETTING.sSyskbn = 2 Then
-                Dim str As String = nodeChildElement.GetAttribute("Index").ToString
+                Dim str As String = nodeChildElement.GetAttribute("Index")
                 If str = "0" OrElse str = "1" OrElse str = "10" Then
                     Continue For
                 End If
