@@ -871,7 +871,7 @@ Friend Class fSPset
         End With
 
         For Each ChildForm As Form In FMMain.MdiChildren
-            If ChildForm.Text.ToString = strChildFromDefault Then
+            If ChildForm.Text = strChildFromDefault Then
                 PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "Function", "Item" & PF_XMLSTRING_INDEX("Edit"), "MsgBox" & PF_XMLSTRING_INDEX("Overlap"))
                 Exit Sub
             End If
