@@ -69,9 +69,9 @@ Friend Class fSPset
             ClosePrinter(hPrinter)
 
             ' One file per day. Runs on the same day append to it, encoded in Shift_JIS.
-            Dim strTitle As String = PD_SYSTEM_SETTING.sWorkFolder & "\_" & Now.ToString("yyyyMMdd") & "-ドライバプロパティサイズ比較.csv"
+            Dim strCsvPath As String = PD_SYSTEM_SETTING.sWorkFolder & "\_" & Now.ToString("yyyyMMdd") & "-ドライバプロパティサイズ比較.csv"
             Dim strRec As String = Nothing
-            Using objWS As New System.IO.StreamWriter(strTitle, True, System.Text.Encoding.GetEncoding("shift_jis"))
+            Using objWS As New System.IO.StreamWriter(strCsvPath, True, System.Text.Encoding.GetEncoding("shift_jis"))
                 strRec = sRptNo & "," & sRptName & "," & sPrnNam & "," & pDevModeSize.ToString & "," & bPropety.Length.ToString
                 objWS.WriteLine(strRec)
                 objWS.Close()
@@ -1859,13 +1859,13 @@ Friend Class fSPset
                 strMenuNO = "Form"
             End If
 
-            Dim strTitle As String = PD_SYSTEM_SETTING.sWorkFolder & "\_" & Now.ToString("yyyyMMdd") & "-ドライバプロパティサイズ比較.csv"
+            Dim strCsvPath As String = PD_SYSTEM_SETTING.sWorkFolder & "\_" & Now.ToString("yyyyMMdd") & "-ドライバプロパティサイズ比較.csv"
             Dim intDGCount As Integer = 0
             Dim strRec As String = Nothing
 
             ' Each run appends its header line, even to a file already started earlier the same
             ' day.
-            Using objWS As New System.IO.StreamWriter(strTitle, True, System.Text.Encoding.GetEncoding("shift_jis"))
+            Using objWS As New System.IO.StreamWriter(strCsvPath, True, System.Text.Encoding.GetEncoding("shift_jis"))
                 strRec = "No,名称,プリンタ名,登録サイズ,ＯＳサイズ"
                 objWS.WriteLine(strRec)
                 objWS.Close()
@@ -1876,7 +1876,7 @@ Friend Class fSPset
                 'デフォルト設定のフォームを表示
                 If Nothing = tblDefault.Rows(i).Item("DriverData").ToString Then
 
-                    Using objWS As New System.IO.StreamWriter(strTitle, True, System.Text.Encoding.GetEncoding("shift_jis"))
+                    Using objWS As New System.IO.StreamWriter(strCsvPath, True, System.Text.Encoding.GetEncoding("shift_jis"))
                         ' A setting with no stored driver data is listed with "プロパティ情報なし" in the
                         ' stored-size column, followed by the driver's current size or a message.
                         strRec = tblDefault.Rows(i).Item("FormNo").ToString & "," & tblDefault.Rows(i).Item("FormName").ToString & "," & tblDefault.Rows(i).Item("PrinterName").ToString & ",プロパティ情報なし," & F_PROPETYGETSIZE(tblDefault.Rows(i).Item("PrinterName").ToString)
@@ -1888,7 +1888,7 @@ Friend Class fSPset
 
                     If PF_PRINTERCHECK(tblDefault.Rows(i).Item("PrinterName").ToString) = False Then
 
-                        Using objWS As New System.IO.StreamWriter(strTitle, True, System.Text.Encoding.GetEncoding("shift_jis"))
+                        Using objWS As New System.IO.StreamWriter(strCsvPath, True, System.Text.Encoding.GetEncoding("shift_jis"))
                             ' For a printer that is not installed, the stored length is written
                             ' with a message in place of the driver's size.
                             strRec = tblDefault.Rows(i).Item("FormNo").ToString & "," & tblDefault.Rows(i).Item("FormName").ToString & "," & tblDefault.Rows(i).Item("PrinterName").ToString & "," & CType(tblDefault.Rows(i).Item("DriverData"), Byte()).Length & ",プリンタがインストールされていません"
@@ -1910,7 +1910,7 @@ Friend Class fSPset
                         If tblSCD.Rows(iCount).Item("FormNo").ToString = tblDefault.Rows(i).Item("FormNo").ToString Then
 
                             If Nothing = tblSCD.Rows(iCount).Item("DriverData").ToString Then
-                                Using objWS As New System.IO.StreamWriter(strTitle, True, System.Text.Encoding.GetEncoding("shift_jis"))
+                                Using objWS As New System.IO.StreamWriter(strCsvPath, True, System.Text.Encoding.GetEncoding("shift_jis"))
                                     strRec = tblSCD.Rows(iCount).Item("FormNo").ToString & "," & tblSCD.Rows(iCount).Item("FormName").ToString & "," & tblSCD.Rows(iCount).Item("PrinterName").ToString & ",プロパティ情報なし," & F_PROPETYGETSIZE(tblSCD.Rows(iCount).Item("PrinterName").ToString)
                                     objWS.WriteLine(strRec)
                                     objWS.Close()
@@ -1919,7 +1919,7 @@ Friend Class fSPset
 
                                 If PF_PRINTERCHECK(tblSCD.Rows(iCount).Item("PrinterName").ToString) = False Then
 
-                                    Using objWS As New System.IO.StreamWriter(strTitle, True, System.Text.Encoding.GetEncoding("shift_jis"))
+                                    Using objWS As New System.IO.StreamWriter(strCsvPath, True, System.Text.Encoding.GetEncoding("shift_jis"))
                                         strRec = tblSCD.Rows(iCount).Item("FormNo").ToString & "," & tblSCD.Rows(iCount).Item("FormName").ToString & "," & tblSCD.Rows(iCount).Item("PrinterName").ToString & "," & CType(tblSCD.Rows(iCount).Item("DriverData"), Byte()).Length & ",プリンタがインストールされていません"
                                         objWS.WriteLine(strRec)
                                         objWS.Close()
@@ -1943,7 +1943,7 @@ Friend Class fSPset
             tblDefault.Dispose()
             oleda.Dispose()
 
-            MessageBox.Show(strTitle & "をご確認ください。", "出力完了", MessageBoxButtons.OK)
+            MessageBox.Show(strCsvPath & "をご確認ください。", "出力完了", MessageBoxButtons.OK)
 
         Catch ex As Exception
             MsgBox("fSPset-DriverCheck:" & Err.Description)
