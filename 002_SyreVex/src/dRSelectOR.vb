@@ -61,7 +61,7 @@ Public Class dRSelectOR
     Private Sub S_BUTTON_OK()
 
         Dim strMessage As PD_XML_MSGBOX_TYPE = Nothing
-        Dim strFnd As Boolean
+        Dim blnFnd As Boolean
 
         '検索項目未選択
         If Nothing = comboField.Text Then
@@ -77,17 +77,17 @@ Public Class dRSelectOR
             Exit Sub
         End If
 
-        strFnd = False
+        blnFnd = False
         ' One non-empty row is enough. Empty rows between values are skipped when the condition is
         ' built.
         For inxR As Integer = 1 To 100
             If CType(Me.Controls("textOR" & CStr(inxR)), System.Windows.Forms.TextBox).Text <> "" Then
-                strFnd = True
+                blnFnd = True
                 Exit For
             End If
         Next
 
-        If strFnd = False Then
+        If blnFnd = False Then
             PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "MsgBox" & PF_XMLSTRING_INDEX("NothingOR"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             Exit Sub
         End If
