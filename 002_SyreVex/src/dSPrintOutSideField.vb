@@ -135,9 +135,7 @@ Public Class dSPrintOutSideField
             If ListNode.Count > 0 Then
                 For iwTmp = 0 To ListNode.Count - 1
                     For ia = 0 To ListNode.Item(iwTmp).ChildNodes.Count - 1
-                        Dim ListItem As String
-                        ListItem = ListNode.Item(iwTmp).ChildNodes(ia).Name
-                        Select Case ListItem
+                        Select Case ListNode.Item(iwTmp).ChildNodes(ia).Name
                             Case "Text"
                                 sColumnHead = ListNode.Item(iwTmp).ChildNodes(ia).InnerText
                             Case "Digit"
