@@ -247,10 +247,8 @@ Friend Class fSSystem
         End If
     End Sub
     Private Sub buttonCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim mb As MsgBoxResult
-        mb = PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, _
-                                                  "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "MsgBox")
-        If mb = MsgBoxResult.Yes Then Me.Close()
+        If PF_XMLMSGBOX(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, _
+                                                  "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "MsgBox") = MsgBoxResult.Yes Then Me.Close()
     End Sub
     ''' <summary>
     ''' The dialog opens on the box's current colour. Cancel leaves it unchanged.
