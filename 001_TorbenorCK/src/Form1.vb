@@ -130,9 +130,7 @@ Public Class Form1
         ' This must run before reading Thread.CurrentPrincipal so that it holds a WindowsPrincipal
         ' and the cast below succeeds.
         AppDomain.CurrentDomain.SetPrincipalPolicy(PrincipalPolicy.WindowsPrincipal)
-        Dim pWP As WindowsPrincipal
-        pWP = CType(Thread.CurrentPrincipal, WindowsPrincipal)
-        Return pWP.IsInRole(WindowsBuiltInRole.Administrator)
+        Return CType(Thread.CurrentPrincipal, WindowsPrincipal).IsInRole(WindowsBuiltInRole.Administrator)
     End Function
 #End Region
 
