@@ -130,7 +130,7 @@ Public Class dSPrintOutSideField
         Try
             Dim ListNode As Xml.XmlNodeList
             ListNode = PF_GETXMLSELECTNODELIST(PD_SYSTEM_SETTING.sDspMessageXML, "DspMessage", Me.Name, "ListView" & PF_XMLSTRING_INDEX("listKihon"), "Field")
-            Dim Width As Integer
+            Dim intDigit As Integer
             Dim ia As Integer
             If ListNode.Count > 0 Then
                 For iwTmp = 0 To ListNode.Count - 1
@@ -139,7 +139,7 @@ Public Class dSPrintOutSideField
                             Case "Text"
                                 sColumnHead = ListNode.Item(iwTmp).ChildNodes(ia).InnerText
                             Case "Digit"
-                                Width = ListNode.Item(iwTmp).ChildNodes(ia).InnerText
+                                intDigit = ListNode.Item(iwTmp).ChildNodes(ia).InnerText
                         End Select
                     Next
                     ' Fields map to columns by position, so the XML must list no more than the
@@ -147,7 +147,7 @@ Public Class dSPrintOutSideField
                     ' missing.
                     listOutSide.Columns(iwTmp).Text = sColumnHead
                     ' A Digit of 0 hides the column. Any other value keeps the designer width.
-                    If Width = 0 Then
+                    If intDigit = 0 Then
                         listOutSide.Columns(iwTmp).Width = 0
                     End If
                 Next
