@@ -233,7 +233,7 @@ ErrorHandle:
         Dim pictureWk As PictureBox = New PictureBox
         Dim curShape As RectangleShape
         Dim ImageInfo As PC_PRINTIMAGE_CONTEXT = New PC_PRINTIMAGE_CONTEXT
-        Dim Font As Font = PD_FONT_PRINT
+        Dim DrawFONT As Font = PD_FONT_PRINT
         Dim brush As Brush
         Dim ex_sf = New StringFormat
 
@@ -297,7 +297,7 @@ ErrorHandle:
             End If
 
             ImageInfo.sLENG = iLenght
-            ImageInfo.sFONT = Font
+            ImageInfo.sFONT = DrawFONT
             ' -16777216 is &HFF000000: alpha 255 with RGB 0, which is opaque black.
             ImageInfo.sFONTCOLOR = Color.FromArgb(CInt("-16777216"))
             ImageInfo.sALIGNMENT = iAlignMent
@@ -391,7 +391,7 @@ ErrorHandle:
 
             End If
             curShape.Size = New Size(100, 25)
-            curShape.Size = PF_STRINGSIZE(curShape, Font, iLenght, "")
+            curShape.Size = PF_STRINGSIZE(curShape, DrawFONT, iLenght, "")
             curShape.BackColor = Color.Transparent
             curShape.BorderStyle = Drawing2D.DashStyle.DashDotDot '線の種類
             curShape.BorderColor = PD_PRINTIMAGE_COLOR_OUTSIDE '線の色（暗い黄色）
@@ -449,7 +449,7 @@ ErrorHandle:
         Dim FormImage As Form = New Form
         Dim pictureWk As PictureBox = New PictureBox
         Dim curShape As RectangleShape = New RectangleShape
-        Dim Font As Font = PD_FONT_PRINT
+        Dim DrawFONT As Font = PD_FONT_PRINT
         Dim ImageInfo As PC_PRINTIMAGE_CONTEXT
         Dim brush As Brush
         Dim ex_sf = New StringFormat
@@ -472,7 +472,7 @@ ErrorHandle:
         ImageInfo.sFILDSNO = iFildSNo
         ImageInfo.sTEXT = sDataName
         ImageInfo.sLENG = iLenght
-        ImageInfo.sFONT = Font
+        ImageInfo.sFONT = DrawFONT
         ImageInfo.sFONTCOLOR = Color.FromArgb(CInt("-16777216"))
         ImageInfo.sALIGNMENT = 0
         ImageInfo.sSCALING = 100
@@ -552,7 +552,7 @@ ErrorHandle:
         End If
         curShape.Size = New Size(100, 25)
         ' A label is sized from its text, while a field is sized from its length with empty text.
-        curShape.Size = PF_STRINGSIZE(curShape, Font, 0, sDataName)
+        curShape.Size = PF_STRINGSIZE(curShape, DrawFONT, 0, sDataName)
         curShape.BackColor = Color.Transparent
         curShape.BorderStyle = Drawing2D.DashStyle.Dash '線の種類
         curShape.BorderColor = PD_PRINTIMAGE_COLOR_LABEL '線の色（暗い黄色）
