@@ -172,11 +172,11 @@ Public Class dSExtension
         Next
         Select Case sRdoTag
             Case 0
-                sPRINTIMAGE.sALIGNMENT = 0  '左
+                sPRINTIMAGE.sALIGNMENT = VP.ALIGN.Left  '左
             Case 1
-                sPRINTIMAGE.sALIGNMENT = 1  '右
+                sPRINTIMAGE.sALIGNMENT = VP.ALIGN.Right  '右
             Case 2
-                sPRINTIMAGE.sALIGNMENT = 2  '中央
+                sPRINTIMAGE.sALIGNMENT = VP.ALIGN.Center  '中央
             Case 3
                 sPRINTIMAGE.sALIGNMENT = 3  '均等
         End Select
@@ -219,11 +219,11 @@ Public Class dSExtension
         ' RdoAuto_CheckedChanged rely on the same codes.
         Select Case sRdoTag
             Case 0
-                sPRINTIMAGE.sAUTOSET = 0  'なし
+                sPRINTIMAGE.sAUTOSET = VP.OPSET.Nomal  'なし
             Case 1
-                sPRINTIMAGE.sAUTOSET = 1  '縮小
+                sPRINTIMAGE.sAUTOSET = VP.OPSET.Scaling  '縮小
             Case 2
-                sPRINTIMAGE.sAUTOSET = 2  '折り返し
+                sPRINTIMAGE.sAUTOSET = VP.OPSET.LineFeed  '折り返し
         End Select
 
         '自動調整時の領域幅
@@ -250,13 +250,13 @@ Public Class dSExtension
         End If
 
         '自動設定領域幅指定されてないのに縮小を選択した
-        If sPRINTIMAGE.sAUTOSET <> 0 Then
+        If sPRINTIMAGE.sAUTOSET <> VP.OPSET.Nomal Then
             If sPRINTIMAGE.sAUTOWIDTH = 0 Then
                 textWidth.Focus()
                 Return
             End If
-            If sPRINTIMAGE.sAUTOSET = 2 And sPRINTIMAGE.sALIGNMENT <> 0 Then
-                sPRINTIMAGE.sALIGNMENT = 0
+            If sPRINTIMAGE.sAUTOSET = VP.OPSET.LineFeed And sPRINTIMAGE.sALIGNMENT <> VP.ALIGN.Left Then
+                sPRINTIMAGE.sALIGNMENT = VP.ALIGN.Left
             End If
         End If
 
@@ -453,11 +453,11 @@ Public Class dSExtension
         '文字配置
         '------------------
         Select Case PD_PRINTIMAGE_SET.sALIGNMENT
-            Case 0  'Left
+            Case VP.ALIGN.Left  'Left
                 radioLeft.Checked = True
-            Case 1  'Right
+            Case VP.ALIGN.Right  'Right
                 radioRight.Checked = True
-            Case 2  'Center
+            Case VP.ALIGN.Center  'Center
                 radioCenter.Checked = True
             Case 3  'Just
                 radioJust.Checked = True
@@ -513,11 +513,11 @@ Public Class dSExtension
         '自動設定
         '------------------
         Select Case PD_PRINTIMAGE_SET.sAUTOSET
-            Case 0  'なし
+            Case VP.OPSET.Nomal  'なし
                 radioAutoSet0.Checked = True
-            Case 1  '縮小
+            Case VP.OPSET.Scaling  '縮小
                 radioAutoSet1.Checked = True
-            Case 2  '折り返し
+            Case VP.OPSET.LineFeed  '折り返し
                 radioAutoSet2.Checked = True
             Case Else
                 radioAutoSet0.Checked = False
@@ -529,7 +529,7 @@ Public Class dSExtension
         '自動設定にあわせて入力ボックスの可否を設定
         '------------------
         Select Case PD_PRINTIMAGE_SET.sAUTOSET
-            Case 0
+            Case VP.OPSET.Nomal
                 textWidth.Text = vbNullString
                 textWidth.Enabled = False
                 textWidth.BackColor = SystemColors.Control
@@ -541,7 +541,7 @@ Public Class dSExtension
                 textBegin.Text = vbNullString
                 textBegin.Enabled = False
                 textBegin.BackColor = SystemColors.Control
-            Case 1
+            Case VP.OPSET.Scaling
                 textWidth.Enabled = True
                 textWidth.BackColor = Color.White
 
@@ -552,7 +552,7 @@ Public Class dSExtension
                 textBegin.Text = vbNullString
                 textBegin.Enabled = False
                 textBegin.BackColor = SystemColors.Control
-            Case 2
+            Case VP.OPSET.LineFeed
                 textWidth.Enabled = True
                 textWidth.BackColor = Color.White
                 textLines.Enabled = True
