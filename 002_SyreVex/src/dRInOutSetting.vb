@@ -523,8 +523,7 @@ Partial Public Class dRInOutSetting
         ' field is refused. Any count other than "0" blocks it.
         If Not CustomKuwake Then
             PD_SQLWORK = "Select Count(*) From SWInOutList Where MenuRet = '" & STbl.Rows(intItemRow).Item("MenuRet").ToString & "' And InOutNo = " & STbl.Rows(intItemRow).Item("InOutNo").ToString & " And (InOutName='KuwakeNo' Or InOutName='PrintNo')"
-            Dim vRetCode As String = basOledb.PF_EXECUTESCALAR(PD_SQLWORK, 0, False)
-            If vRetCode <> "0" Then
+            If basOledb.PF_EXECUTESCALAR(PD_SQLWORK, 0, False) <> "0" Then
                 basXML.PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("NotKuwake"))
                 Exit Sub
             End If
