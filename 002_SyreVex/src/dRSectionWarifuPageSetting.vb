@@ -149,8 +149,7 @@ Public Class dRSectionWarifuPageSetting
         ' Orientation is read from the printer's default page settings, while the sizes below come
         ' from the document's DefaultPageSettings.
         With customPrintDocument.PrinterSettings
-            Dim isLandscape As Boolean = .DefaultPageSettings.Landscape
-            If isLandscape = True Then
+            If .DefaultPageSettings.Landscape = True Then
                 radioHorizontal.Checked = True
                 '印刷可能な最大域
                 '用紙設定を取得
