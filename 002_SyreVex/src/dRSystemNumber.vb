@@ -86,8 +86,7 @@ Friend Class dRSystemNumber
     '=========================================================
     Private Sub txtNo_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
         Dim Index As Integer = CInt(CType(eventSender, TextBox).Tag.ToString)
-        Dim txtTB As TextBox = CType(eventSender, TextBox)
-        With txtTB
+        With CType(eventSender, TextBox)
             .SelectionStart = 0
             ' Selects the whole entry on focus so typing replaces the old number.
             .SelectionLength = 22
