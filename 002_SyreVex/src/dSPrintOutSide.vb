@@ -111,8 +111,7 @@ Public Class dSPrintOutSide
                 Select Case wSTYPE
 
                     Case "TextBox" ' ノーマルのテキストボックス
-                        Dim w = New DataGridViewTextBoxColumn()
-                        .Columns.Add(w)
+                        .Columns.Add(New DataGridViewTextBoxColumn())
 
                 End Select
 
