@@ -1647,10 +1647,9 @@ eipErr:
                                      "MsgBox" & PF_XMLSTRING_INDEX("Run")) Then
             With DirectCast(Me.Controls(S_DGVITEM), CS_DATAGRIDVIEW)
                 Dim dtblmask As DataTable = CType(.DataSource(), DataTable)
-                Dim newRow As DataRow = F_NEWMASKROW(dtblmask)
                 ' The blank row goes in at the current row, pushing it and the rows below down;
                 ' its flags start False like the load padding.
-                dtblmask.Rows.InsertAt(newRow, .CurrentRow.Index)
+                dtblmask.Rows.InsertAt(F_NEWMASKROW(dtblmask), .CurrentRow.Index)
                 ' Dropping the last grid row keeps the row count unchanged, e.g. 200 stays 200;
                 ' the last row is removed whatever it holds.
                 .Rows.RemoveAt(.Rows.Count - 1)              'データグリッドの最後の行を削除
