@@ -218,7 +218,7 @@ Partial Friend Class FRCard
             ' Types are matched by name, so only these exact classes have their handlers removed.
             ' Handlers come off before the controls are disposed and cleared from the form.
             For Each C As Control In Controls
-                Dim SStrTypeName As String = C.GetType().Name.ToString
+                Dim SStrTypeName As String = C.GetType().Name
 
                 Select Case SStrTypeName
                     Case "CS_MaxByteTextBox"
@@ -226,22 +226,22 @@ Partial Friend Class FRCard
                         ' Text boxes named "check..." carry Enter and Click handlers. All others
                         ' carry key and validation handlers.
                         If Microsoft.VisualBasic.Left(T.Name, 5) = "check" Then
-                            RemoveHandler (CType(T, TextBox)).Enter, AddressOf CtlBox_Enter
-                            RemoveHandler (CType(T, TextBox)).Click, AddressOf CtlCheckBox_Click
+                            RemoveHandler T.Enter, AddressOf CtlBox_Enter
+                            RemoveHandler T.Click, AddressOf CtlCheckBox_Click
                         Else
-                            RemoveHandler (CType(T, TextBox)).KeyPress, AddressOf TextBox_KeyPress
-                            RemoveHandler (CType(T, TextBox)).Leave, AddressOf TextBox_Validated
-                            RemoveHandler (CType(T, TextBox)).Validating, AddressOf TextBox_Validating
-                            RemoveHandler (CType(T, TextBox)).TextChanged, AddressOf TextBox_TextChanged 'check用     
+                            RemoveHandler T.KeyPress, AddressOf TextBox_KeyPress
+                            RemoveHandler T.Leave, AddressOf TextBox_Validated
+                            RemoveHandler T.Validating, AddressOf TextBox_Validating
+                            RemoveHandler T.TextChanged, AddressOf TextBox_TextChanged 'check用     
                         End If
                         T = Nothing
                     Case "Label"
                         Dim L As Label = CType(C, Label)
-                        RemoveHandler (CType(L, Label)).MouseDoubleClick, AddressOf Label_MouseDoubleClick
+                        RemoveHandler L.MouseDoubleClick, AddressOf Label_MouseDoubleClick
                         L = Nothing
                     Case "ComboBox"
                         Dim CMB As ComboBox = CType(C, ComboBox)
-                        RemoveHandler (CType(CMB, ComboBox)).Enter, AddressOf CtlBox_Enter
+                        RemoveHandler CMB.Enter, AddressOf CtlBox_Enter
                         CMB = Nothing
                     Case "CS_DATAGRIDVIEW"
                         Dim GRD As DataGridView = CType(C, DataGridView)
@@ -270,27 +270,27 @@ Partial Friend Class FRCard
             If PD_SYSTEM_SETTING.sOriginalForm = True Then
 
                 For Each C As Control In Me.Controls
-                    Dim SStrTypeName As String = C.GetType().Name.ToString
+                    Dim SStrTypeName As String = C.GetType().Name
                     Select Case SStrTypeName
                         Case "CS_MaxByteTextBox"
                             Dim T As TextBox = CType(C, TextBox)
                             If Microsoft.VisualBasic.Left(T.Name, 5) = "check" Then
-                                RemoveHandler (CType(T, TextBox)).Enter, AddressOf CtlBox_Enter
-                                RemoveHandler (CType(T, TextBox)).Click, AddressOf CtlCheckBox_Click
+                                RemoveHandler T.Enter, AddressOf CtlBox_Enter
+                                RemoveHandler T.Click, AddressOf CtlCheckBox_Click
                             Else
-                                RemoveHandler (CType(T, TextBox)).KeyPress, AddressOf TextBox_KeyPress
-                                RemoveHandler (CType(T, TextBox)).Leave, AddressOf TextBox_Validated
-                                RemoveHandler (CType(T, TextBox)).Validating, AddressOf TextBox_Validating
-                                RemoveHandler (CType(T, TextBox)).TextChanged, AddressOf TextBox_TextChanged 'check用 
+                                RemoveHandler T.KeyPress, AddressOf TextBox_KeyPress
+                                RemoveHandler T.Leave, AddressOf TextBox_Validated
+                                RemoveHandler T.Validating, AddressOf TextBox_Validating
+                                RemoveHandler T.TextChanged, AddressOf TextBox_TextChanged 'check用 
                             End If
                             T = Nothing
                         Case "Label"
                             Dim L As Label = CType(C, Label)
-                            RemoveHandler (CType(L, Label)).MouseDoubleClick, AddressOf Label_MouseDoubleClick
+                            RemoveHandler L.MouseDoubleClick, AddressOf Label_MouseDoubleClick
                             L = Nothing
                         Case "ComboBox"
                             Dim CMB As ComboBox = CType(C, ComboBox)
-                            RemoveHandler (CType(CMB, ComboBox)).Enter, AddressOf CtlBox_Enter
+                            RemoveHandler CMB.Enter, AddressOf CtlBox_Enter
                             CMB = Nothing
                         Case "CS_DATAGRIDVIEW"
                             Dim GRD As DataGridView = CType(C, DataGridView)
