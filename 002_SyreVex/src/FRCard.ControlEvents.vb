@@ -397,7 +397,7 @@ Partial Friend Class FRCard
         ' entry's DATANO, which is what PF_CALCUCHECK receives here.
         Dim IntCC As Integer = DataView.Columns(e.ColumnIndex).Tag
 
-        IntCC = CType(PD_CARD_CONTROL(IntCC).sDATANO, Integer)
+        IntCC = PD_CARD_CONTROL(IntCC).sDATANO
 
         If PF_CALCUCHECK(IntCC) Then
             ' Unlike the text box path, the edited row index is passed on to the calculation.
@@ -676,7 +676,7 @@ Partial Friend Class FRCard
         For Each ctrl As Control In Me.Controls
             ' The type name is compared exactly, so classes derived from CS_MaxByteTextBox are not
             ' handled.
-            Dim Tag As String = ctrl.GetType().Name.ToString
+            Dim Tag As String = ctrl.GetType().Name
             If Tag = "CS_MaxByteTextBox" Then
                 Dim DrTx As TextBox = CType(ctrl, TextBox)
                 ' Boxes whose names start with "check" get no Enter handler.
