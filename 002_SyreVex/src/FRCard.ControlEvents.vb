@@ -676,8 +676,7 @@ Partial Friend Class FRCard
         For Each ctrl As Control In Me.Controls
             ' The type name is compared exactly, so classes derived from CS_MaxByteTextBox are not
             ' handled.
-            Dim Tag As String = ctrl.GetType().Name
-            If Tag = "CS_MaxByteTextBox" Then
+            If ctrl.GetType().Name = "CS_MaxByteTextBox" Then
                 Dim DrTx As TextBox = CType(ctrl, TextBox)
                 ' Boxes whose names start with "check" get no Enter handler.
                 If Strings.Left(DrTx.Name, 5) = "check" Then
