@@ -454,9 +454,9 @@ Partial Friend Class FRCard
                 IEnd_i = dtMain.Columns.Count - 1
                 For I = 0 To IEnd_i
                     dtColumn = dtMain.Columns(I)
-                    strFieldname = dtColumn.ColumnName.ToString
+                    strFieldname = dtColumn.ColumnName
 
-                    Select Case dtColumn.ColumnName.ToString
+                    Select Case dtColumn.ColumnName
                         ' Key and print columns keep the card's own values.
                         Case "AutoNo", "D_No", "L_No", "Print_Date", "W_No"
                             Continue For
