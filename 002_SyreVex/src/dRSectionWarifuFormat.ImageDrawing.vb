@@ -143,12 +143,12 @@ Partial Public Class dRSectionWarifuFormat
                 ' picture.
                 Select Case IMAGE_kakudo
                     Case 90, 270
-                        grpwrk.TranslateTransform(CSng((IMAGE_height - hyoujiX) * 0.5!), CSng((IMAGE_width - hyoujiY) * 0.5!))
+                        grpwrk.TranslateTransform((IMAGE_height - hyoujiX) * 0.5!, (IMAGE_width - hyoujiY) * 0.5!)
                     Case Else
-                        grpwrk.TranslateTransform(CSng((IMAGE_width - hyoujiX) * 0.5!), CSng((IMAGE_height - hyoujiY) * 0.5!))
+                        grpwrk.TranslateTransform((IMAGE_width - hyoujiX) * 0.5!, (IMAGE_height - hyoujiY) * 0.5!)
                 End Select
 
-                grpwrk.DrawImage(bmp, 0, 0, CSng(hyoujiX), CSng(hyoujiY))
+                grpwrk.DrawImage(bmp, 0, 0, hyoujiX, hyoujiY)
 
         End Select
 
