@@ -397,8 +397,8 @@ Partial Public Class dRSectionWarifuFormat
                     End Select
                     ' The pixel shift is taken before the control moves, so the handle controls
                     ' around it can be shifted by exactly the same amount.
-                    intLrBef = CInt(P_LEFT - PIB_CONTROL.Left)
-                    intTbBef = CInt(P_TOP - PIB_CONTROL.Top)
+                    intLrBef = P_LEFT - PIB_CONTROL.Left
+                    intTbBef = P_TOP - PIB_CONTROL.Top
 
                     'キーよって移動
                     PIB_CONTROL.Visible = False
