@@ -272,8 +272,8 @@ Partial Public Class dRSectionWarifuFormat
                 ' The new pixel height is converted back to mm, using the inverse of the forward
                 ' conversion.
                 row(PD_IMAGEDATA_HEIGHT) = _
-                                CSng(workCtl.Size.Height * _
-                                    PD_PIXELSMM_Y / S_RATE)
+                                workCtl.Size.Height * _
+                                    PD_PIXELSMM_Y / S_RATE
             Case 11, 12
                 workCtl.Height = _
                       CInt(CSng(row(PD_IMAGEDATA_HEIGHT)) / PD_PIXELSMM_Y * S_RATE)
@@ -415,7 +415,7 @@ Partial Public Class dRSectionWarifuFormat
                 ' A digit count of zero would divide by zero, so the whole width is taken as one
                 ' character.
                 If wDigit = 0 Then '文字列なしのとき
-                    MojiWidth = CInt(GetSize.Width * 1)
+                    MojiWidth = GetSize.Width * 1
                 Else
                     MojiWidth = CInt(GetSize.Width / wDigit)
                 End If
@@ -515,7 +515,7 @@ Partial Public Class dRSectionWarifuFormat
                                     For i = 0 To workBarcode.Length - 1 '一文字ずつ改行位置を取得
                                         iAutoSetPos = _
                                             CInt(PF_STRINGWIDTH(CType(row(PD_IMAGEDATAwFont), Font), _
-                                                                wText + workBarcode.Substring(i, 1), 0) * CSng(swData))
+                                                                wText + workBarcode.Substring(i, 1), 0) * swData)
                                         If iAutoSetPos > workLimit Then '改行
                                             iAutoCount = iAutoCount + 1
                                             wText = row("ImgAutoBegin").ToString()
@@ -545,7 +545,7 @@ Partial Public Class dRSectionWarifuFormat
                                 If 0 = CSng(row(PD_IMAGEDATA_PICH)) Then '配置を設定しなければ(workAutoBegin無し) 
                                     workBarcode = New String("0"c, wDigit)
                                     iAutoCount = CInt(System.Math.Ceiling(PF_GETWIDTHMM_STRING(CType(row(PD_IMAGEDATAwFont), Font), _
-                                        workBarcode, 0) * CSng(swData) / CSng(row(PD_IMAGEDATA_AUTOWIDTH))))
+                                        workBarcode, 0) * swData / CSng(row(PD_IMAGEDATA_AUTOWIDTH))))
                                 Else
                                     ' For example, 20 digits at a 2.5 mm pitch give 50 mm. In a 30
                                     ' mm box, the ceiling of 1.67 gives 2 lines.
