@@ -5,7 +5,7 @@ Partial Friend Class FRCard
     Private Sub SFunctionRet(Optional ByVal strRetSyori As String = Nothing)
         Try
             'ImeModeが設定されている時
-            If 0 <> SImeMode Then
+            If Windows.Forms.ImeMode.NoControl <> SImeMode Then
 
                 If TypeOf Me.ActiveControl Is TextBox Then
                     '現在のコントロールが、TextBoxならば
@@ -14,7 +14,7 @@ Partial Friend Class FRCard
 
                         .ImeMode = SImeMode 'ImeModeを設定
 
-                        SImeMode = 0        'Modeの解除
+                        SImeMode = Windows.Forms.ImeMode.NoControl        'Modeの解除
 
                     End With
                 ElseIf TypeOf Me.ActiveControl Is ComboBox Then
@@ -23,7 +23,7 @@ Partial Friend Class FRCard
                     With CType(Me.ActiveControl, ComboBox)
                         .ImeMode = SImeMode 'ImeModeを設定
 
-                        SImeMode = 0        'Modeの解除
+                        SImeMode = Windows.Forms.ImeMode.NoControl        'Modeの解除
 
                     End With
                 End If
