@@ -457,8 +457,7 @@ Partial Public Class dRSectionWarifuEdit
             Case Windows.Forms.MouseButtons.Right
                 ' The menu opens only over a selected shape, at the screen cursor position.
                 If CType(sender, PowerPacks.Shape).BorderStyle = Drawing2D.DashStyle.Solid Then
-                    Dim shpPos As Point = Cursor.Position
-                    popMenu.Show(shpPos)
+                    popMenu.Show(Cursor.Position)
                 End If
                 Exit Sub
 
