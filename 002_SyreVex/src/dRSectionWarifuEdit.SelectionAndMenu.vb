@@ -421,9 +421,8 @@ NEXT_SHAPE:
                 ' Release the cursor confinement set on mouse down.
                 Cursor.Clip = Nothing
             Case System.Windows.Forms.MouseButtons.Right
-                Dim p_screenPos As Point = Cursor.Position
                 ' The context menu opens at the screen position of the cursor.
-                popMenu.Show(p_screenPos)
+                popMenu.Show(Cursor.Position)
         End Select
     End Sub
 
