@@ -489,9 +489,8 @@ Partial Public Class dRSectionWarifuFormat
 				Cursor.Clip = Nothing
 
 			Case MouseButtons.Right
-				Dim obj As Point = Cursor.Position
 				' The popup opens at the cursor's screen position.
-				popMenu.Show(obj)
+				popMenu.Show(Cursor.Position)
 		End Select
 
 	End Sub
