@@ -87,7 +87,7 @@ Partial Class dRSectionWarifuFormat
 
         Dim Kyori As Single = 0
 
-        Dim NaiMD5avi As Single = 0
+        Dim pitchedLength As Single = 0
 
         Dim Hdc_PageSize_Zentai As New Rectangle
         Dim Lw_CalcStrDsp As String = Nothing
@@ -657,47 +657,47 @@ Partial Class dRSectionWarifuFormat
                                                 End Select
 
                                                 ' 描写されているビットマップを表示
-                                                NaiMD5avi = CInt(CSng(row(PD_IMAGEDATA_PICH)) * P_SJis.GetByteCount(KariMoji) / PD_PIXELSMM_X)
-                                                ' NaiMD5avi is the pitched length of the whole
+                                                pitchedLength = CInt(CSng(row(PD_IMAGEDATA_PICH)) * P_SJis.GetByteCount(KariMoji) / PD_PIXELSMM_X)
+                                                ' pitchedLength is the pitched length of the whole
                                                 ' string, pitch times byte count, divided by
                                                 ' PD_PIXELSMM_X. When it is longer than the box, the
                                                 ' bitmap is drawn unshifted.
                                                 Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                                     Case 90
-                                                        If NaiMD5avi > Hdc_PageSize_Zentai.Height Then
-                                                            Hdc_PageSize_Zentai.X = CInt(NaiMD5avi - Hdc_PageSize_Zentai.Height)
+                                                        If pitchedLength > Hdc_PageSize_Zentai.Height Then
+                                                            Hdc_PageSize_Zentai.X = CInt(pitchedLength - Hdc_PageSize_Zentai.Height)
                                                             G.DrawImage(bmp2, 0, 0)
                                                         Else
                                                             ' At 90 degrees the text runs down from the top, so
                                                             ' it is pushed down by the unused height.
-                                                            G.DrawImage(bmp2, 0, (Hdc_PageSize_Zentai.Height - NaiMD5avi) * PD_PIXELSMM_X)
+                                                            G.DrawImage(bmp2, 0, (Hdc_PageSize_Zentai.Height - pitchedLength) * PD_PIXELSMM_X)
                                                         End If
                                                     Case 270
-                                                        If NaiMD5avi > Hdc_PageSize_Zentai.Height Then
-                                                            Hdc_PageSize_Zentai.X = CInt(NaiMD5avi - Hdc_PageSize_Zentai.Height)
+                                                        If pitchedLength > Hdc_PageSize_Zentai.Height Then
+                                                            Hdc_PageSize_Zentai.X = CInt(pitchedLength - Hdc_PageSize_Zentai.Height)
                                                             G.DrawImage(bmp2, 0, 0)
                                                         Else
                                                             ' At 270 degrees the text runs up from the bottom,
                                                             ' so the shift is negative.
-                                                            G.DrawImage(bmp2, 0, ((Hdc_PageSize_Zentai.Height - NaiMD5avi) * PD_PIXELSMM_X) * -1)
+                                                            G.DrawImage(bmp2, 0, ((Hdc_PageSize_Zentai.Height - pitchedLength) * PD_PIXELSMM_X) * -1)
                                                         End If
                                                     Case 180
-                                                        If NaiMD5avi > Hdc_PageSize_Zentai.Width Then
-                                                            Hdc_PageSize_Zentai.X = CInt(NaiMD5avi - Hdc_PageSize_Zentai.Width)
+                                                        If pitchedLength > Hdc_PageSize_Zentai.Width Then
+                                                            Hdc_PageSize_Zentai.X = CInt(pitchedLength - Hdc_PageSize_Zentai.Width)
                                                             G.DrawImage(bmp2, 0, 0)
                                                         Else
                                                             ' At 180 degrees the text runs leftwards from the
                                                             ' right edge, so the shift is to the left.
-                                                            G.DrawImage(bmp2, ((Hdc_PageSize_Zentai.Width - NaiMD5avi) * PD_PIXELSMM_X) * -1, 0)
+                                                            G.DrawImage(bmp2, ((Hdc_PageSize_Zentai.Width - pitchedLength) * PD_PIXELSMM_X) * -1, 0)
                                                         End If
                                                     Case Else
-                                                        If NaiMD5avi > Hdc_PageSize_Zentai.Width Then
-                                                            Hdc_PageSize_Zentai.X = CInt(NaiMD5avi - Hdc_PageSize_Zentai.Width)
+                                                        If pitchedLength > Hdc_PageSize_Zentai.Width Then
+                                                            Hdc_PageSize_Zentai.X = CInt(pitchedLength - Hdc_PageSize_Zentai.Width)
                                                             G.DrawImage(bmp2, 0, 0)
                                                         Else
                                                             ' The unused width is converted back to G's units by
                                                             ' multiplying by PD_PIXELSMM_X.
-                                                            G.DrawImage(bmp2, ((Hdc_PageSize_Zentai.Width - NaiMD5avi) * PD_PIXELSMM_X), 0)
+                                                            G.DrawImage(bmp2, ((Hdc_PageSize_Zentai.Width - pitchedLength) * PD_PIXELSMM_X), 0)
                                                         End If
                                                 End Select
 
@@ -756,35 +756,35 @@ Partial Class dRSectionWarifuFormat
                                                 ' Centring shifts by half the unused length, e.g. a
                                                 ' box 100 long holding text 60 long moves by 20
                                                 ' times PD_PIXELSMM_X.
-                                                NaiMD5avi = CInt(CSng(row(PD_IMAGEDATA_PICH)) * P_SJis.GetByteCount(KariMoji) / PD_PIXELSMM_X)
+                                                pitchedLength = CInt(CSng(row(PD_IMAGEDATA_PICH)) * P_SJis.GetByteCount(KariMoji) / PD_PIXELSMM_X)
                                                 Select Case CInt(row(PD_IMAGEDATA_KAKUDO))
                                                     Case 90
-                                                        If NaiMD5avi > Hdc_PageSize_Zentai.Height Then
-                                                            Hdc_PageSize_Zentai.X = CInt((NaiMD5avi - Hdc_PageSize_Zentai.Height) * 0.5)
+                                                        If pitchedLength > Hdc_PageSize_Zentai.Height Then
+                                                            Hdc_PageSize_Zentai.X = CInt((pitchedLength - Hdc_PageSize_Zentai.Height) * 0.5)
                                                             G.DrawImage(bmp2, 0, 0)
                                                         Else
-                                                            G.DrawImage(bmp2, 0, ((Hdc_PageSize_Zentai.Height - NaiMD5avi) * PD_PIXELSMM_X) * 0.5!)
+                                                            G.DrawImage(bmp2, 0, ((Hdc_PageSize_Zentai.Height - pitchedLength) * PD_PIXELSMM_X) * 0.5!)
                                                         End If
                                                     Case 270
-                                                        If NaiMD5avi > Hdc_PageSize_Zentai.Height Then
-                                                            Hdc_PageSize_Zentai.X = CInt((NaiMD5avi - Hdc_PageSize_Zentai.Height) * 0.5)
+                                                        If pitchedLength > Hdc_PageSize_Zentai.Height Then
+                                                            Hdc_PageSize_Zentai.X = CInt((pitchedLength - Hdc_PageSize_Zentai.Height) * 0.5)
                                                             G.DrawImage(bmp2, 0, 0)
                                                         Else
-                                                            G.DrawImage(bmp2, 0, (((Hdc_PageSize_Zentai.Height - NaiMD5avi) * PD_PIXELSMM_X) * 0.5!) * -1)
+                                                            G.DrawImage(bmp2, 0, (((Hdc_PageSize_Zentai.Height - pitchedLength) * PD_PIXELSMM_X) * 0.5!) * -1)
                                                         End If
                                                     Case 180
-                                                        If NaiMD5avi > Hdc_PageSize_Zentai.Width Then
-                                                            Hdc_PageSize_Zentai.X = CInt((NaiMD5avi - Hdc_PageSize_Zentai.Width) * 0.5)
+                                                        If pitchedLength > Hdc_PageSize_Zentai.Width Then
+                                                            Hdc_PageSize_Zentai.X = CInt((pitchedLength - Hdc_PageSize_Zentai.Width) * 0.5)
                                                             G.DrawImage(bmp2, 0, 0)
                                                         Else
-                                                            G.DrawImage(bmp2, (((Hdc_PageSize_Zentai.Width - NaiMD5avi) * PD_PIXELSMM_X) * 0.5!) * -1, 0)
+                                                            G.DrawImage(bmp2, (((Hdc_PageSize_Zentai.Width - pitchedLength) * PD_PIXELSMM_X) * 0.5!) * -1, 0)
                                                         End If
                                                     Case Else
-                                                        If NaiMD5avi > Hdc_PageSize_Zentai.Width Then
-                                                            Hdc_PageSize_Zentai.X = CInt((NaiMD5avi - Hdc_PageSize_Zentai.Width) * 0.5)
+                                                        If pitchedLength > Hdc_PageSize_Zentai.Width Then
+                                                            Hdc_PageSize_Zentai.X = CInt((pitchedLength - Hdc_PageSize_Zentai.Width) * 0.5)
                                                             G.DrawImage(bmp2, 0, 0)
                                                         Else
-                                                            G.DrawImage(bmp2, ((Hdc_PageSize_Zentai.Width - NaiMD5avi) * PD_PIXELSMM_X) * 0.5!, 0)
+                                                            G.DrawImage(bmp2, ((Hdc_PageSize_Zentai.Width - pitchedLength) * PD_PIXELSMM_X) * 0.5!, 0)
                                                         End If
                                                 End Select
 
