@@ -531,7 +531,7 @@ Partial Public Class dRSectionWarifuEdit
                                         ' letter advances two pitches. In "A漢B", A starts at 0, 漢
                                         ' at 1 pitch and B at 3 pitches.
                                         For i = 0 To TempPrnStrings.Length - 1
-                                            g0.DrawString(TempPrnStrings.Substring(i, 1), .sFONT, CharBrush, fltAdjustX * BasConst.P_SJis.GetByteCount(TempPrnStrings.Substring(0, i).ToString), 0, stringformat)
+                                            g0.DrawString(TempPrnStrings.Substring(i, 1), .sFONT, CharBrush, fltAdjustX * BasConst.P_SJis.GetByteCount(TempPrnStrings.Substring(0, i)), 0, stringformat)
                                         Next
                                         g0.PageUnit = GraphicsUnit.Pixel
 
@@ -552,7 +552,7 @@ Partial Public Class dRSectionWarifuEdit
                                         g0.PageUnit = GraphicsUnit.Millimeter
 
                                         For i = 0 To TempPrnStrings.Length - 1
-                                            g0.DrawString(TempPrnStrings.Substring(i, 1), .sFONT, CharBrush, fltAdjustX * BasConst.P_SJis.GetByteCount(TempPrnStrings.Substring(0, i).ToString), 0, stringformat)
+                                            g0.DrawString(TempPrnStrings.Substring(i, 1), .sFONT, CharBrush, fltAdjustX * BasConst.P_SJis.GetByteCount(TempPrnStrings.Substring(0, i)), 0, stringformat)
                                         Next
                                         g0.PageUnit = GraphicsUnit.Pixel
 
@@ -586,7 +586,7 @@ Partial Public Class dRSectionWarifuEdit
 
                                         fltAdjustX = .sCHARGAP / ScaleX * S_RATE
                                         For i = 0 To TempPrnStrings.Length - 1
-                                            g0.DrawString(TempPrnStrings.Substring(i, 1), .sFONT, CharBrush, fltAdjustX * BasConst.P_SJis.GetByteCount(TempPrnStrings.Substring(0, i).ToString), 0, stringformat)
+                                            g0.DrawString(TempPrnStrings.Substring(i, 1), .sFONT, CharBrush, fltAdjustX * BasConst.P_SJis.GetByteCount(TempPrnStrings.Substring(0, i)), 0, stringformat)
                                         Next
                                         g0.PageUnit = GraphicsUnit.Pixel
 
