@@ -581,11 +581,11 @@ Partial Class dRSectionWarifuFormat
                                                                 ' characters before it, so a two-byte character
                                                                 ' takes two pitches. Bytes of 1, 2 and 1 put the
                                                                 ' characters at 0, 1 and 3 pitches.
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), SsG)
                                                             Next
                                                         Else
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), 0, SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), 0, SsG)
                                                             Next
                                                         End If
                                                     Case Else
@@ -595,12 +595,12 @@ Partial Class dRSectionWarifuFormat
                                                         If CType(row(PD_IMAGEDATAwFont), Font).GdiVerticalFont Then
                                                             '縦数字の場合（符号から縦に表示されるので修正）09/18
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), SsG)
                                                             Next
                                                         Else
                                                             '横数字の場合（符号から横に表示するので修正）09/18
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), 0, SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), 0, SsG)
                                                             Next
                                                         End If
                                                 End Select
@@ -636,21 +636,21 @@ Partial Class dRSectionWarifuFormat
                                                     Case 90, 270
                                                         If CType(row(PD_IMAGEDATAwFont), Font).GdiVerticalFont Then
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), SsG)
                                                             Next
                                                         Else
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), 0, SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), 0, SsG)
                                                             Next
                                                         End If
                                                     Case Else
                                                         If CType(row(PD_IMAGEDATAwFont), Font).GdiVerticalFont Then
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), SsG)
                                                             Next
                                                         Else
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), 0, SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), 0, SsG)
                                                             Next
                                                         End If
 
@@ -734,21 +734,21 @@ Partial Class dRSectionWarifuFormat
                                                     Case 90, 270
                                                         If CType(row(PD_IMAGEDATAwFont), Font).GdiVerticalFont Then
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), SsG)
                                                             Next
                                                         Else
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), 0, SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), 0, SsG)
                                                             Next
                                                         End If
                                                     Case Else
                                                         If CType(row(PD_IMAGEDATAwFont), Font).GdiVerticalFont Then
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, 0, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), SsG)
                                                             Next
                                                         Else
                                                             For i = 0 To KariMoji.Length - 1
-                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i).ToString), 0, SsG)
+                                                                gr.DrawString(KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), myBrush, Ddx_Zent * P_SJis.GetByteCount(KariMoji.Substring(0, i)), 0, SsG)
                                                             Next
                                                         End If
                                                 End Select
@@ -856,8 +856,8 @@ Partial Class dRSectionWarifuFormat
                                         Dim Suii_Hha As Single = 0
 
                                         For i = 0 To KariMoji.Length - 1
-                                            Suii_Hha = gr.MeasureString(Suii_H3 & KariMoji.Substring(i, 1).ToString, CType(row(PD_IMAGEDATAwFont), Font), 5000, SsG).Width
-                                            Suii_Hha = gr.MeasureString(Suii_H3 & KariMoji.Substring(i, 1).ToString, CType(row(PD_IMAGEDATAwFont), Font), 5000, SsG).Width
+                                            Suii_Hha = gr.MeasureString(Suii_H3 & KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), 5000, SsG).Width
+                                            Suii_Hha = gr.MeasureString(Suii_H3 & KariMoji.Substring(i, 1), CType(row(PD_IMAGEDATAwFont), Font), 5000, SsG).Width
                                             ' The line is broken just before the character that
                                             ' would make it too wide, and the text so far is drawn
                                             ' first.
