@@ -383,7 +383,7 @@ Partial Friend Class FRCard
             Else
 
                 For Each ctl As Control In Me.Controls
-                    Select Case ctl.GetType.Name.ToString
+                    Select Case ctl.GetType.Name
                         Case "CS_MaxByteTextBox"
                             With CType(ctl, CS_MaxByteTextBox)
                                 ' Data number to column name: 0 gives D_No, 501 gives W_No, and
@@ -462,7 +462,7 @@ Partial Friend Class FRCard
         ' Handlers are attached only after every field has been filled, so loading the record does
         ' not raise TextChanged, Validating or KeyPress on the boxes.
         For Each ctl As Control In Me.Controls
-            Select Case ctl.GetType.Name.ToString
+            Select Case ctl.GetType.Name
                 Case "CS_MaxByteTextBox"
 
                     With CType(ctl, TextBox)
