@@ -98,7 +98,7 @@ Partial Module BasConst
     Public Const CN_CARDGRID As String = "gridCard"
     ' The joined printer row (PPPrinter or PLPrinter, aliased Prn) of the print-menu queries.
     Public Const PC_FIELDLIST_PRNTERTBL As String = "Prn.*"
-    ' IMM32's IME_CMODE_ROMAN (&H10); BasForm.4 uses it as the caption width in characters.
+    ' IMM32's IME_CMODE_ROMAN (&H10); BasForm.DefaultCardLayout uses it as the caption width in characters.
     Public Const IME_CMODE_ROMAN As Integer = &H10
     Public PD_PRINTIMAGE_COPY, P_PPIMG_FIELD, PD_LicenseXML, PD_MASKLIST_LINE, PD_MASKLIST_CARD As String
     Public PD_MASKLIST_ALL, PD_MSGTITLE, PD_FILENAME_DATAMDB, PD_PRINTAdd1, PD_WINDOWS_VER As String
@@ -234,7 +234,7 @@ Partial Module BasConst
     End Enum
 
     ' ImgType groups of the tally layout editor's handles: 0-5 and 21-29 text or barcode,
-    ' 7 graphics, 11 and 12 images (dRSectionWarifuFormat.8).
+    ' 7 graphics, 11 and 12 images (dRSectionWarifuFormat.MarkerPlacement).
     Enum PRCD_ITM_TYPE
         T_TEXT = 0
         DT_YYYYMMDD = 1

@@ -363,7 +363,7 @@ ERR_FUNCTIONRET:
         PDADAPTER_HOJYO.Dispose()
 
         '親画面
-        PS_MDINORMAL(Me.CustomOwnerForm)   ' Mono leaves it minimised otherwise (BasForm.15)
+        PS_MDINORMAL(Me.CustomOwnerForm)   ' Mono leaves it minimised otherwise (BasForm.MonoWorkarounds)
         ' Closing re-enables the owner form and restores its window state.
         Me.CustomOwnerForm.Enabled = True
 

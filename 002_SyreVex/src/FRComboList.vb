@@ -68,7 +68,7 @@ Public Class FRComboList
         End Select
     End Sub
     Private Sub GridView_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs)
-        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.15)
+        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.MonoWorkarounds)
         Dim Type As PD_XML_MSGBOX_TYPE = Nothing
         With DirectCast(Me.Controls(SDGV), CS_DATAGRIDVIEW)
             ' Only the row just above the new-row placeholder is checked, which is the row the

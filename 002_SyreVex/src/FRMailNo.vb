@@ -184,7 +184,7 @@ ERROR_EXIT:
         DGV = Nothing
     End Sub
     Private Sub GridView_CellValidating(ByVal sender As Object, ByVal e As DataGridViewCellValidatingEventArgs)
-        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.15)
+        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.MonoWorkarounds)
         Dim MSGITEM As basXML.PD_XML_MSGBOX_TYPE = Nothing
         ' The checks below run only while the current row is the last data row, directly above the
         ' new row. Edits to earlier rows skip them.

@@ -496,7 +496,7 @@ L0:
         SCOBTABLE.Dispose()                                     ' テーブル開放
         SCMDBLD.Dispose()
         PDADAPTER_HOJYO.Dispose()
-        PS_MDINORMAL(CustomOwnerForm)                           ' オーナーフォームの状態を元に戻す (Mono: BasForm.15)
+        PS_MDINORMAL(CustomOwnerForm)                           ' オーナーフォームの状態を元に戻す (Mono: BasForm.MonoWorkarounds)
         CustomOwnerForm.Enabled = True                          ' オーナーをアクティブに設定
     End Sub
 

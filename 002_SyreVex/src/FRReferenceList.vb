@@ -79,7 +79,7 @@ Public Class FRReferenceList
     End Sub
 
     Private Sub GridView_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs)
-        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.15)
+        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.MonoWorkarounds)
 
         '変更後処理
         Dim wk_MSGBOX As New PD_XML_MSGBOX_TYPE

@@ -31,7 +31,7 @@ Partial Public Class FSFormat
         For Each f As Form In FMMain.MdiChildren
             ' Every child named fSPset is restored to normal size, not only the first one.
             If f.Name = "fSPset" Then
-                PS_MDINORMAL(f)   ' Mono leaves it minimised otherwise (BasForm.15)
+                PS_MDINORMAL(f)   ' Mono leaves it minimised otherwise (BasForm.MonoWorkarounds)
             End If
         Next
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Values of the layout-row columns that the designer's preview (FSFormat.4) tests by name. They
+''' Values of the layout-row columns that the designer's preview (FSFormat.PreviewDrawing) tests by name. They
 ''' are the numbers stored in PPImg/PLImg rows and tested as literals elsewhere.
 ''' </summary>
 Public Class VP

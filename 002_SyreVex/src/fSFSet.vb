@@ -732,7 +732,7 @@ Public Class fSFset
         If S_CLOSECHECK Then                'クローズの時は処理しない(不要となる)
             Exit Sub
         End If
-        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.15)
+        If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.MonoWorkarounds)
         Dim dgv As CS_DATAGRIDVIEW = CType(Me.Controls(S_DGVITEM), CS_DATAGRIDVIEW)
         ' Rows with an empty F_Name are not checked at all.
         If dgv.Rows(e.RowIndex).Cells("F_Name").FormattedValue.ToString = "" Then

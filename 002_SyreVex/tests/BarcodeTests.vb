@@ -31,7 +31,7 @@ Public Class BarcodeTests
             ", " & dataNo & ", 100, '" & text & "', -16777216, 2, " & type & ", " & width & ", " & height & ", 1, 2, '', 2, 2, 99, 9" & String.Concat(Enumerable.Repeat(", 0", 26)) & ")", 0)
     End Sub
 
-    ' The layout rows as the print menu reads them (DrPrintMenu.6: the PPImg columns that PS_PRINTFORMATFIELDID listed,
+    ' The layout rows as the print menu reads them (DrPrintMenu.PreparationSetting: the PPImg columns that PS_PRINTFORMATFIELDID listed,
     ' whose indexes PD_IMAGEDATA_* are), the item of bar type "type" drawn alone at 300 dpi on a page in millimetres.
     Private Shared Function Draw(type As Integer, text As String) As Bitmap
         Dim ids = PS_PRINTFORMATFIELDID()

@@ -184,7 +184,7 @@ Public Class FileTests
     <InlineData("080-0831", "北海道帯広市稲田町", "南七線 西28", "08008317-28")>
     Public Sub CustomerCode_TakesTheAddressNumber(post As String, town As String, rest As String, code As String)
         Exec(Dir & "_MailFile.mdb", "INSERT INTO YBNO_ALL (YBNO, Fadr) VALUES ('" & post.Replace("-", "") & "', '" & town & "')")
-        ' As the card's field calculation (BasForm.7) calls it, with the postal dictionary open.
+        ' As the card's field calculation (BasForm.DataLookups) calls it, with the postal dictionary open.
         BasConst.PDCONNECTION_POST.Open()
         Assert.Equal(code, basKeisan.PF_YBCODERET(post, town & rest))
         BasConst.PDCONNECTION_POST.Close()

@@ -373,7 +373,7 @@ Public Class SettingsTests
     End Sub
 
     ' C3: the designer's 計算式 (right-click) on the added 氏名 lists the formula kinds (dSCalculation, from
-    ' TorbenorSetting.xml); 部分列 from the 1st character, 3 of them, is saved (F7) as the print code (BasInsatu.6) reads it.
+    ' TorbenorSetting.xml); 部分列 from the 1st character, 3 of them, is saved (F7) as the print code (BasInsatu.GraphicsAndValues) reads it.
     <Fact>
     Public Sub LayoutDesigner_CalculationIsSavedWithTheChosenKind()
         Dim ps As fSPset = Nothing, fs = DesignName(ps)
@@ -463,7 +463,7 @@ Public Class SettingsTests
 
     ' C11: a data-linkage definition (MS8A01, F1:新規) saved with no number gets the program's message; filled in, with an
     ' output row whose value is the field 氏名 double-clicked in the data items, it is saved into SWDataLinkage and
-    ' SWDataLinkageField, its kind 項目 under the code the output (Drprogres.18) reads as a field, and listed.
+    ' SWDataLinkageField, its kind 項目 under the code the output (Drprogres.LinkageOutput) reads as a field, and listed.
     <Fact>
     Public Sub Linkage_SavedDefinitionIsListed()
         Dim fr = Open(Of fSLinkageList)()

@@ -43,7 +43,7 @@ Namespace AdvanceSoftware.VBBarCode4
         Public Property BarWidth As Single
         Public Property TextRenderingHint As Drawing.Text.TextRenderingHint
 
-        ' flag (FSFormat.12 and PS_DOTCKBARCODE pass True) changes nothing here.
+        ' flag (FSFormat.PrintPage and PS_DOTCKBARCODE pass True) changes nothing here.
         Public Function GetBarCodeImage(ByVal format As ImageFormat, Optional ByVal flag As Boolean = False) As Image
             Dim turned As Boolean = Rotate = Rotate.Rotate90 OrElse Rotate = Rotate.Rotate270
             Dim bmp As Bitmap

@@ -1,5 +1,5 @@
 ' Stands in for the AdvanceSoftware VBBarCode4 control: the enums its callers use. The callers spell
-' many values in several ways (BarcodeApi, FSFormat.12, FSFormat.3, dRSectionWarifuFormat.2); every
+' many values in several ways (BarcodeApi, FSFormat.PrintPage, FSFormat.BarcodeDrawing, dRSectionWarifuFormat.ImageDrawing); every
 ' spelling of a value is a member with the same number.
 Namespace AdvanceSoftware.VBBarCode4
 

@@ -2,7 +2,7 @@
 -- (YBNO_ALL, postcode to address; SYANM holds the company of an office postcode), the shipping companies' sorting
 -- tables (YBNO_SHIP), the post offices for sorting (YBNO_KESO), the postage (POSTAGE, POSTAGEDATE) and the date of
 -- the dictionary (_Date), all empty: the postal update fills them. PPTable, PPPrinter and PPImg00001 are the slip
--- layout a new database copies (Drprogres.8): ImgDataNo of a field item is the item number picked for the imported
+-- layout a new database copies (Drprogres.DropNew): ImgDataNo of a field item is the item number picked for the imported
 -- column (3 = 住所1), renumbered to the new field on copy.
 
 CREATE TABLE YBNO_ALL (YBID INTEGER PRIMARY KEY AUTOINCREMENT, YBNO VARCHAR(7), JISCD VARCHAR(10), ADR1 VARCHAR(10),

@@ -1,4 +1,4 @@
--- 楽送.mdb beside the exe: the template copied for every new address database (Drprogres.8 Sretdropfilewrite,
+-- 楽送.mdb beside the exe: the template copied for every new address database (Drprogres.DropNew Sretdropfilewrite,
 -- MiteNor's Convert). It holds the tables the code reads without creating; the data tables (DMData, DHData,
 -- DRData, DWData, DYData, DigitData and their Lines) are made by the job that copies it. An Access file is a
 -- SQLite file behind the Access stand-in (stubs/OleDb): columns are declared with the Jet type names, True is -1.
