@@ -279,7 +279,6 @@ Partial Public Class FSFormat
         g.PageUnit = GraphicsUnit.Millimeter
 
         g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
-        'OL-107
         For i As Integer = 1 To 0 + 50 Step 1   'Y=50
             ' One-digit labels are placed slightly differently from two-digit ones to keep them
             ' lined up with the tick.
@@ -302,7 +301,6 @@ Partial Public Class FSFormat
         g.PageUnit = GraphicsUnit.Millimeter
 
         g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
-        'OL-107
         For i As Integer = 1 To 0 + 50 Step 1
             If i < 10 Then
                 g.DrawString(i.ToString(), f, System.Drawing.Brushes.Black, (i * 10) * S_RATE - 1.0F + sOffset, 0)
