@@ -131,7 +131,6 @@ Public Class dSFileName
 
     End Sub
 
-    '2019/04/12 ADD-S アクセスランタイム版セットアップ＋_不具合対応_No.66
     '=========================================================================================
     ' 機能      : textFileNameフォーカスアウト時処理（textFileName.LostFocus）
     '
@@ -151,6 +150,5 @@ Public Class dSFileName
         ' becomes "a", and "b.MDB" is kept.
         Me.textFileName.Text = Me.textFileName.Text.Replace(".mdb", "")
     End Sub
-    '2019/04/12 ADD-E アクセスランタイム版セットアップ＋_不具合対応_No.66
 
 End Class
