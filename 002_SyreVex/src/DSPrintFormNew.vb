@@ -172,8 +172,8 @@ Partial Public Class DsPrintFormNew
                                           " FROM " & wSQLTABLE
                     basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
                     '登録したフォームのImageテーブルにAutoNoフィールドを追加する
-                    If Not basOledb.PF_TABLE_FIELDCHECK(wSQLTABLE, "AutoNo", 0, Nothing) Then
-                        BasConst.PD_SQLWORK = "Alter Table " & wSQLTABLE & " add Column AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY"
+                    If Not basOledb.PF_TABLE_FIELDCHECK(wSQLTABLE & Format(Integer.Parse(Me.textFormNo.Text), "00000"), "AutoNo", 0, Nothing) Then
+                        BasConst.PD_SQLWORK = "Alter Table " & wSQLTABLE & Format(Integer.Parse(Me.textFormNo.Text), "00000") & " add Column AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY"
                         basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
                     End If
                 End If

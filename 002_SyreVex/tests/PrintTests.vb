@@ -285,4 +285,27 @@ Public Class PrintTests
         menu.Close()
     End Sub
 
+    ' A new slip form (印刷書式設定 → F1:新規) in a database whose template PPImg has no AutoNo (as MiteNor's conversion
+    ' makes it): the form's own layout table, copied from the template, gets the AutoNo, and the template is left as it is.
+    <Fact>
+    Public Sub NewForm_OnATemplateWithoutAutoNo_GivesItsLayoutTableAutoNo()
+        PD_SYORI.sMenuRet = "MS8101"
+        Dim img As New DataTable
+        DirectCast(Activator.CreateInstance(PD_connection_DATA.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "Select * From PPImg", PD_connection_DATA), Common.DbDataAdapter).Fill(img)
+        PF_EXECUTENONQUERY("SELECT " & String.Join(", ", img.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).Where(Function(n) n <> "AutoNo")) & " INTO PPImgOld FROM PPImg", 0)
+        PF_EXECUTENONQUERY("DROP TABLE PPImg", 0)
+        PF_EXECUTENONQUERY("SELECT * INTO PPImg FROM PPImgOld", 0)
+        Dim dlg As New DsPrintFormNew With {.CS_Syori = 0}
+        dlg.Show()
+        Application.DoEvents()
+        dlg.textFormNo.Text = "2"
+        dlg.textFormName.Text = "宛名"
+        dlg.comboPrinter.SelectedItem = "PDF2"
+        dlg.comboPrinter.SelectedItem = "PDF"
+        dlg.buttonOK.PerformClick()
+        Assert.True(Boxes.Texts.Count = 0, String.Join(" | ", Boxes.Texts))
+        Assert.True(PF_TABLE_FIELDCHECK("PPImg00002", "AutoNo", 0, Nothing))
+        Assert.False(PF_TABLE_FIELDCHECK("PPImg", "AutoNo", 0, Nothing))
+    End Sub
+
 End Class
