@@ -600,7 +600,7 @@ Partial Public Class dRSectionWarifuEdit
                                         Else
                                             pOutputPicClone = pOutputPicTemp.Clone(rectclone, pOutputPicTemp.PixelFormat)
                                             pOutputPicClone.MakeTransparent(Color.White)
-                                            g.DrawImage(pOutputPicClone, (rectclone.Width - LengthCount) * BasConst.PD_PIXELSMM_X, 0)
+                                            g.DrawImage(pOutputPicClone, (rectclone.Width - LengthCount) * 0.5F * BasConst.PD_PIXELSMM_X, 0)
                                         End If
 
 

@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports Microsoft.VisualBasic.PowerPacks
 Imports SyreVex
 Imports SyreVex.basOledb
 
@@ -91,6 +92,30 @@ Public Class SectionTests
         Assert.Equal("1000001:1,4,460:3,5,雑:6,7,2",
                      Work("Select Group_Concat(KuwakeKubun & ':' & D) From (Select KuwakeKubun, Group_Concat(Mail_D_No) As D From (Select * From MailData Order By PrintNo) Group By KuwakeKubun Order By Min(KuwakeNo))"))
         Assert.Contains("郵便番号が正しくないデータが1件あります。（）", Boxes.Texts)
+    End Sub
+
+    ' 割付 layout edit (dRSectionWarifuEdit): a centred text field with a fixed letter gap (ImgPich 5 mm, "AB", 10 mm)
+    ' in a 40 mm field at 20 mm is drawn with half the 30 mm slack before it, its ink starting near 35 mm.
+    <Fact>
+    Public Sub WarifuEdit_CentresTextWithALetterGap()
+        Using f As New dRSectionWarifuEdit
+            f.Show()
+            Application.DoEvents()
+            Dim fld = Function(n As String) GetType(dRSectionWarifuEdit).GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim items = CType(fld("S_PRINTIMAGE").GetValue(f), BasConst.PC_PRINTIMAGE_CONTEXT())
+            With items(0)
+                .sDATATYPE = 0 : .sTEXT = "AB" : .sLENG = 2 : .sALIGNMENT = 2 : .sCHARGAP = 5 : .sSCALING = 100 : .sANGLE = 0
+                .sRECTLEFT = 20 : .sRECTTOP = 10 : .sRECTWIDTH = 40 : .sRECTHEIGHT = 8
+                .sFONT = New Drawing.Font("ＭＳ ゴシック", 12) : .sFONTCOLOR = Drawing.Color.Black
+            End With
+            Dim shapes = CType(fld("S_SHAPECONTAINER").GetValue(f), ShapeContainer).Shapes
+            shapes.Clear()
+            shapes.Add(New RectangleShape With {.Tag = 0, .Width = CInt(40 / BasConst.PD_PIXELSMM_X), .Height = CInt(8 / BasConst.PD_PIXELSMM_Y)})
+            GetType(dRSectionWarifuEdit).GetMethod("S_RET_PICPRINT", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
+            Dim img = CType(f.picCps.Image, Drawing.Bitmap)
+            Dim ink = Enumerable.Range(0, img.Width).First(Function(x) Enumerable.Range(0, img.Height).Any(Function(y) img.GetPixel(x, y).A > 0 AndAlso img.GetPixel(x, y).R < 128))
+            Assert.InRange(ink * BasConst.PD_PIXELSMM_X, 34.0, 37.0)
+        End Using
     End Sub
 
 End Class
