@@ -576,8 +576,7 @@ LOCAL_EXIT:
                                 If 1 > intFNoS Or 200 < intFNoS Then
 
                                     '[文字列] Err
-                                    strKeka = Nothing
-                                    Exit For
+                                    GoTo LOCAL_EXIT
 
                                 Else
 

@@ -294,6 +294,20 @@ Public Class SettingsTests
         Assert.False(fr.IsDisposed)
     End Sub
 
+    ' C6: a formula naming the field [300], beyond the 200 fields, is refused at F7 and not saved.
+    <Fact>
+    Public Sub Formula_FieldNumberOutOfRangeRefused()
+        Dim fr = Open(Of fSFCalcu)()
+        Run(fr, "AddNew")
+        fr.gridCalcu.EndEdit()
+        Dim row = CType(fr.gridCalcu.DataSource, DataTable).Rows(0)
+        row("Siki") = "[300]"
+        row("Keka") = "[4]"
+        Run(fr, "Save")
+        Assert.Equal({"設定に不備があります。"}, Boxes.Texts)
+        Assert.Equal("0", Data("Select Count(*) From SMKeisan"))
+    End Sub
+
     ' The layout designer (fSPset F3:編集) on the slip form 1 that the drop job copied from _MailFile.mdb, with the field 氏名
     ' added from 項目追加 (the added item selected).
     Private Shared Function DesignName(ByRef ps As fSPset) As FSFormat
