@@ -713,9 +713,7 @@ Friend Class fSLinkageField
 														' 1 to 200 for "[", and 1 to 200 for "{". Both kinds
 														' are rewritten into strwork as "[NNN]", and every
 														' other character is copied unchanged. A number
-														' outside those ranges clears strwork and ends the
-														' scan, and the checks below run only when strwork
-														' is not Nothing.
+														' outside those ranges rejects the row.
 														For i As Integer = 0 To strSetData.Length - 1
 															
 															If strSetData.Substring(i, 1) = "[" Then
@@ -737,8 +735,7 @@ Friend Class fSLinkageField
 																		Case 0, 501
 																		Case 1 To 200
 																		Case Else
-																			strwork = Nothing
-																			Exit For
+																			GoTo Cannot_Save
 																	End Select
 																	strwork &= "[" & intBracketValue.ToString("000") & "]"
 																Else
@@ -762,8 +759,7 @@ Friend Class fSLinkageField
 																	Select Case intBracketValue
 																		Case 1 To 200
 																		Case Else
-																			strwork = Nothing
-																			Exit For
+																			GoTo Cannot_Save
 																	End Select
 																	strwork &= "[" & intBracketValue.ToString("000") & "]"
 																Else

@@ -546,6 +546,25 @@ Public Class SettingsTests
         Assert.Equal("0.0", d.TextLinkageAlertTime.Text)
     End Sub
 
+    ' C11: an output row of the kind 項目 whose value names the field [300], beyond the 200 fields, is refused with the
+    ' program's message and nothing is saved.
+    <Fact>
+    Public Sub Linkage_FieldNumberOutOfRangeRefused()
+        Dim d = Open(Of fSLinkageField)()
+        d.TextLinkageNo.Text = "1"
+        d.TextLinkageName.Text = "出荷"
+        d.TextLinkagePath.Text = Dir & "出荷.txt"
+        For Each c In {d.ComboLinkageType, d.ComboLinkageCode, d.ComboLinkageWriting, d.ComboLinkageTimeStamp, d.ComboLinkageHeader}
+            c.SelectedIndex = 0
+        Next
+        For Each v In {"LinkageField:お届け先", "DgvCharacter:文字", "DgvFullHalf:変換なし", "LinkageDigit:20", "DgvType:項目", "LinkageValue:[300]"}
+            d.DgvSetting.Rows(0).Cells(v.Split(":"c)(0)).Value = v.Split(":"c)(1)
+        Next
+        Run(d, "Save")
+        Assert.Equal({"設定に不備があります。"}, Boxes.Texts)
+        Assert.Equal("0", Data("Select Count(*) From SWDataLinkage"))
+    End Sub
+
     ' C7: saving the field layout keeps each history row's print date (DHData, rebuilt by the save).
     <Fact>
     Public Sub FieldSet_SaveKeepsThePrintDatesOfTheHistory()
