@@ -836,7 +836,7 @@ COMOUT15:
         '行番号ゼロパディング対応バージョンアップ
         If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("SWInOut", 0, Nothing, True) Then
-            PD_SQLWORK = "Alter Table SWInOut Add Column InOutPrintNoZeroPad  NvarChar(2) '" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutPrintNoZeroPad  NvarChar(2) Default '" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
                 PD_command_DATA.ExecuteNonQueryAsync()
@@ -850,25 +850,25 @@ COMOUT15:
 COMOUT16:
         If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("SWInOut", 0, Nothing, True) Then
-            PD_SQLWORK = "Alter Table SWInOut Add Column InOutFileType  NvarChar(5) " & "'" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutFileType  NvarChar(5) Default " & "'" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
                 PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLWORK = "Alter Table SWInOut Add Column InOutKugiriMoji  NvarChar(5) " & "'" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutKugiriMoji  NvarChar(5) Default " & "'" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
                 PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLWORK = "Alter Table SWInOut Add Column InOutQuotation  NvarChar(10) " & "'" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutQuotation  NvarChar(10) Default " & "'" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
                 PD_command_DATA.ExecuteNonQueryAsync()
             Catch ex As Exception
             End Try
-            PD_SQLWORK = "Alter Table SWInOut Add Column InOutEncode NvarChar(10) " & "'" & "'"
+            PD_SQLWORK = "Alter Table SWInOut Add Column InOutEncode NvarChar(10) Default " & "'" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
                 PD_command_DATA.ExecuteNonQueryAsync()
