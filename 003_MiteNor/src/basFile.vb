@@ -196,7 +196,7 @@ ComOut1:
                             " Add Column ImgTransparent Bit Default 0"                          '追加プログラム
                             Try
                                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                             Catch ux As Exception
                             End Try
                         End If
@@ -209,55 +209,55 @@ ComOut1:
         If PF_TABLE_FIELDCHECK("UserCondition", "OrderBy", 0, Nothing) = False Then
             PD_SQLWORK = "ALTER TABLE UserCondition ADD COLUMN OrderBy Nvarchar(255) Null"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         End If
         'ver1.0.0082までの変更点
         If PF_TABLE_FIELDCHECK("PLTable", "NextPrintNo", 0, Nothing) = False Then          'PLtable次ページ項目の追加
             PD_SQLWORK = "ALTER TABLE PLTable ADD COLUMN NextPrintNo INTEGER DEFAULT 0"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
             PD_SQLWORK = "ALTER TABLE PLTable ADD COLUMN NextPrintCheck Bit DEFAULT 0"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
             PD_SQLWORK = "ALTER TABLE PLTable ADD COLUMN UpdateName NVARCHAR(50) NULL"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
             ' The old hNextCk and hNextNo values must be copied into the new columns before the
             ' drops below. If the order is changed, those values are lost.
             PD_SQLWORK = "UPDATE PLTable SET PLTable.NextPrintCheck = [hNextCk], PLTable.NextPrintNo = [hNextNo];"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
             PD_SQLWORK = "ALTER TABLE PLTable Drop COLUMN hNextCk"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
             PD_SQLWORK = "ALTER TABLE PLTable Drop COLUMN hNextNo"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
             PD_SQLWORK = "ALTER TABLE PLTable Drop COLUMN hRecNam"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         End If
         ' These group defaults are reset every time ComOut1 runs, without any check.
         PD_SQLWORK = "ALTER TABLE PLTable Alter Group1Item Set DEFAULT -1"
         PD_command_DATA.CommandText = PD_SQLWORK
-        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_command_DATA.ExecuteNonQuery()
         PD_SQLWORK = "ALTER TABLE PLTable Alter Group2Item Set DEFAULT -1"
         PD_command_DATA.CommandText = PD_SQLWORK
-        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_command_DATA.ExecuteNonQuery()
         PD_SQLWORK = "ALTER TABLE PLTable Alter Group3Item Set DEFAULT -1"
         PD_command_DATA.CommandText = PD_SQLWORK
-        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_command_DATA.ExecuteNonQuery()
         PD_SQLWORK = "ALTER TABLE PLTable Alter Group4Item Set DEFAULT -1"
         PD_command_DATA.CommandText = PD_SQLWORK
-        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_command_DATA.ExecuteNonQuery()
         PD_SQLWORK = "ALTER TABLE PLTable Alter Group5Item Set DEFAULT -1"
         PD_command_DATA.CommandText = PD_SQLWORK
-        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_command_DATA.ExecuteNonQuery()
         'ver1.0.0088までの変更点
         If PF_TABLE_FIELDCHECK("SWInOut", "InOutBlankLine", 0, Nothing) = False Then         '空行の削除項目の追加
             PD_SQLWORK = "ALTER TABLE SWInOut ADD COLUMN InOutBlankLine BIT DEFAULT 0"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         End If
         'ver1.0.094以降の変更点
         If PF_TABLE_FIELDCHECK("SSSetting", "AutoNo", 0, Nothing) = False Then                   'オートナンバーの追加（２つ手順あり）
@@ -265,20 +265,20 @@ ComOut1:
             ' key.
             PD_SQLWORK = "ALTER TABLE SSSetting ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
             PD_SQLWORK = "ALTER TABLE SSSetting ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         End If
         'バージョン1.0.1.8以降の変更点
         If PF_TABLE_FIELDCHECK("PPPrinter", "DriverData", 0, Nothing) = False Then          'インストールされているプリンタードライバー自動取得機能の追加
             PD_SQLWORK = "Alter Table PPPrinter Add Column DriverData LONGBINARY Null"
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
             Try
                 PD_SQLWORK = "Alter Table PLPrinter Add Column DriverData LONGBINARY Null"
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
                 'すでに登録されていたらエラーになるだけなので、キャッチする
             End Try
@@ -379,7 +379,7 @@ ComOut1:
                         " Add Column ImgLock Bit Default 0"                                 '追加プログラム
                         Try
                             PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                            PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                            PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                         Catch ux As Exception
                         End Try
                 End Select
@@ -404,7 +404,7 @@ ComOut1:
                 Try
                     PD_SQLWORK = "Alter Table SMCARDFORM Alter Column CtlType Integer Default 0"
                     PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                    PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                    PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 Catch ex As Exception
                 End Try
             End If
@@ -414,13 +414,13 @@ ComOut1:
             If PF_TABLE_FIELDCHECK("DYData", "Update_No", 0, Nothing) = False Then
                 PD_SQLWORK = "Alter Table DYData Add Column Update_No Integer Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             End If
             If PF_TABLEEXISTS("DYDataLines", 0, Nothing, True) Then
                 If PF_TABLE_FIELDCHECK("DYDataLines", "Update_No", 0, Nothing) = False Then
                     PD_SQLWORK = "Alter Table DYDataLines Add Column Update_No Integer Default 0"
                     PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                    PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                    PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 End If
             End If
         Catch ex As Exception
@@ -435,49 +435,49 @@ COMOUT2:
             Try
                 PD_SQLWORK = "Alter Table PLTable Alter Column AllHead Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column AllFoot Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column PageHead Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column PageFoot Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group1Head Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group1Foot Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group2Head Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group2Foot Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group3Head Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group3Foot Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group4Head Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group4Foot Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group5Head Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Group5Foot Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                 PD_SQLWORK = "Alter Table PLTable Alter Column Details Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
 
             End Try
@@ -488,7 +488,7 @@ COMOUT3:
             Try
                 PD_SQLWORK = "Alter Table PPPrinter Alter Column margintop Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
@@ -496,7 +496,7 @@ COMOUT3:
             Try
                 PD_SQLWORK = "Alter Table PLPrinter Alter Column margintop Single Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
@@ -506,7 +506,7 @@ COMOUT4:
             Try
                 PD_SQLWORK = "Alter Table PPTable ADD Column Required NVARCHAR(250) NULL"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
@@ -514,7 +514,7 @@ COMOUT4:
             Try
                 PD_SQLWORK = "Alter Table PLTable add Column  Required NVARCHAR(250) NULL"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
@@ -524,7 +524,7 @@ COMOUT5:
             Try
                 PD_SQLWORK = "Alter Table SMMask ADD Column F_Simplicity NVARCHAR(10) NULL"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
@@ -534,7 +534,7 @@ COMOUT6:
             Try
                 PD_SQLWORK = "Alter Table PPTable ADD Column Invisible bit  Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
@@ -542,7 +542,7 @@ COMOUT6:
             Try
                 PD_SQLWORK = "Alter Table PLTable ADD Column Invisible bit  Default 0"
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         End If
@@ -552,13 +552,13 @@ COMOUT7:
         Try
             PD_SQLWORK = "ALTER TABLE SWInOut ADD COLUMN InOutSpaceCut BIT DEFAULT 0"
             PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-            PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+            PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
         Catch ex As Exception
         End Try
         Try
             PD_SQLWORK = "ALTER TABLE SWInOut ADD COLUMN InOutDigitCut BIT DEFAULT 0"
             PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-            PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+            PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
         Catch ex As Exception
         End Try
 COMOUT8:
@@ -567,7 +567,7 @@ COMOUT8:
         Try
             PD_SQLWORK = "ALTER TABLE SWInOut ADD COLUMN InOutFieldCut BIT DEFAULT 0"
             PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-            PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+            PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
         Catch ex As Exception
         End Try
 COMOUT9:
@@ -583,25 +583,25 @@ COMOUT9:
             PD_SQLWORK = "Alter Table " & sTableName & " Drop Column ImgTransparent"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             PD_SQLWORK = "ALTER TABLE " & sTableName & " ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             PD_SQLWORK = "ALTER TABLE " & sTableName & " ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             PD_SQLWORK = "Alter Table " & sTableName & " ADD Column ImgTransparent bit  Default 0"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
             Catch ex As Exception
             End Try
         Next
@@ -615,35 +615,35 @@ COMOUT9:
                     " Alter Column ImgFontSize Single Default 0"
                     Try
                         PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
                     PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgLine Integer Default 0"
                     Try
                         PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
                     PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgBarElementWidth Single Default 0"
                     Try
                         PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
                     PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgBarWidth Single Default 0"
                     Try
                         PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
                     PD_SQLWORK = "Alter Table " & sGetTable.Rows(i).Item("TABLE_NAME").ToString & _
                     " Alter Column ImgBarCharGap Single Default 0"
                     Try
                         PD_command_DATA.CommandText = PD_SQLWORK                     '追加用コマンド
-                        PD_command_DATA.ExecuteNonQueryAsync()                              '追加用コマンドの実行
+                        PD_command_DATA.ExecuteNonQuery()                              '追加用コマンドの実行
                     Catch ux As Exception
                     End Try
             End Select
@@ -662,20 +662,20 @@ COMOUT10:
             PD_SQLWORK = "Alter Table " & sTableName & " Add Column LinkageSetting Long Default 0"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             PD_SQLWORK = "ALTER TABLE " & sTableName & " ADD Column OutputPrinter Bit Default 1"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             ' This sets every row, not only rows added by this step.
             PD_SQLWORK = "Update " & sTableName & " Set LinkageSetting = 0, OutputPrinter = True"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             ' This default applies only to rows inserted later. Existing Null values are filled by
@@ -683,14 +683,14 @@ COMOUT10:
             PD_SQLWORK = "ALTER TABLE " & sTableName & " ALTER Class SET DEFAULT ""1234567890"""
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             ' Only rows with a Null Class are changed, so values that are already set are kept.
             PD_SQLWORK = "Update " & sTableName & " Set Class = 1234567890 Where IsNull(Class)"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
         Next
@@ -709,7 +709,7 @@ COMOUT10:
         PD_SQLWORK += "LinkageCode Byte Null Default 0)"
         Try
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         PD_SQLWORK = "CREATE TABLE SWDataLinkageField ( ID  INTEGER IDENTITY(1,1) PRIMARY KEY, "
@@ -723,7 +723,7 @@ COMOUT10:
         PD_SQLWORK += "LinkageValue NvarChar(255) Null)"
         Try
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         Catch ex As Exception
         End Try
 COMOUT11:
@@ -732,20 +732,20 @@ COMOUT11:
         PD_SQLWORK = "Alter TABLE SWDataLinkage Add Column LinkageAlertTime Single Default 0"
         Try
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         PD_SQLWORK = "Alter TABLE SWDataLinkage Add Column LinkageTimeStampField Long Default -1"
         Try
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         ' This overwrites both values in every existing row.
         PD_SQLWORK = "Update SWDataLinkage Set LinkageTimeStampField = -1, LinkageAlertTime = 0"
         Try
             PD_command_DATA.CommandText = PD_SQLWORK
-            PD_command_DATA.ExecuteNonQueryAsync()
+            PD_command_DATA.ExecuteNonQuery()
         Catch ex As Exception
         End Try
 COMOUT12:
@@ -754,7 +754,7 @@ COMOUT12:
             PD_SQLWORK = "Alter Table SWDropSetting Add Column PostalNormal Bit Default 0"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
         End If
@@ -821,7 +821,7 @@ COMOUT14:
             PD_SQLWORK = "Alter Table SWInOut Add Column InOutNotQuotation Bit Default 0"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
         End If
@@ -830,7 +830,7 @@ COMOUT14:
         ' jumps to COMOUT15 on its next start.
         PD_SQLWORK = "Update SSSetting Set VERSION_INFO=101.0237"
         PD_command_DATA.CommandText = PD_SQLWORK
-        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_command_DATA.ExecuteNonQuery()
         'Ver1.0.1.0237 add end <2016.02.19 ファイルを出力設定による連結項目設定>
 COMOUT15:
         '行番号ゼロパディング対応バージョンアップ
@@ -839,39 +839,39 @@ COMOUT15:
             PD_SQLWORK = "Alter Table SWInOut Add Column InOutPrintNoZeroPad  NvarChar(2) Default '" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
         End If
         ' After this write, the next start jumps to COMOUT16.
         PD_SQLWORK = "Update SSSetting Set VERSION_INFO=101.0245"
         PD_command_DATA.CommandText = PD_SQLWORK
-        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_command_DATA.ExecuteNonQuery()
 COMOUT16:
         If PD_connection_DATA.State = ConnectionState.Closed Then PD_connection_DATA.Open()
         If PF_TABLEEXISTS("SWInOut", 0, Nothing, True) Then
             PD_SQLWORK = "Alter Table SWInOut Add Column InOutFileType  NvarChar(5) Default " & "'" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             PD_SQLWORK = "Alter Table SWInOut Add Column InOutKugiriMoji  NvarChar(5) Default " & "'" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             PD_SQLWORK = "Alter Table SWInOut Add Column InOutQuotation  NvarChar(10) Default " & "'" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             PD_SQLWORK = "Alter Table SWInOut Add Column InOutEncode NvarChar(10) Default " & "'" & "'"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
             ' This maps the old InOutType onto the new columns. Excel gives Excel, '' and ''.
@@ -885,14 +885,14 @@ COMOUT16:
                                 "InOutEncode=IIf(InOutType ='Excel', '', IIf(InOutType ='TextTab', 'Unicode', 'Shift-JIS'))"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
             End Try
         End If
         ' After this write, the next start takes Case Else and returns at once.
         PD_SQLWORK = "Update SSSetting Set VERSION_INFO=101.0246"
         PD_command_DATA.CommandText = PD_SQLWORK
-        PD_command_DATA.ExecuteNonQueryAsync()
+        PD_command_DATA.ExecuteNonQuery()
         '宛先ファイル→出力ファイル対応 Up End 2018.07.13
     End Sub
     ''' <summary>
