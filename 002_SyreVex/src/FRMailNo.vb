@@ -25,8 +25,8 @@ Public Class FRMailNo
                 RET_SAVE()
             Case "Close"
                 ' Close raises FormClosing, which runs RET_SAVE. Closing from the menu therefore
-                ' asks to save first.
-                Me.Close() : MyBase.Dispose()
+                ' asks to save first; a save refused by its checks keeps the form open.
+                Me.Close() : If Not Visible Then MyBase.Dispose()
         End Select
         Exit Sub
 PG_ERR:
@@ -47,10 +47,11 @@ PG_ERR:
 ERROR_EXIT:
     End Sub
     ''' <summary>データをデータベースに保存</summary>
-    Private Sub RET_SAVE()
+    ''' <returns>False when a check refuses the data or the update fails</returns>
+    Private Function RET_SAVE() As Boolean
         ' Only a No answer stops the save; any other result goes on.
         If MsgBoxResult.No = basXML.PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", "Item" & basXML.PF_XMLSTRING_INDEX("Save"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("Run"), _
-                                                 Nothing, Nothing, Nothing, Nothing, Nothing, Nothing) Then Exit Sub
+                                                 Nothing, Nothing, Nothing, Nothing, Nothing, Nothing) Then Return True
         ' EndEdit commits the cell being edited so its value is included in the checks below.
         CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).EndEdit() : Dim CGDV As CS_DATAGRIDVIEW = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
 
@@ -71,7 +72,7 @@ ERROR_EXIT:
                                                                                           "Item" & basXML.PF_XMLSTRING_INDEX("Save"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("NullValue"), _
                                                                                           Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                         MsgBox(MSGITEM.sMSGTEXT.Replace("_LINE_", CStr(ROW + 1)).Replace("_ITEM_", nMSGSTR), MSGITEM.sMSGSTYLE, MSGITEM.sMSGTITLE)
-                        Exit Sub
+                        Exit Function
                     End If
                 Next
             End If
@@ -91,14 +92,14 @@ ERROR_EXIT:
                                     "Item" & basXML.PF_XMLSTRING_INDEX("Save"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("RuleOut1"), _
                                     Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                             MsgBox(MSG.sMSGTEXT.Replace("_LINE_", CStr(ROW + 1)), MSG.sMSGSTYLE, MSG.sMSGTITLE)
-                            Exit Sub
+                            Exit Function
                         ElseIf CDbl(.Rows(ROW).Cells(3).FormattedValue.ToString) > CDbl(.Rows(ROW).Cells(5).FormattedValue.ToString) OrElse _
                                 CDbl(.Rows(ROW).Cells(5).FormattedValue.ToString) > CDbl(.Rows(ROW).Cells(4).FormattedValue.ToString) Then
                             Dim MSG As basXML.PD_XML_MSGBOX_TYPE = basXML.PF_GETXMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Function", _
                                     "Item" & basXML.PF_XMLSTRING_INDEX("Save"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("RuleOut2"), _
                                     Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                             MsgBox(MSG.sMSGTEXT.Replace("_LINE_", CStr(ROW + 1)), MSG.sMSGSTYLE, MSG.sMSGTITLE)
-                            Exit Sub
+                            Exit Function
                         End If
                     Next
                 End If
@@ -139,9 +140,10 @@ ERROR_EXIT:
             ' PS_GRID_USERADDEDROW binds the grid to a copy of the table: the copy is the one saved.
             SCOBTABLE = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).DataSource
             SADP.Update(SCOBTABLE) : COB.Dispose()
+            Return True
         Catch ex As Exception
         End Try
-    End Sub
+    End Function
     ''' <summary>数値項目以外はマスク</summary>
     ''' <param name="sender">呼出元</param>
     ''' <param name="e">KeyPressコントロール</param>
@@ -269,9 +271,9 @@ ERROR_EXIT:
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub FRMailNo_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Every close path runs the save prompt. A No answer or a failed check does not cancel the
-        ' close, so those changes are lost.
-        RET_SAVE()
+        ' Every close path runs the save prompt. A No answer closes without saving; a failed check
+        ' cancels the close, so the changes can be mended.
+        e.Cancel = Not RET_SAVE()
     End Sub
     Private Sub FRMailNo_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Name = "FRMailNo"

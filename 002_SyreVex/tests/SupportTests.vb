@@ -400,6 +400,25 @@ Public Class SupportTests
         Assert.True(g.EditingControl?.Focused)
     End Sub
 
+    ' U7: F12 on a range the save refuses keeps the screen open with the range, and F12 once it is right saves it (the
+    ' close went on after the refusal and the range was lost).
+    <Fact>
+    Public Sub MailNo_CloseRefusedByTheSaveKeepsTheRange()
+        Dim fr = Open(Of FRMailNo)("MS6501")
+        TypeNewRow(Grid(fr), "1", "宅配", "500", "400", "550")
+        Run(fr, "Close")
+        Assert.False(fr.IsDisposed)
+        Dim g = Grid(fr)
+        g.CurrentCell = g(4, 0)
+        If g.EditingControl Is Nothing Then g.BeginEdit(True)
+        g.EditingControl.Text = "599"
+        g.NotifyCurrentCellDirty(True)
+        Run(fr, "Close")
+        Assert.Equal({"保存を実行しますか？", "1行目の範囲が正しくありません。", "保存を実行しますか？"}, Boxes.Texts.Take(3))   ' then the menu's, shown on the close
+        Assert.True(fr.IsDisposed)
+        Assert.Equal("1宅配500.0599.0550.0", Hojyo("Select YMT_ID || YMT_TEXT || YMT_MIN || YMT_MAX || YMT_NO From YMT_QNO"))
+    End Sub
+
     ' U8: the backup from its screen (実行) copies the data folder into the chosen folder; the menu refuses the screen
     ' while a database of the list is in use (its lock file is there).
     <Fact>
