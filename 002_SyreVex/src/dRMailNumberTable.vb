@@ -157,8 +157,8 @@ Public Class dRMailNumberTable
         Dim LTYPE_JHOU As New PD_XML_MSGBOX_TYPE
         Dim LCS_WORK As CS_DATAGRIDVIEW = CType(Me.Controls.Item(S_DGV), CS_DATAGRIDVIEW)
 
-        '行のチェック
-        If LCS_WORK.CurrentRow.Index = LCS_WORK.NewRowIndex - 1 Then
+        '行のチェック (the grid takes no new rows, so every row is checked)
+        If LCS_WORK.CurrentRow.Index <> LCS_WORK.NewRowIndex Then
             '郵便番号
             If e.ColumnIndex = 1 Then
                 ' The ID becomes required as soon as any of columns 2 to 5 in the same row has a

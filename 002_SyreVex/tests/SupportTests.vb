@@ -419,6 +419,24 @@ Public Class SupportTests
         Assert.Equal("1宅配500.0599.0550.0", Hojyo("Select YMT_ID || YMT_TEXT || YMT_MIN || YMT_MAX || YMT_NO From YMT_QNO"))
     End Sub
 
+    ' M26 (問い番号付番 → 連番確認): a range given the number another range has is refused in its cell, and the close keeps the
+    ' numbers apart (the cell's checks never ran, as the grid has no new row, and the close saved two ranges of number 1).
+    <Fact>
+    Public Sub MailNumberTable_RefusesANumberTaken()
+        PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO) Values (1, '赤', 1, 9, 1), (2, '青', 1, 9, 1)", 2, False)
+        Dim fr As New dRMailNumberTable
+        fr.Show()
+        Application.DoEvents()
+        Dim g = Grid(fr)
+        g.CurrentCell = g(1, 1)
+        TypeRow(g, "1")
+        g.CurrentCell = g(2, 1)
+        Application.DoEvents()
+        fr.Close()
+        Assert.Equal("既に登録されています。", Boxes.Texts.FirstOrDefault())
+        Assert.Equal("1,2", Hojyo("Select Group_Concat(YMT_ID) From YMT_QNO"))
+    End Sub
+
     ' U8: the backup from its screen (実行) copies the data folder into the chosen folder; the menu refuses the screen
     ' while a database of the list is in use (its lock file is there).
     <Fact>
