@@ -134,14 +134,14 @@ ERROR_EXIT:
         If Not CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Rows(0).IsNewRow Then CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).CurrentCell = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).Item(1, 0)
         Try
             ' OleDbCommandBuilder builds INSERT, UPDATE and DELETE from the adapter's SELECT. This
-            ' needs that SELECT to return a primary or unique key. Any Update failure is swallowed
-            ' with no message.
+            ' needs that SELECT to return a primary or unique key. An Update failure is shown.
             Dim COB As New OleDbCommandBuilder(SADP)
             ' PS_GRID_USERADDEDROW binds the grid to a copy of the table: the copy is the one saved.
             SCOBTABLE = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW).DataSource
             SADP.Update(SCOBTABLE) : COB.Dispose()
             Return True
         Catch ex As Exception
+            MsgBox("更新エラー" + ex.Message)
         End Try
     End Function
     ''' <summary>数値項目以外はマスク</summary>
@@ -272,7 +272,7 @@ ERROR_EXIT:
     ''' <param name="e"></param>
     Private Sub FRMailNo_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Every close path runs the save prompt. A No answer closes without saving; a failed check
-        ' cancels the close, so the changes can be mended.
+        ' or update cancels the close, so the changes can be mended.
         e.Cancel = Not RET_SAVE()
     End Sub
     Private Sub FRMailNo_Load(sender As Object, e As EventArgs) Handles MyBase.Load

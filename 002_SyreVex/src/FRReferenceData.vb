@@ -45,7 +45,8 @@ Public Class FRReferenceData
 #Region "   機能振り分け処理"
     ''' <summary>
     ''' Dispatches on the menu item's Tag. An unknown or Nothing tag does nothing. Any error raised
-    ''' in a handler without its own Try jumps to L17 and is dropped without a message.
+    ''' in a handler without its own Try, such as a failed update of Save or Sort, jumps to L17 and
+    ''' is shown there.
     ''' </summary>
     Private Sub FUNCTION_RET(Optional strRetSyori As String = Nothing)
         Dim sReturn As String = strRetSyori                         ' 返り文字列
@@ -77,6 +78,7 @@ Public Class FRReferenceData
 
         Exit Sub
 L17:
+        MsgBox("更新エラー" + Err.Description)
     End Sub
 #End Region
 

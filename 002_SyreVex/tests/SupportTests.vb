@@ -237,6 +237,20 @@ Public Class SupportTests
         Assert.Equal("P1Bolt,P2Nut", Hojyo("Select Group_Concat(DSF_001 || DSF_002) From SHFDataList Where ListNo = 9"))
     End Sub
 
+    ' U3/U7: F7 of 参照データ編集 and 問番管理 whose writing fails (the row changed was deleted meanwhile, as by another user
+    ' of the folder) says so (the error was dropped without a word, as if saved).
+    <Fact>
+    Public Sub DataScreens_SaveThatFailsSaysSo()
+        PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO) Values (1, '赤', 1, 9, 1)", 2, False)
+        For Each fr As Form In {OpenParts("(9, '部品', 'P1', 'Bolt')"), Open(Of FRMailNo)("MS6501")}
+            PF_EXECUTENONQUERY("DELETE FROM SHFDataList; DELETE FROM YMT_QNO", 2, False)
+            CType(Grid(fr).DataSource, DataTable).Rows(0)(If(TypeOf fr Is FRMailNo, "YMT_TEXT", "DSF_002")) = "青"
+            Run(fr, "Save")
+        Next
+        Assert.Equal(4, Boxes.Texts.Count)
+        Assert.All({Boxes.Texts(1), Boxes.Texts(3)}, Sub(t) Assert.StartsWith("更新エラー", t))
+    End Sub
+
     ' U2: the entries of an empty list read from a CSV file (F11 データ入力) under its number and name, saved, and written
     ' out again (データ出力) as CSV and as Excel (the list's name for the sheet).
     <Fact>
