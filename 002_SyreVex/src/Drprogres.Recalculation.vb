@@ -350,6 +350,13 @@ calc:                   wkf_flgCheck = False
                         End If
                     End If
                 Next
+                ' The record's recalculated lines are written back to DMDataLines before the next
+                ' record's lines replace them.
+                If PD_SYSTEM_SETTING.sLinesCheck Then
+                    Dim wkf_cb_L As New OleDb.OleDbCommandBuilder(wkf_oleadp_L)
+                    wkf_oleadp_L.Update(wkf_datatable_L_re)
+                    wkf_cb_L.Dispose()
+                End If
                 With progressBar1
                     .Value = .Value + 1
                 End With

@@ -132,6 +132,24 @@ Public Class ProgresTests
         Assert.Same(selection, BasConst.PD_DATATABLE_DATA)
     End Sub
 
+    ' FRSelectBox "ReCalcu" with detail lines: a formula whose target is a line field (品名, F005) is stored in each
+    ' line of the record.
+    <Fact>
+    Public Sub ReCalcu_StoresALineFieldResultInTheDetailLines()
+        basOledb.PF_EXECUTENONQUERY("Create Table DMDataLines (AutoNo INTEGER IDENTITY(1,1) PRIMARY KEY, D_No INTEGER, L_No INTEGER, F005 NVARCHAR(20) NULL)", 0, False)
+        basOledb.PF_EXECUTENONQUERY("Insert Into DMDataLines (D_No, L_No, F005) Values (1, 1, 'a')", 0, False)
+        basOledb.PF_EXECUTENONQUERY("Insert Into DMDataLines (D_No, L_No, F005) Values (1, 2, 'b')", 0, False)
+        ' Lines on, with F005 a line field, as PF_SETMDBCHANGE sets them for such a database.
+        BasConst.PD_SYSTEM_SETTING.sLinesCheck = True
+        BasConst.PD_MASKLIST_LINE = "F005"
+        BasConst.PD_DATATABLE_DATA = Table("Select * From DMData Order By D_No", BasConst.PD_connection_DATA)
+        Dim keisan As New DataTable
+        keisan.Columns.Add("Siki") : keisan.Columns.Add("Keka")
+        keisan.Rows.Add("文[003]", "=[005]")
+        Assert.Equal(0, Run(New dRProgres With {.CustomSyori = "ReCalcu", .CustomDatatable = keisan}))
+        Assert.Equal({"山田太郎", "山田太郎"}, Table("Select F005 From DMDataLines Where D_No = 1 Order By L_No", BasConst.PD_connection_DATA).Rows.Cast(Of DataRow).Select(Function(r) r("F005").ToString()).ToArray())
+    End Sub
+
     ' DrDataCleanResult "DataOutput" to a CSV file: the rows under the columns shown on the result screen.
     <Fact>
     Public Sub DataCleanOutput_WritesTheShownColumnsAsCsv()
