@@ -358,9 +358,11 @@ Partial Public Class Drprogres
                     ElseIf CustomDataCleanIzonMoji Then
                         Dim iRtn As Integer = PF_isGaiji2(WKVal)
                         If 0 <> iRtn Then
-                            IsingInsert = IsingInsert & ",GAIJI"
-                            IsingInsertW = IsingInsertW & ",1"
-                            iChkGaijiid = True
+                            If False = iChkGaijiid Then
+                                IsingInsert = IsingInsert & ",GAIJI"
+                                IsingInsertW = IsingInsertW & ",1"
+                                iChkGaijiid = True
+                            End If
                             If 1 = iRtn Then
                                 comWStr = comWStr & PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", "DrDataCleanResult", "Form", "Text" & PF_XMLSTRING_INDEX("CHKGAIJI"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
                             ElseIf 2 = iRtn Then
