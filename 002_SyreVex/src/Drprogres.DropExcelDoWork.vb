@@ -46,6 +46,8 @@ Partial Public Class Drprogres
         PD_SQLWORK = "Select * From WInport"
         OleDbDataAdapter1 = New System.Data.OleDb.OleDbDataAdapter(PD_SQLWORK, PD_connection_WORK)
         OleDbDataAdapter1.Fill(TF_DENNO)
+        ' The command builder gives the adapter the insert command that its Updates below need.
+        Dim sCB1 As OleDb.OleDbCommandBuilder = New OleDb.OleDbCommandBuilder(OleDbDataAdapter1)
 
         Dim TF_DENNODigit As New DataTable
 

@@ -150,6 +150,23 @@ Public Class ProgresTests
         Assert.Equal({"山田太郎", "山田太郎"}, Table("Select F005 From DMDataLines Where D_No = 1 Order By L_No", BasConst.PD_connection_DATA).Rows.Cast(Of DataRow).Select(Function(r) r("F005").ToString()).ToArray())
     End Sub
 
+    ' The drop job's Excel rows (Sdropexceldowork, given the sheet's data rows and the field table of dRDropFieldSet):
+    ' each row goes to WInport with its D_No.
+    <Fact>
+    Public Sub DropExcelDoWork_WritesTheRowsToWInport()
+        basOledb.PF_EXECUTENONQUERY("Drop Table WInport", 1, False)
+        basOledb.PF_EXECUTENONQUERY("Drop Table WInportMAXDIGIT", 1, False)
+        Dim sheet As New DataTable
+        For Each c In {"A", "B", "C"} : sheet.Columns.Add(c) : Next
+        sheet.Rows.Add("100-0001", "東京都千代田区千代田1-1", "山田太郎")
+        sheet.Rows.Add("530-0001", "大阪府大阪市北区梅田1-1", "鈴木花子")
+        Dim fields As DataTable = TestData.FieldTable()
+        Dim dr As New dRProgres With {.CustomSyori = "DropNew", .CustomDatatable = fields}
+        GetType(dRProgres).GetMethod("Sdropexceldowork", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dr, {New Progress(Of Integer), Threading.CancellationToken.None, 1, sheet, fields})
+        Assert.Equal({"1|100-0001|東京都千代田区千代田1-1|山田太郎", "2|530-0001|大阪府大阪市北区梅田1-1|鈴木花子"},
+                     Table("Select D_No, F001, F002, F003 From WInport Order By D_No", BasConst.PD_connection_WORK).Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray())
+    End Sub
+
     ' DrDataCleanResult "DataOutput" to a CSV file: the rows under the columns shown on the result screen.
     <Fact>
     Public Sub DataCleanOutput_WritesTheShownColumnsAsCsv()
