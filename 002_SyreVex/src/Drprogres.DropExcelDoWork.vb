@@ -188,9 +188,10 @@ Partial Public Class Drprogres
                     Continue For
                 End If
             End If
-            TF_DENNO.Rows.Add()
+            ' The row is kept, since skipped blank rows leave the table's rows behind m.
+            Dim TF_DENNORow As DataRow = TF_DENNO.Rows.Add()
             ' D_No is item 1. cnt grows only for rows that are not skipped as blank.
-            TF_DENNO.Rows(m).Item(1) = cnt
+            TF_DENNORow.Item(1) = cnt
             cnt += 1
             Dim sPost As String
             Dim sAdr1 As String
@@ -275,7 +276,7 @@ Partial Public Class Drprogres
                 End If
                 ' Sheet column n is stored at item n+2, that is F(n+1), because items 0 and 1 are
                 ' AutoNo and D_No.
-                TF_DENNO.Rows(m).Item(n + 2) = sWORK
+                TF_DENNORow.Item(n + 2) = sWORK
                 ' The digit row keeps the widest string itself, measured in Shift-JIS bytes. It is
                 ' turned into a number only after the loop.
                 If (P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item(n + 2).ToString) < P_SJis.GetByteCount(sWORK)) Then
@@ -290,13 +291,13 @@ Partial Public Class Drprogres
             If (True = bMANGAEAN13) Then
                 If (-1 <> IBar) Then
                     If (sPost <> Nothing) Then
-                        TF_DENNO.Rows(m).Item("F" & (IBar + 1).ToString("000")) = PF_YBCODERET(sPost, sAdr1)
+                        TF_DENNORow.Item("F" & (IBar + 1).ToString("000")) = PF_YBCODERET(sPost, sAdr1)
                     End If
                     ' The barcode width is compared in characters, not bytes, unlike the other
                     ' columns. It is measured even when no barcode was built, so a sheet value in
                     ' that column still counts.
-                    If (TF_DENNO.Rows(m).Item("F" & (IBar + 1).ToString("000")).ToString.Length > TF_DENNODigit.Rows(0).Item("F" & (IBar + 1).ToString("000")).ToString.Length) Then
-                        TF_DENNODigit.Rows(0).Item("F" & (IBar + 1).ToString("000")) = TF_DENNO.Rows(m).Item("F" & (IBar + 1).ToString("000"))
+                    If (TF_DENNORow.Item("F" & (IBar + 1).ToString("000")).ToString.Length > TF_DENNODigit.Rows(0).Item("F" & (IBar + 1).ToString("000")).ToString.Length) Then
+                        TF_DENNODigit.Rows(0).Item("F" & (IBar + 1).ToString("000")) = TF_DENNORow.Item("F" & (IBar + 1).ToString("000"))
                     End If
                 End If
             End If
@@ -320,7 +321,7 @@ Partial Public Class Drprogres
                     If (sKnm2.Length < iKeisyoString) Then
                         'sKeisyoString文字数未満のとき
                         sKnm2 &= "  " & sKeisyoString
-                        TF_DENNO.Rows(m).Item("F" & (IKnm2 + 1).ToString("000")) = sKnm2
+                        TF_DENNORow.Item("F" & (IKnm2 + 1).ToString("000")) = sKnm2
                         If (P_SJis.GetByteCount(sKnm2.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IKnm2 + 1).ToString("000")).ToString)) Then
                             TF_DENNODigit.Rows(0).Item("F" & (IKnm2 + 1).ToString("000")) = sKnm2
                         End If
@@ -331,7 +332,7 @@ Partial Public Class Drprogres
                         If (sKeisyoString <> sKnm2.Substring(sKnm2.Length - iKeisyoString)) Then
                             '敬称が付加されていないとき
                             sKnm2 &= "  " & sKeisyoString
-                            TF_DENNO.Rows(m).Item("F" & (IKnm2 + 1).ToString("000")) = sKnm2
+                            TF_DENNORow.Item("F" & (IKnm2 + 1).ToString("000")) = sKnm2
                             If (P_SJis.GetByteCount(sKnm2.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IKnm2 + 1).ToString("000")).ToString)) Then
                                 TF_DENNODigit.Rows(0).Item("F" & (IKnm2 + 1).ToString("000")) = sKnm2
                             End If
@@ -342,7 +343,7 @@ Partial Public Class Drprogres
                     If (sKnm1.Length < iKeisyoString) Then
                         'sKeisyoString文字数未満のとき
                         sKnm1 &= "  " & sKeisyoString
-                        TF_DENNO.Rows(m).Item("F" & (IKnm1 + 1).ToString("000")) = sKnm1
+                        TF_DENNORow.Item("F" & (IKnm1 + 1).ToString("000")) = sKnm1
                         If (P_SJis.GetByteCount(sKnm1.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IKnm1 + 1).ToString("000")).ToString)) Then
                             TF_DENNODigit.Rows(0).Item("F" & (IKnm1 + 1).ToString("000")) = sKnm1
                         End If
@@ -350,7 +351,7 @@ Partial Public Class Drprogres
                         If (sKeisyoString <> sKnm1.Substring(sKnm1.Length - iKeisyoString)) Then
                             '敬称が付加されていないとき
                             sKnm1 &= "  " & sKeisyoString
-                            TF_DENNO.Rows(m).Item("F" & (IKnm1 + 1).ToString("000")) = sKnm1
+                            TF_DENNORow.Item("F" & (IKnm1 + 1).ToString("000")) = sKnm1
                             If (P_SJis.GetByteCount(sKnm1.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IKnm1 + 1).ToString("000")).ToString)) Then
                                 TF_DENNODigit.Rows(0).Item("F" & (IKnm1 + 1).ToString("000")) = sKnm1
                             End If
@@ -361,7 +362,7 @@ Partial Public Class Drprogres
                     If (sHnm4.Length < iKeisyoString) Then
                         'sKeisyoString文字数未満のとき
                         sHnm4 &= "  " & sKeisyoString
-                        TF_DENNO.Rows(m)("F" & (IHnm4 + 1).ToString("000")) = sHnm4
+                        TF_DENNORow("F" & (IHnm4 + 1).ToString("000")) = sHnm4
                         If (P_SJis.GetByteCount(sHnm4.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IHnm4 + 1).ToString("000")).ToString)) Then
                             TF_DENNODigit.Rows(0).Item("F" & (IHnm4 + 1).ToString("000")) = sHnm4
                         End If
@@ -369,7 +370,7 @@ Partial Public Class Drprogres
                         If (sKeisyoString <> sHnm4.Substring(sHnm4.Length - iKeisyoString)) Then
                             '敬称が付加されていないとき
                             sHnm4 &= "  " & sKeisyoString
-                            TF_DENNO.Rows(m)("F" & (IHnm4 + 1).ToString("000")) = sHnm4
+                            TF_DENNORow("F" & (IHnm4 + 1).ToString("000")) = sHnm4
                             If (P_SJis.GetByteCount(sHnm4.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IHnm4 + 1).ToString("000")).ToString)) Then
                                 TF_DENNODigit.Rows(0).Item("F" & (IHnm4 + 1).ToString("000")) = sHnm4
                             End If
@@ -380,7 +381,7 @@ Partial Public Class Drprogres
                     If (sHnm3.Length < iKeisyo) Then
                         'iKeisyo文字数未満のとき
                         sHnm3 &= "  " & sKeisyo
-                        TF_DENNO.Rows(m).Item("F" & (IHnm3 + 1).ToString("000")) = sHnm3
+                        TF_DENNORow.Item("F" & (IHnm3 + 1).ToString("000")) = sHnm3
                         If (P_SJis.GetByteCount(sHnm3.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IHnm3 + 1).ToString("000")).ToString)) Then
                             TF_DENNODigit.Rows(0).Item("F" & (IHnm3 + 1).ToString("000")) = sHnm3
                         End If
@@ -388,7 +389,7 @@ Partial Public Class Drprogres
                         If (sKeisyo <> sHnm3.Substring(sHnm3.Length - iKeisyo)) Then
                             '敬称が付加されていないとき
                             sHnm3 &= "  " & sKeisyo
-                            TF_DENNO.Rows(m).Item("F" & (IHnm3 + 1).ToString("000")) = sHnm3
+                            TF_DENNORow.Item("F" & (IHnm3 + 1).ToString("000")) = sHnm3
                             If (P_SJis.GetByteCount(sHnm3.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IHnm3 + 1).ToString("000")).ToString)) Then
                                 TF_DENNODigit.Rows(0).Item("F" & (IHnm3 + 1).ToString("000")) = sHnm3
                             End If
@@ -399,7 +400,7 @@ Partial Public Class Drprogres
                     If (sHnm2.Length < iKeisyo) Then
                         'iKeisyo文字数未満のとき
                         sHnm2 &= "  " & sKeisyo
-                        TF_DENNO.Rows(m).Item("F" & (IHnm2 + 1).ToString("000")) = sHnm2
+                        TF_DENNORow.Item("F" & (IHnm2 + 1).ToString("000")) = sHnm2
                         If (P_SJis.GetByteCount(sHnm2.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IHnm2 + 1).ToString("000")).ToString)) Then
                             TF_DENNODigit.Rows(0).Item("F" & (IHnm2 + 1).ToString("000")) = sHnm2
                         End If
@@ -407,7 +408,7 @@ Partial Public Class Drprogres
                         If (sKeisyo <> sHnm2.Substring(sHnm2.Length - iKeisyo)) Then
                             '敬称が付加されていないとき
                             sHnm2 &= "  " & sKeisyo
-                            TF_DENNO.Rows(m).Item("F" & (IHnm2 + 1).ToString("000")) = sHnm2
+                            TF_DENNORow.Item("F" & (IHnm2 + 1).ToString("000")) = sHnm2
                             If (P_SJis.GetByteCount(sHnm2.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IHnm2 + 1).ToString("000")).ToString)) Then
                                 TF_DENNODigit.Rows(0).Item("F" & (IHnm2 + 1).ToString("000")) = sHnm2
                             End If
@@ -418,7 +419,7 @@ Partial Public Class Drprogres
                     If (sHnm1.Length < iKeisyo) Then
                         'iKeisyo文字数未満のとき
                         sHnm1 &= "  " & sKeisyo
-                        TF_DENNO.Rows(m).Item("F" & (IHnm1 + 1).ToString("000")) = sHnm1
+                        TF_DENNORow.Item("F" & (IHnm1 + 1).ToString("000")) = sHnm1
                         If (P_SJis.GetByteCount(sHnm1.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IHnm1 + 1).ToString("000")).ToString)) Then
                             TF_DENNODigit.Rows(0).Item("F" & (IHnm1 + 1).ToString("000")) = sHnm1
                         End If
@@ -426,7 +427,7 @@ Partial Public Class Drprogres
                         If (sKeisyo <> sHnm1.Substring(sHnm1.Length - iKeisyo)) Then
                             '敬称が付加されていないとき
                             sHnm1 &= "  " & sKeisyo
-                            TF_DENNO.Rows(m).Item("F" & (IHnm1 + 1).ToString("000")) = sHnm1
+                            TF_DENNORow.Item("F" & (IHnm1 + 1).ToString("000")) = sHnm1
                             If (P_SJis.GetByteCount(sHnm1.ToString) > P_SJis.GetByteCount(TF_DENNODigit.Rows(0).Item("F" & (IHnm1 + 1).ToString("000")).ToString)) Then
                                 TF_DENNODigit.Rows(0).Item("F" & (IHnm1 + 1).ToString("000")) = sHnm1
                             End If
@@ -435,7 +436,7 @@ Partial Public Class Drprogres
                 End If
             End If
             If ("" <> sAdr2) Then
-                TF_DENNO.Rows(m).Item("F" & (sDatatable.Rows.Count + 1).ToString("000")) = sAdr2
+                TF_DENNORow.Item("F" & (sDatatable.Rows.Count + 1).ToString("000")) = sAdr2
             End If
             ' This fires at m = 0, 5000, 10000 and so on.
             If (0 = (m Mod 5000)) Then

@@ -151,14 +151,18 @@ Public Class ProgresTests
     End Sub
 
     ' The drop job's Excel rows (Sdropexceldowork, given the sheet's data rows and the field table of dRDropFieldSet):
-    ' each row goes to WInport with its D_No.
-    <Fact>
-    Public Sub DropExcelDoWork_WritesTheRowsToWInport()
+    ' each row goes to WInport with its D_No; with blank lines skipped (システム設定), a blank row between them takes none.
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub DropExcelDoWork_WritesTheRowsToWInport(blankLine As Boolean)
+        BasConst.PD_SYSTEM_SETTING.sBlankLine = blankLine
         basOledb.PF_EXECUTENONQUERY("Drop Table WInport", 1, False)
         basOledb.PF_EXECUTENONQUERY("Drop Table WInportMAXDIGIT", 1, False)
         Dim sheet As New DataTable
         For Each c In {"A", "B", "C"} : sheet.Columns.Add(c) : Next
         sheet.Rows.Add("100-0001", "東京都千代田区千代田1-1", "山田太郎")
+        If blankLine Then sheet.Rows.Add("", "", "")
         sheet.Rows.Add("530-0001", "大阪府大阪市北区梅田1-1", "鈴木花子")
         Dim fields As DataTable = TestData.FieldTable()
         Dim dr As New dRProgres With {.CustomSyori = "DropNew", .CustomDatatable = fields}
