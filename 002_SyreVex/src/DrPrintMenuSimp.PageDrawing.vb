@@ -471,7 +471,7 @@ Partial Public Class DrPrintMenuSimp
                             Me.S_PRINTPAGES = 0                                     ' 次ページなし
                         Else
                             Me.S_SETINDEX += 1
-                            Me.S_PRINTPAGES = CInt(Me.textPages.Text)
+                            Me.S_PRINTPAGES = If(Nothing = Me.textPages.Text, 1, CInt(Me.textPages.Text))
                         End If
                     Else
                         If (Me.S_IDXSTART >= S_IDXEND) Then
@@ -479,7 +479,7 @@ Partial Public Class DrPrintMenuSimp
                         Else
                             Me.S_IDXSTART += 1
                             Me.S_SETINDEX = S_ARRYID(Me.S_IDXSTART)
-                            Me.S_PRINTPAGES = CInt(Me.textPages.Text)
+                            Me.S_PRINTPAGES = If(Nothing = Me.textPages.Text, 1, CInt(Me.textPages.Text))
                         End If
                     End If
                 End If

@@ -105,4 +105,38 @@ Public Class SimpleCardTests
         Assert.Equal("りんご", PF_EXECUTESCALAR("Select F005 From DWDataLines Where D_No = 2 And L_No = 1", 1))
     End Sub
 
+    ' 一括印刷 (AllPrint) of the list (MS0601, FRList) whose rows are records 1 and 2, both naming 伝票: the print menu's
+    ' copy-count box emptied (one copy of each record) and F5:印刷 print both records (the empty box was converted for
+    ' the second record, which threw, and the job stopped after the first page with an error).
+    <Fact>
+    Public Sub ListAllPrint_WithTheCopyCountEmpty_PrintsEveryRecord()
+        PF_EXECUTENONQUERY("Update SSSetting Set LAYOUT_FIELD = 'F004'", 0, False)
+        PF_EXECUTENONQUERY("Update DMData Set F004 = '伝票'", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        TestData.ShowMain()
+        BasConst.PD_SYORI.sMenuRet = "MS0601"
+        Dim fr As New FRList With {.MdiParent = SyreVex.My.MyProject.Forms.FMMain}
+        fr.Show()
+        Application.DoEvents()
+        Dim dgv = CType(fr.Controls("DgvData"), DataGridView)
+        For Each no In {"1", "2"}
+            dgv.CurrentCell = dgv.Rows(CInt(no) - 1).Cells("D_No")
+            dgv.Focus() : dgv.BeginEdit(True) : dgv.EditingControl.Text = no : dgv.NotifyCurrentCellDirty(True)
+            dgv.CurrentCell = dgv.Rows(CInt(no)).Cells("F003")
+        Next
+        Dim before As String() = TestData.Pages()
+        TestData.OnDialog(Of DrPrintMenuSimp)(Sub(m)
+                                                  m.textPages.Focus()
+                                                  m.textPages.Text = ""
+                                                  m.textStart.Focus()
+                                                  m.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick()
+                                                  m.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "Close").PerformClick()
+                                              End Sub)
+        TestData.Click("AllPrint")
+        Dim text As String = TestData.Printed(before, "大阪府大阪市北区梅田1-1")
+        Assert.Contains("東京都千代田区千代田1-1", text)
+        Assert.Contains("大阪府大阪市北区梅田1-1", text)
+        Assert.All(Boxes.Texts, Sub(t) Assert.DoesNotContain("できませんでした", t))
+    End Sub
+
 End Class
