@@ -625,6 +625,8 @@ Partial Public Class DrPrintMenuSimp
         ' Nothing is rebuilt until a numeric form number is present.
         If Nothing = Me.textFormNo.Text Then Exit Sub
         If IsNumeric(Me.textFormNo.Text) = False Then Exit Sub
+        ' Nor while the copy count is neither empty nor a whole number.
+        If Nothing <> Me.textPages.Text AndAlso Integer.TryParse(Me.textPages.Text, Nothing) = False Then Exit Sub
 
         If Me.S_PAGCHANGE = True Then
             Me.S_PAGCHANGE = False

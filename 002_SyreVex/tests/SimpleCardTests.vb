@@ -139,4 +139,33 @@ Public Class SimpleCardTests
         Assert.All(Boxes.Texts, Sub(t) Assert.DoesNotContain("できませんでした", t))
     End Sub
 
+    ' A copy count that is no whole number (a) typed into the card's print menu and left for another box: no error (it
+    ' was read by Integer.Parse inside the box's Validated handler, whose exception left the menu).
+    <Fact>
+    Public Sub PrintMenu_CopyCountNotANumber_IsLeftWithoutAnError()
+        Dim find = OpenFind()
+        find.Controls("textD_No").Text = "2"
+        TestData.Click("FindRun")
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        Dim errors As New List(Of Exception)
+        Dim caught As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
+        AddHandler Application.ThreadException, caught
+        Dim left As Boolean = False
+        TestData.OnDialog(Of DrPrintMenuSimp)(Sub(m)
+                                                  Try
+                                                      m.textPages.Focus()
+                                                      m.textPages.Text = "a"
+                                                      m.checkHistory.Focus()
+                                                      left = True
+                                                  Finally
+                                                      m.textPages.Text = "1"      ' the menu closed (its close validates the box)
+                                                      m.Close()
+                                                  End Try
+                                              End Sub)
+        TestData.Click("PrintMenu")
+        RemoveHandler Application.ThreadException, caught
+        Assert.Empty(errors)
+        Assert.True(left)
+    End Sub
+
 End Class
