@@ -2687,6 +2687,9 @@ Partial Friend Class FRCardSimp
                     SPRINTDOC.PrinterSettings.PrinterName = SPRINTERTABLE.Rows(0).Item("PrinterName").ToString
                 End If
 
+            Else
+                ' Without a default printer row PREVIEW_CREATE has no row to lay out from.
+                GoTo PREVIEWRESET
             End If
             SADP.Dispose()
             'SET処理=====================================================================

@@ -168,4 +168,33 @@ Public Class SimpleCardTests
         Assert.True(left)
     End Sub
 
+    ' The card of a record on 伝票, and in its layout box the form 伝票2 picked, which has no default printer row: no
+    ' error, and the card shows no preview, so that 印刷 is refused (the preview thread read the missing row, and its
+    ' exception came back through the Async Sub onto the screen's thread: .NET's unhandled-exception box, and the card
+    ' kept showing the preview of 伝票).
+    <Fact>
+    Public Sub LayoutPicked_FormWithoutADefaultPrinter_ShowsNoPreview()
+        Dim find = OpenFind("Insert Into PPTable (FormNo, FormName, FormPcnt) Values (2, '伝票2', 1)",
+                            "Insert Into PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, DefaultCheck) Values (2, '伝票2', 1, 'PDF', 'A4', False)",
+                            "Update SMMask Set F_Simplicity = '編集'", "Update SMMask Set F_Setting = '印刷ＰＦ' Where F_No = 4")
+        find.Controls("textD_No").Text = "2"
+        TestData.Click("FindRun")
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
+        Dim preview = card.Controls.OfType(Of PrintPreviewControl)().Single()
+        Assert.NotNull(preview.Document)
+        Dim errors As New List(Of Exception)
+        Dim caught As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
+        AddHandler Application.ThreadException, caught
+        Dim box = card.Controls.OfType(Of ComboBox)().Single()
+        box.Focus()
+        box.DroppedDown = True
+        box.SelectedIndex = box.FindStringExact("伝票2")
+        box.DroppedDown = False
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next
+        RemoveHandler Application.ThreadException, caught
+        Assert.Empty(errors)
+        Assert.Null(preview.Document)
+    End Sub
+
 End Class
