@@ -2999,9 +2999,10 @@ PREVIEWRESET:
 
     '並列データ対応
     Private Async Sub PREPARETION(ByVal bolSyori As Boolean)
-        ' Task.Run starts PREVIEW_CREATE on a thread-pool thread. An Async Sub cannot be awaited
-        ' by its caller, so no caller learns when the preview is ready.
-        Dim prepareTask As Task = System.Threading.Tasks.Task.Run(AddressOf PREVIEW_CREATE)
+        ' PREVIEW_CREATE is queued to this screen's thread, which owns the preview control, so runs
+        ' follow one another. An Async Sub cannot be awaited by its caller, so no caller learns
+        ' when the preview is ready.
+        Dim prepareTask As Task = System.Threading.Tasks.Task.Factory.StartNew(AddressOf PREVIEW_CREATE, Threading.CancellationToken.None, TaskCreationOptions.None, TaskScheduler.FromCurrentSynchronizationContext())
 
         Await prepareTask
     End Sub

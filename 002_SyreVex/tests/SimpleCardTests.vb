@@ -39,7 +39,7 @@ Public Class SimpleCardTests
         find.Controls("textD_No").Text = "2"
         TestData.Click("FindRun")
         Assert.NotNull(Application.OpenForms.OfType(Of FRCardSimp)().LastOrDefault())
-        ' The card builds its preview on another thread; 印刷 is refused until it has one.
+        ' The card builds its preview once its screen is idle; 印刷 is refused until it has one.
         For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next
         ' F5:印刷 on the print menu, and the menu closed.
         TestData.OnDialog(Of DrPrintMenuSimp)(Sub(m)
@@ -62,7 +62,7 @@ Public Class SimpleCardTests
         Dim find = OpenFind("Update PPImg00001 Set ImgFontName = 'ＭＳ 明朝'")
         find.Controls("textD_No").Text = "2"
         TestData.Click("FindRun")
-        For i = 1 To 40 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        For i = 1 To 40 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
         Assert.Single(Boxes.Texts, Function(t) t.StartsWith("次のフォントがありません。"))
     End Sub
 
@@ -75,7 +75,7 @@ Public Class SimpleCardTests
         find.Controls("textField1").Text = "%0001"
         TestData.Click("FindRun")
         TestData.Click("DataRet")
-        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
         TestData.Click("PageDown")
         Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
         Assert.Equal("3", card.Controls("textD_No").Text)
@@ -93,7 +93,7 @@ Public Class SimpleCardTests
         Dim find = OpenFind()
         find.Controls("textD_No").Text = "2"
         TestData.Click("FindRun")
-        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
         TestData.OnDialog(Of FRLines)(Sub(d)
                                           Dim g = CType(d.Controls("LineGrid"), DataGridView)
                                           g.CurrentCell = g(g.Columns("F005").Index, 0)
@@ -146,7 +146,7 @@ Public Class SimpleCardTests
         Dim find = OpenFind()
         find.Controls("textD_No").Text = "2"
         TestData.Click("FindRun")
-        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
         Dim errors As New List(Of Exception)
         Dim caught As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
         AddHandler Application.ThreadException, caught
@@ -169,7 +169,7 @@ Public Class SimpleCardTests
     End Sub
 
     ' The card of a record on 伝票, and in its layout box the form 伝票2 picked, which has no default printer row: no
-    ' error, and the card shows no preview, so that 印刷 is refused (the preview thread read the missing row, and its
+    ' error, and the card shows no preview, so that 印刷 is refused (the preview's build read the missing row, and its
     ' exception came back through the Async Sub onto the screen's thread: .NET's unhandled-exception box, and the card
     ' kept showing the preview of 伝票).
     <Fact>
@@ -179,7 +179,7 @@ Public Class SimpleCardTests
                             "Update SMMask Set F_Simplicity = '編集'", "Update SMMask Set F_Setting = '印刷ＰＦ' Where F_No = 4")
         find.Controls("textD_No").Text = "2"
         TestData.Click("FindRun")
-        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview thread
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
         Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
         Dim preview = card.Controls.OfType(Of PrintPreviewControl)().Single()
         Assert.NotNull(preview.Document)
@@ -195,6 +195,25 @@ Public Class SimpleCardTests
         RemoveHandler Application.ThreadException, caught
         Assert.Empty(errors)
         Assert.Null(preview.Document)
+    End Sub
+
+    ' The card's preview is built on the screen's thread: with cross-thread calls checked (as .NET checks them under a
+    ' debugger) the card shows its preview and its paper notice without an error (built on a worker thread, the notice's
+    ' box and the preview control were used from there, and the check threw).
+    <Fact>
+    Public Sub Find_PreviewIsBuiltOnTheScreensThread()
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            Dim find = OpenFind()
+            find.Controls("textD_No").Text = "2"
+            TestData.Click("FindRun")
+            For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
+        Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
+        Assert.NotNull(card.Controls.OfType(Of PrintPreviewControl)().Single().Document)
+        Assert.All(Boxes.Texts, Sub(t) Assert.DoesNotContain("できませんでした", t))
     End Sub
 
 End Class
