@@ -106,9 +106,11 @@ Partial Public Class DrPrintMenuSimp
             Next
 
         Else
-            ReDim SFncEnabled(FMMain.FncMenu.Items.Count - 1)
+            ' Under Mono ShowDialog has disabled the main window, whose strip then reads disabled: nothing is kept or
+            ' turned off (kept as off, the close left the owner's strip off for good).
+            ReDim SFncEnabled(If(FMMain.Enabled, FMMain.FncMenu.Items.Count, 0) - 1)
 
-            For i = 0 To FMMain.FncMenu.Items.Count - 1
+            For i = 0 To SFncEnabled.Length - 1
                 SFncEnabled(i) = FMMain.FncMenu.Items.Item(i).Name & "=" & FMMain.FncMenu.Items.Item(i).Enabled
                 FMMain.FncMenu.Items.Item(i).Enabled = False
             Next

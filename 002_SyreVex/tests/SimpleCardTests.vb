@@ -216,4 +216,21 @@ Public Class SimpleCardTests
         Assert.All(Boxes.Texts, Sub(t) Assert.DoesNotContain("できませんでした", t))
     End Sub
 
+    ' The card's function strip after 印刷's menu has printed and closed: its items are on again (under Mono the menu,
+    ' shown by ShowDialog, read them off from the main window its modal loop had disabled, and left them off).
+    <Fact>
+    Public Sub PrintMenu_LeavesTheCardsStripOn()
+        Dim find = OpenFind()
+        find.Controls("textD_No").Text = "2"
+        TestData.Click("FindRun")
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+        Dim before As String() = TestData.Pages()
+        TestData.OnDialog(Of DrPrintMenuSimp)(Sub(m) m.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick())
+        TestData.Click("PrintMenu")
+        Assert.Contains("大阪府大阪市北区梅田1-1", TestData.Printed(before, "大阪府大阪市北区梅田1-1"))
+        Dim strip = SyreVex.My.MyProject.Forms.FMMain.FncMenu
+        Assert.True(strip.Enabled)
+        Assert.All(strip.Items.Cast(Of ToolStripItem)().Where(Function(x) {"PrintMenu", "Search", "Close"}.Contains(x.Name)), Sub(x) Assert.True(x.Enabled, x.Name))
+    End Sub
+
 End Class
