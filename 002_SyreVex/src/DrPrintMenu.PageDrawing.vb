@@ -731,6 +731,8 @@ Partial Public Class DrPrintMenu
     Private Sub TextPages_Validated(ByVal Sender As System.Object, ByVal e As System.EventArgs)
         If "" = Me.TextFormNo.Text Then Exit Sub
         If Not IsNumeric(Me.TextFormNo.Text) Then Exit Sub
+        ' A copy count that is neither empty nor a whole number leaves the preview as it is.
+        If "" <> Me.TextPages.Text AndAlso Not Integer.TryParse(Me.TextPages.Text, Nothing) Then Exit Sub
         If Not SPagChange Then Exit Sub
 
         SPagChange = False

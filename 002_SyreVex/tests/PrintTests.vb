@@ -285,6 +285,21 @@ Public Class PrintTests
         menu.Close()
     End Sub
 
+    ' A copy count that is no whole number (a) left in the card's print menu: no error (it was read by Integer.Parse
+    ' inside the box's Validated handler, whose exception left the menu).
+    <Fact>
+    Public Sub CardMenu_CopyCountNotANumber_IsLeftWithoutAnError()
+        TestData.OpenNew()
+        PF_EXECUTENONQUERY("INSERT INTO DWData (W_No, D_No, F002) VALUES (1, 1, '東京都千代田区千代田1')", 1)
+        Dim menu As SyreVex.DrPrintMenu = CardMenu(0)
+        menu.Show()
+        Application.DoEvents()
+        menu.TextPages.Text = "a"
+        GetType(Control).GetMethod("OnValidated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(menu.TextPages, {EventArgs.Empty})
+        menu.TextPages.Text = "1"
+        menu.Close()
+    End Sub
+
     ' A new slip form (印刷書式設定 → F1:新規) in a database whose template PPImg has no AutoNo (as MiteNor's conversion
     ' makes it): the form's own layout table, copied from the template, gets the AutoNo, and the template is left as it is.
     <Fact>
