@@ -32,6 +32,15 @@ Public Class SimpleCardTests
         Return find
     End Function
 
+    ' The card of record 2 (検索発行 by 登録番号, after OpenFind's SQL), once its preview has been built.
+    Private Shared Function OpenCard(ParamArray sql As String()) As FRCardSimp
+        Dim find = OpenFind(sql)
+        find.Controls("textD_No").Text = "2"
+        TestData.Click("FindRun")
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+        Return Application.OpenForms.OfType(Of FRCardSimp)().Last()
+    End Function
+
     <Fact>
     Public Sub PrintMenu_PrintsTheRecord()
         Dim before As String() = TestData.Pages()
@@ -90,10 +99,7 @@ Public Class SimpleCardTests
     <Fact>
     Public Sub Lines_KeepsTheTypedLine()
         TestData.LinesField()
-        Dim find = OpenFind()
-        find.Controls("textD_No").Text = "2"
-        TestData.Click("FindRun")
-        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+        OpenCard()
         TestData.OnDialog(Of FRLines)(Sub(d)
                                           Dim g = CType(d.Controls("LineGrid"), DataGridView)
                                           g.CurrentCell = g(g.Columns("F005").Index, 0)
@@ -143,10 +149,7 @@ Public Class SimpleCardTests
     ' was read by Integer.Parse inside the box's Validated handler, whose exception left the menu).
     <Fact>
     Public Sub PrintMenu_CopyCountNotANumber_IsLeftWithoutAnError()
-        Dim find = OpenFind()
-        find.Controls("textD_No").Text = "2"
-        TestData.Click("FindRun")
-        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+        OpenCard()
         Dim errors As New List(Of Exception)
         Dim caught As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
         AddHandler Application.ThreadException, caught
@@ -174,13 +177,9 @@ Public Class SimpleCardTests
     ' kept showing the preview of 伝票).
     <Fact>
     Public Sub LayoutPicked_FormWithoutADefaultPrinter_ShowsNoPreview()
-        Dim find = OpenFind("Insert Into PPTable (FormNo, FormName, FormPcnt) Values (2, '伝票2', 1)",
+        Dim card = OpenCard("Insert Into PPTable (FormNo, FormName, FormPcnt) Values (2, '伝票2', 1)",
                             "Insert Into PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, DefaultCheck) Values (2, '伝票2', 1, 'PDF', 'A4', False)",
                             "Update SMMask Set F_Simplicity = '編集'", "Update SMMask Set F_Setting = '印刷ＰＦ' Where F_No = 4")
-        find.Controls("textD_No").Text = "2"
-        TestData.Click("FindRun")
-        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
-        Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
         Dim preview = card.Controls.OfType(Of PrintPreviewControl)().Single()
         Assert.NotNull(preview.Document)
         Dim errors As New List(Of Exception)
@@ -204,10 +203,7 @@ Public Class SimpleCardTests
     Public Sub Find_PreviewIsBuiltOnTheScreensThread()
         Control.CheckForIllegalCrossThreadCalls = True
         Try
-            Dim find = OpenFind()
-            find.Controls("textD_No").Text = "2"
-            TestData.Click("FindRun")
-            For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+            OpenCard()
         Finally
             Control.CheckForIllegalCrossThreadCalls = False
         End Try
@@ -220,10 +216,7 @@ Public Class SimpleCardTests
     ' shown by ShowDialog, read them off from the main window its modal loop had disabled, and left them off).
     <Fact>
     Public Sub PrintMenu_LeavesTheCardsStripOn()
-        Dim find = OpenFind()
-        find.Controls("textD_No").Text = "2"
-        TestData.Click("FindRun")
-        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+        OpenCard()
         Dim before As String() = TestData.Pages()
         TestData.OnDialog(Of DrPrintMenuSimp)(Sub(m) m.fncMenu.Items.Cast(Of ToolStripItem)().First(Function(x) CStr(x.Tag) = "PrintGo").PerformClick())
         TestData.Click("PrintMenu")
