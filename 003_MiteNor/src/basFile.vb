@@ -288,9 +288,9 @@ ComOut1:
             ' example, D:\Data\ and Main give D:\Data\_PrinterSetting\Main\.
             sDataPath = PD_SYSTEM_SETTING.sDataFolder & "_PrinterSetting\" _
                 & PD_SYSTEM_SETTING.sMdbName & "\"                                            'かり印刷設定ファイルを取得し、空のレコードに格納する
-            ' This leaves PS_VERUP itself, not just this block. None of the later steps and none
-            ' of the VERSION_INFO writes run in this call, so the stored version stays unchanged.
-            If Not PF_FOLDEREXISTS(sDataPath) Then Exit Sub                                         '該当のフォルダーが無ければ、処理せず抜ける
+            ' Without the folder only this block's copying is skipped; the added columns stay empty
+            ' and the later steps still run.
+            If Not PF_FOLDEREXISTS(sDataPath) Then GoTo PRINTERSET_END                              '該当のフォルダーが無ければ、処理せず抜ける
             Dim sFilePath As String = ""                                                            'ファイルパスの格納
             Dim sFormNo As Integer = 0                                                         '帳票NOの取得
             Dim sSetNo As Integer = 0                                                          '設定項目NOの取得
@@ -370,6 +370,7 @@ ComOut1:
             sysBuilder.Dispose()
             dataAdapter.Dispose()
         End If
+PRINTERSET_END:
         If PF_TABLE_FIELDCHECK("PPImg", "ImgLock", 0, Nothing) = False Then          'ロックカラムフィールドチェック
             sGetTable = PD_connection_DATA.GetSchema("Tables")                              'テーブル一覧の格納
             For i = 0 To sGetTable.Rows.Count - 1                                               'テーブル数分ループ

@@ -95,6 +95,13 @@ Public Class JobTests
             Assert.Equal(Columns(t), Columns(t & "00001"))
         Next
         PD_connection_DATA.Close()
+        ' An older list whose printers have no DriverData yet, on a machine without its _PrinterSetting folder: the step
+        ' adds the column, leaves the rows as they are, and the later steps run on to the last version.
+        Use(Path.Combine(Save, "仕入先.mdb"))
+        PF_EXECUTENONQUERY("ALTER TABLE PPPrinter DROP COLUMN DriverData", 0)
+        PS_VERUP()
+        PD_connection_DATA.Close()
+        Assert.Equal("101.0246", Saved("仕入先", "Select VERSION_INFO From SSSetting"))
     End Sub
 
     <Fact>
