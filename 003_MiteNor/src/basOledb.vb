@@ -636,9 +636,8 @@ Exit_Sub:
 
         Dim PD_VW_TASKTBL As New DataView        'データビュー
 
-        ' This is the table's shared default view, so the F_No filter stays on ActTbl.DefaultView
-        ' after return.
-        PD_VW_TASKTBL = ActTbl.DefaultView       'データテーブルの内容をデータビューに
+        ' A view of its own, so the F_No filter and the Dispose leave ActTbl.DefaultView as it was.
+        PD_VW_TASKTBL = New DataView(ActTbl)     'データテーブルの内容をデータビューに
 
         With PD_VW_TASKTBL
             .RowFilter = "F_No=" & CInt(Mid(SachFld, 6))

@@ -57,4 +57,16 @@ Public Class OledbTests
         Assert.Empty(Boxes.Texts)
     End Sub
 
+    <Fact>
+    Public Sub DblFldBe_FindsTheFieldAndLeavesTheCallersView()
+        Dim t As New DataTable
+        t.Columns.Add("F_No", GetType(Integer))
+        t.Rows.Add(1)
+        t.Rows.Add(2)
+        Assert.True(PF_DBLFLDBE(t, "Field2"))
+        Assert.False(PF_DBLFLDBE(t, "Field3"))
+        Assert.Equal("", t.DefaultView.RowFilter)
+        Assert.Equal(2, t.DefaultView.Count)
+    End Sub
+
 End Class
