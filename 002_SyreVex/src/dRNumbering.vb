@@ -60,7 +60,7 @@ Public Class dRNumbering
 
         ' The last item is always 初期値指定, because Load adds it after every counter item.
         If comboSelect.SelectedIndex = comboSelect.Items.Count - 1 Then
-            If textStart.Text = "" Then
+            If Not IsNumeric(textStart.Text) Then
                 basXML.PF_XMLMSGBOX(BasConst.PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name,
                             "Control", "Item" & basXML.PF_XMLSTRING_INDEX("buttonRun"),
                             "MsgBox" & basXML.PF_XMLSTRING_INDEX("NothingStart"),
@@ -74,8 +74,7 @@ Public Class dRNumbering
         If textStart.Text = "" Then
             customStart = 0
         Else
-            ' CInt raises an exception on non-numeric text and rounds decimals to even, so "2.5"
-            ' gives 2.
+            ' CInt rounds decimals to even, so "2.5" gives 2. Non-numeric text is stopped above.
             customStart = CInt(textStart.Text)
         End If
 

@@ -321,18 +321,27 @@ Public Class SelectTests
         Assert.Equal("1,2", PF_EXECUTESCALAR("Select Group_Concat(D_No) From (Select D_No From DMData Order By D_No)", 0, False))
     End Sub
 
-    ' M30: the master's 連番付加 (dRNumbering) run with nothing chosen gives its first message and stays open, running nothing.
-    <Fact>
-    Public Sub Numbering_WantsAFieldBeforeItRuns()
+    ' M30: the master's 連番付加 (dRNumbering) run with nothing chosen gives its first message and stays open, running nothing;
+    ' so does 初期値指定 with a start that is empty or no number.
+    <Theory>
+    <InlineData("", "", "項目を選択してください。")>
+    <InlineData("氏名", "", "開始番号を入力してください。")>
+    <InlineData("氏名", "abc", "開始番号を入力してください。")>
+    Public Sub Numbering_WantsAFieldBeforeItRuns(field As String, start As String, message As String)
         OpenAll("MS0401")
         Dim open As Boolean
         OnDialog(Of dRNumbering)(Sub(d)
+                                     If field <> "" Then
+                                         d.comboField.Text = field
+                                         d.comboSelect.SelectedIndex = d.comboSelect.Items.Count - 1     ' 初期値指定
+                                         d.textStart.Text = start
+                                     End If
                                      d.buttonRun.PerformClick()
                                      open = d.Visible
                                      d.buttonCancel.PerformClick()
                                  End Sub)
         Click("Numbering")
-        Assert.Equal({"項目を選択してください。"}, Boxes.Texts)
+        Assert.Equal({message}, Boxes.Texts)
         Assert.True(open)
     End Sub
 
