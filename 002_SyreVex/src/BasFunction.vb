@@ -519,9 +519,9 @@ PERR:   MsgBox("外字確認処理エラー(PF_isGaiji)" & vbCrLf & Err.Number &
                     End If
                 Else
                     If PD_SYSTEM_SETTING.sYBDICNEW Then
-                        StrADDRESS4 = "SYANM Is Null And ADR1 = '" & StrADDRESSs1 & "' AND Fadr = '"
+                        StrADDRESS4 = "SYANM Is Null And Fadr = '"
                     Else
-                        StrADDRESS4 = "ADR1 = '" & StrADDRESSs1 & "' AND Fadr = '"
+                        StrADDRESS4 = "Fadr = '"
                     End If
                 End If
 

@@ -194,6 +194,24 @@ Public Class ProgresTests
                      File.ReadAllLines(Dir & "結果.csv", Encoding.GetEncoding("Shift_JIS")))
     End Sub
 
+    ' DrDataClean "Run" on the master (MS0401) with 郵便番号と住所の照合 (郵便番号, 住所1) and 郵便番号推測: a record whose
+    ' postal code the dictionary lacks gets the code of its address, one without its prefecture too, whether or not
+    ' 大字・字 are dropped.
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub DataClean_GuessesThePostalCodeOfTheAddress(azaRemove As Boolean)
+        BasConst.PD_SYORI.sMenuRet = "MS0401"
+        basOledb.PF_EXECUTENONQUERY("Update DMData Set F001 = '100-9999', F002 = '千代田区千代田1-1' Where D_No = 1", 0, False)
+        BasConst.PDCOMMAND_POST.CommandText = "Insert Into YBNO_ALL (YBNO, ADR1, ADR2, ADR3, Fadr) Values ('1000001', '東京都', '千代田区', '千代田', '千代田区千代田')"
+        BasConst.PDCOMMAND_POST.Connection.Open()
+        BasConst.PDCOMMAND_POST.ExecuteNonQuery()
+        BasConst.PDCOMMAND_POST.Connection.Close()
+        Assert.Equal(0, Run(New dRProgres With {.CustomSyori = "DataClean", .CustomDataCleanMailFile = True, .CustomDataCleanYBNOSUPPORT = True,
+                                                .CustomDataCleanAzaRemove = azaRemove, .CustomDataCleanFieldsMailFile = "[F001],[F002]"}))
+        Assert.Equal("100-0001", Table("Select RAKUSOPOST From DWDataDATACLEAN Where D_No = 1", BasConst.PD_connection_WORK).Rows(0)(0).ToString())
+    End Sub
+
     ' dRDataReadWrite "Run" of a CSV file with a header into the master (MS0401): a number written with a thousands
     ' separator is stored as that number.
     <Fact>
