@@ -1776,7 +1776,7 @@ Partial Friend Class FRCardSimp
             ' does not run Leave again.
             If PF_CALCUCHECK(iForm, False) Then
                 Call PF_FORM_CALCUl(Me, -1, False, Nothing)
-                Call RECORD_DSP(PD_SYORI.sCurrentRow)
+                Call RECORD_DSP(PD_SYORI.sCurrentRow, True)
             End If
 
             '単印刷処理追加

@@ -94,6 +94,32 @@ Public Class SimpleCardTests
         Assert.Equal("伝票", box.Text)
     End Sub
 
+    ' The card of record 3 opened from the list's second row (the three found, in postcode order), its 氏名 typed and left,
+    ' with a formula (SMKeisan: 住所1 = 氏名 & "様"): the card keeps the typed name and shows the result (the record was
+    ' shown again by taking the work row's index for a row of the list, which found record 1 missing from the work rows
+    ' and showed a fresh copy of record 3 as it was in the database).
+    <Fact>
+    Public Sub Formula_OnARecordFromTheList_KeepsTheTypedName()
+        Dim find = OpenFind("Update SMMask Set F_Simplicity = '編集'", "Insert Into SMKeisan (Siki, Keka, RecCk) Values ('文[003]様', '[002]', False)")
+        find.Controls("textField1").Text = "%0001"
+        TestData.Click("FindRun")
+        For i = 1 To 10 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the list's rows
+        Dim grid = CType(Application.OpenForms.OfType(Of FRGrid)().Last().Controls("dgvRead"), DataGridView)
+        grid.CurrentCell = grid(1, 1)
+        TestData.Click("DataRet")
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+        Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
+        Assert.Equal("3", card.Controls("textD_No").Text)
+        Dim name = card.Controls("textField3")
+        name.Focus()
+        name.Text = "田中一"
+        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(name, {EventArgs.Empty})
+        Application.DoEvents()
+        Assert.Equal("田中一", name.Text)
+        Assert.Equal("田中一様", card.Controls("textField2").Text)
+        Assert.Equal(1, BasConst.PD_DATATABLE_WORK.Rows.Count)
+    End Sub
+
     ' F4:明細 on the card of a record with a 明細 field (品名): the lines window opens, and a line typed there and kept by its
     ' F7 (保存) is in the record's work lines (before, the window was made but never shown).
     <Fact>
