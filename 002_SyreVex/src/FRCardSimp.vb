@@ -954,7 +954,7 @@ Partial Friend Class FRCardSimp
                 End If
             End If
         End If
-        Call RECORD_DSP(iRow, False)
+        Call RECORD_DSP(iRow, PD_SYORI.sGridRow < 0)
     End Sub
     Private Function RET_PRINTMENU() As Boolean
         ' With no preview document, because no layout matched or the printer check failed,
