@@ -508,7 +508,7 @@ Partial Friend Class FRCard
 
 
 
-        Call SRecodeDsp(iRow, False)
+        Call SRecodeDsp(iRow, PD_SYORI.sGridRow < 0)
 
     End Sub
     Private Sub SRetAddNew()

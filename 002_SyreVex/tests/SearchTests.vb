@@ -177,6 +177,27 @@ Public Class SearchTests
         Assert.NotNull(Open(Of FRFind)())
     End Sub
 
+    ' M2/M3: after a search that listed records, 新規 from the search screen, saved, and F1:新規 again on the card: PageUp
+    ' goes back to the card saved (the work row's index was taken for a row of the earlier list, which found that
+    ' record missing from the work rows and failed to copy it from list row -1, and the card stayed on the new one).
+    <Fact>
+    Public Sub AddNewTwiceAfterAList_PageUpShowsTheFirstNewCard()
+        Find().Controls("textField1").Text = "%0001"
+        Click("FindRun")
+        Click("DataRet")
+        Click("Search")
+        Click("AddNew")
+        Dim fr = Open(Of FRCard)()
+        fr.Controls("textField3").Text = "新規一"
+        Click("Save")
+        Click("AddNew")
+        fr.Controls("textField3").Text = "新規二"
+        Click("PageUp")
+        Assert.Equal("新規一", fr.Controls("textField3").Text)
+        Assert.Equal("4", fr.Controls("textD_No").Text)
+        Assert.Equal(2, BasConst.PD_DATATABLE_WORK.Rows.Count)
+    End Sub
+
     ' M6/M7: Reserve puts the card into DRData; the reserve list (F9) shows it under its layout, Delete takes one out,
     ' the layout of its grid is saved into SMGridLayout, the last one out closes the list and 検索発行 then keeps F9 off
     ' (also after its message box). Without a layout field 予約一覧 is hidden and F9 opens nothing.
