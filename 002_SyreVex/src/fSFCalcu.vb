@@ -751,7 +751,7 @@ LOCAL_EXIT:
         With gridCalcu
             If .RowCount > 0 Then
                 ' Ends the pending edit on the current row so Update sees it.
-                S_TBLCALCU.Rows(.CurrentRow.Index).EndEdit()
+                CType(.CurrentRow.DataBoundItem, DataRowView).Row.EndEdit()
             End If
         End With
 

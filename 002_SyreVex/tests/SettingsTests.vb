@@ -308,6 +308,26 @@ Public Class SettingsTests
         Assert.Equal("0", Data("Select Count(*) From SMKeisan"))
     End Sub
 
+    ' C6: a formula edited after an earlier row was deleted is saved at F7 with its row's edit still open. The deleted row
+    ' stays in the table until the save, so grid and table rows are no longer at the same index. The row is deleted and
+    ' the edit of the next one begun as .NET's grid does it (Mono's grid deletes no row and writes a cell straight into
+    ' its row).
+    <Fact>
+    Public Sub Formula_EditAfterADeleteIsSaved()
+        PF_EXECUTENONQUERY("Insert Into SMKeisan (Siki, Keka) Values ('[1]', '[4]')", 0)
+        PF_EXECUTENONQUERY("Insert Into SMKeisan (Siki, Keka) Values ('[2]', '[5]')", 0)
+        Dim fr = Open(Of fSFCalcu)()
+        fr.gridCalcu.EndEdit()
+        CType(fr.gridCalcu.DataSource, DataTable).DefaultView(0).Delete()
+        CType(fr.gridCalcu.Rows(0).DataBoundItem, DataRowView).BeginEdit()
+        fr.gridCalcu.CurrentCell = fr.gridCalcu.Rows(0).Cells("Siki")
+        fr.gridCalcu.BeginEdit(True)
+        fr.gridCalcu.EditingControl.Text = "[3]"
+        Run(fr, "Save")
+        Assert.Equal("[3]|[5]", Data("Select Siki & '|' & Keka From SMKeisan"))
+        Assert.Equal("1", Data("Select Count(*) From SMKeisan"))
+    End Sub
+
     ' The layout designer (fSPset F3:編集) on the slip form 1 that the drop job copied from _MailFile.mdb, with the field 氏名
     ' added from 項目追加 (the added item selected).
     Private Shared Function DesignName(ByRef ps As fSPset) As FSFormat
