@@ -181,7 +181,7 @@ Friend Class fSLinkageList
                         ' written as 'A''B'.
                         PD_SQLWORK = "Update SWDataLinkage Set LinkageNo = " & fsInput.customFormNo.ToString & ", LinkageName = '" & fsInput.customFormName.Replace("'", "''") & "' " & _
                             "Where LinkageNo = " & intKey.ToString
-                        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                        If -1 = PF_EXECUTENONQUERY(PD_SQLWORK, 0, True) Then Exit Try
 
                         PD_SQLWORK = "Update SWDataLinkageField Set LinkageNo = " & fsInput.customFormNo.ToString & " " & _
                             "Where LinkageNo = " & intKey.ToString
@@ -200,7 +200,7 @@ Friend Class fSLinkageList
                         "From SWDataLinkage "
                         PD_SQLWORK = PD_SQLWORK &
                             "Where LinkageNo = " & CType(intKey, String)
-                        PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                        If -1 = PF_EXECUTENONQUERY(PD_SQLWORK, 0, True) Then Exit Try
 
                         PD_SQLWORK = "Insert Into SWDataLinkageField ( LinkageNo, LinkageOrder, LinkageField, LinkageCharacter,LinkageFullHalf, LinkageDigit, LinkageType, LinkageValue ) "
                         PD_SQLWORK = PD_SQLWORK &
@@ -270,7 +270,7 @@ Friend Class fSLinkageList
                     ' The definition row and its field rows share LinkageNo, so both tables are
                     ' cleared for the same key.
                     PD_SQLWORK = "Delete * From SWDataLinkage Where LinkageNo = " & intKey.ToString
-                    PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
+                    If -1 = PF_EXECUTENONQUERY(PD_SQLWORK, 0, True) Then Exit Try
                     PD_SQLWORK = "Delete * From SWDataLinkageField Where LinkageNo = " & intKey.ToString
                     PF_EXECUTENONQUERY(PD_SQLWORK, 0, True)
 

@@ -547,6 +547,32 @@ Public Class SettingsTests
         Assert.Equal("出荷|0|0|0", Data("Select LinkageName & '|' & LinkageType & '|' & LinkageFieldDelimiter & '|' & LinkageTextDelimiter From SWDataLinkage Where LinkageNo = 1"))
     End Sub
 
+    ' C11: 変更・複写 of definition 1 to the number 2, or F8 削除 of it chosen by its row header, its first statement (the
+    ' definition's row) refused by the database (here by a trigger, as by a lock), shows the database's message and leaves
+    ' the output rows under number 1 and the definition listed (before, the second statement still moved, copied or
+    ' deleted them).
+    <Theory>
+    <InlineData("ChangeCopy", "buttonChange", "UPDATE")>
+    <InlineData("ChangeCopy", "buttonCopy", "INSERT")>
+    <InlineData("Delete", Nothing, "DELETE")>
+    Public Sub Linkage_ChangeCopyDeleteStopWhenTheDefinitionIsRefused(tag As String, button As String, statement As String)
+        PF_EXECUTENONQUERY("Insert Into SWDataLinkage (LinkageNo, LinkageName) Values (1, '出荷')", 0)
+        PF_EXECUTENONQUERY("Insert Into SWDataLinkageField (LinkageNo, LinkageOrder, LinkageField) Values (1, 1, 'お届け先')", 0)
+        Process.Start("sqlite3", """" & BasConst.PD_FILENAME_DATAMDB & """ ""CREATE TRIGGER Refused BEFORE " & statement &
+                      " ON SWDataLinkage BEGIN SELECT RAISE(ABORT, 'locked'); END""").WaitForExit()
+        Dim fr = Open(Of fSLinkageList)()
+        If button IsNot Nothing Then OnDialog(Of dSPrintFormCopy)(Sub(d)
+                                                                       d.textFormNo.Text = "2"
+                                                                       d.Controls.Find(button, True).OfType(Of Button)().First().PerformClick()
+                                                                   End Sub)
+        Grid(fr).Rows(0).Selected = True
+        Run(fr, tag)
+        Assert.EndsWith("locked", Boxes.Texts.Last())
+        Assert.Equal("1|1", Data("Select Count(*) & '|' & Max(LinkageNo) From SWDataLinkage"))
+        Assert.Equal("1|1", Data("Select Count(*) & '|' & Max(LinkageNo) From SWDataLinkageField"))
+        Assert.Equal(1, Grid(fr).Rows.Count)
+    End Sub
+
     ' C11: F2 変更 (or Enter) in the linkage list with no definition yet does nothing (before, the missing current row
     ' raised out of the command).
     <Fact>
