@@ -181,11 +181,11 @@ L0:
                 ' example, O'Ne becomes Like 'O''Ne%'.
                 dvw.RowFilter = ColNam & " Like '" & SerData.Replace("'", "''") & "%'"
                 If dvw.Count > 0 Then
-                    SortitemData = dgv.CurrentCell.Value.ToString   ' 一致するデータがある
+                    SortitemData = dvw(0)(ColNam).ToString   ' 一致するデータがある
                 Else
                     dvw.RowFilter = ColNam & " >= '" & SerData.Replace("'", "''") & "%'"
                     If dvw.Count > 0 Then
-                        SortitemData = dgv.CurrentCell.Value.ToString   ' 一致するデータがある
+                        SortitemData = dvw(0)(ColNam).ToString   ' 一致するデータがある
                     End If
                 End If
             Else
@@ -194,11 +194,11 @@ L0:
                 If IsNumeric(SerData) Then
                     dvw.RowFilter = ColNam & " = " & SerData
                     If dvw.Count > 0 Then
-                        SortitemData = dgv.CurrentCell.Value.ToString   ' 一致するデータがある
+                        SortitemData = dvw(0)(ColNam).ToString   ' 一致するデータがある
                     Else
                         dvw.RowFilter = ColNam & " >= " & SerData
                         If dvw.Count > 0 Then
-                            SortitemData = dgv.CurrentCell.Value.ToString   ' 一致するデータがある
+                            SortitemData = dvw(0)(ColNam).ToString   ' 一致するデータがある
                         End If
                     End If
                 End If

@@ -215,11 +215,15 @@ Public Class SupportTests
 
     ' U3: F3 検索 for the second row's 項目1, asked with the first row's 項目1 open in its editor, makes the second row
     ' current, and one for a text that nothing matches leaves the rows shown; F7 keeps both rows as they were (under Mono
-    ' the editor put the found text over the first row, and the search without hit left the grid empty).
-    <Fact>
-    Public Sub ReferenceData_SearchFindsTheRowAndLeavesTheOthers()
+    ' the editor put the found text over the first row, and the search without hit left the grid empty); also for P,
+    ' which both rows match, asked with the second row's 項目1 open: the first match is made current (the search took the
+    ' text of the cell the filter left current for its key, the second row's).
+    <Theory>
+    <InlineData(0, "P2", 1)>
+    <InlineData(1, "P", 0)>
+    Public Sub ReferenceData_SearchFindsTheRowAndLeavesTheOthers(row As Integer, key As String, found As Integer)
         Dim fr = OpenParts("(9, '部品', 'P1', 'Bolt'), (9, '部品', 'P2', 'Nut')")
-        Grid(fr).CurrentCell = Grid(fr).Rows(0).Cells(3)
+        Grid(fr).CurrentCell = Grid(fr).Rows(row).Cells(3)
         Grid(fr).BeginEdit(True)
         AddHandler Pick.Tick, Sub()
                                   For Each d In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Text = "参照データ検索").ToArray()
@@ -227,9 +231,9 @@ Public Class SupportTests
                                       d.AcceptButton.PerformClick()
                                   Next
                               End Sub
-        Picked = "P2"
+        Picked = key
         Run(fr, "Search")
-        Assert.Equal(1, Grid(fr).CurrentCell.RowIndex)
+        Assert.Equal(found, Grid(fr).CurrentCell.RowIndex)
         Picked = "Z"
         Run(fr, "Search")
         Assert.Equal({"P1", "P2"}, Grid(fr).Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(3).Value)))
