@@ -188,11 +188,10 @@ ERROR_EXIT:
     Private Sub GridView_CellValidating(ByVal sender As Object, ByVal e As DataGridViewCellValidatingEventArgs)
         If PF_GRID_REFUSEDAGAIN(sender, e) Then Exit Sub   ' Mono validates a refused cell again after its message (BasForm.MonoWorkarounds)
         Dim MSGITEM As basXML.PD_XML_MSGBOX_TYPE = Nothing
-        ' The checks below run only while the current row is the last data row, directly above the
-        ' new row. Edits to earlier rows skip them.
+        ' The checks below run on every data row; the new row is skipped.
         Dim DGV As CS_DATAGRIDVIEW = CType(Me.Controls(SDGV), CS_DATAGRIDVIEW)
         '入力行の場合
-        If DGV.CurrentRow.Index = DGV.NewRowIndex - 1 Then
+        If DGV.CurrentRow.Index <> DGV.NewRowIndex Then
             'Primary KeyのColumn SKeyに対して行う
             If e.ColumnIndex = 1 Then
                 'PrimaryKeyがNullの場合は、業務行がNullかどうかに分岐

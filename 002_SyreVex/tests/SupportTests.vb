@@ -437,6 +437,20 @@ Public Class SupportTests
         Assert.Equal("1宅配500.0599.0550.0", Hojyo("Select YMT_ID || YMT_TEXT || YMT_MIN || YMT_MAX || YMT_NO From YMT_QNO"))
     End Sub
 
+    ' U7: a range's 番号 given the number another range has is refused in its cell, also in a row above the last (the
+    ' cell's checks ran on the last row only, and F7 saved two ranges of number 2).
+    <Fact>
+    Public Sub MailNo_RefusesANumberTakenInAnyRow()
+        PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO) Values (1, '赤', 1, 9, 1), (2, '青', 1, 9, 1)", 2, False)
+        Dim fr = Open(Of FRMailNo)("MS6501"), g = Grid(fr)
+        g.CurrentCell = g(1, 0)
+        TypeRow(g, "2")
+        g.CurrentCell = g(2, 0)
+        Application.DoEvents()
+        Assert.Equal({"既に登録されています。"}, Boxes.Texts)
+        Assert.Equal(1, g.CurrentCell.ColumnIndex)
+    End Sub
+
     ' M26 (問い番号付番 → 連番確認): a range given the number another range has is refused in its cell, and the close keeps the
     ' numbers apart (the cell's checks never ran, as the grid has no new row, and the close saved two ranges of number 1).
     <Fact>
