@@ -216,9 +216,15 @@ ERROR_EXIT:
                 If Nothing = e.FormattedValue.ToString Then Exit Sub
 
                 Dim ROW As Integer
-                ' The key must fit in Integer (at most 2147483647). A longer digit string makes
-                ' CInt throw.
-                Dim SKey As Integer = CInt(e.FormattedValue)
+                ' The key must fit in Integer (at most 2147483647). A longer digit string is refused
+                ' as an empty key is.
+                Dim SKey As Integer
+                If Not Integer.TryParse(e.FormattedValue.ToString, SKey) Then
+                    basXML.PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "DataGridView", _
+                    "Field" & basXML.PF_XMLSTRING_INDEX("1"), "MsgBox" & basXML.PF_XMLSTRING_INDEX("IDNoNull"), _
+                    Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                    e.Cancel = True : Exit Sub
+                End If
                 'Primary Keyが入力されている場合 PrimaryKeyの重複をチェック
                 For ROW = 0 To DGV.Rows.Count - 1 'ROW
                     If ROW <> e.RowIndex Then
