@@ -174,7 +174,14 @@ Public Class dRMailNumberTable
                 End If
                 ' The ID must not repeat in another row; blank IDs in other rows are skipped.
                 If Not e.FormattedValue.ToString = Nothing Then
-                    Dim Li_KOUMOKU = CInt(e.FormattedValue)
+                    ' A number too long for Integer is refused as an empty one is.
+                    Dim Li_KOUMOKU As Integer
+                    If Not Integer.TryParse(e.FormattedValue.ToString, Li_KOUMOKU) Then
+                        PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "DataGridView", "Field" & PF_XMLSTRING_INDEX("1"), "MsgBox" & PF_XMLSTRING_INDEX("IDNoNull"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+
+                        e.Cancel = True
+                        Exit Sub
+                    End If
                     For LI_ROW As Integer = 0 To LCS_WORK.Rows.Count - 1
                         If LI_ROW <> e.RowIndex Then
                             If Not LCS_WORK.Rows(LI_ROW).Cells(1).FormattedValue.ToString = Nothing Then

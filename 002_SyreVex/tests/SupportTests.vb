@@ -451,18 +451,22 @@ Public Class SupportTests
         Assert.Equal(1, g.CurrentCell.ColumnIndex)
     End Sub
 
-    ' U7: a 番号 too long for a number (past 2147483647) is refused by the cell's check with its message, as an empty one,
-    ' when the grid raises the check before it parses the text, as .NET's does (it threw OverflowException; Mono's grid
-    ' parses first and refuses the text without the check).
+    ' U7 and M26 (問い番号付番 → 連番確認): a 番号 too long for a number (past 2147483647) is refused by the cell's check with
+    ' its message, as an empty one, when the grid raises the check before it parses the text, as .NET's does (it threw
+    ' OverflowException; Mono's grid parses first and refuses the text without the check).
     <Fact>
     Public Sub MailNo_RefusesANumberTooLong()
         PF_EXECUTENONQUERY("INSERT INTO YMT_QNO (YMT_ID, YMT_TEXT, YMT_MIN, YMT_MAX, YMT_NO) Values (1, '赤', 1, 9, 1)", 2, False)
-        Dim fr = Open(Of FRMailNo)("MS6501"), g = Grid(fr)
-        g.CurrentCell = g(1, 0)
-        Dim e = CType(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Object() {1, 0, "99999999999"}, Nothing), DataGridViewCellValidatingEventArgs)
-        GetType(FRMailNo).GetMethod("GridView_CellValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr, {g, e})
-        Assert.True(e.Cancel)
-        Assert.Equal({"番号を入力してください。"}, Boxes.Texts)
+        Dim table As New dRMailNumberTable
+        table.Show()
+        For Each fr As Form In {Open(Of FRMailNo)("MS6501"), table}
+            Dim g = Grid(fr)
+            g.CurrentCell = g(1, 0)
+            Dim e = CType(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Object() {1, 0, "99999999999"}, Nothing), DataGridViewCellValidatingEventArgs)
+            fr.GetType().GetMethod("GridView_CellValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fr, {g, e})
+            Assert.True(e.Cancel)
+        Next
+        Assert.Equal({"番号を入力してください。", "番号を入力してください。"}, Boxes.Texts)
     End Sub
 
     ' M26 (問い番号付番 → 連番確認): a range given the number another range has is refused in its cell, and the close keeps the
