@@ -15,8 +15,8 @@ Public Class FRMailNo
     ''' <summary>ファンクションメニュー</summary>
     ''' <param name="strRetSyori">戻り先コード</param>
     Private Sub FUNCTION_RET(Optional ByVal strRetSyori As String = Nothing)
-        ' RET_SAVE has no handler of its own, so any error it raises from the menu ends here
-        ' without a message.
+        ' RET_SAVE shows only its update's errors, so any other error it raises from the menu ends
+        ' here without a message.
         On Error GoTo PG_ERR
         Select Case strRetSyori
             Case "Delete"
