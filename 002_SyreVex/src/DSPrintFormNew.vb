@@ -291,15 +291,18 @@ Partial Public Class DsPrintFormNew
                 BasConst.PD_SQLWORK = BasConst.PD_SQLWORK & " )"
 
                 basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
-                ' With kushizashi checked, FormPcnt is set to 1 on every row of the form table, as
-                ' there is no Where clause.
+                ' With kushizashi checked, FormPcnt is set to 1 on this form's row of the form table.
                 If Me.checkKushizashi.Checked Then
                     wSQLTABLE = "PPTable"
                     If BasConst.PD_SYORI.sMenuRet = "MS8201" Then
                         wSQLTABLE = "PLTable"
                     End If
-                    BasConst.PD_SQLWORK = "Update " & wSQLTABLE & " Set FormPcnt = 1"
-                    basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                    Using wCMD As New OleDbCommand("Update " & wSQLTABLE & " Set FormPcnt = 1 Where FormNo = ?", BasConst.PD_connection_DATA)
+                        wCMD.Parameters.AddWithValue("?", Integer.Parse(Me.textFormNo.Text))
+                        BasConst.PD_connection_DATA.Open()
+                        wCMD.ExecuteNonQuery()
+                        BasConst.PD_connection_DATA.Close()
+                    End Using
                 End If
             Case 1 ' データ更新（更新ボタン）時
                 ' When sSyskbn is 3, an update only changes the row held in CS_DataRows, and no
@@ -421,8 +424,12 @@ Partial Public Class DsPrintFormNew
                         If BasConst.PD_SYORI.sMenuRet = "MS8201" Then
                             wSQLTABLE = "PLTable"
                         End If
-                        BasConst.PD_SQLWORK = "Update " & wSQLTABLE & " Set FormPcnt = 1"
-                        basOledb.PF_EXECUTENONQUERY(BasConst.PD_SQLWORK, 0, False)
+                        Using wCMD As New OleDbCommand("Update " & wSQLTABLE & " Set FormPcnt = 1 Where FormNo = ?", BasConst.PD_connection_DATA)
+                            wCMD.Parameters.AddWithValue("?", Me.CS_FormNo)
+                            BasConst.PD_connection_DATA.Open()
+                            wCMD.ExecuteNonQuery()
+                            BasConst.PD_connection_DATA.Close()
+                        End Using
                     End If
                     ' DefaultCheck comes back as text and is compared with "True". Only the
                     ' default setting is pushed into the open list below.

@@ -323,4 +323,27 @@ Public Class PrintTests
         Assert.False(PF_TABLE_FIELDCHECK("PPImg", "AutoNo", 0, Nothing))
     End Sub
 
+    ' A setting saved with 串刺し checked, for a new slip form 2 (F1:新規) or on form 1's setting (変更): that form's
+    ' FormPcnt becomes 1, and form 3's page count (0, asked at print) is left as it is (every form's was set to 1).
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub FormSetting_WithKushizashi_SetsThePageCountOfThatFormOnly(syori As Byte)
+        PD_SYORI.sMenuRet = "MS8101"
+        PF_EXECUTENONQUERY("UPDATE PPTable SET FormPcnt = 0", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt) VALUES (3, '宛名', 0)", 0)
+        Dim dlg As New DsPrintFormNew With {.CS_Syori = syori, .CS_FormNo = 1, .CS_FormName = "伝票", .CS_SettingNo = 1}
+        dlg.Show()
+        Application.DoEvents()
+        If syori = 0 Then
+            dlg.textFormNo.Text = "2"
+            dlg.textFormName.Text = "宛名2"
+            dlg.comboPrinter.SelectedItem = "PDF2"
+            dlg.comboPrinter.SelectedItem = "PDF"
+        End If
+        dlg.checkKushizashi.Checked = True
+        dlg.buttonOK.PerformClick()
+        Assert.True(Boxes.Texts.Count = 0, String.Join(" | ", Boxes.Texts))
+        Assert.Equal("1", PF_EXECUTESCALAR("SELECT FormPcnt FROM PPTable WHERE FormNo = " & If(syori = 0, "2", "1"), 0))
+        Assert.Equal("0", PF_EXECUTESCALAR("SELECT FormPcnt FROM PPTable WHERE FormNo = 3", 0))
+    End Sub
+
 End Class
