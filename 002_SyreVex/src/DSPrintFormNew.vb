@@ -1038,12 +1038,12 @@ Partial Public Class DsPrintFormNew
                     '縦横逆に対応
                     With S_Doc.DefaultPageSettings.PrinterSettings.DefaultPageSettings
                         If .PaperSize.RawKind = 256 Then ' 用紙サイズが'ユーザー設定の時、用紙サイズが取れないので
-                            Me.textPaperHeight.Text = ((.HardMarginX + .PrintableArea.X + .PrintableArea.Right) * 0.254!).ToString("0.0")
-                            Me.textPaperWidth.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Bottom) * 0.254!).ToString("0.0")
+                            Me.textPaperHeight.Text = ((.HardMarginX + .PrintableArea.X + .PrintableArea.Width) * 0.254!).ToString("0.0")
+                            Me.textPaperWidth.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Height) * 0.254!).ToString("0.0")
                         Else
                             If .PaperSize.RawKind = 257 AndAlso .PaperSize.Kind = PaperKind.Custom Then
-                                Me.textPaperHeight.Text = ((.HardMarginX + .PrintableArea.X + .PrintableArea.Right) * 0.254!).ToString("0.0")
-                                Me.textPaperWidth.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Bottom) * 0.254!).ToString("0.0")
+                                Me.textPaperHeight.Text = ((.HardMarginX + .PrintableArea.X + .PrintableArea.Width) * 0.254!).ToString("0.0")
+                                Me.textPaperWidth.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Height) * 0.254!).ToString("0.0")
                             Else
                                 If .PaperSize.Kind = PaperKind.Custom Then
                                     Me.textPaperHeight.Text = (.PaperSize.Width * 0.254!).ToString("0.0")
@@ -1060,12 +1060,12 @@ Partial Public Class DsPrintFormNew
                     '余白値、用紙サイズ取得
                     With S_Doc.DefaultPageSettings.PrinterSettings.DefaultPageSettings
                         If .PaperSize.RawKind = 256 Then ' 用紙サイズが'ユーザー設定の時、用紙サイズが取れないので
-                            Me.textPaperHeight.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Bottom) * 0.254!).ToString("0.0")
-                            Me.textPaperWidth.Text = ((.HardMarginX + .PrintableArea.X + .PrintableArea.Right) * 0.254!).ToString("0.0")
+                            Me.textPaperHeight.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Height) * 0.254!).ToString("0.0")
+                            Me.textPaperWidth.Text = ((.HardMarginX + .PrintableArea.X + .PrintableArea.Width) * 0.254!).ToString("0.0")
                         Else
                             If .PaperSize.RawKind = 257 AndAlso .PaperSize.Kind = PaperKind.Custom Then
-                                Me.textPaperHeight.Text = ((.HardMarginX + .PrintableArea.X + .PrintableArea.Bottom) * 0.254!).ToString("0.0")
-                                Me.textPaperWidth.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Right) * 0.254!).ToString("0.0")
+                                Me.textPaperHeight.Text = ((.HardMarginY + .PrintableArea.Y + .PrintableArea.Height) * 0.254!).ToString("0.0")
+                                Me.textPaperWidth.Text = ((.HardMarginX + .PrintableArea.X + .PrintableArea.Width) * 0.254!).ToString("0.0")
                             Else
                                 If .PaperSize.Kind = PaperKind.Custom Then
                                     Me.textPaperHeight.Text = (.PaperSize.Height * 0.254).ToString("0.0")
