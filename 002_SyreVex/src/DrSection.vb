@@ -1061,6 +1061,10 @@ L2:
                 .Rows(0).Item("DocBarCode") = checkBarCode.Checked
                 .Rows(0).Item("DocXXDsp") = checkXXDsp.Checked
                 .Rows(0).Item("DocDiscount") = comboDiscount.SelectedIndex
+                ' An empty or non-numeric count falls back to 10, the box's default.
+                If Not Integer.TryParse(textNumOfKuwake.Text, Nothing) Then
+                    textNumOfKuwake.Text = "10"
+                End If
                 .Rows(0)("SectionNumOfKuwake") = textNumOfKuwake.Text
                 .Rows(0)("SectionKugiriMoji") = TextKugiriMoji.Text
                 .Rows(0)("SectionKugiriPos") = ComboKugiriPos.SelectedIndex

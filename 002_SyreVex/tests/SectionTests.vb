@@ -64,6 +64,16 @@ Public Class SectionTests
         Assert.Equal({"区番号のテーブルがありません。郵便辞書を更新してください。", "処理を実行しますか？", "処理が完了しました。"}, Boxes.Texts)
     End Sub
 
+    ' 区分枚数 cleared or not a number runs with the box's default 10 (it was put into the Int32 column as it was, which
+    ' threw out of 区分実行): no prefix has 10 records, so every record is 雑, and 10 is kept for the next run.
+    <Theory, InlineData(""), InlineData("a")>
+    Public Sub SectionRun_WithTheCountClearedOrNotANumber_RunsWithTen(count As String)
+        Assert.True(Run(Sub(d) d.textNumOfKuwake.Text = count))
+        Assert.Equal({"雑", "雑", "雑"}, Fr.dgvSelect.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("KuwakeKubun").Value)))
+        Assert.Equal(10, BasConst.PD_DATATABLE_SECTIONSET.Rows(0)("SectionNumOfKuwake"))
+        Assert.Equal("処理が完了しました。", Boxes.Texts.Last())
+    End Sub
+
     ' No digit checked gives the program's message and runs nothing.
     <Fact>
     Public Sub SectionRun_WantsADigit()
