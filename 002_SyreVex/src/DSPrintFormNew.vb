@@ -421,7 +421,7 @@ Partial Public Class DsPrintFormNew
                     Dim wDEFAULTSQL As String = BasConst.PD_SQLWORK
                     If Me.checkKushizashi.Checked Then
                         wSQLTABLE = "PPTable"
-                        If BasConst.PD_SYORI.sMenuRet = "MS8201" Then
+                        If BasConst.PD_SYORI.sMenuRet = "MS8201" Or Me.CS_Menu = 2 Then
                             wSQLTABLE = "PLTable"
                         End If
                         Using wCMD As New OleDbCommand("Update " & wSQLTABLE & " Set FormPcnt = 1 Where FormNo = ?", BasConst.PD_connection_DATA)

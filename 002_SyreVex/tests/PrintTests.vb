@@ -323,14 +323,17 @@ Public Class PrintTests
         Assert.False(PF_TABLE_FIELDCHECK("PPImg", "AutoNo", 0, Nothing))
     End Sub
 
-    ' A setting saved with 串刺し checked, for a new slip form 2 (F1:新規) or on form 1's setting (変更): that form's
-    ' FormPcnt becomes 1, and form 3's page count (0, asked at print) is left as it is (every form's was set to 1).
-    <Theory, InlineData(0), InlineData(1)>
-    Public Sub FormSetting_WithKushizashi_SetsThePageCountOfThatFormOnly(syori As Byte)
+    ' A setting saved with 串刺し checked, for a new slip form 2 (F1:新規), on slip form 1's setting (変更), or on list form
+    ' 1's setting from the list print menu (CS_Menu 2): that form's FormPcnt becomes 1, in its own table, and form 3's
+    ' page count (0, asked at print) is left as it is (every form's was set to 1; from the list menu slip form 1's was).
+    <Theory, InlineData(0, 0), InlineData(1, 0), InlineData(1, 2)>
+    Public Sub FormSetting_WithKushizashi_SetsThePageCountOfThatFormOnly(syori As Byte, menu As Byte)
         PD_SYORI.sMenuRet = "MS8101"
         PF_EXECUTENONQUERY("UPDATE PPTable SET FormPcnt = 0", 0)
         PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt) VALUES (3, '宛名', 0)", 0)
-        Dim dlg As New DsPrintFormNew With {.CS_Syori = syori, .CS_FormNo = 1, .CS_FormName = "伝票", .CS_SettingNo = 1}
+        PF_EXECUTENONQUERY("INSERT INTO PLTable (FormNo, FormName, FormPcnt) VALUES (1, '一覧', 0)", 0)
+        PF_EXECUTENONQUERY("INSERT INTO PLPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '一覧', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
+        Dim dlg As New DsPrintFormNew With {.CS_Syori = syori, .CS_Menu = menu, .CS_FormNo = 1, .CS_FormName = "伝票", .CS_SettingNo = 1}
         dlg.Show()
         Application.DoEvents()
         If syori = 0 Then
@@ -342,8 +345,8 @@ Public Class PrintTests
         dlg.checkKushizashi.Checked = True
         dlg.buttonOK.PerformClick()
         Assert.True(Boxes.Texts.Count = 0, String.Join(" | ", Boxes.Texts))
-        Assert.Equal("1", PF_EXECUTESCALAR("SELECT FormPcnt FROM PPTable WHERE FormNo = " & If(syori = 0, "2", "1"), 0))
-        Assert.Equal("0", PF_EXECUTESCALAR("SELECT FormPcnt FROM PPTable WHERE FormNo = 3", 0))
+        Assert.Equal("1", PF_EXECUTESCALAR("SELECT FormPcnt FROM " & If(menu = 2, "PLTable", "PPTable") & " WHERE FormNo = " & If(syori = 0, "2", "1"), 0))
+        Assert.Equal("0", PF_EXECUTESCALAR("SELECT Max(FormPcnt) FROM PPTable WHERE FormNo " & If(menu = 2, "In (1, 3)", "= 3"), 0))
     End Sub
 
 End Class
