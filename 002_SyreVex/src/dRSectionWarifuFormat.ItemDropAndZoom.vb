@@ -151,16 +151,15 @@ Partial Public Class dRSectionWarifuFormat
 
                         '########################################################
                         Try
-                            ' Every control whose name contains the moved control's name is
-                            ' shifted by the same clamped delta. The test is a substring match,
-                            ' not an exact or prefix match.
+                            ' Every control named with a six-letter marker prefix and the moved
+                            ' control's name is shifted by the same clamped delta.
                             For Each ctl As Control In S_MAINPICTUREBOX.Controls
                                 '2010/05/31 タグ設定している。
                                 If ctl.Name.ToString = vbNullString Then
                                     '処理なし
                                 ElseIf ctl.Name = StImgName Then
                                     '処理なし
-                                ElseIf ctl.Name.IndexOf(StImgName) = -1 Then
+                                ElseIf ctl.Name.PadRight(6).Substring(6) <> StImgName Then
                                     '処理なし
 
                                 Else

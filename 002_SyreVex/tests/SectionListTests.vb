@@ -211,6 +211,43 @@ Public Class SectionListTests
         Assert.Equal("0:80,1:100,5:100,2:100,3:100,8:100", PF_EXECUTESCALAR("Select Group_Concat(ImgDataNo & ':' & ImgHenpei) From (Select ImgDataNo, ImgHenpei From WarifuImage Order By AutoNo)", 2, False))
     End Sub
 
+    ' 割付 layout editor: the 区分番号 item (picImg1) copied and pasted five times (picImg6 to picImg10), then dragged
+    ' alone by 20 × 10 pixels: it moves, and picImg10, whose name begins with its name, stays where its row has it.
+    <Fact>
+    Public Sub WarifuLayout_DragMovesOnlyTheDraggedItem()
+        Dim item, tenth As Control, start, at As Drawing.Point, tenthRow As Integer = -1
+        OnDialog(Of dRSectionWarifuFormat)(Sub(f)
+                                               Dim other = CType(f.fncMenu.Items("Other"), ToolStripMenuItem)
+                                               item = f.Controls.Find("picImg1", True)(0)
+                                               Press(item, New Drawing.Size)
+                                               other.DropDownItems("Copy").PerformClick()
+                                               For i = 1 To 5
+                                                   other.DropDownItems("Pasting").PerformClick()
+                                               Next
+                                               tenth = f.Controls.Find("picImg10", True)(0)
+                                               at = tenth.Location
+                                               Press(f.Controls.Find("picImg0", True)(0), New Drawing.Size)      ' the pasted items unselected
+                                               start = item.Location
+                                               Press(item, New Drawing.Size(20, 10))
+                                               tenthRow = CType(f.GetType().GetField("S_DATATABLE_FORMAT", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), DataTable).Select("CtlName = 'picImg10'")(0)("CtlLeft")
+                                               f.fncMenu.Items("Close").PerformClick()
+                                           End Sub, active:=True)
+        Using f As New dRSectionWarifuFormat
+            f.ShowDialog()
+        End Using
+        Assert.Equal(start + New Drawing.Size(20, 10), item.Location)
+        Assert.Equal(at, tenth.Location)
+        Assert.Equal(at.X, tenthRow)
+    End Sub
+
+    ' An item of the 割付 layout editor pressed with the left button and released with the mouse moved by the given size.
+    Private Shared Sub Press(item As Control, move As Drawing.Size)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {e})
+        Cursor.Position += move
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {e})
+    End Sub
+
     ' In the 割付 layout editor f: the 区分 item (picImg0) clicked and narrowed to 80 % (文字幅, dRSectionWarifuScal).
     Private Shared Function NarrowTheSectionItem(f As dRSectionWarifuFormat) As Control
         OnDialog(Of dRSectionWarifuScal)(Sub(w)
