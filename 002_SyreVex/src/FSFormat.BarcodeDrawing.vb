@@ -61,7 +61,7 @@ Partial Public Class FSFormat
                     'JAN
                     WORK_STRING = WORK_STRING.Substring(0, 13)
                 Case 12
-                    'UPC-A
+                    'カスタマバーコード
                     WORK_STRING = WORK_STRING.Substring(0, 20)
                 Case Else
                     If "" = row(BasConst.PD_IMAGEDATA_SIKI).ToString Then
@@ -115,7 +115,7 @@ Partial Public Class FSFormat
                 Case 11
                     ._Type = AdvanceSoftware.VBBarCode4.BarCodeType.TypeQRCODE
                 Case 12
-                    ._Type = AdvanceSoftware.VBBarCode4.BarCodeType.TypeUPCA
+                    ._Type = AdvanceSoftware.VBBarCode4.BarCodeType.POSTAL_CUSTOMER
                 Case 13
                     ._Type = AdvanceSoftware.VBBarCode4.BarCodeType.TypeMICROPDF417
                 Case 14

@@ -257,9 +257,9 @@ Partial Public Class dRSectionWarifuFormat
                     code = code.Substring(0, 8)
                 Case 2 'EAN-13
                     code = code.Substring(0, 13)
-                Case 12 'GS1-Databar Expanded
-                    'データ長は偶数を指定してください、最低指定桁数はデータタイプに依存します
-                    code = code.Substring(0, 20)
+                Case 12 'GS1 DataBar(RSS-14)
+                    ' RSS-14 takes the 13 digits of a GTIN; the control adds the check digit.
+                    code = code.Substring(0, 13)
                 Case Else
                     ' The stored digit count cuts the sample, with 100 as the most; 6 gives
                     ' "123456". A negative count makes Substring throw, and this is outside the

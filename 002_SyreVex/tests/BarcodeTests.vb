@@ -114,7 +114,7 @@ Public Class BarcodeTests
     End Sub
 
     ' The customer barcode's bars from left to right: 1 long, 2 semi-long up, 3 semi-long down, 4 timing.
-    Private Shared Function Bars(bmp As Bitmap) As String
+    Friend Shared Function Bars(bmp As Bitmap) As String
         Dim spans As New List(Of Integer())
         For x = 0 To bmp.Width - 1
             Dim top = -1, bottom = -1

@@ -74,9 +74,30 @@ Public Class LayoutTextTests
         Assert.InRange(line.Top, 28 / BasConst.PD_PIXELSMM_Y * 1.2 - 6, 28 / BasConst.PD_PIXELSMM_Y * 1.2 + 6)
     End Sub
 
+    ' C3: a customer-barcode item (bar type 12, カスタマバーコード in the barcode dialog and in print), 4 mm high, painted
+    ' by the designer at 300 dpi: the bars of its 20-digit sample 12345678901234567890 (check character 5), not the
+    ' placeholder of a barcode that can't be drawn.
+    <Fact>
+    Public Sub LayoutDesigner_PaintsACustomerBarcodeItem()
+        Dim fr = OpenDesigner("0, 0, 100, ''", iBarType:=12)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim row = CType(GetType(FSFormat).GetField("S_DATATABLE_FORMAT", flags).GetValue(fr), DataTable).Select("ImgBarType = 12")(0)
+        row("ImgBarHeight") = 4.0F
+        Using page As New Bitmap(CInt(120 / 25.4 * 300), CInt(40 / 25.4 * 300))
+            page.SetResolution(300, 300)
+            Using g = Graphics.FromImage(page)
+                g.Clear(Color.White)
+                g.PageUnit = GraphicsUnit.Millimeter
+                GetType(FSFormat).GetMethod("SpictureBarcode", flags).Invoke(fr, {g, row})
+            End Using
+            Dim digits = "114132312123141321213231411144"
+            Assert.Equal("13" & digits & digits & "141" & "31", BarcodeTests.Bars(page))
+        End Using
+    End Sub
+
     ' The slip form 伝票 (printer PDF, A4) with one item at 20,20 mm, 60 × 8 mm, its type, data number, scaling and text
-    ' given by sItem, opened in the designer (with iTestPage labels for テスト印刷).
-    Private Shared Function OpenDesigner(ByVal sItem As String, Optional ByVal iTestPage As Integer = 0) As FSFormat
+    ' given by sItem, and its bar type iBarType, opened in the designer (with iTestPage labels for テスト印刷).
+    Private Shared Function OpenDesigner(ByVal sItem As String, Optional ByVal iTestPage As Integer = 0, Optional ByVal iBarType As Integer = 0) As FSFormat
         PF_EXECUTENONQUERY("INSERT INTO PPTable (FormNo, FormName, FormPcnt, FormUpdate) VALUES (1, '伝票', 1, True)", 0)
         PF_EXECUTENONQUERY("INSERT INTO PPPrinter (PFormNo, PFormName, SettingNo, PrinterName, PaperName, SourceName, Landscape, PaperHeight, PaperWidht, DefaultCheck) VALUES (1, '伝票', 1, 'PDF', 'A4', '', 0, 297, 210, True)", 0)
         PF_EXECUTENONQUERY("SELECT * INTO PPImg00001 FROM PPImg", 0)
@@ -84,7 +105,12 @@ Public Class LayoutTextTests
             "ImgHenpei, ImgText, ImgZOrder, ImgSect, ImgLine, ImgAlign, ImgKakudo, ImgBold, ImgColor, ImgPich, ImgBarType, ImgItalic, " &
             "ImgUnderL, ImgStrike, ImgAutoSet, ImgAutoWidth, ImgAutoLines, ImgGraphicType, ImgGraphicFill, ImgGraphicLine, ImgGraphicColor, " &
             "ImgGraphicSlope, ImgLock, ImgTransparent) VALUES (20, 20, 8, 60, 'Noto Sans CJK JP', 14, " & sItem & ", 0, " &
-            "0, 0, 0, 0, False, -16777216, 0, 0, False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
+            "0, 0, 0, 0, False, -16777216, 0, " & iBarType & ", False, False, False, 0, 0, 0, 0, 0, 0, 0, 0, False, False)", 0)
+        ' A barcode item's settings: check digit on (チェックデジット あり), the others 0.
+        If iBarType <> 0 Then PF_EXECUTENONQUERY("UPDATE PPImg00001 SET ImgBarCheckSet = 1, " & String.Join(", ", {"ImgBarHeight", "ImgBarWidth", "ImgBarElementWidth", "ImgBarBlackRatio",
+            "ImgBarBarRatio", "ImgBarCharGap", "ImgBarRotate", "ImgBarMessageSet", "ImgBarCharHeight", "ImgBarCharWidth", "ImgBamsft",
+            "ImgBarCode128Start", "ImgBarItfShowBearer", "ImgBarNw7Checksum", "ImgBarFlatHeight", "ImgBarYubinPoint", "ImgBarQRModel", "ImgBarQRVersion",
+            "ImgBarQRLevel", "ImgBarQRMask"}.Select(Function(c) c & " = 0")), 0)
         Dim fr As New FSFormat With {.CS_FormatTable = "PPImg00001", .CS_FormNo = 1, .CS_FormName = "伝票", .CS_TESTPAGE = iTestPage}
         fr.Show()
         Application.DoEvents()
