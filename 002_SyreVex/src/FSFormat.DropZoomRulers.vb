@@ -133,9 +133,9 @@ Partial Public Class FSFormat
                             End If
                         End If
 
-                        ' Moves the companion controls whose names contain the parent's name by
-                        ' the same offset. Any exception here is discarded, so the loop can stop
-                        ' part way.
+                        ' Moves the companion controls named by a six-letter marker prefix and
+                        ' the parent's name by the same offset. Any exception here is discarded,
+                        ' so the loop can stop part way.
                         Try
                             For Each ct As Control In S_MAINPICTUREBOX.Controls
                                 If ct.Name.ToString = Nothing Then
@@ -144,7 +144,7 @@ Partial Public Class FSFormat
                                 If "picImg" = ct.Name.Substring(0, 6) Then
                                     Continue For
                                 End If
-                                If ct.Name = faName OrElse -1 = ct.Name.IndexOf(faName) Then       '自身はスキップ
+                                If ct.Name = faName OrElse ct.Name.Substring(6) <> faName Then       '自身はスキップ
                                     Continue For
                                 End If
                                 ct.Left += sAdjustX

@@ -74,6 +74,43 @@ Public Class LayoutTextTests
         Assert.InRange(line.Top, 28 / BasConst.PD_PIXELSMM_Y * 1.2 - 6, 28 / BasConst.PD_PIXELSMM_Y * 1.2 + 6)
     End Sub
 
+    ' C3: the fixed text (picImg1) copied and pasted nine times (the last copy, picImg11, selected with its markers),
+    ' then Ctrl-clicked into the selection and both dragged by 20 × 10 pixels: picImg11's markers keep their place on it.
+    <Fact>
+    Public Sub LayoutDesigner_DragKeepsTheMarkersOnEachItem()
+        Dim fr = OpenDesigner("0, 0, 100, 'お届け先'")
+        Dim menu = fr.fncMenu.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripItem)()).ToArray()
+        Dim item As Control = fr.picCps.Controls("picImg1")
+        Press(item, New Size)
+        menu.Single(Function(x) x.Name = "Copy").PerformClick()
+        For i = 1 To 9
+            menu.Single(Function(x) x.Name = "Pasting").PerformClick()
+        Next
+        Dim copy As Control = fr.picCps.Controls("picImg11")
+        Dim markers = fr.picCps.Controls.Cast(Of Control)().Where(Function(c) c.Name.StartsWith("Pt") AndAlso c.Name.EndsWith("picImg11")).ToArray()
+        Dim offsets = markers.Select(Function(m) m.Location - New Size(copy.Location)).ToArray()
+        ' Ctrl held: the key state table of Mono's X11 keyboard, which Control.ModifierKeys reads (VK_CONTROL = &H11).
+        Dim winforms = GetType(Control).Assembly
+        Dim keys = CType(winforms.GetType("System.Windows.Forms.X11Keyboard").GetField("key_state_table", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .GetValue(winforms.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)), Byte())
+        keys(&H11) = &H80
+        Try
+            Press(item, New Size(20, 10))
+        Finally
+            keys(&H11) = 0
+        End Try
+        Assert.NotEmpty(markers)
+        Assert.Equal(offsets, markers.Select(Function(m) m.Location - New Size(copy.Location)).ToArray())
+    End Sub
+
+    ' An item of the designer pressed with the left button and released with the mouse moved by the given size.
+    Private Shared Sub Press(item As Control, move As Size)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(item, {e})
+        Cursor.Position += move
+        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(item, {e})
+    End Sub
+
     ' C3: a customer-barcode item (bar type 12, カスタマバーコード in the barcode dialog and in print), 4 mm high, painted
     ' by the designer at 300 dpi: the bars of its 20-digit sample 12345678901234567890 (check character 5), not the
     ' placeholder of a barcode that can't be drawn.
