@@ -154,12 +154,7 @@ Partial Public Class DsPrintFormNew
                     ' A form table that the drop job copied (SELECT INTO, which keeps no defaults, as in Jet) gives the new form
                     ' none: it gets the template's, without which it would not print (OutputPrinter), its print would stop at
                     ' FormPcnt or LinkageSetting and the designer's 機能設定 would not open (Class).
-                    Using wCMD As New OleDbCommand("Update " & wSQLTABLE & " Set OutputPrinter = True, FormPcnt = 0, LinkageSetting = 0, Class = '1234567890' Where FormNo = ?", BasConst.PD_connection_DATA)
-                        wCMD.Parameters.AddWithValue("?", Integer.Parse(Me.textFormNo.Text))
-                        BasConst.PD_connection_DATA.Open()
-                        wCMD.ExecuteNonQuery()
-                        BasConst.PD_connection_DATA.Close()
-                    End Using
+                    FormTableUpdate("Update " & wSQLTABLE & " Set OutputPrinter = True, FormPcnt = 0, LinkageSetting = 0, Class = '1234567890' Where FormNo = ?", Integer.Parse(Me.textFormNo.Text))
 
                     wSQLTABLE = "PPImg"
                     If BasConst.PD_SYORI.sMenuRet = "MS8201" Then
@@ -297,12 +292,7 @@ Partial Public Class DsPrintFormNew
                     If BasConst.PD_SYORI.sMenuRet = "MS8201" Then
                         wSQLTABLE = "PLTable"
                     End If
-                    Using wCMD As New OleDbCommand("Update " & wSQLTABLE & " Set FormPcnt = 1 Where FormNo = ?", BasConst.PD_connection_DATA)
-                        wCMD.Parameters.AddWithValue("?", Integer.Parse(Me.textFormNo.Text))
-                        BasConst.PD_connection_DATA.Open()
-                        wCMD.ExecuteNonQuery()
-                        BasConst.PD_connection_DATA.Close()
-                    End Using
+                    FormTableUpdate("Update " & wSQLTABLE & " Set FormPcnt = 1 Where FormNo = ?", Integer.Parse(Me.textFormNo.Text))
                 End If
             Case 1 ' データ更新（更新ボタン）時
                 ' When sSyskbn is 3, an update only changes the row held in CS_DataRows, and no
@@ -424,12 +414,7 @@ Partial Public Class DsPrintFormNew
                         If BasConst.PD_SYORI.sMenuRet = "MS8201" Or Me.CS_Menu = 2 Then
                             wSQLTABLE = "PLTable"
                         End If
-                        Using wCMD As New OleDbCommand("Update " & wSQLTABLE & " Set FormPcnt = 1 Where FormNo = ?", BasConst.PD_connection_DATA)
-                            wCMD.Parameters.AddWithValue("?", Me.CS_FormNo)
-                            BasConst.PD_connection_DATA.Open()
-                            wCMD.ExecuteNonQuery()
-                            BasConst.PD_connection_DATA.Close()
-                        End Using
+                        FormTableUpdate("Update " & wSQLTABLE & " Set FormPcnt = 1 Where FormNo = ?", Me.CS_FormNo)
                     End If
                     ' DefaultCheck comes back as text and is compared with "True". Only the
                     ' default setting is pushed into the open list below.
@@ -529,6 +514,16 @@ Partial Public Class DsPrintFormNew
         ' comma becomes 12.5.
         Return Decimal.Parse(value).ToString(CultureInfo.InvariantCulture)
     End Function
+
+    ''' <summary>Runs an update of a form table whose one parameter (?) is the form number.</summary>
+    Private Sub FormTableUpdate(ByVal sSql As String, ByVal iFormNo As Integer)
+        Using wCMD As New OleDbCommand(sSql, BasConst.PD_connection_DATA)
+            wCMD.Parameters.AddWithValue("?", iFormNo)
+            BasConst.PD_connection_DATA.Open()
+            wCMD.ExecuteNonQuery()
+            BasConst.PD_connection_DATA.Close()
+        End Using
+    End Sub
 
     Private Sub buttonCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonCancel.Click
         ' フォームを閉じる
