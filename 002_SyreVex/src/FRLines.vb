@@ -1780,6 +1780,9 @@ Public Class FRLines
                         Else
                             If .Text = "" Then
                                 PD_DATATABLE_WORK.Rows(ICrow).Item(sCol) = DBNull.Value
+                            ElseIf PD_DATATABLE_WORK.Columns(sCol).DataType IsNot GetType(String) AndAlso IsNumeric(.Text) Then
+                                ' A number shown in its format (3,702) goes into a number column as its value.
+                                PD_DATATABLE_WORK.Rows(ICrow).Item(sCol) = CDbl(.Text)
                             Else
                                 PD_DATATABLE_WORK.Rows(ICrow).Item(sCol) = .Text
                             End If
@@ -1809,7 +1812,7 @@ Public Class FRLines
                 End If
             Next
         Catch ex As Exception
-
+            MsgBox("更新エラー" + Err.Description)
         End Try
 
     End Sub

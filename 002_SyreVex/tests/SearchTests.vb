@@ -430,6 +430,36 @@ Public Class SearchTests
         Assert.True(fr.Enabled)
     End Sub
 
+    ' M12: a card 数値 field with its format (#,##0) that a formula sums from the lines (Sum[005] into [006]): the total
+    ' the lines give it while 明細 is open (2,000) is kept by the lines' F7, not the record's old number.
+    <Fact>
+    Public Sub Lines_SaveKeepsTheFormattedTotal()
+        TestData.LinesField()
+        For Each t In {"DMData", "DHData", "DYData", "DigitData"}
+            PF_EXECUTENONQUERY("Alter Table " & t & " Add Column F006 INTEGER", 0, False)
+        Next
+        PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_InputMask, F_Section, F_Overlap, F_Dnp) Values (6, '金額', '数値', 8, '半角英数', '#,##0', False, False, False)", 0, False)
+        PF_EXECUTENONQUERY("Insert Into SMKeisan (Siki, Keka, RecCk) Values ('Sum[005]', '[006]', False)", 0, False)
+        PF_EXECUTENONQUERY("Update DMData Set F006 = 1234 Where D_No = 1", 0, False)
+        Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
+        BasForm.PS_CLIENTAREA()                                            ' as the menu measures it: 明細 sized to show its lines
+        Dim fr = Card("山田")
+        Click("Lines")
+        Dim ln = Open(Of FRLines)()
+        Dim g = CType(ln.Controls("LineGrid"), DataGridView)
+        g.CurrentCell = g(g.Columns("F005").Index, 0)
+        g.BeginEdit(True)
+        g.EditingControl.Text = "2000"
+        g.NotifyCurrentCellDirty(True)
+        g.CurrentCell = g(g.Columns("F005").Index, 1)
+        g.CurrentCell = g(g.Columns("F005").Index, 2)                      ' as by use, 金額 follows a cell later
+        Assert.Equal("2,000", fr.Controls("textField6").Text)
+        Menu(ln.FncMenu, "Save")
+        Assert.Equal("2000", Data("Select F006 From DMData Where D_No = 1"))
+        Assert.Equal({"更新しますか？", "更新しました。"}, Boxes.Texts)
+        ln.Close()
+    End Sub
+
     ' M12: on a card laid out in カード画面設計 with the 明細 grid pasted on it (F3 明細設定 → カード画面に貼り付け, F7), a
     ' line typed into that grid is kept in DMDataLines by the card's F7 (保存), also under a record made by F1 新規; the
     ' card's strip has no 明細 (F4) from its opening on.
