@@ -140,6 +140,9 @@ Partial Friend Class FRCardSimp
     ''' as typing or written back into the row.
     ''' </summary>
     Private SMOVE As Boolean = False
+    ' The box and text Validating refused last: Mono validates the box again when the message box gives the focus
+    ' back, and a refusal shown each time would come back for ever (as PF_GRID_REFUSEDAGAIN for grids).
+    Private SREFUSED As String = Nothing
     Private SFORM As Boolean = False
     ''' <summary>
     ''' Index of the first visible grid column, after the hidden AutoNo, D_No, L_No and W_No
@@ -1487,7 +1490,8 @@ Partial Friend Class FRCardSimp
             Dim iForm As Integer = 0
             Dim sFName As String = ""
             Dim DtRowData As DataRow = PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow)
-            ' An exception ends the copy, and fields after the failing control are not updated.
+            ' An exception ends the copy, and fields after the failing control are not updated; its
+            ' message is shown, as FRCard's update shows it.
             For Each CS As Control In Me.Controls
                 If TypeOf CS Is CS_MaxByteTextBox Then
                     With CType(CS, CS_MaxByteTextBox)
@@ -1535,6 +1539,7 @@ Partial Friend Class FRCardSimp
                 End If
             Next
         Catch ex As Exception
+            MsgBox("更新エラー" & Err.Description)
         End Try
     End Sub
 
@@ -1583,7 +1588,8 @@ Partial Friend Class FRCardSimp
                     Case (1)
                         '入力値が数値でない場合エラーとする
                         If Not IsNumeric(.Text) Then
-                            PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("ErrInput"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                            If SREFUSED <> .Name & .Text Then PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("ErrInput"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                            SREFUSED = .Name & .Text
                             ' Cancel keeps focus in the box until the value is a number.
                             e.Cancel = True
                             Exit Sub
@@ -1592,7 +1598,8 @@ Partial Friend Class FRCardSimp
                     Case (2), (4)
                         '入力値が日付でない場合エラーとする
                         If Not IsDate(.Text) Then
-                            PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("ErrInput"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                            If SREFUSED <> .Name & .Text Then PF_XMLMSGBOX(PD_SYSTEM_SETTING.sRunMessageXML, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("ErrInput"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+                            SREFUSED = .Name & .Text
                             e.Cancel = True
                             Exit Sub
                         End If
@@ -1712,7 +1719,12 @@ Partial Friend Class FRCardSimp
 
                     PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow).Item(sFName) = System.DBNull.Value
                 Else
-                    PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow).Item(sFName) = .Text
+                    ' A text its column can't hold (a date field's 2024/13/01) is left out of the row:
+                    ' Validating, raised after Leave, refuses it with its message.
+                    Try
+                        PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow).Item(sFName) = .Text
+                    Catch ex As Exception
+                    End Try
                 End If
             End If
         End With

@@ -252,4 +252,22 @@ Public Class SimpleCardTests
         Assert.All(strip.Items.Cast(Of ToolStripItem)().Where(Function(x) {"PrintMenu", "Search", "Close"}.Contains(x.Name)), Sub(x) Assert.True(x.Enabled, x.Name))
     End Sub
 
+    ' A date field (日付) given a text that is no date (2024/13/01) on the card of record 2: leaving the box and F9:次へ
+    ' tell it (the box's write into the work row threw out of Leave, which ended the program, and F9's copy of the card
+    ' into the work row stopped at the field without a word, the fields after it left unsaved).
+    <Fact>
+    Public Sub DateFieldNotADate_IsTold()
+        For Each t In {"DMData", "DHData", "DYData", "DigitData"}
+            PF_EXECUTENONQUERY("Alter Table " & t & " Add Column F005 DATETIME", 0, False)
+        Next
+        PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_Section, F_Overlap, F_Dnp) Values (5, '日付', '日付', 10, '半角英数', False, False, False)", 0, False)
+        Dim card = OpenCard("Update SMMask Set F_Simplicity = '編集'")
+        Dim box = card.Controls("textField5")
+        box.Focus()
+        box.Text = "2024/13/01"
+        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+        TestData.Click("PageDown")
+        Assert.Contains(Boxes.Texts, Function(t) t.StartsWith("更新エラー"))
+    End Sub
+
 End Class
