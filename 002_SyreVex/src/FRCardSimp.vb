@@ -1216,8 +1216,8 @@ Partial Friend Class FRCardSimp
                     '   空行を履歴ラインに登録
                     If iWorkCount < PD_SYSTEM_SETTING.sLinesCount Then
                         ' In MS0301 the missing lines are copied within DHDataLines under this
-                        ' row's W_No, and the IN clause sends them to the work database.
-                        PD_SQLWORK = "INSERT INTO DHDataLines (D_No,L_No,W_No," & PD_MASKLIST_LINE & ") In '" & PD_SYSTEM_SETTING.sWorkFolder & "_work.mdb' "
+                        ' row's W_No, in the data database, where they are counted and read.
+                        PD_SQLWORK = "INSERT INTO DHDataLines (D_No,L_No,W_No," & PD_MASKLIST_LINE & ") "
                         PD_SQLWORK = PD_SQLWORK & " SELECT D_No, L_No, " & PD_DATATABLE_WORK.Rows(PD_SYORI.sCurrentRow).Item("W_No").ToString & " AS W_NO, " & PD_MASKLIST_LINE & " "
                         PD_SQLWORK = PD_SQLWORK & "FROM DHDataLines WHERE D_No=" & lWork_D_No.ToString & " And L_No>" & iWorkCount.ToString
                         PF_EXECUTENONQUERY(PD_SQLWORK, 0, False)

@@ -270,4 +270,30 @@ Public Class SimpleCardTests
         Assert.Contains(Boxes.Texts, Function(t) t.StartsWith("更新エラー"))
     End Sub
 
+    ' F4:明細 on the card opened in history mode (MS0301) for record 2, whose earlier issue 7 holds lines 1 and 2, with 3
+    ' lines set: the lines window shows those lines under the card's issue (they were sent to the work database, which
+    ' has no DHDataLines, and counted and read from the data database, so the window stayed empty).
+    <Fact>
+    Public Sub History_Lines_ShowsTheIssuesLines()
+        TestData.LinesField()
+        PF_EXECUTENONQUERY("Insert Into DHDataLines (W_No, D_No, L_No, F005) Values (7, 2, 1, 'りんご')", 0, False)
+        PF_EXECUTENONQUERY("Insert Into DHDataLines (W_No, D_No, L_No, F005) Values (7, 2, 2, 'みかん')", 0, False)
+        Dim find = OpenFind()
+        BasConst.PD_SYORI.sMenuRet = "MS0301"
+        find.Controls("textD_No").Text = "2"
+        TestData.Click("FindRun")
+        For i = 1 To 20 : Threading.Thread.Sleep(100) : Application.DoEvents() : Next      ' the card's preview
+        Dim shown As New List(Of String)
+        TestData.OnDialog(Of FRLines)(Sub(d)
+                                          Try
+                                              Dim g = CType(d.Controls("LineGrid"), DataGridView)
+                                              For Each r As DataGridViewRow In g.Rows : shown.Add(CStr(r.Cells("F005").FormattedValue)) : Next
+                                          Finally
+                                              d.Dispose()     ' (Close leaves the window that its Load closed up under Mono)
+                                          End Try
+                                      End Sub)
+        TestData.Click("Lines")
+        Assert.Equal({"りんご", "みかん"}, shown.Where(Function(t) t <> "").ToArray())
+    End Sub
+
 End Class
