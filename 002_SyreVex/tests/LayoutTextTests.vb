@@ -103,14 +103,6 @@ Public Class LayoutTextTests
         Assert.Equal(offsets, markers.Select(Function(m) m.Location - New Size(copy.Location)).ToArray())
     End Sub
 
-    ' An item of the designer pressed with the left button and released with the mouse moved by the given size.
-    Private Shared Sub Press(item As Control, move As Size)
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(item, {e})
-        Cursor.Position += move
-        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(item, {e})
-    End Sub
-
     ' C3: a customer-barcode item (bar type 12, カスタマバーコード in the barcode dialog and in print), 4 mm high, painted
     ' by the designer at 300 dpi: the bars of its 20-digit sample 12345678901234567890 (check character 5), not the
     ' placeholder of a barcode that can't be drawn.

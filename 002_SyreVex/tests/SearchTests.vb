@@ -132,9 +132,7 @@ Public Class SearchTests
     ' the record saved keeps the number, without an error box.
     <Fact>
     Public Sub NumberField_ShownInItsFormatAndKept()
-        For Each t In {"DMData", "DHData", "DYData", "DigitData"}
-            PF_EXECUTENONQUERY("Alter Table " & t & " Add Column F006 INTEGER", 0, False)
-        Next
+        TestData.FieldColumn("F006 INTEGER")
         PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_InputMask, F_Section, F_Overlap, F_Dnp) Values (6, '金額', '数値', 8, '半角英数', '#,##0', False, False, False)", 0, False)
         PF_EXECUTENONQUERY("Update DMData Set F006 = 1234 Where D_No = 1", 0, False)
         Assert.True(basMask.PF_SETMDBCHANGE(TestData.MdbName))
@@ -435,9 +433,7 @@ Public Class SearchTests
     <Fact>
     Public Sub Lines_SaveKeepsTheFormattedTotal()
         TestData.LinesField()
-        For Each t In {"DMData", "DHData", "DYData", "DigitData"}
-            PF_EXECUTENONQUERY("Alter Table " & t & " Add Column F006 INTEGER", 0, False)
-        Next
+        TestData.FieldColumn("F006 INTEGER")
         PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_InputMask, F_Section, F_Overlap, F_Dnp) Values (6, '金額', '数値', 8, '半角英数', '#,##0', False, False, False)", 0, False)
         PF_EXECUTENONQUERY("Insert Into SMKeisan (Siki, Keka, RecCk) Values ('Sum[005]', '[006]', False)", 0, False)
         PF_EXECUTENONQUERY("Update DMData Set F006 = 1234 Where D_No = 1", 0, False)
@@ -625,14 +621,6 @@ Public Class SearchTests
         BasConst.PDCOMMAND_POST.Connection.Open()
         BasConst.PDCOMMAND_POST.ExecuteNonQuery()
         BasConst.PDCOMMAND_POST.Connection.Close()
-    End Sub
-
-    ' Text typed into a card field and the field left, as the card's own events see it.
-    Private Shared Sub Typed(c As Control, text As String)
-        c.Focus()
-        c.Text = text
-        GetType(Control).GetMethod("OnLeave", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-        Application.DoEvents()
     End Sub
 
     ' The item of a dialog's function strip with the tag, clicked (the dialog's loop runs on by itself: a DoEvents

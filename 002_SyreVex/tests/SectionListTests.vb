@@ -240,14 +240,6 @@ Public Class SectionListTests
         Assert.Equal(at.X, tenthRow)
     End Sub
 
-    ' An item of the 割付 layout editor pressed with the left button and released with the mouse moved by the given size.
-    Private Shared Sub Press(item As Control, move As Drawing.Size)
-        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
-        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {e})
-        Cursor.Position += move
-        GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {e})
-    End Sub
-
     ' In the 割付 layout editor f: the 区分 item (picImg0) clicked and narrowed to 80 % (文字幅, dRSectionWarifuScal).
     Private Shared Function NarrowTheSectionItem(f As dRSectionWarifuFormat) As Control
         OnDialog(Of dRSectionWarifuScal)(Sub(w)

@@ -111,10 +111,7 @@ Public Class SimpleCardTests
         Dim card = Application.OpenForms.OfType(Of FRCardSimp)().Last()
         Assert.Equal("3", card.Controls("textD_No").Text)
         Dim name = card.Controls("textField3")
-        name.Focus()
-        name.Text = "田中一"
-        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(name, {EventArgs.Empty})
-        Application.DoEvents()
+        TestData.Typed(name, "田中一")
         Assert.Equal("田中一", name.Text)
         Assert.Equal("田中一様", card.Controls("textField2").Text)
         Assert.Equal(1, BasConst.PD_DATATABLE_WORK.Rows.Count)
@@ -257,15 +254,11 @@ Public Class SimpleCardTests
     ' into the work row stopped at the field without a word, the fields after it left unsaved).
     <Fact>
     Public Sub DateFieldNotADate_IsTold()
-        For Each t In {"DMData", "DHData", "DYData", "DigitData"}
-            PF_EXECUTENONQUERY("Alter Table " & t & " Add Column F005 DATETIME", 0, False)
-        Next
+        TestData.FieldColumn("F005 DATETIME")
         PF_EXECUTENONQUERY("Insert Into SMMask (F_No, F_Name, F_Type, F_Leng, F_Ime, F_Section, F_Overlap, F_Dnp) Values (5, '日付', '日付', 10, '半角英数', False, False, False)", 0, False)
         Dim card = OpenCard("Update SMMask Set F_Simplicity = '編集'")
         Dim box = card.Controls("textField5")
-        box.Focus()
-        box.Text = "2024/13/01"
-        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+        TestData.Typed(box, "2024/13/01")
         TestData.Click("PageDown")
         Assert.Contains(Boxes.Texts, Function(t) t.StartsWith("更新エラー"))
     End Sub

@@ -50,6 +50,29 @@ Friend Module TestData
         Assert.True(basMask.PF_SETMDBCHANGE(MdbName))
     End Sub
 
+    ' The column of a new field ("F006 INTEGER") in each table that holds the records' fields.
+    Friend Sub FieldColumn(column As String)
+        For Each t In {"DMData", "DHData", "DYData", "DigitData"}
+            basOledb.PF_EXECUTENONQUERY("Alter Table " & t & " Add Column " & column, 0, False)
+        Next
+    End Sub
+
+    ' Text typed into a card field and the field left, as the card's own events see it.
+    Friend Sub Typed(c As Control, text As String)
+        c.Focus()
+        c.Text = text
+        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
+    ' An item of a layout designer pressed with the left button and released with the mouse moved by the given size.
+    Friend Sub Press(item As Control, move As Drawing.Size)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(item, {e})
+        Cursor.Position += move
+        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(item, {e})
+    End Sub
+
     ' The field table dRDropFieldSet hands on for the columns 郵便番号 (kind 2), 住所1 (3) and 氏名 (9).
     Friend Function FieldTable() As DataTable
         Dim tbl As New DataTable()
